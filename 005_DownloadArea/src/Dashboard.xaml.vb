@@ -1,0 +1,5 @@
+''' <summary>
+''' Interaction logic for Dashboard.xaml
+''' </summary>
+Public Class DashBoard
+End Class

@@ -1,0 +1,70 @@
+Namespace Forms
+Partial Class FormAnalyse
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents mem_nudFromPatYear As System.Windows.Forms.NumericUpDown
+    Friend WithEvents mem_tlpAppYear As System.Windows.Forms.TableLayoutPanel
+    Friend WithEvents mem_imgAppYear As System.Windows.Forms.PictureBox
+    Friend WithEvents mem_tlpNudAppPerYear As System.Windows.Forms.TableLayoutPanel
+    Friend WithEvents mem_nudToAppYear As System.Windows.Forms.NumericUpDown
+    Friend WithEvents mem_nudFromAppYear As System.Windows.Forms.NumericUpDown
+    Friend WithEvents mem_comboApplicantsPerYear As System.Windows.Forms.ComboBox
+    Friend WithEvents mem_tlpLegalStatus As System.Windows.Forms.TableLayoutPanel
+    Friend WithEvents mem_imgTopRs As System.Windows.Forms.PictureBox
+    Friend WithEvents fam_tlpTopClassYear As System.Windows.Forms.TableLayoutPanel
+    Friend WithEvents fam_imgTopClassYear As System.Windows.Forms.PictureBox
+    Friend WithEvents fam_tlpNudTopClass As System.Windows.Forms.TableLayoutPanel
+    Friend WithEvents fam_nudToTopClassYear As System.Windows.Forms.NumericUpDown
+    Friend WithEvents fam_nudFromTopClassYear As System.Windows.Forms.NumericUpDown
+    Friend WithEvents fam_comboTopClassYear As System.Windows.Forms.ComboBox
+    Friend WithEvents mem_tlpTopClassYear As System.Windows.Forms.TableLayoutPanel
+    Friend WithEvents mem_imgTopClassYear As System.Windows.Forms.PictureBox
+    Friend WithEvents mem_tlpNudTopClass As System.Windows.Forms.TableLayoutPanel
+    Friend WithEvents mem_nudToTopClassYear As System.Windows.Forms.NumericUpDown
+    Friend WithEvents mem_nudFromTopClassYear As System.Windows.Forms.NumericUpDown
+    Friend WithEvents mem_comboTopClassYear As System.Windows.Forms.ComboBox
+    Friend WithEvents comboDate As System.Windows.Forms.ComboBox
+    Friend WithEvents fam_tlpTopClass As System.Windows.Forms.TableLayoutPanel
+    Friend WithEvents fam_ComboTopClass As System.Windows.Forms.ComboBox
+    Friend WithEvents fam_imgTopClass As System.Windows.Forms.PictureBox
+    Friend WithEvents mem_tlpTopClass As System.Windows.Forms.TableLayoutPanel
+    Friend WithEvents mem_comboTopClass As System.Windows.Forms.ComboBox
+    Friend WithEvents mem_imgTopClass As System.Windows.Forms.PictureBox
+    Friend WithEvents OpenFileDialog1 As System.Windows.Forms.OpenFileDialog
+    Friend WithEvents optAll As RentaRia.RadioButtonExt
+    Friend WithEvents optSelected As RentaRia.RadioButtonExt
+    Friend WithEvents optDisplayed As RentaRia.RadioButtonExt
+    Friend WithEvents optRead As RentaRia.RadioButtonExt
+    Friend WithEvents optNotRel As RentaRia.RadioButtonExt
+    Friend WithEvents optUnread As RentaRia.RadioButtonExt
+    Friend WithEvents btnHelp As RentaRia.ButtonExt
+    Friend WithEvents cmdCancel As RentaRia.ButtonExt
+    Friend WithEvents btnOpen As RentaRia.ButtonExt
+    Friend WithEvents fam_lblFamSeg As RentaRia.LabelExt
+    Friend WithEvents fam_lblAppYear As RentaRia.LabelExt
+    Friend WithEvents fam_lblToApp As RentaRia.LabelExt
+    Friend WithEvents fam_lblFamSegYear As RentaRia.LabelExt
+    Friend WithEvents fam_lblToFamPerSegPrYr As RentaRia.LabelExt
+    Friend WithEvents fam_lblTopEv As RentaRia.LabelExt
+    Friend WithEvents fam_lblToEv As RentaRia.LabelExt
+    Friend WithEvents fam_lblTopEvPerYear As RentaRia.LabelExt
+    Friend WithEvents mem_lblToCtrPrYr As RentaRia.LabelExt
+    Friend WithEvents fam_lblCtrPie As RentaRia.LabelExt
+    Friend WithEvents mem_lblCntrYear As RentaRia.LabelExt
+    Friend WithEvents mem_lblCtrPie As RentaRia.LabelExt
+    Friend WithEvents mem_lblPatYear As RentaRia.LabelExt
+    Friend WithEvents mem_lblToPatPrYr As RentaRia.LabelExt
+    Friend WithEvents mem_lblAppYear As RentaRia.LabelExt
+    Friend WithEvents mem_lblToApp As RentaRia.LabelExt
+    Friend WithEvents mem_lblRs As RentaRia.LabelExt
+    Friend WithEvents fam_lblTopClassYear As RentaRia.LabelExt
+    Friend WithEvents fam_lblToTopClass As RentaRia.LabelExt
+    Friend WithEvents mem_lblTopClassYear As RentaRia.LabelExt
+    Friend WithEvents mem_lblTopClassTo As RentaRia.LabelExt
+    Friend WithEvents lblDate As RentaRia.LabelExt
+    Friend WithEvents fam_lblTopCls As RentaRia.LabelExt
+    Friend WithEvents mem_lblTopClass As RentaRia.LabelExt
+    Friend WithEvents fam_lblRs As RentaRia.LabelExt
+    Friend WithEvents fam_lblFamSegPie As RentaRia.LabelExt
+End Class
+End Namespace

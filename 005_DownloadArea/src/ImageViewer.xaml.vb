@@ -1,0 +1,235 @@
+Imports System.Windows.Controls
+Imports VelneZa
+Imports iNavOptions.iNavInst
+
+Public Class ImageViewer
+  Inherits UserControl
+
+  Dim m_bEnablePatentView As Boolean
+
+  ''' <summary>
+  ''' The data source of the binding expression.
+  ''' </summary>
+  Private _DataContextVM As ImageViewerVM
+  Public Property DataContextVM() As ImageViewerVM
+    Get
+      Return _DataContextVM
+    End Get
+    Set(ByVal value As ImageViewerVM)
+      _DataContextVM = value
+    End Set
+  End Property
+
+  Public Sub New()
+    Me.InitializeComponent()
+
+    Me.DataContextVM = New ImageViewerVM
+    Me.DataContext = Me.DataContextVM
+
+    ' This is read once at construction, so a later change to the setting does not affect an
+    ' existing viewer.
+    m_bEnablePatentView = INavOptions.InavUserIni.Instance.EnablePatentView
+
+  End Sub
+
+  ''' <summary>
+  ''' If the patent view is showing this member, it advances the status itself. Otherwise the tile's
+  ''' status is applied globally.
+  ''' </summary>
+  Private Sub PropagateReadStat(ByVal selectedImage As ImageTile)
+    Dim memId As Integer = selectedImage.MemID
+    Dim readStatus As SipPatentMember.ReadStatus = selectedImage.ReadStatus
+
+    If MeGlob.Glob1.PatentView.Visible And MeGlob.Glob1.PatentView.MemId.Equals(memId) Then
+      MeGlob.Glob1.PatentView.OnAdvanceReadStatus(readStatus)
+    Else
+      MeGlob.Glob1.SetNewReadStatus(memId, readStatus, False)
+    End If
+  End Sub
+
+  Private Sub ListViewItem_PreviewMouseLeftButtonDown(senderObj As Object, e As System.Windows.RoutedEventArgs)
+    Try
+      ' The StackPanel gets its DataContext from the item template, so the ImageTile is read from
+      ' it rather than from the ListBox selection.
+      Dim selectedImage As ImageTile = CType(CType(senderObj, System.Windows.FrameworkElement).DataContext, ImageTile)
+      ' This toggles the selection, so a second click on the same tile deselects it.
+      selectedImage.IsSelected = Not selectedImage.IsSelected
+      selectedImage.ImageViewer.SwapStatusBefore(selectedImage)
+      PropagateReadStat(selectedImage)
+      ' Progress is recomputed from the full tile count after every status change.
+      MeGlob.Glob1.FormOverView.UpdateProgressStatus(Me.DataContextVM.Images.Count)
+    Catch ex As Exception
+      System.Windows.MessageBox.Show("Error in ListViewItem_PreviewMouseLeftButtonDown: " & ex.Message)
+    End Try
+  End Sub
+
+  Private Sub MenuItem_SetNotRel_Click(sender As Object, e As System.Windows.RoutedEventArgs)
+    Try
+      Dim selectedImage As ImageTile = CType(CType(sender, System.Windows.FrameworkElement).DataContext, ImageTile)
+      ' All three menu items share this call and differ only in the status passed. Only the
+      ' right-clicked tile's status is propagated.
+      selectedImage.ImageViewer.SetMarkedPatentsAsNotRelevant(VelneZa.SipPatentMember.ReadStatus.NotRelevant)
+      PropagateReadStat(selectedImage)
+      MeGlob.Glob1.FormOverView.UpdateProgressStatus(Me.DataContextVM.Images.Count)
+      ' Marks are cleared last, after the new status has been applied, propagated and counted.
+      selectedImage.ImageViewer.SetAllSelected(False)
+    Catch ex As Exception
+      System.Windows.MessageBox.Show("Error in MenuItem_SetNotRel_Click: " & ex.Message)
+    End Try
+  End Sub
+
+  Private Sub MenuItem_SetRead_Click(sender As Object, e As System.Windows.RoutedEventArgs)
+    Try
+      Dim selectedImage As ImageTile = CType(CType(sender, System.Windows.FrameworkElement).DataContext, ImageTile)
+      selectedImage.ImageViewer.SetMarkedPatentsAsNotRelevant(VelneZa.SipPatentMember.ReadStatus.Read)
+      PropagateReadStat(selectedImage)
+      MeGlob.Glob1.FormOverView.UpdateProgressStatus(Me.DataContextVM.Images.Count)
+      selectedImage.ImageViewer.SetAllSelected(False)
+    Catch ex As Exception
+      System.Windows.MessageBox.Show("Error in MenuItem_SetRead_Click: " & ex.Message)
+    End Try
+  End Sub
+
+  Private Sub MenuItem_SetNotRead_Click(sender As Object, e As System.Windows.RoutedEventArgs)
+    Try
+      Dim selectedImage As ImageTile = CType(CType(sender, System.Windows.FrameworkElement).DataContext, ImageTile)
+      selectedImage.ImageViewer.SetMarkedPatentsAsNotRelevant(VelneZa.SipPatentMember.ReadStatus.Unread)
+      PropagateReadStat(selectedImage)
+      MeGlob.Glob1.FormOverView.UpdateProgressStatus(Me.DataContextVM.Images.Count)
+      selectedImage.ImageViewer.SetAllSelected(False)
+    Catch ex As Exception
+      System.Windows.MessageBox.Show("Error in MenuItem_SetNotRead_Click: " & ex.Message)
+    End Try
+  End Sub
+
+
+  Public Sub Abort()
+
+  End Sub
+
+  Friend Function GetSelMemIds() As Integer()
+    Return Me.DataContextVM.GetSelectedMemIds
+  End Function
+
+  Friend Sub Clear()
+    Me.DataContextVM.Images.Clear()
+  End Sub
+
+  Friend Sub InitView()
+
+  End Sub
+
+  Friend Function GetMemIds() As Integer()
+    Return Me.DataContextVM.GetMemIds
+  End Function
+
+  Friend Sub RunSearchMore(ByVal eSearchMoreIndex As SearchManager.EnumSearchMoreIndex)
+    Me.DataContextVM.LoadMore(eSearchMoreIndex)
+  End Sub
+
+  Friend Function GetSelDocIds() As Integer()
+    Return Me.DataContextVM.GetSelDocIdsInt
+  End Function
+
+  Friend Sub SelectNext()
+    Me.DataContextVM.SelectNext()
+  End Sub
+
+  Friend Sub Update()
+    Me.DataContextVM.CreateImages()
+  End Sub
+
+  Friend Sub EnlargeImages()
+    Me.DataContextVM.ImagesVergroessern()
+  End Sub
+
+  Friend Sub DownsizeImages()
+    Me.DataContextVM.ImagesVerkleinern()
+  End Sub
+
+  Friend Sub StartDownloadData(ByVal opt As SipResultList.DownloadMemberDataOptions)
+
+  End Sub
+
+  Friend Sub ShowResult(ByVal searchResult As SearchArea.SearchResult, ByVal clearList As Boolean)
+    Me.DataContextVM.ShowResult(searchResult, clearList)
+  End Sub
+
+  Friend Sub UpdateView()
+
+  End Sub
+
+  Friend Function GetSelDocIdsInt() As Integer()
+    Return Me.DataContextVM.GetSelDocIdsInt
+  End Function
+
+  Friend Sub ShowWaitMessage()
+    ' Off the UI thread, the call is re-entered through a blocking Invoke, so Message is only set
+    ' on the dispatcher thread.
+    If Not Me.Dispatcher.CheckAccess() Then
+      Me.Dispatcher.Invoke(Sub() Me.ShowWaitMessage())
+      Return
+    End If
+    Me.DataContextVM.Message = "Loading ..."
+  End Sub
+
+  Friend Sub ShowErrorMessage(ByVal message As String)
+    If Not Me.Dispatcher.CheckAccess() Then
+      Me.Dispatcher.Invoke(Sub() Me.ShowErrorMessage(message))
+      Return
+    End If
+    Me.DataContextVM.Message = message
+  End Sub
+
+  Friend Sub SetOnePerFam(ByVal newCheckstate As Boolean)
+    Me.DataContextVM.CreateImages()
+  End Sub
+
+  Friend Sub SelectPrevious()
+    Me.DataContextVM.SelectPrevious()
+  End Sub
+
+  Dim _IsResultAvailable As Boolean
+  Public Property IsResultAvailable As Boolean
+    Get
+      Return _IsResultAvailable
+    End Get
+    Set(value As Boolean)
+      _IsResultAvailable = value
+    End Set
+  End Property
+
+  ''' <summary>
+  ''' This counts all loaded tiles, not only the selected ones.
+  ''' </summary>
+  Public ReadOnly Property PatentCount As Integer
+    Get
+      Return Me.DataContextVM.Images.Count
+    End Get
+  End Property
+
+  Friend Sub FilterUpdateList()
+    Me.DataContextVM.CreateImages()
+  End Sub
+
+  Friend Sub RefreshStatus()
+    Me.DataContextVM.RefreshStatus()
+  End Sub
+
+  Private Sub ListBox_MouseDoubleClick(sender As Object, e As System.Windows.Input.MouseButtonEventArgs)
+    If m_bEnablePatentView Then
+      ' OriginalSource is the element actually clicked. Its DataContext must be an ImageTile for
+      ' the cast to succeed.
+      Dim selectedImage As ImageTile = CType(CType(e.OriginalSource, System.Windows.FrameworkElement).DataContext, ImageTile)
+      Me.DataContextVM.OpenPatent(selectedImage)
+    End If
+  End Sub
+
+  Private Sub Image_Click(sender As Object, e As System.Windows.Input.MouseButtonEventArgs)
+    If m_bEnablePatentView Then
+      Dim selectedImage As ImageTile = CType(CType(e.OriginalSource, System.Windows.FrameworkElement).DataContext, ImageTile)
+      Me.DataContextVM.SelectPatent(selectedImage)
+    End If
+  End Sub
+
+End Class

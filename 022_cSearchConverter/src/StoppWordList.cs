@@ -1,0 +1,300 @@
+using System.Collections.Generic;
+
+namespace cSearchConverter
+{
+    /// <summary>
+    /// A fixed list of German and English stop words that are not allowed as search values. The
+    /// class only has static members, so the constructor is private.
+    /// </summary>
+    public class StoppWordList
+    {
+        private StoppWordList()
+        {
+        }
+        /// <summary>
+        /// The lookup is case-sensitive. Every key is lower case, which matches the lower-cased
+        /// tokens that CrtSrch passes in.
+        /// </summary>
+        public static bool IsStpWrd(string wrd)
+        {
+			// The dictionary is rebuilt on every call, so each word costs one full rebuild of the
+			// list. Dictionary.Add throws on a duplicate key, so adding a word that is already
+			// listed would make every call fail.
+			Dictionary<string, bool> stpWrds = new Dictionary<string, bool>();
+
+			// German
+			stpWrds.Add("ab", true);
+			stpWrds.Add("aber", true);
+			stpWrds.Add("allein", true);
+			stpWrds.Add("als", true);
+			stpWrds.Add("also", true);
+			stpWrds.Add("am", true);
+			stpWrds.Add("an", true);
+			stpWrds.Add("auch", true);
+			stpWrds.Add("auf", true);
+			stpWrds.Add("aus", true);
+			stpWrds.Add("ausser", true);
+			stpWrds.Add("bald", true);
+			stpWrds.Add("bei", true);
+			stpWrds.Add("beim", true);
+			stpWrds.Add("bin", true);
+			stpWrds.Add("bis", true);
+			stpWrds.Add("bist", true);
+			stpWrds.Add("bisschen", true);
+			stpWrds.Add("da", true);
+			stpWrds.Add("dabei", true);
+			stpWrds.Add("dadurch", true);
+			stpWrds.Add("dafuer", true);
+			stpWrds.Add("dagegen", true);
+			stpWrds.Add("dahinter", true);
+			stpWrds.Add("damit", true);
+			stpWrds.Add("danach", true);
+			stpWrds.Add("daneben", true);
+			stpWrds.Add("dann", true);
+			stpWrds.Add("daran", true);
+			stpWrds.Add("darauf", true);
+			stpWrds.Add("daraus", true);
+			stpWrds.Add("darin", true);
+			stpWrds.Add("darum", true);
+			stpWrds.Add("darunter", true);
+			stpWrds.Add("darueber", true);
+			stpWrds.Add("das", true);
+			stpWrds.Add("dasselbe", true);
+			stpWrds.Add("davon", true);
+			stpWrds.Add("davor", true);
+			stpWrds.Add("dazu", true);
+			stpWrds.Add("dazwischen", true);
+			stpWrds.Add("dass", true);
+			stpWrds.Add("dein", true);
+			stpWrds.Add("deine", true);
+			stpWrds.Add("deinem", true);
+			stpWrds.Add("deinen", true);
+			stpWrds.Add("deiner", true);
+			stpWrds.Add("deines", true);
+			stpWrds.Add("dem", true);
+			stpWrds.Add("demselben", true);
+			stpWrds.Add("den", true);
+			stpWrds.Add("denn", true);
+			stpWrds.Add("der", true);
+			stpWrds.Add("derselben", true);
+			stpWrds.Add("des", true);
+			stpWrds.Add("desselben", true);
+			stpWrds.Add("dessen", true);
+			stpWrds.Add("dich", true);
+			stpWrds.Add("die", true);
+			stpWrds.Add("dies", true);
+			stpWrds.Add("diese", true);
+			stpWrds.Add("dieselbe", true);
+			stpWrds.Add("dieselben", true);
+			stpWrds.Add("diesem", true);
+			stpWrds.Add("diesen", true);
+			stpWrds.Add("dieser", true);
+			stpWrds.Add("dieses", true);
+			stpWrds.Add("dir", true);
+			stpWrds.Add("doch", true);
+			stpWrds.Add("dort", true);
+			stpWrds.Add("du", true);
+			stpWrds.Add("ebenso", true);
+			stpWrds.Add("ehe", true);
+			stpWrds.Add("ein", true);
+			stpWrds.Add("eine", true);
+			stpWrds.Add("einem", true);
+			stpWrds.Add("einen", true);
+			stpWrds.Add("einer", true);
+			stpWrds.Add("eines", true);
+			stpWrds.Add("entlang", true);
+			stpWrds.Add("er", true);
+			stpWrds.Add("es", true);
+			stpWrds.Add("etwa", true);
+			stpWrds.Add("etwas", true);
+			stpWrds.Add("euch", true);
+			stpWrds.Add("euer", true);
+			stpWrds.Add("eure", true);
+			stpWrds.Add("eurem", true);
+			stpWrds.Add("euren", true);
+			stpWrds.Add("eurer", true);
+			stpWrds.Add("eures", true);
+			stpWrds.Add("fuer", true);
+			stpWrds.Add("fuers", true);
+			stpWrds.Add("ganz", true);
+			stpWrds.Add("gar", true);
+			stpWrds.Add("gegen", true);
+			stpWrds.Add("genau", true);
+			stpWrds.Add("gewesen", true);
+			stpWrds.Add("her", true);
+			stpWrds.Add("herein", true);
+			stpWrds.Add("herum", true);
+			stpWrds.Add("hin", true);
+			stpWrds.Add("hinter", true);
+			stpWrds.Add("hintern", true);
+			stpWrds.Add("ich", true);
+			stpWrds.Add("ihm", true);
+			stpWrds.Add("ihn", true);
+			stpWrds.Add("ihnen", true);
+			stpWrds.Add("ihr", true);
+			stpWrds.Add("ihre", true);
+			stpWrds.Add("ihrem", true);
+			stpWrds.Add("ihren", true);
+			stpWrds.Add("ihrer", true);
+			stpWrds.Add("ihres", true);
+			stpWrds.Add("im", true);
+			stpWrds.Add("in", true);
+			stpWrds.Add("ist", true);
+			stpWrds.Add("ja", true);
+			stpWrds.Add("je", true);
+			stpWrds.Add("jedesmal", true);
+			stpWrds.Add("jedoch", true);
+			stpWrds.Add("jene", true);
+			stpWrds.Add("jenem", true);
+			stpWrds.Add("jenen", true);
+			stpWrds.Add("jener", true);
+			stpWrds.Add("jenes", true);
+			stpWrds.Add("kaum", true);
+			stpWrds.Add("kein", true);
+			stpWrds.Add("keine", true);
+			stpWrds.Add("keinem", true);
+			stpWrds.Add("keinen", true);
+			stpWrds.Add("keiner", true);
+			stpWrds.Add("keines", true);
+			stpWrds.Add("man", true);
+			stpWrds.Add("mehr", true);
+			stpWrds.Add("mein", true);
+			stpWrds.Add("meine", true);
+			stpWrds.Add("meinem", true);
+			stpWrds.Add("meinen", true);
+			stpWrds.Add("meiner", true);
+			stpWrds.Add("meines", true);
+			stpWrds.Add("mich", true);
+			stpWrds.Add("mir", true);
+			stpWrds.Add("mit", true);
+			stpWrds.Add("nach", true);
+			stpWrds.Add("nachdem", true);
+			stpWrds.Add("neben", true);
+			stpWrds.Add("nein", true);
+			stpWrds.Add("nicht", true);
+			stpWrds.Add("nichts", true);
+			stpWrds.Add("noch", true);
+			stpWrds.Add("nun", true);
+			stpWrds.Add("nur", true);
+			stpWrds.Add("naemlich", true);
+			stpWrds.Add("ob", true);
+			stpWrds.Add("ober", true);
+			stpWrds.Add("obgleich", true);
+			stpWrds.Add("oder", true);
+			stpWrds.Add("ohne", true);
+			stpWrds.Add("paar", true);
+			stpWrds.Add("sehr", true);
+			stpWrds.Add("sei", true);
+			stpWrds.Add("sein", true);
+			stpWrds.Add("seine", true);
+			stpWrds.Add("seinem", true);
+			stpWrds.Add("seinen", true);
+			stpWrds.Add("seiner", true);
+			stpWrds.Add("seines", true);
+			stpWrds.Add("seit", true);
+			stpWrds.Add("seitdem", true);
+			stpWrds.Add("selbst", true);
+			stpWrds.Add("sich", true);
+			stpWrds.Add("sie", true);
+			stpWrds.Add("sind", true);
+			stpWrds.Add("so", true);
+			stpWrds.Add("sogar", true);
+			stpWrds.Add("solch", true);
+			stpWrds.Add("solche", true);
+			stpWrds.Add("solchem", true);
+			stpWrds.Add("solchen", true);
+			stpWrds.Add("solcher", true);
+			stpWrds.Add("solches", true);
+			stpWrds.Add("sondern", true);
+			stpWrds.Add("sonst", true);
+			stpWrds.Add("soviel", true);
+			stpWrds.Add("soweit", true);
+			stpWrds.Add("um", true);
+			stpWrds.Add("und", true);
+			stpWrds.Add("uns", true);
+			stpWrds.Add("unser", true);
+			stpWrds.Add("unsre", true);
+			stpWrds.Add("unsrem", true);
+			stpWrds.Add("unsren", true);
+			stpWrds.Add("unsrer", true);
+			stpWrds.Add("unsres", true);
+			stpWrds.Add("vom", true);
+			stpWrds.Add("von", true);
+			stpWrds.Add("vor", true);
+			stpWrds.Add("war", true);
+			stpWrds.Add("warum", true);
+			stpWrds.Add("was", true);
+			stpWrds.Add("wegen", true);
+			stpWrds.Add("weil", true);
+			stpWrds.Add("weit", true);
+			stpWrds.Add("welche", true);
+			stpWrds.Add("welchem", true);
+			stpWrds.Add("welchen", true);
+			stpWrds.Add("welcher", true);
+			stpWrds.Add("welches", true);
+			stpWrds.Add("wem", true);
+			stpWrds.Add("wen", true);
+			stpWrds.Add("wenn", true);
+			stpWrds.Add("wer", true);
+			stpWrds.Add("weshalb", true);
+			stpWrds.Add("wessen", true);
+			stpWrds.Add("wie", true);
+			stpWrds.Add("wir", true);
+			stpWrds.Add("wo", true);
+			stpWrds.Add("womit", true);
+			stpWrds.Add("waehrend", true);
+			stpWrds.Add("waere", true);
+			stpWrds.Add("waeren", true);
+			stpWrds.Add("zu", true);
+			stpWrds.Add("zum", true);
+			stpWrds.Add("zur", true);
+			stpWrds.Add("zwar", true);
+			stpWrds.Add("zwischen", true);
+			stpWrds.Add("zwischens", true);
+			stpWrds.Add("ueber", true);
+
+			// English
+			stpWrds.Add("a", true);
+			// "and", "or" and "not" are listed here, but CrtSrch treats them as operators before
+			// it ever runs the stop-word check.
+			stpWrds.Add("and", true);
+			stpWrds.Add("are", true);
+			stpWrds.Add("as", true);
+			stpWrds.Add("at", true);
+			stpWrds.Add("be", true);
+			stpWrds.Add("but", true);
+			stpWrds.Add("by", true);
+			stpWrds.Add("for", true);
+			stpWrds.Add("if", true);
+			stpWrds.Add("into", true);
+			stpWrds.Add("is", true);
+			stpWrds.Add("it", true);
+			stpWrds.Add("no", true);
+			stpWrds.Add("not", true);
+			stpWrds.Add("of", true);
+			stpWrds.Add("on", true);
+			stpWrds.Add("or", true);
+			// Single letters such as "s" and "t" are blocked as search values on their own.
+			stpWrds.Add("s", true);
+			stpWrds.Add("such", true);
+			stpWrds.Add("t", true);
+			stpWrds.Add("that", true);
+			stpWrds.Add("the", true);
+			stpWrds.Add("their", true);
+			stpWrds.Add("then", true);
+			stpWrds.Add("there", true);
+			stpWrds.Add("these", true);
+			stpWrds.Add("they", true);
+			stpWrds.Add("this", true);
+			stpWrds.Add("to", true);
+			stpWrds.Add("will", true);
+			stpWrds.Add("with", true);
+
+            if (stpWrds.ContainsKey(wrd))
+            {
+                return true;
+            }
+			return false;
+        }
+    }
+}

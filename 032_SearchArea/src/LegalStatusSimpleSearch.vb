@@ -1,0 +1,21 @@
+Public Class LegalStatusSimpleSearch
+    Inherits SearchBase
+
+    Public List As New List(Of Integer)
+
+    ''' <summary>
+    ''' Same "ls" bracket as LegalStatusSearch, but the "rs" column holds only the id list, with no
+    ''' text.
+    ''' </summary>
+    Public Overrides Sub GetInavXML(searchXml As InavXMLCreator)
+        searchXml.AddBrk("ls")
+        searchXml.AddCol("rs", 0, 8)
+        searchXml.AddColAttribute("rslst", List)
+        searchXml.AddColAttribute("wholefam", FullFamily)
+    End Sub
+    Public Overrides ReadOnly Property SearchName As String
+        Get
+            Return "LegalStatusSimpleSearch"
+        End Get
+    End Property
+End Class

@@ -1,0 +1,66 @@
+''' <summary>
+''' Läd die Userinfos des Servers. 
+''' </summary>
+Public Class ServerUserChecker
+
+    ''' <summary>
+    ''' Liefert die details der angegebenen User.
+    ''' </summary>
+    Public Shared Function GetExistingUsers(ByVal usrNames As String()) As IxsaLix.Types.User()
+        ' Returns one User per row of the server's "result" table, so the count and order
+        ' follow the reply, not usrNames; a failed call or an invalid reply gives an empty
+        ' array.
+        Dim i As Integer = 0
+        Dim xmlRet As String = ""
+        Dim xmlSrc As String = ""
+        Dim result() As IxsaLix.Types.User = New IxsaLix.Types.User() {}
+        Dim Count As Long = 0
+        Dim myXMLMan As IxsaLix.Data.XML.Manager = New IxsaLix.Data.XML.Manager
+
+        xmlRet = ""
+        Count = 0
+
+        ' The request is one table "rstusrnme" with a single "usrnme" field and one row per
+        ' name; an empty input sends a table without rows.
+        Call myXMLMan.AddTable("rstusrnme")
+        Call myXMLMan.AddField("usrnme")
+        For i = 0 To usrNames.Length - 1
+            Call myXMLMan.AddNew()
+            myXMLMan.ValStr("usrnme") = usrNames(i)
+        Next
+
+        xmlSrc = myXMLMan.Source
+
+        If VelneZa.SimpleInterface.ExecuteProcess(VelneZa.ServerObject.Type.user_GetInfosByNames, xmlSrc, xmlRet) = False Then
+            ' A failed call is treated like an empty reply rather than raising an error.
+            xmlRet = ""
+        End If
+
+        myXMLMan = New IxsaLix.Data.XML.Manager(xmlRet)
+
+        If Not myXMLMan Is Nothing Then
+            If myXMLMan.IsValid = True Then
+                If myXMLMan.SetTable("result") = True Then
+                    Do Until myXMLMan.EOF = True
+                        ' The array grows by one element per row, so n rows cost n
+                        ' reallocations.
+                        Array.Resize(result, Count + 1)
+                        result(Count) = New IxsaLix.Types.User
+                        result(Count).Name = myXMLMan.ValStr("usrnme")
+                        result(Count).Id = myXMLMan.ValNum("usrid")
+                        result(Count).PreName = myXMLMan.ValStr("prenme")
+                        result(Count).SurName = myXMLMan.ValStr("nme")
+                        result(Count).Company = myXMLMan.ValStr("cmpnme")
+                        result(Count).Email = myXMLMan.ValStr("email")
+                        Count += 1
+
+                        myXMLMan.MoveNext()
+                    Loop
+                End If
+            End If
+        End If
+
+        Return result
+    End Function
+
+End Class

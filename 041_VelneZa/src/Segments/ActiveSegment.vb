@@ -1,0 +1,3 @@
+Namespace Segments
+
+End Namespace

@@ -121,4 +121,17 @@ Public Class ButtonExt
         End Set
     End Property
 
+    ' The plain ReadState (0) under the names that designer files set.
+    Public Enum BtnState
+        Empty = 0
+    End Enum
+
+    Public Enum EReadState
+        eRSNone = 0
+    End Enum
+
+    Public Enum State
+        Text = 0
+    End Enum
+
 End Class

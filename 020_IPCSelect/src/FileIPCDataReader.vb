@@ -23,6 +23,21 @@ Public Class FileIPCDataReader
         m_fs.Seek(0, SeekOrigin.Begin)
     End Sub
 
+    ''' <summary>
+    ''' Where the next record starts and the file's size, both in bytes, for progress reports.
+    ''' </summary>
+    Public ReadOnly Property Position() As Long
+        Get
+            Return m_fs.Position
+        End Get
+    End Property
+
+    Public ReadOnly Property Length() As Long
+        Get
+            Return m_fs.Length
+        End Get
+    End Property
+
     Public Sub Close()
         ' Closing the BinaryReader also closes the underlying FileStream.
         m_br.Close()

@@ -8,4 +8,8 @@ Public Enum IPCItemType As Byte
     ECLA = 2
     ICO = 4
     CPC = 8
+    ''' <summary>
+    ''' The ECLA flag under the name the IPC chart form uses.
+    ''' </summary>
+    Eclaetc = ECLA
 End Enum

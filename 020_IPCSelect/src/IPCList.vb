@@ -26,7 +26,7 @@ Public Class IPCList
     Public Shared Function GetItemsById(ipcIds() As Integer) As Dictionary(Of Integer, IPCItem)
         Dim ipcList As New Dictionary(Of Integer, IPCItem)
         Dim ipcEnum As System.Collections.IEnumerator
-        Dim ipcRdr As FileIPCDataReader = IPCList.GetIpcReader
+        Dim ipcRdr As FileIPCDataReader = GetIpcReader
 
         ' Sorts the caller's array in place. Ascending ids let one forward pass over the file
         ' serve them all.
@@ -55,7 +55,7 @@ Public Class IPCList
 
     Public Shared Function GetItemsByTerm(searchExpr As String, Optional maxItems As Integer = Integer.MaxValue) As IPCItem()
         Dim ipcList As New List(Of IPCItem)
-        Dim ipcRdr As FileIPCDataReader = IPCList.GetIpcReader
+        Dim ipcRdr As FileIPCDataReader = GetIpcReader
         Dim ipcItm As New IPCItem()
 
         ' Case-insensitive substring match; an empty expression matches every entry.
@@ -177,7 +177,7 @@ Public Class IPCList
                 ilItemList.Remove(pair.Key)
             Next
             If ilItemList.Count > 0 Then
-                Reset()
+                ipcRdr.Reset()
             End If
         End While
         ipcRdr.Close()
@@ -187,7 +187,7 @@ Public Class IPCList
 
     Public Shared Function GetSuggestions(searchExpr As String, cnt As Integer) As IPCItem()
         Dim ipcList As New List(Of IPCItem)
-        Dim ipcRdr As FileIPCDataReader = IPCList.GetIpcReader
+        Dim ipcRdr As FileIPCDataReader = GetIpcReader
         Dim ipcItm As New IPCItem()
 
         While ipcRdr.ReadValuesStream(ipcItm)
@@ -209,7 +209,7 @@ Public Class IPCList
         Dim ipcList As New Dictionary(Of Integer, IPCItem)
         ' A copy, so the caller's list stays unchanged while parents are appended.
         Dim allClasses As New List(Of Integer)(classesToLoad)
-        Dim ipcRdr As FileIPCDataReader = IPCList.GetIpcReader
+        Dim ipcRdr As FileIPCDataReader = GetIpcReader
         Dim itm As New IPCItem
         Dim cnt As Integer, maxId As Integer
 
@@ -248,7 +248,7 @@ Public Class IPCList
     ''' No declared return type, so this returns Object. The dialog needs an STA thread.
     ''' Cancelling it, or picking a missing file, throws FileNotFoundException.
     ''' </summary>
-    Private Shared Function GetIpcReader()
+    Friend Shared Function GetIpcReader()
         If Not IO.File.Exists(ipcPath) Then
             Dim ipcFileFinder As New OpenFileDialog
             ipcFileFinder.Title = "Select IPC Database"

@@ -13,7 +13,7 @@ Public Class GlobalDeclarations2
 
     Public DbConnections As ConnectionList = New ConnectionList()
 
-    Public _UniqKey As Common.Tools.UniqueKey_Old = New Common.Tools.UniqueKey_Old()
+    Public _UniqKey As Common.Tools.UniqueKey = New Common.Tools.UniqueKey()
 
     Public Cursor As Tools.Cursor = New Tools.Cursor()
 

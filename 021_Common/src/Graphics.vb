@@ -3,6 +3,7 @@ Imports System.Drawing.Drawing2D
 Imports System.Drawing
 Imports Common.Diagnostics
 
+Namespace Imaging
 Public Class Graphics
 
 #Region "Colors"
@@ -148,3 +149,5 @@ Public Class Graphics
 #End Region
 
 End Class
+
+End Namespace

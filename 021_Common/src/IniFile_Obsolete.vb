@@ -104,7 +104,7 @@ Public Class IniFile_Obsolete : Implements IIniFile_Obsolete
     ''' Loads an ini file
     ''' </summary>
     ''' <param name="fileName">The name of the ini file</param>
-    Public Function Load(ByVal fileName As String) As Boolean
+    Public Function Load(ByVal fileName As String) As Boolean Implements IIniFile_Obsolete.Load
         m_fileName = fileName
         m_isDirty = True
         m_sections = New Dictionary(Of String, IniSection_Obsolete)
@@ -292,7 +292,7 @@ Public Class IniFile_Obsolete : Implements IIniFile_Obsolete
     ''' Saves the ini file to the file system
     ''' </summary>
     ''' <exception type="System.IO.ErrorWriteAcces"></exception>
-    Public Function Save() As Boolean
+    Public Function Save() As Boolean Implements IIniFile_Obsolete.Save
 
         ' The backup name is relative, so the copy lands in the current directory. If that copy
         ' fails, nothing is written and False is returned.
@@ -485,13 +485,13 @@ Public Class IniFile_Obsolete : Implements IIniFile_Obsolete
     ''' <param name="valueName">The specific value we wish to access</param>
     ''' <param name="defaultValue">The value to return if the value is not found</param>
     ''' <returns>The value requested</returns>
-    Public Function GetValue(ByVal sectionName As String, ByVal valueName As String, ByVal defaultValue As Int64) As Int64
+    Public Function GetValue(ByVal sectionName As String, ByVal valueName As String, ByVal defaultValue As Int64) As Int64 Implements IIniFile_Obsolete.GetValue
         ' Reading through CreateSection adds a missing section and marks the file dirty, and that
         ' section is then written by the next Save. The section ValStr and ValInt64 getters do the
         ' same.
         Return CreateSection(sectionName).GetValue(valueName, defaultValue)
     End Function
-    Public Function GetValue(ByVal sectionName As String, ByVal valueName As String, ByVal defaultValue As String) As String
+    Public Function GetValue(ByVal sectionName As String, ByVal valueName As String, ByVal defaultValue As String) As String Implements IIniFile_Obsolete.GetValue
         Return CreateSection(sectionName).GetValue(valueName, defaultValue)
     End Function
 
@@ -501,10 +501,10 @@ Public Class IniFile_Obsolete : Implements IIniFile_Obsolete
     ''' <param name="valueName">The specific value we wish to access</param>
     ''' <param name="defaultValue">The value to return if the value is not found</param>
     ''' <returns>The value requested</returns>
-    Public Function GetValue(ByVal valueName As String, ByVal defaultValue As Int64) As Int64
+    Public Function GetValue(ByVal valueName As String, ByVal defaultValue As Int64) As Int64 Implements IIniFile_Obsolete.GetValue
         Return DefaultSection.GetValue(valueName, defaultValue)
     End Function
-    Public Function GetValue(ByVal valueName As String, Optional ByVal defaultValue As String = "") As String
+    Public Function GetValue(ByVal valueName As String, Optional ByVal defaultValue As String = "") As String Implements IIniFile_Obsolete.GetValue
         Return DefaultSection.GetValue(valueName, defaultValue)
     End Function
 
@@ -514,7 +514,7 @@ Public Class IniFile_Obsolete : Implements IIniFile_Obsolete
     ''' <param name="sectionName">The section which contains the value we wish to access</param>
     ''' <param name="valueName">The specific value we wish to access</param>
     ''' <returns>The value requested</returns>
-    Public Property ValStr(ByVal sectionName As String, ByVal valueName As String) As String
+    Public Property ValStr(ByVal sectionName As String, ByVal valueName As String) As String Implements IIniFile_Obsolete.ValStr
         Get
             Return CreateSection(sectionName).ValStr(valueName)
         End Get
@@ -523,7 +523,7 @@ Public Class IniFile_Obsolete : Implements IIniFile_Obsolete
             SetDirty()
         End Set
     End Property
-    Public Property ValInt64(ByVal sectionName As String, ByVal valueName As String) As Int64
+    Public Property ValInt64(ByVal sectionName As String, ByVal valueName As String) As Int64 Implements IIniFile_Obsolete.ValInt64
         Get
             Return CreateSection(sectionName).ValInt64(valueName)
         End Get
@@ -538,7 +538,7 @@ Public Class IniFile_Obsolete : Implements IIniFile_Obsolete
     ''' </summary>
     ''' <param name="valueName">The specific value we wish to access</param>
     ''' <returns>The value requested</returns>
-    Public Property ValStr(ByVal valueName As String) As String
+    Public Property ValStr(ByVal valueName As String) As String Implements IIniFile_Obsolete.ValStr
         Get
             Return DefaultSection.ValStr(valueName)
         End Get
@@ -552,7 +552,7 @@ Public Class IniFile_Obsolete : Implements IIniFile_Obsolete
     ''' </summary>
     ''' <param name="valueName">The specific value we wish to access</param>
     ''' <returns>The value requested</returns>
-    Public Property ValInt64(ByVal valueName As String) As Int64
+    Public Property ValInt64(ByVal valueName As String) As Int64 Implements IIniFile_Obsolete.ValInt64
         Get
             Return DefaultSection.ValInt64(valueName)
         End Get
@@ -571,7 +571,7 @@ Public Class IniFile_Obsolete : Implements IIniFile_Obsolete
     ''' Gets the Ini file as a string including comments
     ''' (structure will not be preserved)
     ''' </summary>
-    Public Function GetAllText() As String
+    Public Function GetAllText() As String Implements IIniFile_Obsolete.GetAllText
         Dim txt As String = ""
         Try
             ' Returns "" for both an empty and an unreadable file.
@@ -587,7 +587,7 @@ Public Class IniFile_Obsolete : Implements IIniFile_Obsolete
     ''' Sets the Ini file as a string including comments
     ''' (structure will be lost)
     ''' </summary>
-    Public Function SetAllText(ByVal contents As String) As Boolean
+    Public Function SetAllText(ByVal contents As String) As Boolean Implements IIniFile_Obsolete.SetAllText
         ' An empty tmpFn means no backup was taken because the file did not exist.
         Dim tmpFn As String = ""
         If (File.Exists(m_fileName)) Then

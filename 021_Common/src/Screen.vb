@@ -123,7 +123,7 @@ Public Class Screen
           GlobMain.Glob2.SCREEN_PIXEL_V = WindowsAPI.Gdi32.GetDeviceCaps(dc, VERTRES)
 
           ' Success is judged only by a positive horizontal pixels-per-inch.
-          ret = GlobMain.Glob2.PIXEL_PER_INCH_H() > 0
+          ret = GlobMain.Glob2.PIXEL_PER_INCH_H > 0
         End If
         ' A failed attempt leaves the flag False, so the next call queries again.
         GlobMain.Glob2.ResolutionSettingsSet = ret

@@ -11,7 +11,7 @@ Public Class ExecutionManager
         Dim strErr As String
 
         tool = New ExecutionTools
-        strZipFileName = "INavStandalone.zip"
+        strZipFileName = "WeldaBexStandalone.zip"
         strErr = ""
 
         With frmExecution
@@ -48,9 +48,9 @@ Public Class ExecutionManager
             ' Shell does not wait for the started program; Exit is reached only if the start
             ' succeeded.
             Try
-                Shell(Application.StartupPath & "\INavPortable.exe", AppWinStyle.NormalFocus)
+                Shell(Application.StartupPath & "\WeldaBex.exe", AppWinStyle.NormalFocus)
             Catch ex As Exception
-                .lblStat.Text = "unable to start INavPortable.exe: " & ex.Message
+                .lblStat.Text = "unable to start WeldaBex.exe: " & ex.Message
                 Application.DoEvents()
                 Exit Sub
             End Try

@@ -31,7 +31,7 @@ Public Class ExecutionTools
             ' includes one of these names is kept; the archive must remain for extraction.
             filesPath = System.IO.Directory.GetFiles(Application.StartupPath)
             For i = 0 To filesPath.Count - 1
-                If filesPath(i).Contains("INavStandalone.zip") Or filesPath(i).Contains("ICSharpCode.SharpZipLib.dll") Or filesPath(i).Contains("PortableUpdateExecutionV2.exe") Then Continue For  'do not delete
+                If filesPath(i).Contains("WeldaBexStandalone.zip") Or filesPath(i).Contains("ICSharpCode.SharpZipLib.dll") Or filesPath(i).Contains("PortableUpdateExecutionV2.exe") Then Continue For  'do not delete
                 If System.IO.File.Exists(filesPath(i)) Then
                     Try
                         System.IO.File.Delete(filesPath(i))
@@ -191,7 +191,7 @@ Public Class ExecutionTools
     Private Shared Function IsPathInsideDirectory(ByVal path As String, ByVal basePath As String) As Boolean
         ' The appended separator stops "C:\App" from matching "C:\App2\x"; GetFullPath resolves
         ' "..".
-        Dim baseFull As String = System.IO.Path.GetFullPath(basePath).TrimEnd("\"c, "/"c) & "\"
+        Dim baseFull As String = System.IO.Path.GetFullPath(basePath).TrimEnd("\"c, "/"c) & System.IO.Path.DirectorySeparatorChar
         Dim pathFull As String = System.IO.Path.GetFullPath(path)
         Return pathFull.StartsWith(baseFull, StringComparison.OrdinalIgnoreCase)
     End Function

@@ -530,8 +530,14 @@ Public Class NodeSkipList
                     sibling = nextSibling
                 End If
             End While
+            ' The walk stops at the first sibling not ranked below nde; nde goes in front of it.
+            If m_sorter.Compare(sibling.Nde, nde) > 0 Then sibling = sibling.PrevItem
                 
         End If
+        ' Deeper rows belong to the sibling's subtree, so nde goes after them.
+        Do While sibling.NextItem IsNot Nothing AndAlso sibling.NextItem.Nde.Level > nde.Level
+            sibling = sibling.NextItem
+        Loop
 
         ' Read before linking, since Link below overwrites sibling.NextItem.
         nextElem = sibling.NextItem
@@ -555,8 +561,11 @@ Public Class NodeSkipList
         NodeSkipListItem.Link(sibling, range.FirstNode)
 
         NodeSkipListItem.Link(range.LastNode, nextElem)
-        If sibling Is parent.LastChild Then
+        If nextElem Is Nothing OrElse nextElem.Nde.Level < nde.Level Then
             parent.LastChild = range.FirstNode
+        End If
+        If sibling Is parent Then
+            parent.FirstChild = range.FirstNode
         End If
         'Update Offset to show added rows
         rowsAdded = rowid - 1 - sibling.RowId
@@ -1052,7 +1061,7 @@ Public Class NodeSkipListItem
         Dim nextItem As NodeSkipListItem
 
         If LastChild Is Nothing Then
-            Return NextItem
+            Return Me.NextItem
         End If
 
 

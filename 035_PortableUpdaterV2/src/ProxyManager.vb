@@ -105,8 +105,8 @@ Public Class ProxyManager
             Else
                 Dim tl As New Tools
                 If tl.IsIpAdr(ret) = True Then
-                    If tl.GetIniVal("config.ini", "Server", "Hostname", "", tl.GetConfigPath) <> ret Then
-                        tl.SetIniVal("config.ini", "Server", "Hostname", ret, tl.GetConfigPath)
+                    If tl.GetIniVal("config.ini", "Server", "Host", "", tl.GetConfigPath) <> ret Then
+                        tl.SetIniVal("config.ini", "Server", "Host", ret, tl.GetConfigPath)
                         MsgBox("server address switched to:  " & ret)
                     End If
 

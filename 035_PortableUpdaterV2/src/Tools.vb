@@ -54,7 +54,7 @@ Public Class Tools
         Using stream As New FileStream(fileName, FileMode.CreateNew, FileAccess.Write)
             Using writer As New StreamWriter(stream, System.Text.Encoding.ASCII)
                 writer.WriteLine("[Server]")
-                writer.WriteLine("Hostname = appserver.example")
+                writer.WriteLine("Host = appserver.example")
                 writer.WriteLine("Port = 80")
                 writer.WriteLine("")
                 writer.WriteLine("[Proxy]")

@@ -5,7 +5,7 @@ Public Class UpdateManager
         Dim prxy As New ProxyManager
         Dim tl As New Tools
         Dim wc As New WebCall
-        Dim fileNme As String = "ElbeNexStandalone.zip"
+        Dim fileNme As String = "WeldaBexStandalone.zip"
         Dim errMsg As String = ""
 
         If ProxyManager.proxyIsSet = False Then
@@ -45,7 +45,7 @@ Public Class UpdateManager
     Private Function GetDownloadUrl(ByVal tool As Tools) As String
         Dim fPath As String = tool.GetConfigPath
         Dim url As String = tool.GetIniVal("config.ini", "Portable", "url", "http://www.updates-a.example/download/portable/", fPath)
-        url = url & "ElbeNexStandalone.zip"
+        url = url & "WeldaBexStandalone.zip"
         Return url
     End Function
 

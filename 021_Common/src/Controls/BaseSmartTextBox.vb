@@ -281,7 +281,7 @@ Public Class BaseSmartTextBox
         Me.OnKeyUp(New KeyEventArgs(e.KeyCode))
 
     End Sub
-    Protected Sub TextBox_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles TextBox.KeyUp
+    Protected Sub TextBox_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyUp
         Dim k As Keys = e.KeyCode
         controlDown = e.Control
 

@@ -24,9 +24,9 @@ Partial Class MosaicView
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
         Me.Panel1 = New System.Windows.Forms.Panel()
-        Me.btnMinus = New Common.SipToolStripButtonControl()
+        Me.btnMinus = New Common.Controls.SipToolStripButtonControl()
         Me.Panel2 = New System.Windows.Forms.Panel()
-        Me.btnPlus = New Common.SipToolStripButtonControl()
+        Me.btnPlus = New Common.Controls.SipToolStripButtonControl()
         Me.pnlMosaic = New System.Windows.Forms.FlowLayoutPanel()
         Me.Panel1.SuspendLayout()
         CType(Me.btnMinus, System.ComponentModel.ISupportInitialize).BeginInit()
@@ -137,8 +137,8 @@ Partial Class MosaicView
     End Sub
     Friend WithEvents Panel1 As System.Windows.Forms.Panel
     Friend WithEvents Panel2 As System.Windows.Forms.Panel
-    Friend WithEvents btnMinus As Common.SipToolStripButtonControl
-    Friend WithEvents btnPlus As Common.SipToolStripButtonControl
+    Friend WithEvents btnMinus As Common.Controls.SipToolStripButtonControl
+    Friend WithEvents btnPlus As Common.Controls.SipToolStripButtonControl
     Friend WithEvents pnlMosaic As System.Windows.Forms.FlowLayoutPanel
 
 End Class

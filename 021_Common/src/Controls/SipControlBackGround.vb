@@ -11,8 +11,8 @@ Public Class SipControlBackGround
     End Enum
 
     Private meStyle As SipControlGradientSyle = SipControlGradientSyle.doubleGradient
-    Private meColorStyle As Common.Constants.Colors.ColorStyle = Common.Constants.Colors.ColorStyle.blue
-    Private meMState As Common.Constants.MouseState = Common.Constants.MouseState.normal
+    Private meColorStyle As Common.Controls.Constants.Colors.ColorStyle = Common.Controls.Constants.Colors.ColorStyle.blue
+    Private meMState As Common.Controls.Constants.MouseState = Common.Controls.Constants.MouseState.normal
 
     Public Sub New(ByVal inCtrl As Control, Optional ByVal style As SipControlGradientSyle = SipControlGradientSyle.doubleGradient)
         AddCtrl(inCtrl)
@@ -46,8 +46,8 @@ Public Class SipControlBackGround
                 ' lower band covers rows 14-29 and the upper band rows 0-14, so the upper band
                 ' wins row 14.
                 gradienRec = New Rectangle(oneBorder, (sender.Height / 2) - 1, sender.Width - (oneBorder * 2), (sender.Height / 2) + 1 + (oneBorder))
-                color1 = Common.Constants.Colors.GetColor(meColorStyle, meMState, False).Color1
-                color2 = Common.Constants.Colors.GetColor(meColorStyle, meMState, False).Color2
+                color1 = Common.Controls.Constants.Colors.GetColor(meColorStyle, meMState, False).Color1
+                color2 = Common.Controls.Constants.Colors.GetColor(meColorStyle, meMState, False).Color2
 
                 ' LinearGradientBrush throws on an empty rectangle, so zero-size bands are
                 ' skipped.
@@ -57,8 +57,8 @@ Public Class SipControlBackGround
                 End If
 
                 gradienRec = New Rectangle(oneBorder, oneBorder, sender.Width - (oneBorder * 2), (sender.Height / 2) - oneBorder)
-                color1 = Common.Constants.Colors.GetColor(meColorStyle, meMState, True).Color1
-                color2 = Common.Constants.Colors.GetColor(meColorStyle, meMState, True).Color2
+                color1 = Common.Controls.Constants.Colors.GetColor(meColorStyle, meMState, True).Color1
+                color2 = Common.Controls.Constants.Colors.GetColor(meColorStyle, meMState, True).Color2
 
                 If gradienRec.Width > 0 AndAlso gradienRec.Height > 0 Then
                     brush = New Drawing2D.LinearGradientBrush(gradienRec, color1, color2, Drawing2D.LinearGradientMode.Vertical)
@@ -67,8 +67,8 @@ Public Class SipControlBackGround
             ElseIf style = SipControlGradientSyle.linear Then
                 ' A single gradient from the True set's Color1 to the False set's Color2.
                 gradienRec = New Rectangle(oneBorder, 0, sender.Width - (oneBorder * 2), sender.Height)
-                color1 = Common.Constants.Colors.GetColor(meColorStyle, meMState, True).Color1
-                color2 = Common.Constants.Colors.GetColor(meColorStyle, meMState, False).Color2
+                color1 = Common.Controls.Constants.Colors.GetColor(meColorStyle, meMState, True).Color1
+                color2 = Common.Controls.Constants.Colors.GetColor(meColorStyle, meMState, False).Color2
                 brush = New Drawing2D.LinearGradientBrush(gradienRec, color1, color2, Drawing2D.LinearGradientMode.Vertical)
                 g.FillRectangle(brush, gradienRec)
             End If

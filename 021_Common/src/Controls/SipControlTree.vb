@@ -9,7 +9,7 @@ Namespace Controls
 ''' </summary>
 Public Class SipSimpleView
     Inherits System.Windows.Forms.DataGridView
-    Implements ComponentModel.ISupportInitialize
+    Implements System.ComponentModel.ISupportInitialize
 
     Public Event PreDragDrop(ByRef data As DataObject, ByRef allowedEffects As DragDropEffects, control As Boolean, shift As Boolean, alt As Boolean)
     Public initDone As Boolean = False
@@ -48,12 +48,12 @@ Public Class SipSimpleView
         Me.BorderStyle = System.Windows.Forms.BorderStyle.None
     End Sub
 
-    Public Sub EndInit() Implements ComponentModel.ISupportInitialize.EndInit
+    Public Sub EndInit() Implements System.ComponentModel.ISupportInitialize.EndInit
         If Not (Me.DesignMode Or Me.initDone) Then
             Me.initDone = True
             ' initDone is set before this call, so the interface call that lands back in this
             ' method returns at once. Init therefore runs at most once and never in design mode.
-            DirectCast(Me, ComponentModel.ISupportInitialize).EndInit()
+            DirectCast(Me, System.ComponentModel.ISupportInitialize).EndInit()
             Me.Init()
         End If
     End Sub
@@ -551,10 +551,10 @@ Public Class SipSimpleView
         Dim colTop2 As Color = Color.Transparent
         Dim colBot1 As Color = Color.Transparent
         Dim colBot2 As Color = Color.Transparent
-        colTop1 = Common.Constants.Colors.GetColor(Constants.Colors.ColorStyle.blue, mstate, True).Color1
-        colTop2 = Common.Constants.Colors.GetColor(Constants.Colors.ColorStyle.blue, mstate, True).Color2
-        colBot1 = Common.Constants.Colors.GetColor(Constants.Colors.ColorStyle.blue, mstate, False).Color1
-        colBot2 = Common.Constants.Colors.GetColor(Constants.Colors.ColorStyle.blue, mstate, False).Color2
+        colTop1 = Common.Controls.Constants.Colors.GetColor(Constants.Colors.ColorStyle.blue, mstate, True).Color1
+        colTop2 = Common.Controls.Constants.Colors.GetColor(Constants.Colors.ColorStyle.blue, mstate, True).Color2
+        colBot1 = Common.Controls.Constants.Colors.GetColor(Constants.Colors.ColorStyle.blue, mstate, False).Color1
+        colBot2 = Common.Controls.Constants.Colors.GetColor(Constants.Colors.ColorStyle.blue, mstate, False).Color2
         RectangleFiller.FillRectangle(g, cellBounds, colTop1, colTop2, colBot1, colBot2)
     End Sub
 

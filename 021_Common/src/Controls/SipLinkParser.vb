@@ -115,23 +115,23 @@ Public Class SipLinkParser
             w = doc.FirstChild.FirstChild.InnerText
 
             'index attribute
-            If doc.FirstChild.FirstChild.Attributes.Item("index") Is Nothing Then
+            If doc.FirstChild.FirstChild.Attributes("index") Is Nothing Then
                 ' A missing or non-numeric index gets a generated key instead.
-                outIndex = Common.Tools.UniqueKey_Old.CreateKey
+                outIndex = Common.Tools.UniqueKey.CreateKey
             Else
-                Dim idxText As String = doc.FirstChild.FirstChild.Attributes.Item("index").Value
+                Dim idxText As String = doc.FirstChild.FirstChild.Attributes("index").Value
                 If IsNumeric(idxText) Then
                     outIndex = Convert.ToInt32(idxText)
                 Else
-                    outIndex = Common.Tools.UniqueKey_Old.CreateKey
+                    outIndex = Common.Tools.UniqueKey.CreateKey
                 End If
             End If
 
             'color attribute
-            If doc.FirstChild.FirstChild.Attributes.Item("rgb") Is Nothing Then
+            If doc.FirstChild.FirstChild.Attributes("rgb") Is Nothing Then
                 outClr = Color.Blue
             Else
-                Dim rgbText As String = doc.FirstChild.FirstChild.Attributes.Item("rgb").Value
+                Dim rgbText As String = doc.FirstChild.FirstChild.Attributes("rgb").Value
                 ' Expected as "r,g,b", so "255,0,0" gives opaque red. Fewer than three parts, a
                 ' non-number or a value above 255 throws and lands in the catch.
                 Dim rgbIns() As String = rgbText.Split(","c)
@@ -142,17 +142,17 @@ Public Class SipLinkParser
 
 
             'url attribute
-            If doc.FirstChild.FirstChild.Attributes.Item("url") Is Nothing Then
+            If doc.FirstChild.FirstChild.Attributes("url") Is Nothing Then
                 OutUrl = ""
             Else
-                OutUrl = doc.FirstChild.FirstChild.Attributes.Item("url").Value
+                OutUrl = doc.FirstChild.FirstChild.Attributes("url").Value
             End If
 
             'urlkey attribute
-            If doc.FirstChild.FirstChild.Attributes.Item("urlkey") Is Nothing Then
+            If doc.FirstChild.FirstChild.Attributes("urlkey") Is Nothing Then
                 outLinkKey = ""
             Else
-                outLinkKey = doc.FirstChild.FirstChild.Attributes.Item("urlkey").Value
+                outLinkKey = doc.FirstChild.FirstChild.Attributes("urlkey").Value
             End If
 
         Catch ex As Exception

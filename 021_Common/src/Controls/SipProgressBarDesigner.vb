@@ -1,4 +1,4 @@
-Imports Common.Constants
+Imports Common.Controls.Constants
 Namespace Controls
 Public Class SipProgressBarDesigner
 

@@ -1,6 +1,6 @@
 Imports System.Windows.Forms
-Imports Common.Constants
-Imports Common.Constants.Colors
+Imports Common.Controls.Constants
+Imports Common.Controls.Constants.Colors
 Imports Common.Extensions.Utils
 Imports System.Drawing
 

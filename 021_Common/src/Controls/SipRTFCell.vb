@@ -193,9 +193,9 @@ Public Class SipRTFCell
 
                         ' A highlight whose RGB matches the grid background becomes transparent;
                         ' alpha is not compared.
-                        c = GetBackColor(t.Highlight.Value)
+                        c = GetBackColor(t.Highlight.ColorObject)
                         tt = Common.Data.RTF.Text.ConvertToNonRTF(t.Text)
-                        meRTFPainter.DrawText(tt, f, t.Color.Value, c)
+                        meRTFPainter.DrawText(tt, f, t.Color.ColorObject, c)
                         s.Append(tt)
                     End If
                 Next

@@ -1,5 +1,5 @@
 Imports System.ComponentModel
-Imports Common.Constants
+Imports Common.Controls.Constants
 
 Namespace Controls
 ''' <summary>

@@ -626,7 +626,7 @@ Public Class RTF
             Dim mStream As New IO.MemoryStream
             ' The image's own device context serves as the reference device for recording. GetHdc
             ' must be paired with ReleaseHdc before the Graphics is disposed.
-            Dim metaF As New Imaging.Metafile(mStream, hdc)
+            Dim metaF As New System.Drawing.Imaging.Metafile(mStream, hdc)
             screenG.ReleaseHdc()
             screenG.Dispose()
 

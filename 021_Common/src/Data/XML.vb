@@ -9,6 +9,7 @@ Namespace Data
             Private meVersion As XML.Version
             Private meActTabVersion As XML.Version
             Private meRowNo As Integer
+            Private meFields As New List(Of String)
 
 
             'Neu mit 13.4.2007:
@@ -115,6 +116,7 @@ Namespace Data
                 Dim nodeTab As System.Xml.XmlNode = Nothing
 
                 AddNode(meRootNode, inTabName)
+                meFields.Clear()
                 ' The lookup returns the first child with this name, ignoring case. If the name
                 ' already exists, the earlier table becomes the active one. The function returns
                 ' True in every case.
@@ -181,7 +183,35 @@ Namespace Data
 
                 Dim xNewNode As System.Xml.XmlNode = AddNode(meActTab, "Row")
                 meActRow = xNewNode
+                For Each fieldName As String In meFields
+                    Value(fieldName) = ""
+                Next
 
+            End Sub
+
+            ''' <summary>
+            ''' Declares a field of the table just added: every row AddNew makes from then on holds
+            ''' it, empty until a value is set.
+            ''' </summary>
+            Public Sub AddField(ByVal inFieldName As String)
+                meFields.Add(inFieldName)
+            End Sub
+
+            ''' <summary>
+            ''' Row-by-row reading: after SetTable the first row is current, so EOF is True only for
+            ''' an empty table or after MoveNext has passed the last row.
+            ''' </summary>
+            Public ReadOnly Property EOF() As Boolean
+                Get
+                    If meActRow Is Nothing AndAlso meRowNo = -1 AndAlso meActTab IsNot Nothing Then MoveFirst()
+                    Return meActRow Is Nothing
+                End Get
+            End Property
+
+            Public Sub MoveNext()
+                If EOF Then Exit Sub
+                meRowNo += 1
+                meActRow = meActRow.NextSibling
             End Sub
 
             Public Sub MoveFirst()

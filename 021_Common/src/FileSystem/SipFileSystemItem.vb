@@ -27,7 +27,7 @@ Public Class SipFileSystemItem
         Dim iTempId As Integer = 0
         If IO.Directory.Exists(inParDirectory) Then
             Do While bFound = False
-                iTempId = Common.Tools.UniqueKey_Old.CreateKey()
+                iTempId = Common.Tools.UniqueKey.CreateKey()
                 ' Negative keys are made positive so the file name has no minus sign.
                 If iTempId < 0 Then iTempId = -iTempId
                 ' ext is given without a dot. For example, "xml" gives dir\12345.xml. The loop

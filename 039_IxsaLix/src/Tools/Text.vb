@@ -588,7 +588,7 @@ Public Class UniqueKey
     Private intVal As Integer = 0
 
     Public Shared Function CreateKey() As Integer
-        Return GlobMain.Glob.UniqKey.GetNew()
+        Return GlobMain.Glob2._UniqKey.GetNew()
     End Function
 
     Public Function GetNew() As Integer

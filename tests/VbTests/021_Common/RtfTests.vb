@@ -1,0 +1,25 @@
+Imports Common.Data
+
+Public Class RtfTests
+
+    <Fact>
+    Public Sub DocumentWritesColouredBoldRunsAndParsesThemBack()
+        Dim doc As New RTF.Document()
+        Dim t1 As New RTF.Text("Hello ", RTF.Color.Red, True)
+        Dim t2 As New RTF.Text("world")
+        doc.Elements.Add(t1)
+        doc.Elements.Add(t2)
+        Dim rtfText As String = doc.RTF
+        Assert.StartsWith("{\rtf1", rtfText)
+        Assert.Contains("\red255\green0\blue0", rtfText)
+
+        Dim back As New RTF.Document()
+        back.RTF = rtfText
+        Dim texts = back.Elements.Values.OfType(Of RTF.Text)().ToList()
+        Assert.Equal("Hello ", texts(0).Text)
+        Assert.True(texts(0).Bold)
+        Assert.Equal(Drawing.Color.Red.ToArgb(), texts(0).Color.ColorObject.ToArgb())
+        Assert.Equal("world", texts(1).Text)
+        Assert.False(texts(1).Bold)
+    End Sub
+End Class

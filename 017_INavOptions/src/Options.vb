@@ -153,7 +153,7 @@ Public Class OptionList
 		If meType = DatabaseType.Options Then
 			Dim rs As Database.RecordSet = Me.Database.GetRecordSet(String.Format("select typ, valN, valT, valM, valB from Options where lower(nme) = '{0}'", SqlText(optName.ToLower)))
 			If rs IsNot Nothing Then
-				If rs.LastQuerySuccessful() Then
+				If rs.LastQuerySuccessful Then
 					If rs.ReadNext = True Then
 						opt.Type = CType(rs.ValNum("typ"), OptionType)
 						If opt.Type = OptionType.Number Then
@@ -174,7 +174,7 @@ Public Class OptionList
 			Dim rs2 As Database.RecordSet = Me.Database.GetRecordSet(String.Format("select Value from Init where lower(Par) = '{0}'", SqlText(optName.ToLower)))
 			opt.Type = OptionType.Text
 			If rs2 IsNot Nothing Then
-				If rs2.LastQuerySuccessful() Then
+				If rs2.LastQuerySuccessful Then
 					If rs2.ReadNext = True Then
 						opt.ValText = rs2.ValStr("Value")
 					End If
@@ -186,7 +186,7 @@ Public Class OptionList
 			Dim rs2 As Database.RecordSet = Me.Database.GetRecordSet(String.Format("select valStr, valLng from Init where lower(Par) = '{0}'", SqlText(optName.ToLower)))
 			opt.Type = OptionType.Text
 			If rs2 IsNot Nothing Then
-				If rs2.LastQuerySuccessful() Then
+				If rs2.LastQuerySuccessful Then
 					If rs2.ReadNext = True Then
 						opt.ValText = rs2.ValStr("valStr")
 						opt.ValNum = rs2.ValStr("valLng")
@@ -199,7 +199,7 @@ Public Class OptionList
 			Dim rs As Database.RecordSet = Me.Database.GetRecordSet(String.Format("select pathVal from SpecificPaths where lower(pathName) = '{0}'", SqlText(optName.ToLower)))
 			opt.Type = OptionType.Text
 			If rs IsNot Nothing Then
-				If rs.LastQuerySuccessful() Then
+				If rs.LastQuerySuccessful Then
 					If rs.ReadNext = True Then
 						opt.ValText = rs.ValStr("pathVal")
 					End If
@@ -233,7 +233,7 @@ Public Class OptionList
 	''' </summary>
 	Private ReadOnly Property Database() As Database.Connector
 		Get
-			If Not (meDB Is Nothing) AndAlso meDB.ConnectionState = Common.Data.Database.ConnectionState.Closed Then
+			If Not (meDB Is Nothing) AndAlso meDB.ConnectionState = System.Data.ConnectionState.Closed Then
 				meDB = Nothing
 			End If
 

@@ -1,5 +1,5 @@
-Imports IxsaLix.Forms
-Imports IxsaLix
+Imports Common.Forms
+Imports Common
 Imports System.Xml
 
 ''' <summary>
@@ -49,7 +49,7 @@ Public Class WindowPositionManager
     End Sub
 
     Public Function Load(ByVal name As String, ByRef Width As Integer, ByRef Height As Integer, _
-                           ByRef x As Integer, ByRef y As Integer, ByRef isMax As Boolean) As Boolean Implements IxsaLix.IPositionSaver.Load
+                           ByRef x As Integer, ByRef y As Integer, ByRef isMax As Boolean) As Boolean Implements Common.IPositionSaver.Load
 
         Dim child As XmlNode
 
@@ -75,7 +75,7 @@ Public Class WindowPositionManager
     End Function
 
     Public Sub Save(ByVal name As String, ByVal Width As Integer, ByVal Height As Integer, _
-        ByVal x As Integer, ByVal y As Integer, ByVal isMax As Boolean) Implements IxsaLix.IPositionSaver.Save
+        ByVal x As Integer, ByVal y As Integer, ByVal isMax As Boolean) Implements Common.IPositionSaver.Save
         Dim child, node As XmlNode
         Dim att As XmlAttribute
 

@@ -1,5 +1,5 @@
 using Common.Diagnostics;
-using Common.Data.Database;
+using static Common.Data.Database;
 using System;
 using System.Collections.Generic;
 using System.Globalization;
@@ -152,6 +152,17 @@ namespace LngSelect
                 }              
             }
             return m_lngList.GetLng(id); 
+        }
+
+        /// <summary>
+        /// Takes "id:text", for example "2867:Document Link"; the text after the first colon is
+        /// given when the id has no text.
+        /// </summary>
+        public static string GetLng(string idAndText)
+        {
+            int colon = idAndText.IndexOf(':');
+            string text = GetLng(long.Parse(idAndText.Substring(0, colon)));
+            return text.Length > 0 ? text : idAndText.Substring(colon + 1);
         }
 
         protected static string GetLngA(long id)

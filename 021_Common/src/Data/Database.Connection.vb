@@ -75,7 +75,7 @@ Namespace Data
                                     ByVal inPw As String, _
                                     ByVal bReadOnly As Boolean) As Boolean
                 Dim result As Boolean = False
-                ' Both the lookup and Open get the trimmed, lowercased path.
+                ' The lookup gets the trimmed, lowercased path; Open gets the path as it is spelled.
                 Dim databasePath As String = inDatabasePath.Trim.ToLower
 
                 If Me.UseOpenedConnections Then
@@ -88,7 +88,7 @@ Namespace Data
                         Return True
                     End If
                     meConnection = New SipConnection
-                    result = meConnection.Open(databasePath, inPw, bReadOnly)
+                    result = meConnection.Open(inDatabasePath.Trim, inPw, bReadOnly)
                     If result Then
                         ' Opening again replaces this Connector's earlier entry.
                         If GlobMain.Glob2.DbConnections.ContainsKey(meUniqueKey) Then
@@ -98,7 +98,7 @@ Namespace Data
                     End If
                 Else
                     meConnection = New SipConnection
-                    result = meConnection.Open(databasePath, inPw, bReadOnly)
+                    result = meConnection.Open(inDatabasePath.Trim, inPw, bReadOnly)
                 End If
                 Return result
             End Function

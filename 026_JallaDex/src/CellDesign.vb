@@ -1,6 +1,6 @@
 Imports ModelInterfaces
 Imports System.Drawing
-Imports IxsaLix.Tools
+Imports Common.Tools
 ''' <summary>
 ''' Base for all cell painters. ValueIdx picks the slot of IGetValue a painter reads, and Column
 ''' keeps it in step with its own ValueIndex.

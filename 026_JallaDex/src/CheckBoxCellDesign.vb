@@ -2,7 +2,7 @@ Imports ModelInterfaces
 Imports System.Drawing
 Imports System.Windows.Forms
 Imports System.Windows.Forms.VisualStyles
-Imports IxsaLix.Tools
+Imports Common.Tools
 Public Class CheckBoxCellDesign
     Inherits CellDesign
     ''' <summary>

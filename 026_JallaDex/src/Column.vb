@@ -1,6 +1,6 @@
 Imports ModelInterfaces
 Imports System.Drawing
-Imports IxsaLix.Tools
+Imports Common.Tools
 ''' <summary>
 ''' A list column: its position, its header and cell painters, the value slot it shows, and its sort
 ''' state.

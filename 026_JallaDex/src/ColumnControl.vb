@@ -1,6 +1,6 @@
 Imports System.Threading
 Imports ModelInterfaces
-Imports IxsaLix.Diagnostics
+Imports Common.Diagnostics
 ''' <summary>
 ''' Abstract base. Subclasses supply rows, selection and drop handling, and this class handles
 ''' layout, painting, scrolling and mouse actions. Positions are kept in content coordinates,
@@ -110,13 +110,13 @@ Public MustInherit Class ColumnControl
 
     Public Sub DrawInsertArrow(ByVal g As Graphics, ByVal rowIdx As Integer, ByVal pos As InsertPos, ByVal pt As Point)
         Dim targetRect As Rectangle
-        If pos = InsertPos.Inside Then
+        If pos = InsertPos.parent Then
             targetRect = New Rectangle(0 - AutoScrollPosition.X, 0 - AutoScrollPosition.Y,
              Width - Padding.Horizontal, Height - Padding.Vertical)
         Else
             targetRect = GetRowRect(rowIdx)
-            If pos <> InsertPos.Before Then
-                If pos = InsertPos.After Then
+            If pos <> InsertPos.into Then
+                If pos = InsertPos.before Then
                     targetRect = New Rectangle(targetRect.X, targetRect.Y, targetRect.Width, 3)
                 Else
                     targetRect = New Rectangle(targetRect.X, targetRect.Bottom - 3, targetRect.Width, 3)
@@ -506,7 +506,7 @@ Public MustInherit Class ColumnControl
     End Sub
 
     ''' <summary>
-    ''' Flags are added, which equals Or because each is added at most once. mousepressed is set
+    ''' Flags are added, which equals Or because each is added at most once. mousedown is set
     ''' only together with mouseover, for any held button.
     ''' </summary>
     Public Function GetRowStatus(ByVal rowIdx As Integer) As CellStatus
@@ -514,7 +514,7 @@ Public MustInherit Class ColumnControl
         If GetRowIsSelected(rowIdx) Then cellstatus += CellStatus.selected
         If m_mouseOverRow = rowIdx Then
             cellstatus += CellStatus.mouseover
-            If m_mousedown > 0 Then cellstatus += CellStatus.mousepressed
+            If m_mousedown > 0 Then cellstatus += CellStatus.mousedown
         End If
         Return cellstatus
     End Function
@@ -523,7 +523,7 @@ Public MustInherit Class ColumnControl
         If GetRowIsSelected(rowIdx) Then cellstatus += CellStatus.selected
         If m_mouseOverRow = rowIdx AndAlso m_mouseOverCol = colIdx Then
             cellstatus += CellStatus.mouseover
-            If m_mousedown > 0 Then cellstatus += CellStatus.mousepressed
+            If m_mousedown > 0 Then cellstatus += CellStatus.mousedown
         End If
         Return cellstatus
     End Function

@@ -1,4 +1,4 @@
-Public Class FilterDialog
+Partial Public Class FilterDialog
     Protected m_fitler As Filter
 
     Public Sub New()

@@ -77,7 +77,7 @@ Public Class HTableNode
 
     End Sub
 
-    Public Sub Filter(ByVal filter As NodeFilter)
+    Public Overloads Sub Filter(ByVal filter As NodeFilter)
         m_filter = filter
         ' Needs the skip list, which exists only after the first CalculateVisible with a view set.
         m_currentSkipList.ApplyFilter(filter)
@@ -152,7 +152,7 @@ Public Class HTableNode
         Try
             Return m_currentSkipList.GetNode(clickedRowIdx)
         Catch ex As Exception
-            IxsaLix.Diagnostics.ErrorReporting.ReportError(ex)
+            Common.Diagnostics.ErrorReporting.ReportError(ex)
             RebuildSkipList()
             PreloadValues()
             Return m_currentSkipList.GetNode(clickedRowIdx)
@@ -355,7 +355,7 @@ Public Class HTableNode
                 End If
             Catch ex As Exception
 
-                IxsaLix.Diagnostics.ErrorReporting.ReportError(ex)
+                Common.Diagnostics.ErrorReporting.ReportError(ex)
                 MsgBox(ex.Message, MsgBoxStyle.Critical)
             End Try
 
@@ -371,7 +371,7 @@ Public Class HTableNode
         Dim res As NodeSkipList.StateAfter = m_currentSkipList.ExpandOrCollapseRow(rowIdx)
         ' Only an expand of a node not yet loaded starts a background load. Rows reload right
         ' away, before the children arrive.
-        If res = NodeSkipList.StateAfter.beforeExpanded Then
+        If res = NodeSkipList.StateAfter.expanded Then
             Dim nde As Node = m_currentSkipList.GetNode(rowIdx)
             If Not nde.IsLoaded Then
                 Dim ani As New ExpandNodeAnimation(nde, m_view)
@@ -424,7 +424,7 @@ Public Class HTableNode
             ' A failure while filling is reported and the skip list is rebuilt.
             m_currentSkipList.FillHoles(m_firstVisibleRowIdx, m_lastVisibleRowIdx)
         Catch ex As Exception
-            IxsaLix.Diagnostics.ErrorReporting.ReportError(ex)
+            Common.Diagnostics.ErrorReporting.ReportError(ex)
             RebuildSkipList()
         End Try
 
@@ -439,7 +439,7 @@ Public Class HTableNode
             ' list is rebuilt even if the insert failed.
             m_view.InsertNodesInto(selectionInto, insertPos, GetSelectedNodes(), m_view)
         Catch ex As Exception
-            IxsaLix.Diagnostics.ErrorReporting.ReportError(ex)
+            Common.Diagnostics.ErrorReporting.ReportError(ex)
             MsgBox(ex.Message, MsgBoxStyle.Critical)
         End Try
 
@@ -471,7 +471,7 @@ Public Class HTableNode
                 Return DragDropEffects.All
             End If
         Catch ex As Exception
-            IxsaLix.Diagnostics.ErrorReporting.ReportError(ex)
+            Common.Diagnostics.ErrorReporting.ReportError(ex)
             Return DragDropEffects.None
         End Try
         Return DragDropEffects.None
@@ -483,7 +483,7 @@ Public Class HTableNode
             Dim nde As Node = GetNode(rowIdx)
             m_view.InsertNodesInto(nde, insertPos, g_dragNodes, g_dragSource.m_view)
         Catch ex As Exception
-            IxsaLix.Diagnostics.ErrorReporting.ReportError(ex)
+            Common.Diagnostics.ErrorReporting.ReportError(ex)
             MsgBox(ex.Message, MsgBoxStyle.Critical)
         End Try
 
@@ -529,7 +529,7 @@ Public Class HTableNode
             ' The view deletes. No rows are reloaded here.
             m_view.DeleteItems(GetSelectedNodes())
         Catch ex As Exception
-            IxsaLix.Diagnostics.ErrorReporting.ReportError(ex)
+            Common.Diagnostics.ErrorReporting.ReportError(ex)
             MsgBox(ex.Message, MsgBoxStyle.Critical)
         End Try
 

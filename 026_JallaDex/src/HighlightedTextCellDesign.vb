@@ -1,6 +1,6 @@
 Imports ModelInterfaces
 Imports System.Drawing
-Imports IxsaLix.Tools
+Imports Common.Tools
 ''' <summary>
 ''' Same as TextCellDesign, except that rows whose value at index 16 is True are drawn in blue.
 ''' </summary>

@@ -1,6 +1,6 @@
 Imports ModelInterfaces
 Imports System.Drawing
-Imports IxsaLix.Tools
+Imports Common.Tools
 ''' <summary>
 ''' Draws a fixed image in cells whose value is True. Other cells are left empty.
 ''' </summary>

@@ -150,19 +150,19 @@ Public Class ChangeOrderMouseAction
         m_insertAtRow = m_container.GetRowFromY(pos.Y)
 
         Dim rect As Rectangle = m_container.GetRowRect(m_insertAtRow)
-        ' Pointer outside the row horizontally gives HorizontalMisMatch. More than 4 px inside top
-        ' and bottom gives OnRow. Otherwise the nearer edge decides, and a tie gives BeforeRow.
-        ' Example: row Y 40-60 gives Y 45 OnRow, Y 42 BeforeRow, Y 58 AfterRow.
+        ' Pointer outside the row horizontally gives parent. More than 4 px inside top
+        ' and bottom gives into. Otherwise the nearer edge decides, and a tie gives before.
+        ' Example: row Y 40-60 gives Y 45 into, Y 42 before, Y 58 after.
         If rect.X <= pos.X AndAlso pos.X <= rect.Right Then
             If (rect.Y + 4 <= m_mousePos.Y AndAlso m_mousePos.Y <= rect.Bottom - 4) Then
-                m_insertPos = InsertPos.OnRow
+                m_insertPos = InsertPos.into
             ElseIf Math.Abs(rect.Top - m_mousePos.Y) > Math.Abs(rect.Bottom - m_mousePos.Y) Then
-                m_insertPos = InsertPos.AfterRow
+                m_insertPos = InsertPos.after
             Else
-                m_insertPos = InsertPos.BeforeRow
+                m_insertPos = InsertPos.before
             End If
         Else
-            m_insertPos = InsertPos.HorizontalMisMatch
+            m_insertPos = InsertPos.parent
         End If
 
     End Sub
@@ -192,7 +192,7 @@ Public Class SelectDropDestMouseAction
     End Sub
 
     Public Overrides Sub Close()
-        ' Called for every position, HorizontalMisMatch included. The control decides what to
+        ' Called for every position, parent included. The control decides what to
         ' accept.
         m_container.InsertDropData(m_insertAtRow, m_insertPos, m_data)
     End Sub
@@ -212,16 +212,16 @@ Public Class SelectDropDestMouseAction
         Dim rect As Rectangle = m_container.GetRowRect(m_insertAtRow)
         If rect.X <= pos.X AndAlso pos.X <= rect.Right Then
             If (rect.Y + 4 <= m_mousePos.Y AndAlso m_mousePos.Y <= rect.Bottom - 4) Then
-                m_insertPos = InsertPos.OnRow
+                m_insertPos = InsertPos.into
             ElseIf Math.Abs(rect.Top - m_mousePos.Y) > Math.Abs(rect.Bottom - m_mousePos.Y) Then
-                m_insertPos = InsertPos.AfterRow
+                m_insertPos = InsertPos.after
             Else
-                m_insertPos = InsertPos.BeforeRow
+                m_insertPos = InsertPos.before
             End If
             ' The effect is recomputed on every move so drag feedback follows the pointer.
             m_effect = m_container.GetDropEffect(m_insertAtRow, m_insertPos, m_data)
         Else
-            m_insertPos = InsertPos.HorizontalMisMatch
+            m_insertPos = InsertPos.parent
             m_effect = m_container.GetDropEffect(m_insertAtRow, m_insertPos, m_data)
         End If
     End Sub

@@ -1,6 +1,6 @@
 Imports ModelInterfaces
 Imports System.Drawing
-Imports IxsaLix.Tools
+Imports Common.Tools
 ''' <summary>
 ''' Same as TextCellDesign, but right-aligned by default to suit numbers.
 ''' </summary>

@@ -1,6 +1,6 @@
 Imports ModelInterfaces
 Imports System.Drawing
-Imports IxsaLix.Tools
+Imports Common.Tools
 ''' <summary>
 ''' Draws a ProgressBarValue as a bar with a centred "current/max" label. Any other value is drawn
 ''' as right-aligned text.
@@ -46,13 +46,13 @@ Public Class NumberOrProgressCellDesign
             Dim s3 As String = progr.MaxValue.ToString
             Dim s As String = "/"
             ' The bar gets a whole percent. For example, 3 of 8 gives 37.5, which rounds to 38.
-            IxsaLix.Controls.SipProgressBarDesigner.Draw(g, rectangle, CInt(Math.Round((progr.CurrentValue * 100) / progr.MaxValue)), 0, 0)
+            Common.Controls.SipProgressBarDesigner.Draw(g, rectangle, CInt(Math.Round((progr.CurrentValue * 100) / progr.MaxValue)), 0, 0)
 
             ' The label is drawn only when the current value's text is non-empty.
             If s2.Length > 0 Then
-                Dim ds2 As Drawing.Size = IxsaLix.Tools.Text.GetTextSize(s2, Font)
-                Dim ds3 As Drawing.Size = IxsaLix.Tools.Text.GetTextSize(s3, Font)
-                Dim ds As Drawing.Size = IxsaLix.Tools.Text.GetTextSize(s, Font)
+                Dim ds2 As Drawing.Size = Common.Tools.Text.GetTextSize(s2, Font)
+                Dim ds3 As Drawing.Size = Common.Tools.Text.GetTextSize(s3, Font)
+                Dim ds As Drawing.Size = Common.Tools.Text.GetTextSize(s, Font)
                 ' The slash is centred in the cell. The current value ends at the slash's left
                 ' edge and the max value starts at its right edge. Example: cell Left 0, Width
                 ' 100, slash 8 wide: slash at 46, a 20-wide current value at 26, max at 54.

@@ -48,8 +48,8 @@ Public Class NumberOrProgressNodeSorter
                 Return m_so * -1
             End If
         Else
-            ' Any other type falls back to a culture-sensitive string comparison, scaled by m_so.
-            Return String.Compare(xVal.ToString, yVal.ToString) * m_so
+            ' Any other type falls back to a culture-sensitive string comparison, ordered as above.
+            Return String.Compare(yVal.ToString, xVal.ToString) * m_so
         End If
 
     End Function

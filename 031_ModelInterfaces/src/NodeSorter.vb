@@ -23,7 +23,7 @@ Public Class NodeSorter
 
         ' Only v1's type picks the branch; v2 is then converted with CType and must be convertible
         ' to Integer. Other types compare as text with String.Compare, which uses the current
-        ' culture.
+        ' culture, ordered as the numbers are (so -1 is ascending).
         If v1.GetType Is GetType(System.Int32) Then
             Dim i1, i2 As Integer
             i1 = CType(v1, Integer)
@@ -36,7 +36,7 @@ Public Class NodeSorter
                 Return m_so * -1
             End If
         Else
-            Return (String.Compare(v1.ToString, v2.ToString) * m_so)
+            Return (String.Compare(v2.ToString, v1.ToString) * m_so)
         End If
     End Function
 End Class

@@ -19,7 +19,7 @@ Public Class NodeSkipListTests
     <Fact>
     Public Sub InsertKeepsSortOrderAndRowsAreFoundByNode()
         Dim view As New NodeTreeView()
-        Dim list As New NodeSkipList(view, Nothing, New NodeSorter(0, 1))
+        Dim list As New NodeSkipList(view, Nothing, New NodeSorter(0, -1))
         list.LoadSkipList()
         Dim nodes As New Dictionary(Of String, Node)
         For Each s As String In {"d", "b", "e", "a", "c"}

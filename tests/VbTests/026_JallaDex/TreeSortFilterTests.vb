@@ -1,0 +1,41 @@
+Imports ModelInterfaces
+Imports JallaDex
+
+Public Class TreeSortFilterTests
+    Private Class RowNode
+        Inherits Node
+        Private ReadOnly m_values As Object()
+        Public Sub New(ByVal name As String, ByVal count As Integer)
+            m_values = {name, count}
+        End Sub
+        Public Overrides Function GetValue(ByVal colIdx As Integer) As Object
+            Return m_values(colIdx)
+        End Function
+    End Class
+
+    Private Shared Function Rows(ByVal tree As Tree) As String
+        tree.ClearSelection()
+        tree.SelectAll()
+        Return String.Join(",", tree.GetSelected().Select(Function(n) CStr(n.GetValue(0))))
+    End Function
+
+    <Fact>
+    Public Sub ColumnSortOrdersRowsAndFilterKeepsOnlyMatchingOnes()
+        Dim view As New NodeTreeView()
+        view.AddNodes({New RowNode("pear", 7), New RowNode("banana", 2), New RowNode("mango", 9), New RowNode("orange", 4)})
+        Using tree As New Tree(view)
+            tree.Columns.AddColumn("Name", 0, 100, False)
+            tree.Columns.AddColumn("Count", 1, 60, False)
+
+            tree.Sort(1, SortingDirection.ascending)
+            Assert.Equal("banana,orange,pear,mango", Rows(tree))
+            tree.Sort(1, SortingDirection.descending)
+            Assert.Equal("mango,pear,orange,banana", Rows(tree))
+
+            tree.Filter(0, "AN", 0)
+            Assert.Equal("mango,orange,banana", Rows(tree))
+            tree.Filter(0, "", 0)
+            Assert.Equal("mango,pear,orange,banana", Rows(tree))
+        End Using
+    End Sub
+End Class

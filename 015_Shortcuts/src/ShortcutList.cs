@@ -7,7 +7,7 @@ using System.Windows.Media;
 
 using WPFCommon;
 using LngSelect;
-using IxsaLix.Data.XML;
+using static Common.Data.XML;
 
 namespace Shortcuts
 {

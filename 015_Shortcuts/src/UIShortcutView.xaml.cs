@@ -66,6 +66,27 @@ namespace Shortcuts
             SelectedShortcut = (Shortcut)((Border)sender).DataContext;
             SelectedShortcut.IsSelected = true;
             SelectedShortcut.BackGround = new SolidColorBrush(Color.FromRgb(190, 230, 253));
+            Focus();
+        }
+
+        /// <summary>
+        /// A key combination pressed while a shortcut is selected becomes its keys, as the Windows
+        /// Forms key data (key code plus Alt, Control and Shift flags) that the main window compares.
+        /// </summary>
+        private void UserControl_PreviewKeyDown(object sender, KeyEventArgs e)
+        {
+            if (SelectedShortcut == null)
+            {
+                return;
+            }
+            // With Alt held the pressed key arrives as SystemKey.
+            Key key = e.Key == Key.System ? e.SystemKey : e.Key;
+            System.Windows.Forms.Keys keyData = (System.Windows.Forms.Keys)KeyInterop.VirtualKeyFromKey(key);
+            if ((Keyboard.Modifiers & ModifierKeys.Alt) != 0) keyData |= System.Windows.Forms.Keys.Alt;
+            if ((Keyboard.Modifiers & ModifierKeys.Control) != 0) keyData |= System.Windows.Forms.Keys.Control;
+            if ((Keyboard.Modifiers & ModifierKeys.Shift) != 0) keyData |= System.Windows.Forms.Keys.Shift;
+            SelectedShortcut.KeyData = keyData;
+            e.Handled = true;
         }
 
         /// <summary>

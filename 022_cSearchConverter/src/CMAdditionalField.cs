@@ -1,7 +1,7 @@
 using System;
 using cSearchConverter.Common;
 using INavOptions;
-using IxsaLix.Data.Database;
+using static Common.Data.Database;
 
 namespace cSearchConverter
 {	

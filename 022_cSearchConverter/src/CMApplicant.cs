@@ -3,8 +3,8 @@ using System.Linq;
 using cSearchConverter.Common;
 using INavOptions;
 using IxsaLix;
-using IxsaLix.Data.Database;
-using IxsaLix.Data.XML;
+using static Common.Data.Database;
+using static Common.Data.XML;
 using System.Xml;
 using System.Text;
 

@@ -1,5 +1,5 @@
 using cSearchConverter.Common;
-using IxsaLix.Data.Database;
+using static Common.Data.Database;
 
 namespace cSearchConverter
 {	

@@ -1,7 +1,7 @@
 using System;
 using INavOptions;
 using cSearchConverter.Common;
-using IxsaLix.Data.Database;
+using static Common.Data.Database;
 
 namespace cSearchConverter
 {	

@@ -2,8 +2,8 @@ using System;
 using System.Collections;
 using Microsoft.VisualBasic;
 using cSearchConverter.Common;
-using IxsaLix.Data.Database;
-using IxsaLix.Data.XML;
+using static Common.Data.Database;
+using static Common.Data.XML;
 
 namespace cSearchConverter
 {	

@@ -1,8 +1,8 @@
 using System;
 using cSearchConverter.Common;
-using IxsaLix.Data.Database;
+using static Common.Data.Database;
 using System.Text;
-using IxsaLix.Data.XML;
+using static Common.Data.XML;
 
 namespace cSearchConverter
 {	

@@ -1,5 +1,4 @@
 using System;
-using SIPDCommon;
 using Microsoft.VisualBasic;
 using Microsoft.VisualBasic.CompilerServices;
 using LngSelect;

@@ -16,7 +16,7 @@ Public Class AddSynonymMenuItem
     Public Sub New(ByVal schema As Schema, ByVal expression As String)
         m_schema = schema
         m_expression = expression
-        Me.Text = LngSelect.GetLng(2459)
+        Me.Text = GetLng(2459)
     End Sub
 
     Public Sub New(ByVal synGrp As SynonymGroup, ByVal expression As String)

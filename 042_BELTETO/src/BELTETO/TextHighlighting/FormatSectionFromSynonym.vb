@@ -1,4 +1,4 @@
-Imports BELTETO.TextFormatting
+Imports SIP.TextFormatting
 
 Namespace BELTETO.TextHighlighting
 ''' <summary>

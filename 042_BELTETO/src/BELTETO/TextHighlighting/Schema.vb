@@ -2,7 +2,7 @@ Option Explicit On
 Option Strict On
 
 Imports BeltetoTextSearch
-Imports BELTETO.TextFormatting
+Imports SIP.TextFormatting
 Imports BELTETO.TextHighlighting
 
 Namespace BELTETO.TextHighlighting
@@ -14,7 +14,7 @@ Namespace BELTETO.TextHighlighting
 #Region " Variables "
 
         Protected m_SynonymGroups As New List(Of SynonymGroup)
-        Protected m_oldSynonyms As New Dictionary(Of String, BELTETO.TextFormatting.FormatStyle)
+        Protected m_oldSynonyms As New Dictionary(Of String, SIP.TextFormatting.FormatStyle)
         Protected m_name As String
         Protected m_fileName As String
         Protected m_dirty As Boolean
@@ -160,6 +160,16 @@ Namespace BELTETO.TextHighlighting
             End Set
         End Property
 
+        ''' <summary>
+        ''' Counts the changes, so a text highlighted with this schema sees when to search again.
+        ''' </summary>
+        Public ReadOnly Property ChangeCount() As Integer
+            Get
+                Return m_changeCount
+            End Get
+        End Property
+        Protected m_changeCount As Integer
+
         Public ReadOnly Property Dirty() As Boolean
             Get
                 Return m_dirty
@@ -278,7 +288,7 @@ Namespace BELTETO.TextHighlighting
                 Me.FileName = fileName
                 m_dirty = False
             Catch ex As Exception
-                IxsaLix.Diagnostics.ErrorReporting.ReportError(ex)
+                Common.Diagnostics.ErrorReporting.ReportError(ex)
             End Try
             m_dontReload = False
         End Sub
@@ -308,7 +318,7 @@ Namespace BELTETO.TextHighlighting
                     result.ReLoad()
                 End If
             Catch ex As Exception
-                IxsaLix.Diagnostics.ErrorReporting.ReportError(ex)
+                Common.Diagnostics.ErrorReporting.ReportError(ex)
                 Return Nothing
             End Try
             Return result
@@ -330,7 +340,7 @@ Namespace BELTETO.TextHighlighting
             Try
                 inavhl.Import(Me)
             Catch ex As Exception
-                IxsaLix.Diagnostics.ErrorReporting.ReportError(ex)
+                Common.Diagnostics.ErrorReporting.ReportError(ex)
             End Try
             AutoSave = True
         End Sub
@@ -341,7 +351,7 @@ Namespace BELTETO.TextHighlighting
                 Dim inavas As New INAVAS(fileName)
                 inavas.Import(result)
             Catch ex As Exception
-                IxsaLix.Diagnostics.ErrorReporting.ReportError(ex)
+                Common.Diagnostics.ErrorReporting.ReportError(ex)
                 Return Nothing
             End Try
             Return result
@@ -396,7 +406,7 @@ Namespace BELTETO.TextHighlighting
 
         Public Function CreateNewItem() As SynonymGroup Implements BELTETO.UO.IUserObjectList(Of SynonymGroup).CreateNewItem
             Dim newName As String = LngSelect.LocalisationDb.GetLng(2465)
-            Dim synGrp As New SynonymGroup(Me, newName, Nothing)
+            Dim synGrp As New SynonymGroup(Me, newName)
             Return synGrp
         End Function
 
@@ -475,6 +485,7 @@ Namespace BELTETO.TextHighlighting
         ''' </summary>
         Protected Sub SetDirty()
             m_dirty = True
+            m_changeCount += 1
             If Me.m_autoSave And Not String.IsNullOrEmpty(m_fileName) Then
                 Save()
             End If
@@ -552,7 +563,7 @@ Namespace BELTETO.TextHighlighting
                     m_dialog.Show(parWnd)
                     m_dialog.BringToFront()
                 Catch ex As Exception
-                    IxsaLix.Diagnostics.ErrorReporting.ReportError(ex)
+                    Common.Diagnostics.ErrorReporting.ReportError(ex)
                 End Try
 
             End If

@@ -1,5 +1,5 @@
 Imports UO = BELTETO.UO
-Imports TF = BELTETO.TextFormatting
+Imports TF = SIP.TextFormatting
 Imports UI = System.Windows.Forms
 Imports System.Drawing
 
@@ -106,7 +106,7 @@ Namespace BELTETO.TextHighlighting
 
 #Region " Properties "
 
-        Public Property Name() As String Implements UO.IUserObject.Name
+        Public Property Name() As String Implements UO.IUserObject.Name, UO.IASObject.Name
             Get
                 Return m_name
             End Get
@@ -232,7 +232,7 @@ Namespace BELTETO.TextHighlighting
 
 #Region " IUserObjectList "
 
-        Public Function CreateNewItem() As Synonym
+        Public Function CreateNewItem() As Synonym Implements UO.IUserObjectList(Of Synonym).CreateNewItem
             Dim syn = New Synonym(Me, "", False)
             ' The new term is returned whatever the dialog result is.
             syn.ShowDialog(True)
@@ -270,7 +270,7 @@ Namespace BELTETO.TextHighlighting
                 Dim s() As String
                 s = text.Split(delim)
 
-                For Each str In s
+                For Each str As String In s
                     If Not (String.IsNullOrEmpty(str)) Then
                         synoms.Add(New Synonym(grp, str, False))
                     End If
@@ -291,7 +291,7 @@ Namespace BELTETO.TextHighlighting
             RaiseEvent ItemRemoved(item)
         End Sub
 
-        Public Sub ClearItems()
+        Public Sub ClearItems() Implements UO.IUserObjectList(Of Synonym).ClearItems
             ' The snapshot lets each removed term be reported after the list is already empty.
             Dim items = m_synonyms.ToArray
             m_synonyms.Clear()

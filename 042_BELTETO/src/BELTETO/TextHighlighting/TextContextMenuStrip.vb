@@ -85,7 +85,7 @@ Public Class TextContextMenuStrip
             End If
             Items.Add(New EditSchemaMenuItem(schema))
         Catch ex As Exception
-            IxsaLix.Diagnostics.ErrorReporting.ReportError(ex)
+            Common.Diagnostics.ErrorReporting.ReportError(ex)
         End Try
     End Sub
 
@@ -125,7 +125,7 @@ Public Class TextContextMenuStrip
 
         ' A new group named after the trimmed selection is created in the current schema for every
         ' call.
-        Dim group As New SynonymGroup(schema, m_selectedText.Trim(), Nothing)
+        Dim group As New SynonymGroup(schema, m_selectedText.Trim())
         Dim syn As New Synonym(group, synonymText, False)
         syn.Expression = synonymText
     End Sub

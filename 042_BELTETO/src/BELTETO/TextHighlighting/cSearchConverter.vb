@@ -12,10 +12,10 @@ Public Class cSearchConverter
     Public Sub Import()
         ' Each import starts a new dictionary. GetSchemaDict returns Nothing until Import has run.
         m_schemaDict = New Dictionary(Of Integer, Schema)
-        Dim con As New IxsaLix.Data.Database.Connector
+        Dim con As New Common.Data.Database.Connector
         con.Connect(m_fileName)
 
-        Dim rs As IxsaLix.Data.Database.RecordSet = con.GetRecordSet("SELECT id, Name FROM ftSveName")
+        Dim rs As Common.Data.Database.RecordSet = con.GetRecordSet("SELECT id, Name FROM ftSveName")
         While rs.ReadNext
             Dim id As Integer = rs.ValNum("id")
             Dim name As String = rs.ValStr("Name")
@@ -28,7 +28,7 @@ Public Class cSearchConverter
         rs.Close()
 
         Dim strSql As String = "SELECT * FROM ftTerms"
-        Dim trs As IxsaLix.Data.Database.RecordSet = con.GetRecordSet(strSql)
+        Dim trs As Common.Data.Database.RecordSet = con.GetRecordSet(strSql)
 
         While trs.ReadNext
             Dim id As Integer = trs.ValNum("id")
@@ -63,7 +63,7 @@ Public Class cSearchConverter
                     End If
                 Next
                 If synGrp Is Nothing Then
-                    synGrp = New SynonymGroup(schema, term, Nothing)
+                    synGrp = New SynonymGroup(schema, term)
                     synGrp.Style.Bold = bold
                     synGrp.Style.ForeColor.InavAsColorNumber = fc
                     synGrp.Style.BackColor.InavAsColorNumber = bc

@@ -84,7 +84,7 @@ Namespace SIP.TextHighlighting
                             ' same style give one group.
                             synGrp = GetSynGrp(bold, textColor, backColor, m_synGrps)
                             If synGrp Is Nothing Then
-                                synGrp = New SynonymGroup(Nothing, expression, Nothing)
+                                synGrp = New SynonymGroup(Nothing, expression)
                                 synGrp.Style.Bold = bold
                                 synGrp.Style.ForeColor.InavAsColorNumber = textColor
                                 synGrp.Style.BackColor.InavAsColorNumber = backColor

@@ -26,7 +26,7 @@ Namespace SIP.TextHighlighting
         #Region "Export"
 
             '----------------------------------------------------------------------------------------
-            Public Sub Export(ByVal sch As Schema)
+            Public Sub Export(ByVal sch As BELTETO.TextHighlighting.Schema)
                 ' Reset on each export so style names start again at style0.
                 m_styles = New Dictionary(Of String, FormatStyle)
                 Using writer As New IO.FileStream(m_fileName, IO.FileMode.OpenOrCreate, IO.FileAccess.Write)
@@ -75,7 +75,7 @@ Namespace SIP.TextHighlighting
                     End Using
                     Return True
                 Catch ex As Exception
-                    IxsaLix.Diagnostics.ErrorReporting.ReportError(ex)
+                    Common.Diagnostics.ErrorReporting.ReportError(ex)
                     Return False
                 End Try
             End Function
@@ -165,7 +165,7 @@ Namespace SIP.TextHighlighting
             End Function
 
             '----------------------------------------------------------------------------------------
-            Public Sub Import(ByVal sch As Schema)
+            Public Sub Import(ByVal sch As BELTETO.TextHighlighting.Schema)
                 ' Maps each group's style name to that group's own FormatStyle, which later Style
                 ' elements fill in place. A Style element therefore only takes effect after the
                 ' group that names it, and unknown names are skipped. A repeated or missing group
@@ -194,7 +194,7 @@ Namespace SIP.TextHighlighting
                             If GetBoolval(importReader.GetAttribute("fromSearch")) Then
                                 synGrp = New SynonymGroupS(sch, importReader.GetAttribute("name"))
                             Else
-                                synGrp = New SynonymGroup(sch, importReader.GetAttribute("name"), Nothing)
+                                synGrp = New SynonymGroup(sch, importReader.GetAttribute("name"))
                             End If
                             synGrp.Visible = GetBoolval(importReader.GetAttribute("visible"))
                             m_styles.Add(importReader.GetAttribute("style"), synGrp.Style)
@@ -238,7 +238,7 @@ Namespace SIP.TextHighlighting
             ''' Loads into a throwaway schema named "temp" and returns the groups read into it.
             ''' </summary>
             Public Function Import() As SynonymGroup()
-                Dim tempSchema As New Schema
+                Dim tempSchema As New BELTETO.TextHighlighting.Schema
                 tempSchema.Name = "temp"
                 Import(tempSchema)
                 Return tempSchema.GetAllItems

@@ -31,7 +31,7 @@ Namespace SIP.TextHighlighting
         Protected Overrides Sub OnHandleCreated(ByVal e As EventArgs)
             MyBase.OnHandleCreated(e)
             If m_eh Is Nothing Then
-                m_eh = AddressOf ReformatIfRequired
+                m_eh = Sub(s, ev) ReformatIfRequired()
                 AddHandler Application.Idle, m_eh
                 AddHandler IdlePerformed, AddressOf Me.InvokeReformatIfRequired
             End If
@@ -110,7 +110,7 @@ Namespace SIP.TextHighlighting
                 m_text.NeedResearch = False
                 SetRtfText(newRTF)
             Catch uo As NullReferenceException
-                IxsaLix.Diagnostics.ErrorReporting.ReportError(uo)
+                Common.Diagnostics.ErrorReporting.ReportError(uo)
                 m_text.Reinit()
             End Try
         End Sub
@@ -135,7 +135,7 @@ Namespace SIP.TextHighlighting
             Try
                 cursorPos = SelectionStart
             Catch uo As Exception
-                IxsaLix.Diagnostics.ErrorReporting.ReportError(uo)
+                Common.Diagnostics.ErrorReporting.ReportError(uo)
                 cursorPos = 0
             End Try
             scrollPos = GetScrollPosition()
@@ -168,7 +168,7 @@ Namespace SIP.TextHighlighting
             Try
                 x = SendMessage(Me.Handle, EM_GETSCROLLPOS, New IntPtr(0), pt)
             Catch uo As Exception
-                IxsaLix.Diagnostics.ErrorReporting.ReportError(uo)
+                Common.Diagnostics.ErrorReporting.ReportError(uo)
                 Return 0
             End Try
             Return pt.y
@@ -183,7 +183,7 @@ Namespace SIP.TextHighlighting
             Try
                 SendMessage(Me.Handle, EM_SETSCROLLPOS, New IntPtr(0), pt)
             Catch uo As Exception
-                IxsaLix.Diagnostics.ErrorReporting.ReportError(uo)
+                Common.Diagnostics.ErrorReporting.ReportError(uo)
             End Try
         End Sub
         ''' <summary>

@@ -193,7 +193,7 @@ Public Class Synonym
     ''' <summary>
     ''' Non-modal use returns DialogResult.None, since the function then has no Return.
     ''' </summary>
-    Public Function ShowDialog(ByVal showModal As Boolean) As DialogResult
+    Public Function ShowDialog(ByVal showModal As Boolean) As DialogResult Implements UO.IUserObject.ShowDialog
         Dim dlg As SynonymDialog
 
         dlg = New SynonymDialog(Me, m_group)
@@ -219,13 +219,18 @@ Public Class Synonym
     Protected Sub onPropertyChanged()
         RaiseEvent PropertyChanged()
     End Sub
+    Public ReadOnly Property Name() As String Implements UO.IUserObject.Name, UO.IASObject.Name
+        Get
+            Return m_expression
+        End Get
+    End Property
     Public Function GetDisplayName() As String Implements UO.IUserObject.GetDisplayName
         Return m_expression
     End Function
 
     Public Event PropertyChanged() Implements UO.IUserObject.PropertyChanged
 
-    Public Overridable ReadOnly Property IsFromSearch() As Boolean Implements SipTextSearch.ISearchExpr.IsFromSearch
+    Public Overridable ReadOnly Property IsFromSearch() As Boolean Implements SipTextSearch.ISearchExpr.IsFromSearch, UO.IUserObject.IsFromSearch
         Get
             Return False
         End Get

@@ -1,5 +1,5 @@
 Imports System.Windows.Forms
-Imports IxsaLix.Forms
+Imports Common.Forms
 Imports SipTextSearch
 Imports LngSelect
 

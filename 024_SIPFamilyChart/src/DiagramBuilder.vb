@@ -6,8 +6,8 @@ Imports System.Threading
 Imports MindFusion.Diagramming.WinForms
 Imports VelneZa
 Imports IxsaLix
-Imports IxsaLix.Diagnostics
-Imports IxsaLix.Tools
+Imports Common.Diagnostics
+Imports Common.Tools
 Imports LngSelect
 Imports System.Windows.Forms
 
@@ -31,7 +31,7 @@ Public Class DiagramBuilder
 
 #Region "Public Functions"
 
-    Public Sub Build(docId As Long, usr As IxsaLix.Types.User)
+    Public Sub Build(docId As Long, usr As User.Model)
 
         Dim style As Short
         _abortThread = False
@@ -83,12 +83,12 @@ Public Class DiagramBuilder
             Dim lstBoxes As New List(Of FDBox)
 
             Dim args As List(Of Patent.InfoPar) = New List(Of Patent.InfoPar)
-            args.Add(Patent.InfoPar.BibliographicData)
-            args.Add(Patent.InfoPar.DocRelData)
-            args.Add(Patent.InfoPar.PrioData)
-            args.Add(Patent.InfoPar.PrsData)
-            args.Add(Patent.InfoPar.TitleData)
-            args.Add(Patent.InfoPar.RsDsgCcData)
+            args.Add(Patent.InfoPar.Bib)
+            args.Add(Patent.InfoPar.DocRel)
+            args.Add(Patent.InfoPar.Prio)
+            args.Add(Patent.InfoPar.Prs)
+            args.Add(Patent.InfoPar.Title)
+            args.Add(Patent.InfoPar.RsDsgCc)
 
             documents = PatentList.Default.GetFamily(docId, args)
             If CheckAbortThread() Then Exit Sub
@@ -716,7 +716,7 @@ Public Class DiagramBuilder
         If InStr(1, t, "$") > 0 Then
             t = Left(t, InStr(1, t, "$") - 1)
         End If
-        If IxsaLix.Tools.Text.IsCompletlyUppercase(t) Then
+        If Common.Tools.Text.IsCompletlyUppercase(t) Then
             t = t.ToLower()
         End If
         Return t

@@ -26,7 +26,7 @@ Partial Class FormFamilyChart
         Me.famDiag = New MindFusion.Diagramming.Diagram()
         Me.SplitContainer1 = New System.Windows.Forms.SplitContainer()
         Me.sipBtnPrint = New LngSelect.LocalisedControls.SipToolStripButtonControl()
-        Me.btnHelp = New IxsaLix.Controls.SipToolStripButtonControl()
+        Me.btnHelp = New Common.Controls.SipToolStripButtonControl()
         Me.sipBtnRefresh = New LngSelect.LocalisedControls.SipToolStripButtonControl()
         Me.chkShowLinks = New LngSelect.LocalisedControls.SipToolStripButtonControl()
         Me.sipBtnLck = New LngSelect.LocalisedControls.SipToolStripButtonControl()
@@ -42,8 +42,7 @@ Partial Class FormFamilyChart
         Me.saveFile = New System.Windows.Forms.SaveFileDialog()
         Me.PrintDocument1 = New System.Drawing.Printing.PrintDocument()
         Me.lblLoading = New System.Windows.Forms.Label()
-        Me.hostLoading = New System.Windows.Forms.Integration.ElementHost()
-        Me.LoadingCircle1 = New WPFCommon.LoadingCircle()
+        Me.hostLoading = NewLoadingHost()
         CType(Me.SplitContainer1, System.ComponentModel.ISupportInitialize).BeginInit()
         Me.SplitContainer1.Panel1.SuspendLayout()
         Me.SplitContainer1.Panel2.SuspendLayout()
@@ -104,17 +103,17 @@ Partial Class FormFamilyChart
         Me.sipBtnPrint.AllowDrag = False
         Me.sipBtnPrint.BackColor = System.Drawing.SystemColors.Control
         Me.sipBtnPrint.BackgroundGradientStyle = System.Drawing.Drawing2D.LinearGradientMode.Vertical
-        Me.sipBtnPrint.ButtonStyle = CType(1024, IxsaLix.Controls.SipSimpleButton.SipSimpleButtonStyle)
+        Me.sipBtnPrint.ButtonStyle = CType(1024, Common.Controls.SipSimpleButton.SipSimpleButtonStyle)
         Me.sipBtnPrint.ButtonText = "1928"
         Me.sipBtnPrint.Checked = False
-        Me.sipBtnPrint.ColorStyle = IxsaLix.Controls.Constants.Colors.ColorStyle.Renvator_Gradient
+        Me.sipBtnPrint.ColorStyle = Common.Controls.Constants.Colors.ColorStyle.blue
         Me.sipBtnPrint.DrawEdge = True
         Me.sipBtnPrint.FixedBackColor = System.Drawing.SystemColors.Control
-        Me.sipBtnPrint.FixedMStat = IxsaLix.Controls.Constants.MouseState.NO_ACTION
+        Me.sipBtnPrint.FixedMStat = Common.Controls.Constants.MouseState.none
         Me.sipBtnPrint.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.0!)
         Me.sipBtnPrint.GlowEnabled = False
         Me.sipBtnPrint.Image = My.Resources.printer
-        Me.sipBtnPrint.ImageAlign = IxsaLix.Controls.SipSimpleButton.SipButtonImageAlign.Image_Right
+        Me.sipBtnPrint.ImageAlign = Common.Controls.SipSimpleButton.SipButtonImageAlign.right
         Me.sipBtnPrint.IsForToolStrip = True
         Me.sipBtnPrint.LngId = CType(125, Long)
         Me.sipBtnPrint.Location = New System.Drawing.Point(663, 1)
@@ -124,7 +123,7 @@ Partial Class FormFamilyChart
         Me.sipBtnPrint.Size = New System.Drawing.Size(74, 25)
         Me.sipBtnPrint.TabIndex = 2
         Me.sipBtnPrint.Text = "Der Vorgang ist aufgrund des aktuellen Zustands des Objekts ungültig."
-        Me.sipBtnPrint.TextAlign = IxsaLix.Controls.SipSimpleButton.SipButtonTextAlign.Center_Center
+        Me.sipBtnPrint.TextAlign = Common.Controls.SipSimpleButton.SipButtonTextAlign.center
         Me.sipBtnPrint.ToolTip = ""
         Me.sipBtnPrint.UseFixedBackColor = False
         '
@@ -134,17 +133,17 @@ Partial Class FormFamilyChart
         Me.btnHelp.Anchor = CType((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.btnHelp.BackColor = System.Drawing.SystemColors.Control
         Me.btnHelp.BackgroundGradientStyle = System.Drawing.Drawing2D.LinearGradientMode.Vertical
-        Me.btnHelp.ButtonStyle = CType(1024, IxsaLix.Controls.SipSimpleButton.SipSimpleButtonStyle)
+        Me.btnHelp.ButtonStyle = CType(1024, Common.Controls.SipSimpleButton.SipSimpleButtonStyle)
         Me.btnHelp.ButtonText = "?"
         Me.btnHelp.Checked = False
-        Me.btnHelp.ColorStyle = IxsaLix.Controls.Constants.Colors.ColorStyle.Renvator_Gradient
+        Me.btnHelp.ColorStyle = Common.Controls.Constants.Colors.ColorStyle.blue
         Me.btnHelp.DrawEdge = True
         Me.btnHelp.FixedBackColor = System.Drawing.SystemColors.Control
-        Me.btnHelp.FixedMStat = IxsaLix.Controls.Constants.MouseState.NO_ACTION
+        Me.btnHelp.FixedMStat = Common.Controls.Constants.MouseState.none
         Me.btnHelp.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.0!)
         Me.btnHelp.GlowEnabled = False
         Me.btnHelp.Image = Nothing
-        Me.btnHelp.ImageAlign = IxsaLix.Controls.SipSimpleButton.SipButtonImageAlign.Image_Right
+        Me.btnHelp.ImageAlign = Common.Controls.SipSimpleButton.SipButtonImageAlign.right
         Me.btnHelp.IsForToolStrip = True
         Me.btnHelp.Location = New System.Drawing.Point(1007, 1)
         Me.btnHelp.Name = "btnHelp"
@@ -153,7 +152,7 @@ Partial Class FormFamilyChart
         Me.btnHelp.Size = New System.Drawing.Size(25, 25)
         Me.btnHelp.TabIndex = 7
         Me.btnHelp.Text = "?"
-        Me.btnHelp.TextAlign = IxsaLix.Controls.SipSimpleButton.SipButtonTextAlign.Center_Center
+        Me.btnHelp.TextAlign = Common.Controls.SipSimpleButton.SipButtonTextAlign.center
         Me.btnHelp.ToolTip = ""
         Me.btnHelp.UseFixedBackColor = False
         '
@@ -162,17 +161,17 @@ Partial Class FormFamilyChart
         Me.sipBtnRefresh.AllowDrag = False
         Me.sipBtnRefresh.BackColor = System.Drawing.SystemColors.Control
         Me.sipBtnRefresh.BackgroundGradientStyle = System.Drawing.Drawing2D.LinearGradientMode.Vertical
-        Me.sipBtnRefresh.ButtonStyle = CType(1024, IxsaLix.Controls.SipSimpleButton.SipSimpleButtonStyle)
+        Me.sipBtnRefresh.ButtonStyle = CType(1024, Common.Controls.SipSimpleButton.SipSimpleButtonStyle)
         Me.sipBtnRefresh.ButtonText = "1457"
         Me.sipBtnRefresh.Checked = False
-        Me.sipBtnRefresh.ColorStyle = IxsaLix.Controls.Constants.Colors.ColorStyle.Renvator_Gradient
+        Me.sipBtnRefresh.ColorStyle = Common.Controls.Constants.Colors.ColorStyle.blue
         Me.sipBtnRefresh.DrawEdge = True
         Me.sipBtnRefresh.FixedBackColor = System.Drawing.SystemColors.Control
-        Me.sipBtnRefresh.FixedMStat = IxsaLix.Controls.Constants.MouseState.NO_ACTION
+        Me.sipBtnRefresh.FixedMStat = Common.Controls.Constants.MouseState.none
         Me.sipBtnRefresh.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.0!)
         Me.sipBtnRefresh.GlowEnabled = False
         Me.sipBtnRefresh.Image = My.Resources.Refresh
-        Me.sipBtnRefresh.ImageAlign = IxsaLix.Controls.SipSimpleButton.SipButtonImageAlign.Image_Right
+        Me.sipBtnRefresh.ImageAlign = Common.Controls.SipSimpleButton.SipButtonImageAlign.right
         Me.sipBtnRefresh.IsForToolStrip = True
         Me.sipBtnRefresh.LngId = CType(1457, Long)
         Me.sipBtnRefresh.Location = New System.Drawing.Point(737, 1)
@@ -182,7 +181,7 @@ Partial Class FormFamilyChart
         Me.sipBtnRefresh.Size = New System.Drawing.Size(96, 25)
         Me.sipBtnRefresh.TabIndex = 6
         Me.sipBtnRefresh.Text = "Der Vorgang ist aufgrund des aktuellen Zustands des Objekts ungültig."
-        Me.sipBtnRefresh.TextAlign = IxsaLix.Controls.SipSimpleButton.SipButtonTextAlign.Center_Center
+        Me.sipBtnRefresh.TextAlign = Common.Controls.SipSimpleButton.SipButtonTextAlign.center
         Me.sipBtnRefresh.ToolTip = ""
         Me.sipBtnRefresh.UseFixedBackColor = False
         '
@@ -191,17 +190,17 @@ Partial Class FormFamilyChart
         Me.chkShowLinks.AllowDrag = False
         Me.chkShowLinks.BackColor = System.Drawing.SystemColors.Control
         Me.chkShowLinks.BackgroundGradientStyle = System.Drawing.Drawing2D.LinearGradientMode.Vertical
-        Me.chkShowLinks.ButtonStyle = CType(6, IxsaLix.Controls.SipSimpleButton.SipSimpleButtonStyle)
+        Me.chkShowLinks.ButtonStyle = CType(6, Common.Controls.SipSimpleButton.SipSimpleButtonStyle)
         Me.chkShowLinks.ButtonText = "1941"
         Me.chkShowLinks.Checked = False
-        Me.chkShowLinks.ColorStyle = IxsaLix.Controls.Constants.Colors.ColorStyle.Renvator_Gradient
+        Me.chkShowLinks.ColorStyle = Common.Controls.Constants.Colors.ColorStyle.blue
         Me.chkShowLinks.DrawEdge = True
         Me.chkShowLinks.FixedBackColor = System.Drawing.SystemColors.Control
-        Me.chkShowLinks.FixedMStat = IxsaLix.Controls.Constants.MouseState.NO_ACTION
+        Me.chkShowLinks.FixedMStat = Common.Controls.Constants.MouseState.none
         Me.chkShowLinks.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.0!)
         Me.chkShowLinks.GlowEnabled = False
         Me.chkShowLinks.Image = Nothing
-        Me.chkShowLinks.ImageAlign = IxsaLix.Controls.SipSimpleButton.SipButtonImageAlign.Image_Right
+        Me.chkShowLinks.ImageAlign = Common.Controls.SipSimpleButton.SipButtonImageAlign.right
         Me.chkShowLinks.IsForToolStrip = True
         Me.chkShowLinks.LngId = CType(1941, Long)
         Me.chkShowLinks.Location = New System.Drawing.Point(359, 1)
@@ -211,7 +210,7 @@ Partial Class FormFamilyChart
         Me.chkShowLinks.Size = New System.Drawing.Size(115, 25)
         Me.chkShowLinks.TabIndex = 6
         Me.chkShowLinks.Text = "Der Vorgang ist aufgrund des aktuellen Zustands des Objekts ungültig."
-        Me.chkShowLinks.TextAlign = IxsaLix.Controls.SipSimpleButton.SipButtonTextAlign.Left_Center
+        Me.chkShowLinks.TextAlign = Common.Controls.SipSimpleButton.SipButtonTextAlign.left
         Me.chkShowLinks.ToolTip = ""
         Me.chkShowLinks.UseFixedBackColor = False
         '
@@ -220,17 +219,17 @@ Partial Class FormFamilyChart
         Me.sipBtnLck.AllowDrag = False
         Me.sipBtnLck.BackColor = System.Drawing.SystemColors.Control
         Me.sipBtnLck.BackgroundGradientStyle = System.Drawing.Drawing2D.LinearGradientMode.Vertical
-        Me.sipBtnLck.ButtonStyle = CType(1024, IxsaLix.Controls.SipSimpleButton.SipSimpleButtonStyle)
+        Me.sipBtnLck.ButtonStyle = CType(1024, Common.Controls.SipSimpleButton.SipSimpleButtonStyle)
         Me.sipBtnLck.ButtonText = ""
         Me.sipBtnLck.Checked = False
-        Me.sipBtnLck.ColorStyle = IxsaLix.Controls.Constants.Colors.ColorStyle.Renvator_Gradient
+        Me.sipBtnLck.ColorStyle = Common.Controls.Constants.Colors.ColorStyle.blue
         Me.sipBtnLck.DrawEdge = True
         Me.sipBtnLck.FixedBackColor = System.Drawing.SystemColors.Control
-        Me.sipBtnLck.FixedMStat = IxsaLix.Controls.Constants.MouseState.NO_ACTION
+        Me.sipBtnLck.FixedMStat = Common.Controls.Constants.MouseState.none
         Me.sipBtnLck.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.0!)
         Me.sipBtnLck.GlowEnabled = False
         Me.sipBtnLck.Image = My.Resources.locked
-        Me.sipBtnLck.ImageAlign = IxsaLix.Controls.SipSimpleButton.SipButtonImageAlign.Image_Right
+        Me.sipBtnLck.ImageAlign = Common.Controls.SipSimpleButton.SipButtonImageAlign.right
         Me.sipBtnLck.IsForToolStrip = True
         Me.sipBtnLck.LngId = CType(1944, Long)
         Me.sipBtnLck.Location = New System.Drawing.Point(3, 1)
@@ -240,7 +239,7 @@ Partial Class FormFamilyChart
         Me.sipBtnLck.Size = New System.Drawing.Size(100, 25)
         Me.sipBtnLck.TabIndex = 1
         Me.sipBtnLck.Text = "Der Vorgang ist aufgrund des aktuellen Zustands des Objekts ungültig."
-        Me.sipBtnLck.TextAlign = IxsaLix.Controls.SipSimpleButton.SipButtonTextAlign.Center_Center
+        Me.sipBtnLck.TextAlign = Common.Controls.SipSimpleButton.SipButtonTextAlign.center
         Me.sipBtnLck.ToolTip = ""
         Me.sipBtnLck.UseFixedBackColor = False
         '
@@ -249,17 +248,17 @@ Partial Class FormFamilyChart
         Me.sipBtnCreateNew.AllowDrag = False
         Me.sipBtnCreateNew.BackColor = System.Drawing.SystemColors.Control
         Me.sipBtnCreateNew.BackgroundGradientStyle = System.Drawing.Drawing2D.LinearGradientMode.Vertical
-        Me.sipBtnCreateNew.ButtonStyle = CType(1024, IxsaLix.Controls.SipSimpleButton.SipSimpleButtonStyle)
+        Me.sipBtnCreateNew.ButtonStyle = CType(1024, Common.Controls.SipSimpleButton.SipSimpleButtonStyle)
         Me.sipBtnCreateNew.ButtonText = "1928"
         Me.sipBtnCreateNew.Checked = False
-        Me.sipBtnCreateNew.ColorStyle = IxsaLix.Controls.Constants.Colors.ColorStyle.Renvator_Gradient
+        Me.sipBtnCreateNew.ColorStyle = Common.Controls.Constants.Colors.ColorStyle.blue
         Me.sipBtnCreateNew.DrawEdge = True
         Me.sipBtnCreateNew.FixedBackColor = System.Drawing.SystemColors.Control
-        Me.sipBtnCreateNew.FixedMStat = IxsaLix.Controls.Constants.MouseState.NO_ACTION
+        Me.sipBtnCreateNew.FixedMStat = Common.Controls.Constants.MouseState.none
         Me.sipBtnCreateNew.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.0!)
         Me.sipBtnCreateNew.GlowEnabled = False
         Me.sipBtnCreateNew.Image = Nothing
-        Me.sipBtnCreateNew.ImageAlign = IxsaLix.Controls.SipSimpleButton.SipButtonImageAlign.Image_Right
+        Me.sipBtnCreateNew.ImageAlign = Common.Controls.SipSimpleButton.SipButtonImageAlign.right
         Me.sipBtnCreateNew.IsForToolStrip = True
         Me.sipBtnCreateNew.LngId = CType(1928, Long)
         Me.sipBtnCreateNew.Location = New System.Drawing.Point(263, 1)
@@ -269,7 +268,7 @@ Partial Class FormFamilyChart
         Me.sipBtnCreateNew.Size = New System.Drawing.Size(96, 25)
         Me.sipBtnCreateNew.TabIndex = 1
         Me.sipBtnCreateNew.Text = "Der Vorgang ist aufgrund des aktuellen Zustands des Objekts ungültig."
-        Me.sipBtnCreateNew.TextAlign = IxsaLix.Controls.SipSimpleButton.SipButtonTextAlign.Left_Center
+        Me.sipBtnCreateNew.TextAlign = Common.Controls.SipSimpleButton.SipButtonTextAlign.left
         Me.sipBtnCreateNew.ToolTip = ""
         Me.sipBtnCreateNew.UseFixedBackColor = False
         '
@@ -278,17 +277,17 @@ Partial Class FormFamilyChart
         Me.sipBtnZoomOut.AllowDrag = False
         Me.sipBtnZoomOut.BackColor = System.Drawing.SystemColors.Control
         Me.sipBtnZoomOut.BackgroundGradientStyle = System.Drawing.Drawing2D.LinearGradientMode.Vertical
-        Me.sipBtnZoomOut.ButtonStyle = CType(1024, IxsaLix.Controls.SipSimpleButton.SipSimpleButtonStyle)
+        Me.sipBtnZoomOut.ButtonStyle = CType(1024, Common.Controls.SipSimpleButton.SipSimpleButtonStyle)
         Me.sipBtnZoomOut.ButtonText = ""
         Me.sipBtnZoomOut.Checked = False
-        Me.sipBtnZoomOut.ColorStyle = IxsaLix.Controls.Constants.Colors.ColorStyle.Renvator_Gradient
+        Me.sipBtnZoomOut.ColorStyle = Common.Controls.Constants.Colors.ColorStyle.blue
         Me.sipBtnZoomOut.DrawEdge = True
         Me.sipBtnZoomOut.FixedBackColor = System.Drawing.SystemColors.Control
-        Me.sipBtnZoomOut.FixedMStat = IxsaLix.Controls.Constants.MouseState.NO_ACTION
+        Me.sipBtnZoomOut.FixedMStat = Common.Controls.Constants.MouseState.none
         Me.sipBtnZoomOut.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.0!)
         Me.sipBtnZoomOut.GlowEnabled = False
         Me.sipBtnZoomOut.Image = My.Resources.ZoomMinus
-        Me.sipBtnZoomOut.ImageAlign = IxsaLix.Controls.SipSimpleButton.SipButtonImageAlign.Image_Left
+        Me.sipBtnZoomOut.ImageAlign = Common.Controls.SipSimpleButton.SipButtonImageAlign.left
         Me.sipBtnZoomOut.IsForToolStrip = True
         Me.sipBtnZoomOut.LngId = CType(0, Long)
         Me.sipBtnZoomOut.Location = New System.Drawing.Point(515, 1)
@@ -297,7 +296,7 @@ Partial Class FormFamilyChart
         Me.sipBtnZoomOut.ShowFocus = True
         Me.sipBtnZoomOut.Size = New System.Drawing.Size(31, 25)
         Me.sipBtnZoomOut.TabIndex = 3
-        Me.sipBtnZoomOut.TextAlign = IxsaLix.Controls.SipSimpleButton.SipButtonTextAlign.Center_Center
+        Me.sipBtnZoomOut.TextAlign = Common.Controls.SipSimpleButton.SipButtonTextAlign.center
         Me.sipBtnZoomOut.ToolTip = ""
         Me.sipBtnZoomOut.UseFixedBackColor = False
         '
@@ -306,17 +305,17 @@ Partial Class FormFamilyChart
         Me.SipToolStripButtonControl1.AllowDrag = False
         Me.SipToolStripButtonControl1.BackColor = System.Drawing.SystemColors.Control
         Me.SipToolStripButtonControl1.BackgroundGradientStyle = System.Drawing.Drawing2D.LinearGradientMode.Vertical
-        Me.SipToolStripButtonControl1.ButtonStyle = CType(7, IxsaLix.Controls.SipSimpleButton.SipSimpleButtonStyle)
+        Me.SipToolStripButtonControl1.ButtonStyle = CType(7, Common.Controls.SipSimpleButton.SipSimpleButtonStyle)
         Me.SipToolStripButtonControl1.ButtonText = "SipToolStripButtonControl1"
         Me.SipToolStripButtonControl1.Checked = False
-        Me.SipToolStripButtonControl1.ColorStyle = IxsaLix.Controls.Constants.Colors.ColorStyle.Renvator_Gradient
+        Me.SipToolStripButtonControl1.ColorStyle = Common.Controls.Constants.Colors.ColorStyle.blue
         Me.SipToolStripButtonControl1.DrawEdge = True
         Me.SipToolStripButtonControl1.FixedBackColor = System.Drawing.SystemColors.Control
-        Me.SipToolStripButtonControl1.FixedMStat = IxsaLix.Controls.Constants.MouseState.NO_ACTION
+        Me.SipToolStripButtonControl1.FixedMStat = Common.Controls.Constants.MouseState.none
         Me.SipToolStripButtonControl1.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.0!)
         Me.SipToolStripButtonControl1.GlowEnabled = False
         Me.SipToolStripButtonControl1.Image = Nothing
-        Me.SipToolStripButtonControl1.ImageAlign = IxsaLix.Controls.SipSimpleButton.SipButtonImageAlign.Image_Right
+        Me.SipToolStripButtonControl1.ImageAlign = Common.Controls.SipSimpleButton.SipButtonImageAlign.right
         Me.SipToolStripButtonControl1.IsForToolStrip = True
         Me.SipToolStripButtonControl1.LngId = CType(0, Long)
         Me.SipToolStripButtonControl1.Location = New System.Drawing.Point(474, 1)
@@ -326,7 +325,7 @@ Partial Class FormFamilyChart
         Me.SipToolStripButtonControl1.Size = New System.Drawing.Size(10, 25)
         Me.SipToolStripButtonControl1.TabIndex = 0
         Me.SipToolStripButtonControl1.Text = "SipToolStripButtonControl1"
-        Me.SipToolStripButtonControl1.TextAlign = IxsaLix.Controls.SipSimpleButton.SipButtonTextAlign.Left_Center
+        Me.SipToolStripButtonControl1.TextAlign = Common.Controls.SipSimpleButton.SipButtonTextAlign.left
         Me.SipToolStripButtonControl1.ToolTip = ""
         Me.SipToolStripButtonControl1.UseFixedBackColor = False
         '
@@ -335,21 +334,21 @@ Partial Class FormFamilyChart
         Me.sipShwLegendChk.AllowDrag = False
         Me.sipShwLegendChk.BackColor = System.Drawing.SystemColors.Control
         Me.sipShwLegendChk.BackgroundGradientStyle = System.Drawing.Drawing2D.LinearGradientMode.Vertical
-        Me.sipShwLegendChk.BackGroundStyle = IxsaLix.Controls.SipToolStripDropDownButtonControl.SipToolButtonBGStyle.BG_Normal
-        Me.sipShwLegendChk.ButtonStyle = CType(6, IxsaLix.Controls.SipSimpleButton.SipSimpleButtonStyle)
+        Me.sipShwLegendChk.BackGroundStyle = Common.Controls.SipToolStripDropDownButtonControl.SipToolButtonBGStyle.style
+        Me.sipShwLegendChk.ButtonStyle = CType(6, Common.Controls.SipSimpleButton.SipSimpleButtonStyle)
         Me.sipShwLegendChk.ButtonText = "1938"
         Me.sipShwLegendChk.Checked = True
-        Me.sipShwLegendChk.CheckStyle = IxsaLix.Controls.SipContextMenu.CheckType.Check_Bool
-        Me.sipShwLegendChk.ColorStyle = IxsaLix.Controls.Constants.Colors.ColorStyle.Renvator_Gradient
+        Me.sipShwLegendChk.CheckStyle = Common.Controls.SipContextMenu.CheckType.Check
+        Me.sipShwLegendChk.ColorStyle = Common.Controls.Constants.Colors.ColorStyle.blue
         Me.sipShwLegendChk.DrawEdge = True
-        Me.sipShwLegendChk.DropDownStyle = IxsaLix.Controls.SipDropDownButton.SipDropDownButtonStyle.ComboBoxStyle
+        Me.sipShwLegendChk.DropDownStyle = Common.Controls.SipDropDownButton.SipDropDownButtonStyle.DropDownButton
         Me.sipShwLegendChk.FixedBackColor = System.Drawing.SystemColors.Control
-        Me.sipShwLegendChk.FixedMStat = IxsaLix.Controls.Constants.MouseState.NO_ACTION
+        Me.sipShwLegendChk.FixedMStat = Common.Controls.Constants.MouseState.none
         Me.sipShwLegendChk.FixedText = False
         Me.sipShwLegendChk.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.0!)
         Me.sipShwLegendChk.GlowEnabled = False
         Me.sipShwLegendChk.Image = Nothing
-        Me.sipShwLegendChk.ImageAlign = IxsaLix.Controls.SipSimpleButton.SipButtonImageAlign.Image_Right
+        Me.sipShwLegendChk.ImageAlign = Common.Controls.SipSimpleButton.SipButtonImageAlign.right
         Me.sipShwLegendChk.IsForToolStrip = True
         Me.sipShwLegendChk.ItemHeight = 20
         Me.sipShwLegendChk.LngId = CType(1938, Long)
@@ -366,7 +365,7 @@ Partial Class FormFamilyChart
         Me.sipShwLegendChk.Size = New System.Drawing.Size(160, 25)
         Me.sipShwLegendChk.TabIndex = 1
         Me.sipShwLegendChk.Text = "Der Vorgang ist aufgrund des aktuellen Zustands des Objekts ungültig."
-        Me.sipShwLegendChk.TextAlign = IxsaLix.Controls.SipSimpleButton.SipButtonTextAlign.Left_Center
+        Me.sipShwLegendChk.TextAlign = Common.Controls.SipSimpleButton.SipButtonTextAlign.left
         Me.sipShwLegendChk.ToolTip = ""
         Me.sipShwLegendChk.UseFixedBackColor = False
         '
@@ -375,17 +374,17 @@ Partial Class FormFamilyChart
         Me.sipBtnExport.AllowDrag = False
         Me.sipBtnExport.BackColor = System.Drawing.SystemColors.Control
         Me.sipBtnExport.BackgroundGradientStyle = System.Drawing.Drawing2D.LinearGradientMode.Vertical
-        Me.sipBtnExport.ButtonStyle = CType(1024, IxsaLix.Controls.SipSimpleButton.SipSimpleButtonStyle)
+        Me.sipBtnExport.ButtonStyle = CType(1024, Common.Controls.SipSimpleButton.SipSimpleButtonStyle)
         Me.sipBtnExport.ButtonText = "178"
         Me.sipBtnExport.Checked = False
-        Me.sipBtnExport.ColorStyle = IxsaLix.Controls.Constants.Colors.ColorStyle.Renvator_Gradient
+        Me.sipBtnExport.ColorStyle = Common.Controls.Constants.Colors.ColorStyle.blue
         Me.sipBtnExport.DrawEdge = True
         Me.sipBtnExport.FixedBackColor = System.Drawing.SystemColors.Control
-        Me.sipBtnExport.FixedMStat = IxsaLix.Controls.Constants.MouseState.NO_ACTION
+        Me.sipBtnExport.FixedMStat = Common.Controls.Constants.MouseState.none
         Me.sipBtnExport.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.0!)
         Me.sipBtnExport.GlowEnabled = False
         Me.sipBtnExport.Image = My.Resources.File_Export
-        Me.sipBtnExport.ImageAlign = IxsaLix.Controls.SipSimpleButton.SipButtonImageAlign.Image_Right
+        Me.sipBtnExport.ImageAlign = Common.Controls.SipSimpleButton.SipButtonImageAlign.right
         Me.sipBtnExport.IsForToolStrip = True
         Me.sipBtnExport.LngId = CType(178, Long)
         Me.sipBtnExport.Location = New System.Drawing.Point(587, 1)
@@ -395,7 +394,7 @@ Partial Class FormFamilyChart
         Me.sipBtnExport.Size = New System.Drawing.Size(76, 25)
         Me.sipBtnExport.TabIndex = 5
         Me.sipBtnExport.Text = "Der Vorgang ist aufgrund des aktuellen Zustands des Objekts ungültig."
-        Me.sipBtnExport.TextAlign = IxsaLix.Controls.SipSimpleButton.SipButtonTextAlign.Center_Center
+        Me.sipBtnExport.TextAlign = Common.Controls.SipSimpleButton.SipButtonTextAlign.center
         Me.sipBtnExport.ToolTip = ""
         Me.sipBtnExport.UseFixedBackColor = False
         '
@@ -404,17 +403,17 @@ Partial Class FormFamilyChart
         Me.SipToolStripButtonControl2.AllowDrag = False
         Me.SipToolStripButtonControl2.BackColor = System.Drawing.SystemColors.Control
         Me.SipToolStripButtonControl2.BackgroundGradientStyle = System.Drawing.Drawing2D.LinearGradientMode.Vertical
-        Me.SipToolStripButtonControl2.ButtonStyle = CType(7, IxsaLix.Controls.SipSimpleButton.SipSimpleButtonStyle)
+        Me.SipToolStripButtonControl2.ButtonStyle = CType(7, Common.Controls.SipSimpleButton.SipSimpleButtonStyle)
         Me.SipToolStripButtonControl2.ButtonText = "SipToolStripButtonControl2"
         Me.SipToolStripButtonControl2.Checked = False
-        Me.SipToolStripButtonControl2.ColorStyle = IxsaLix.Controls.Constants.Colors.ColorStyle.Renvator_Gradient
+        Me.SipToolStripButtonControl2.ColorStyle = Common.Controls.Constants.Colors.ColorStyle.blue
         Me.SipToolStripButtonControl2.DrawEdge = True
         Me.SipToolStripButtonControl2.FixedBackColor = System.Drawing.SystemColors.Control
-        Me.SipToolStripButtonControl2.FixedMStat = IxsaLix.Controls.Constants.MouseState.NO_ACTION
+        Me.SipToolStripButtonControl2.FixedMStat = Common.Controls.Constants.MouseState.none
         Me.SipToolStripButtonControl2.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.0!)
         Me.SipToolStripButtonControl2.GlowEnabled = False
         Me.SipToolStripButtonControl2.Image = Nothing
-        Me.SipToolStripButtonControl2.ImageAlign = IxsaLix.Controls.SipSimpleButton.SipButtonImageAlign.Image_Right
+        Me.SipToolStripButtonControl2.ImageAlign = Common.Controls.SipSimpleButton.SipButtonImageAlign.right
         Me.SipToolStripButtonControl2.IsForToolStrip = True
         Me.SipToolStripButtonControl2.LngId = CType(0, Long)
         Me.SipToolStripButtonControl2.Location = New System.Drawing.Point(577, 1)
@@ -424,7 +423,7 @@ Partial Class FormFamilyChart
         Me.SipToolStripButtonControl2.Size = New System.Drawing.Size(10, 25)
         Me.SipToolStripButtonControl2.TabIndex = 1
         Me.SipToolStripButtonControl2.Text = "SipToolStripButtonControl2"
-        Me.SipToolStripButtonControl2.TextAlign = IxsaLix.Controls.SipSimpleButton.SipButtonTextAlign.Left_Center
+        Me.SipToolStripButtonControl2.TextAlign = Common.Controls.SipSimpleButton.SipButtonTextAlign.left
         Me.SipToolStripButtonControl2.ToolTip = ""
         Me.SipToolStripButtonControl2.UseFixedBackColor = False
         '
@@ -433,17 +432,17 @@ Partial Class FormFamilyChart
         Me.sipBtnZoomIn.AllowDrag = False
         Me.sipBtnZoomIn.BackColor = System.Drawing.SystemColors.Control
         Me.sipBtnZoomIn.BackgroundGradientStyle = System.Drawing.Drawing2D.LinearGradientMode.Vertical
-        Me.sipBtnZoomIn.ButtonStyle = CType(1024, IxsaLix.Controls.SipSimpleButton.SipSimpleButtonStyle)
+        Me.sipBtnZoomIn.ButtonStyle = CType(1024, Common.Controls.SipSimpleButton.SipSimpleButtonStyle)
         Me.sipBtnZoomIn.ButtonText = ""
         Me.sipBtnZoomIn.Checked = False
-        Me.sipBtnZoomIn.ColorStyle = IxsaLix.Controls.Constants.Colors.ColorStyle.Renvator_Gradient
+        Me.sipBtnZoomIn.ColorStyle = Common.Controls.Constants.Colors.ColorStyle.blue
         Me.sipBtnZoomIn.DrawEdge = True
         Me.sipBtnZoomIn.FixedBackColor = System.Drawing.SystemColors.Control
-        Me.sipBtnZoomIn.FixedMStat = IxsaLix.Controls.Constants.MouseState.NO_ACTION
+        Me.sipBtnZoomIn.FixedMStat = Common.Controls.Constants.MouseState.none
         Me.sipBtnZoomIn.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.0!)
         Me.sipBtnZoomIn.GlowEnabled = False
         Me.sipBtnZoomIn.Image = My.Resources.ZoomPlus
-        Me.sipBtnZoomIn.ImageAlign = IxsaLix.Controls.SipSimpleButton.SipButtonImageAlign.Image_Left
+        Me.sipBtnZoomIn.ImageAlign = Common.Controls.SipSimpleButton.SipButtonImageAlign.left
         Me.sipBtnZoomIn.IsForToolStrip = True
         Me.sipBtnZoomIn.LngId = CType(0, Long)
         Me.sipBtnZoomIn.Location = New System.Drawing.Point(546, 1)
@@ -452,7 +451,7 @@ Partial Class FormFamilyChart
         Me.sipBtnZoomIn.ShowFocus = True
         Me.sipBtnZoomIn.Size = New System.Drawing.Size(31, 25)
         Me.sipBtnZoomIn.TabIndex = 2
-        Me.sipBtnZoomIn.TextAlign = IxsaLix.Controls.SipSimpleButton.SipButtonTextAlign.Center_Center
+        Me.sipBtnZoomIn.TextAlign = Common.Controls.SipSimpleButton.SipButtonTextAlign.center
         Me.sipBtnZoomIn.ToolTip = ""
         Me.sipBtnZoomIn.UseFixedBackColor = False
         '
@@ -461,17 +460,17 @@ Partial Class FormFamilyChart
         Me.sipBtnCentre.AllowDrag = False
         Me.sipBtnCentre.BackColor = System.Drawing.SystemColors.Control
         Me.sipBtnCentre.BackgroundGradientStyle = System.Drawing.Drawing2D.LinearGradientMode.Vertical
-        Me.sipBtnCentre.ButtonStyle = CType(1024, IxsaLix.Controls.SipSimpleButton.SipSimpleButtonStyle)
+        Me.sipBtnCentre.ButtonStyle = CType(1024, Common.Controls.SipSimpleButton.SipSimpleButtonStyle)
         Me.sipBtnCentre.ButtonText = ""
         Me.sipBtnCentre.Checked = False
-        Me.sipBtnCentre.ColorStyle = IxsaLix.Controls.Constants.Colors.ColorStyle.Renvator_Gradient
+        Me.sipBtnCentre.ColorStyle = Common.Controls.Constants.Colors.ColorStyle.blue
         Me.sipBtnCentre.DrawEdge = True
         Me.sipBtnCentre.FixedBackColor = System.Drawing.SystemColors.Control
-        Me.sipBtnCentre.FixedMStat = IxsaLix.Controls.Constants.MouseState.NO_ACTION
+        Me.sipBtnCentre.FixedMStat = Common.Controls.Constants.MouseState.none
         Me.sipBtnCentre.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.0!)
         Me.sipBtnCentre.GlowEnabled = False
         Me.sipBtnCentre.Image = My.Resources.Fit
-        Me.sipBtnCentre.ImageAlign = IxsaLix.Controls.SipSimpleButton.SipButtonImageAlign.Image_Left
+        Me.sipBtnCentre.ImageAlign = Common.Controls.SipSimpleButton.SipButtonImageAlign.left
         Me.sipBtnCentre.IsForToolStrip = True
         Me.sipBtnCentre.LngId = CType(0, Long)
         Me.sipBtnCentre.Location = New System.Drawing.Point(484, 1)
@@ -480,7 +479,7 @@ Partial Class FormFamilyChart
         Me.sipBtnCentre.ShowFocus = True
         Me.sipBtnCentre.Size = New System.Drawing.Size(31, 25)
         Me.sipBtnCentre.TabIndex = 4
-        Me.sipBtnCentre.TextAlign = IxsaLix.Controls.SipSimpleButton.SipButtonTextAlign.Center_Center
+        Me.sipBtnCentre.TextAlign = Common.Controls.SipSimpleButton.SipButtonTextAlign.center
         Me.sipBtnCentre.ToolTip = ""
         Me.sipBtnCentre.UseFixedBackColor = False
         '
@@ -518,7 +517,6 @@ Partial Class FormFamilyChart
         Me.hostLoading.TabIndex = 2
         Me.hostLoading.Text = "ElementHost1"
         Me.hostLoading.Visible = False
-        Me.hostLoading.Child = Me.LoadingCircle1
         '
         'FormFamilyChart
         '
@@ -564,10 +562,9 @@ Partial Class FormFamilyChart
     Friend WithEvents chkShowLinks As LngSelect.LocalisedControls.SipToolStripButtonControl
     Friend WithEvents saveFile As System.Windows.Forms.SaveFileDialog
     Friend WithEvents sipBtnRefresh As LngSelect.LocalisedControls.SipToolStripButtonControl
-    Friend WithEvents btnHelp As IxsaLix.Controls.SipToolStripButtonControl
+    Friend WithEvents btnHelp As Common.Controls.SipToolStripButtonControl
     Friend WithEvents sipBtnPrint As LngSelect.LocalisedControls.SipToolStripButtonControl
     Friend WithEvents PrintDocument1 As System.Drawing.Printing.PrintDocument
-    Friend WithEvents hostLoading As System.Windows.Forms.Integration.ElementHost
-    Friend LoadingCircle1 As WPFCommon.LoadingCircle
+    Friend WithEvents hostLoading As System.Windows.Forms.Control
     Friend WithEvents lblLoading As System.Windows.Forms.Label
 End Class

@@ -14,10 +14,24 @@ Public Class FormFamilyChart
 
     Dim locked As Boolean = True
 
+    Private Shared _instance As FormFamilyChart
+
+    ''' <summary>
+    ''' The chart window last opened, while it is not closed; Nothing before the first chart. The
+    ''' main window hides and shows it with its own.
+    ''' </summary>
+    Public Shared ReadOnly Property FormFamilyChartInstance As FormFamilyChart
+        Get
+            If _instance Is Nothing OrElse _instance.IsDisposed Then Return Nothing
+            Return _instance
+        End Get
+    End Property
+
     Public Sub New()
 
         ' This call is required by the designer.
         InitializeComponent()
+        _instance = Me
 
         ' Add any initialization after the InitializeComponent() call.
         Dim ae As New MindFusion.Diagramming.AeroEffect
@@ -45,6 +59,23 @@ Public Class FormFamilyChart
         End If
     End Sub
 
+    ''' <summary>
+    ''' The loading circle is a WPF control in an ElementHost. Where WPF cannot load (Mono), an empty
+    ''' control stands in its place and the label alone shows the loading.
+    ''' </summary>
+    Private Function NewLoadingHost() As Control
+        Try
+            Return NewElementHost()
+        Catch ex As Exception
+            Return New Control()
+        End Try
+    End Function
+
+    <System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)>
+    Private Function NewElementHost() As Control
+        Return New System.Windows.Forms.Integration.ElementHost() With {.Child = New WPFCommon.LoadingCircle()}
+    End Function
+
     Public Function getFamDiag() As Diagram
         Return famDiag
     End Function
@@ -58,7 +89,7 @@ Public Class FormFamilyChart
         btnHelp.Font = New System.Drawing.Font(btnHelp.Font, FontStyle.Bold)
         btnHelp.ForeColor = Color.Blue
         btnHelp.ToolTip = LngSelect.LocalisationDb.GetLng(2511) 'HELP
-        btnHelp.ButtonStyle = CType(1024, IxsaLix.Controls.SipSimpleButton.SipSimpleButtonStyle)
+        btnHelp.ButtonStyle = CType(1024, Common.Controls.SipSimpleButton.SipSimpleButtonStyle)
 
     End Sub
     Private Sub sipBtnLck_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles sipBtnLck.Click
@@ -105,9 +136,9 @@ Public Class FormFamilyChart
         End Try
     End Sub
 
-    Private Sub sipShwLegendChk_CheckedChanged(ByVal newCheckState As Boolean) Handles sipShwLegendChk.CheckedChanged
+    Private Sub sipShwLegendChk_CheckedChanged(ByVal sender As Object, ByVal newCheckState As Boolean, ByRef cancel As Boolean) Handles sipShwLegendChk.CheckedChanged
         Dim DiagBuilder As New DiagramBuilder
-        If (sipShwLegendChk.Checked = True) Then
+        If newCheckState Then
             DiagBuilder.ShowHideLegend(famDiag, True)
         Else
             DiagBuilder.ShowHideLegend(famDiag, False)
@@ -126,9 +157,9 @@ Public Class FormFamilyChart
         RaiseEvent Rebuild(style)
     End Sub
 
-    Private Sub chkShowLinks_CheckedChanged(ByVal newCheckState As Boolean) Handles chkShowLinks.CheckedChanged
+    Private Sub chkShowLinks_CheckedChanged(ByVal sender As Object, ByVal newCheckState As Boolean, ByRef cancel As Boolean) Handles chkShowLinks.CheckedChanged
         Dim Fam As New FlowChartManager(Me)
-        If (chkShowLinks.Checked = True) Then
+        If newCheckState Then
             Dim fcm As New DiagramBuilder
             ' The arrow style is reset before the connections are shown again.
             fcm.resetArrowStyle(2, famDiag)

@@ -5,6 +5,8 @@ Public Class CitationTree_Itf
     'draw the citation tree
     Public Sub setCitationTree(ByVal memId As Long)
         If builder Is Nothing Then builder = New TreeBuilder
+        ' The server calls send the logged-in user's id.
+        Glob.user = New IxsaLix.Types.User With {.Id = VelneZa.User.Login.ActiveUser.Id}
 
         'this is to show all the different fams' ct's
         If Not DiagLst.ContainsKey(memId) Then

@@ -1,5 +1,5 @@
 Module Glob
-Public svrConn As New VelneZa.Server 'Sollte dann auch von einem anderem Modul erreichbar sein
+Public svrConn As New Server 'Sollte dann auch von einem anderem Modul erreichbar sein
 Public user As IxsaLix.Types.User 'Sollte dann auch von einem anderem Modul erreichbar sein
 Public treeLayout, lastActiveMemId As Int64
 ''' <summary>

@@ -1,4 +1,4 @@
-Imports IxsaLix.Data
+Imports Common.Data
 Imports IxsaLix.Types
 Imports IxsaLix
 Imports VelneZa

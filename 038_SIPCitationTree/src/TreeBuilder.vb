@@ -1,8 +1,8 @@
 Imports LngSelect.LocalisationDb
 Imports MindFusion.Diagramming
 Imports MindFusion.Diagramming.Layout
-Imports IxsaLix.Diagnostics
-Imports IxsaLix.Data.XML
+Imports Common.Diagnostics
+Imports Common.Data.XML
 Imports System.Xml
 
 ''' <summary>
@@ -210,18 +210,18 @@ Public Class TreeBuilder
             ' missing attribute, so .InnerText then throws.
             For Each root In res
                 'Fetch information about root patent.
-                rootPat.famid = CType(root.Attributes.Item("famid").InnerText, Long)
-                rootPat.memid = CType(root.Attributes.Item("memid").InnerText, Long)
-                rootPat.title = CType(root.Attributes.Item("mutitle").InnerText, String)
-                rootPat.cc = CType(root.Attributes.Item("cc").InnerText, String)
-                rootPat.docno = CType(root.Attributes.Item("docno").InnerText, String)
-                rootPat.docid = CType(root.Attributes.Item("docid").InnerText, Long)
-                rootPat.kd = CType(root.Attributes.Item("kd").InnerText, String)
-                rootPat.filed = tools.Number2Date(root.Attributes.Item("mufiled").InnerText)
+                rootPat.famid = CType(root.Attributes("famid").InnerText, Long)
+                rootPat.memid = CType(root.Attributes("memid").InnerText, Long)
+                rootPat.title = CType(root.Attributes("mutitle").InnerText, String)
+                rootPat.cc = CType(root.Attributes("cc").InnerText, String)
+                rootPat.docno = CType(root.Attributes("docno").InnerText, String)
+                rootPat.docid = CType(root.Attributes("docid").InnerText, Long)
+                rootPat.kd = CType(root.Attributes("kd").InnerText, String)
+                rootPat.filed = tools.Number2Date(root.Attributes("mufiled").InnerText)
                 ' Only the root's applicant goes through EntityConverter; citation applicants are
                 ' kept as sent, and CreateAssLst compares all of them by plain string equality.
-                rootPat.ass = EntityConverter.Convert(root.Attributes.Item("muass").InnerText, True)
-                rootPat.rs = CType(root.Attributes.Item("murs").InnerText, String)
+                rootPat.ass = EntityConverter.Convert(root.Attributes("muass").InnerText, True)
+                rootPat.rs = CType(root.Attributes("murs").InnerText, String)
 
             Next
         End If

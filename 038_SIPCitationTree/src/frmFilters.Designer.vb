@@ -29,7 +29,7 @@ Partial Class frmFilters
         Me.chkStatusFilter = New LngSelect.LocalisedControls.CheckBox()
         Me.chkYearFilter = New LngSelect.LocalisedControls.CheckBox()
         Me.chkSelectAllCc = New LngSelect.LocalisedControls.CheckBox()
-        Me.lstCC = New IxsaLix.Controls.SipExtendedView()
+        Me.lstCC = New Global.Common.Controls.SipExtendedView()
         Me.CC = New System.Windows.Forms.DataGridViewTextBoxColumn()
         Me.land = New System.Windows.Forms.DataGridViewTextBoxColumn()
         Me.disable = New System.Windows.Forms.DataGridViewCheckBoxColumn()
@@ -47,12 +47,12 @@ Partial Class frmFilters
         Me.chkDead = New LngSelect.LocalisedControls.CheckBox()
         Me.chkUtility = New LngSelect.LocalisedControls.CheckBox()
         Me.chkPublished = New LngSelect.LocalisedControls.CheckBox()
-        Me.lstAss = New IxsaLix.Controls.SipExtendedView()
+        Me.lstAss = New Global.Common.Controls.SipExtendedView()
         Me.chkAssFilter = New LngSelect.LocalisedControls.CheckBox()
-        Me.txtSearchCc = New IxsaLix.Controls.SmartTextBox()
+        Me.txtSearchCc = New Global.Common.Controls.SmartTextBox()
         Me.cmdSearchCc = New LngSelect.LocalisedControls.SipSimpleButton()
         Me.cmdSearchAss = New LngSelect.LocalisedControls.SipSimpleButton()
-        Me.txtSearchAss = New IxsaLix.Controls.SmartTextBox()
+        Me.txtSearchAss = New Global.Common.Controls.SmartTextBox()
         Me.chkSelectAllAss = New LngSelect.LocalisedControls.CheckBox()
         CType(Me.lstCC, System.ComponentModel.ISupportInitialize).BeginInit()
         CType(Me.lstAss, System.ComponentModel.ISupportInitialize).BeginInit()
@@ -411,7 +411,7 @@ Partial Class frmFilters
         Me.txtSearchCc.ReadOnly = False
         Me.txtSearchCc.Rtf = "{\rtf1\ansi\ansicpg1252\deff0\deflang1031{\fonttbl{\f0\fnil\fcharset0 Microsoft Sa" & _
             "ns Serif;}}" & Global.Microsoft.VisualBasic.ChrW(13) & Global.Microsoft.VisualBasic.ChrW(10) & "\viewkind4\uc1\pard\f0\fs17\par" & Global.Microsoft.VisualBasic.ChrW(13) & Global.Microsoft.VisualBasic.ChrW(10) & "}" & Global.Microsoft.VisualBasic.ChrW(13) & Global.Microsoft.VisualBasic.ChrW(10)
-        Me.txtSearchCc.ScrollBars = CType(2, IxsaLix.Controls.SipFlatTextBox.SipScrollBars)
+        Me.txtSearchCc.ScrollBars = CType(2, Global.Common.Controls.SipFlatTextBox.SipScrollBars)
         Me.txtSearchCc.ScrollPosition = 0
         Me.txtSearchCc.SelectedRtf = "{\rtf1\ansi\ansicpg1252\deff0\deflang1031\uc1 }" & Global.Microsoft.VisualBasic.ChrW(13) & Global.Microsoft.VisualBasic.ChrW(10)
         Me.txtSearchCc.SelectedText = ""
@@ -430,17 +430,17 @@ Partial Class frmFilters
         Me.cmdSearchCc.AllowDrag = False
         Me.cmdSearchCc.BackColor = System.Drawing.SystemColors.Control
         Me.cmdSearchCc.BackgroundGradientStyle = System.Drawing.Drawing2D.LinearGradientMode.Vertical
-        Me.cmdSearchCc.ButtonStyle = CType(1024, IxsaLix.Controls.SipSimpleButton.SipSimpleButtonStyle)
+        Me.cmdSearchCc.ButtonStyle = CType(1024, Global.Common.Controls.SipSimpleButton.SipSimpleButtonStyle)
         Me.cmdSearchCc.ButtonText = "113"
         Me.cmdSearchCc.Checked = False
-        Me.cmdSearchCc.ColorStyle = CType(1, IxsaLix.Controls.Constants.Colors.ColorStyle)
+        Me.cmdSearchCc.ColorStyle = CType(1, Global.Common.Controls.Constants.Colors.ColorStyle)
         Me.cmdSearchCc.DrawEdge = True
         Me.cmdSearchCc.FixedBackColor = System.Drawing.SystemColors.Control
-        Me.cmdSearchCc.FixedMStat = CType(0, IxsaLix.Controls.Constants.MouseState)
+        Me.cmdSearchCc.FixedMStat = CType(0, Global.Common.Controls.Constants.MouseState)
         Me.cmdSearchCc.Font = New System.Drawing.Font("Verdana", 9.0!)
         Me.cmdSearchCc.GlowEnabled = False
         Me.cmdSearchCc.Image = Nothing
-        Me.cmdSearchCc.ImageAlign = CType(2, IxsaLix.Controls.SipSimpleButton.SipButtonImageAlign)
+        Me.cmdSearchCc.ImageAlign = CType(2, Global.Common.Controls.SipSimpleButton.SipButtonImageAlign)
         Me.cmdSearchCc.LngId = 113
         Me.cmdSearchCc.Location = New System.Drawing.Point(238, 41)
         Me.cmdSearchCc.Name = "cmdSearchCc"
@@ -449,7 +449,7 @@ Partial Class frmFilters
         Me.cmdSearchCc.Size = New System.Drawing.Size(78, 23)
         Me.cmdSearchCc.TabIndex = 26
         Me.cmdSearchCc.Text = "Suchen"
-        Me.cmdSearchCc.TextAlign = CType(1, IxsaLix.Controls.SipSimpleButton.SipButtonTextAlign)
+        Me.cmdSearchCc.TextAlign = CType(1, Global.Common.Controls.SipSimpleButton.SipButtonTextAlign)
         Me.cmdSearchCc.ToolTip = ""
         Me.cmdSearchCc.UseFixedBackColor = False
         '
@@ -459,17 +459,17 @@ Partial Class frmFilters
         Me.cmdSearchAss.Anchor = CType((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.cmdSearchAss.BackColor = System.Drawing.SystemColors.Control
         Me.cmdSearchAss.BackgroundGradientStyle = System.Drawing.Drawing2D.LinearGradientMode.Vertical
-        Me.cmdSearchAss.ButtonStyle = CType(1024, IxsaLix.Controls.SipSimpleButton.SipSimpleButtonStyle)
+        Me.cmdSearchAss.ButtonStyle = CType(1024, Global.Common.Controls.SipSimpleButton.SipSimpleButtonStyle)
         Me.cmdSearchAss.ButtonText = "113"
         Me.cmdSearchAss.Checked = False
-        Me.cmdSearchAss.ColorStyle = CType(1, IxsaLix.Controls.Constants.Colors.ColorStyle)
+        Me.cmdSearchAss.ColorStyle = CType(1, Global.Common.Controls.Constants.Colors.ColorStyle)
         Me.cmdSearchAss.DrawEdge = True
         Me.cmdSearchAss.FixedBackColor = System.Drawing.SystemColors.Control
-        Me.cmdSearchAss.FixedMStat = CType(0, IxsaLix.Controls.Constants.MouseState)
+        Me.cmdSearchAss.FixedMStat = CType(0, Global.Common.Controls.Constants.MouseState)
         Me.cmdSearchAss.Font = New System.Drawing.Font("Verdana", 9.0!)
         Me.cmdSearchAss.GlowEnabled = False
         Me.cmdSearchAss.Image = Nothing
-        Me.cmdSearchAss.ImageAlign = CType(2, IxsaLix.Controls.SipSimpleButton.SipButtonImageAlign)
+        Me.cmdSearchAss.ImageAlign = CType(2, Global.Common.Controls.SipSimpleButton.SipButtonImageAlign)
         Me.cmdSearchAss.LngId = 113
         Me.cmdSearchAss.Location = New System.Drawing.Point(580, 41)
         Me.cmdSearchAss.Name = "cmdSearchAss"
@@ -478,7 +478,7 @@ Partial Class frmFilters
         Me.cmdSearchAss.Size = New System.Drawing.Size(78, 23)
         Me.cmdSearchAss.TabIndex = 28
         Me.cmdSearchAss.Text = "Suchen"
-        Me.cmdSearchAss.TextAlign = CType(1, IxsaLix.Controls.SipSimpleButton.SipButtonTextAlign)
+        Me.cmdSearchAss.TextAlign = CType(1, Global.Common.Controls.SipSimpleButton.SipButtonTextAlign)
         Me.cmdSearchAss.ToolTip = ""
         Me.cmdSearchAss.UseFixedBackColor = False
         '
@@ -498,7 +498,7 @@ Partial Class frmFilters
         Me.txtSearchAss.ReadOnly = False
         Me.txtSearchAss.Rtf = "{\rtf1\ansi\ansicpg1252\deff0\deflang1031{\fonttbl{\f0\fnil\fcharset0 Microsoft Sa" & _
             "ns Serif;}}" & Global.Microsoft.VisualBasic.ChrW(13) & Global.Microsoft.VisualBasic.ChrW(10) & "\viewkind4\uc1\pard\f0\fs17\par" & Global.Microsoft.VisualBasic.ChrW(13) & Global.Microsoft.VisualBasic.ChrW(10) & "}" & Global.Microsoft.VisualBasic.ChrW(13) & Global.Microsoft.VisualBasic.ChrW(10)
-        Me.txtSearchAss.ScrollBars = CType(2, IxsaLix.Controls.SipFlatTextBox.SipScrollBars)
+        Me.txtSearchAss.ScrollBars = CType(2, Global.Common.Controls.SipFlatTextBox.SipScrollBars)
         Me.txtSearchAss.ScrollPosition = 0
         Me.txtSearchAss.SelectedRtf = "{\rtf1\ansi\ansicpg1252\deff0\deflang1031\uc1 }" & Global.Microsoft.VisualBasic.ChrW(13) & Global.Microsoft.VisualBasic.ChrW(10)
         Me.txtSearchAss.SelectedText = ""
@@ -573,7 +573,7 @@ Partial Class frmFilters
     Friend WithEvents chkStatusFilter As LngSelect.LocalisedControls.CheckBox
     Friend WithEvents chkYearFilter As LngSelect.LocalisedControls.CheckBox
     Friend WithEvents chkSelectAllCc As LngSelect.LocalisedControls.CheckBox
-    Friend WithEvents lstCC As IxsaLix.Controls.SipExtendedView
+    Friend WithEvents lstCC As Global.Common.Controls.SipExtendedView
     Friend WithEvents chkUnread As LngSelect.LocalisedControls.CheckBox
     Friend WithEvents chkNotRel As LngSelect.LocalisedControls.CheckBox
     Friend WithEvents chkRead As LngSelect.LocalisedControls.CheckBox
@@ -591,11 +591,11 @@ Partial Class frmFilters
     Friend WithEvents CC As System.Windows.Forms.DataGridViewTextBoxColumn
     Friend WithEvents land As System.Windows.Forms.DataGridViewTextBoxColumn
     Friend WithEvents disable As System.Windows.Forms.DataGridViewCheckBoxColumn
-    Friend WithEvents lstAss As IxsaLix.Controls.SipExtendedView
+    Friend WithEvents lstAss As Global.Common.Controls.SipExtendedView
     Friend WithEvents chkAssFilter As LngSelect.LocalisedControls.CheckBox
-    Friend WithEvents txtSearchCc As IxsaLix.Controls.SmartTextBox
+    Friend WithEvents txtSearchCc As Global.Common.Controls.SmartTextBox
     Friend WithEvents cmdSearchCc As LngSelect.LocalisedControls.SipSimpleButton
     Friend WithEvents cmdSearchAss As LngSelect.LocalisedControls.SipSimpleButton
-    Friend WithEvents txtSearchAss As IxsaLix.Controls.SmartTextBox
+    Friend WithEvents txtSearchAss As Global.Common.Controls.SmartTextBox
     Friend WithEvents chkSelectAllAss As LngSelect.LocalisedControls.CheckBox
 End Class

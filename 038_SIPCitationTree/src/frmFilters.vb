@@ -1,8 +1,8 @@
 Imports LngSelect
 Imports INavOptions
 Imports INavOptions.ExtendedInterface
-Imports IxsaLix.Controls
-Imports IxsaLix.Forms
+Imports Common.Controls
+Imports Common.Forms
 Public Class frmFilters
     Private builder As TreeBuilder
     Public Sub New()
@@ -269,7 +269,7 @@ Public Class frmFilters
         lstAss.Columns.Clear()
 
         Dim col As New DataGridViewColumn()
-        col.HeaderCell = New IxsaLix.Controls.SipSortArrowColumnHeaderCell()
+        col.HeaderCell = New Global.Common.Controls.SipSortArrowColumnHeaderCell()
         col.Width = 110
         col.SortMode = DataGridViewColumnSortMode.[Automatic]
         col.HeaderText = LocalisationDb.GetLng(120)
@@ -282,7 +282,7 @@ Public Class frmFilters
         col2.Name = "clmColor"
 
         Dim col3 As New DataGridViewColumn()
-        col3.HeaderCell = New IxsaLix.Controls.SipSortArrowColumnHeaderCell()
+        col3.HeaderCell = New Global.Common.Controls.SipSortArrowColumnHeaderCell()
         col3.Width = 62
         col3.SortMode = DataGridViewColumnSortMode.[Automatic]
         col3.HeaderText = LocalisationDb.GetLng(1050)
@@ -296,7 +296,7 @@ Public Class frmFilters
         col4.Name = "clmShow"
 
         Dim col5 As New DataGridViewColumn()
-        col5.HeaderCell = New IxsaLix.Controls.SipSortArrowColumnHeaderCell()
+        col5.HeaderCell = New Global.Common.Controls.SipSortArrowColumnHeaderCell()
         col5.Width = 65
         col5.Visible = False
         col5.SortMode = DataGridViewColumnSortMode.[Automatic]
@@ -716,7 +716,7 @@ Public Class frmFilters
 
         ' An empty search text only shows a prompt and leaves the selection unchanged.
         If txtSearchCc.Text = "" Then
-            dbox = New IxsaLix.Forms.DialogBox()
+            dbox = New Global.Common.Forms.DialogBox()
             dbox.ShowOk("Please first enter a Country-Name")
             Exit Sub
         End If
@@ -736,7 +736,7 @@ Public Class frmFilters
         Dim dbox As DialogBox
 
         If txtSearchAss.Text = "" Then
-            dbox = New IxsaLix.Forms.DialogBox()
+            dbox = New Global.Common.Forms.DialogBox()
             dbox.ShowOk("Please first enter a Applicant-Name")
             Exit Sub
         End If

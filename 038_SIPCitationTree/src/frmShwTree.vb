@@ -1,5 +1,5 @@
 Imports MindFusion
-Imports IxsaLix.Diagnostics
+Imports Common.Diagnostics
 Imports VelneZa
 Imports LngSelect
 Imports System.Drawing.Printing
@@ -22,9 +22,23 @@ Public Class frmShwTree
                            ByVal CC As String, ByVal docno As String, _
                            ByVal kd As String, ByVal status As Integer)
 
+    Private Shared _instance As frmShwTree
+
+    ''' <summary>
+    ''' The tree window last made, while it is not closed; Nothing before the first. The main
+    ''' window hides and shows it with its own.
+    ''' </summary>
+    Public Shared ReadOnly Property FormfrmShwTreeInstance As frmShwTree
+        Get
+            If _instance Is Nothing OrElse _instance.IsDisposed Then Return Nothing
+            Return _instance
+        End Get
+    End Property
+
     Public Sub New()
         ' This call is required by the Windows Form Designer.
         InitializeComponent()
+        _instance = Me
     End Sub
 
     Private Sub frmShwTree_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
@@ -32,7 +46,7 @@ Public Class frmShwTree
         btnHelp.Font = New Font(btnHelp.Font, FontStyle.Bold)
         btnHelp.ForeColor = Color.Blue
         btnHelp.ToolTip = LngSelect.LocalisationDb.GetLng(2511)
-        btnHelp.ButtonStyle = IxsaLix.Controls.SipSimpleButton.SipSimpleButtonStyle.ButtonStyle_Flat
+        btnHelp.ButtonStyle = Global.Common.Controls.SipSimpleButton.SipSimpleButtonStyle.normal
     End Sub
 
     '----------------------------------------------------------

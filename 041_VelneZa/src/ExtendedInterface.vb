@@ -46,8 +46,8 @@ Public Class ExtendedInterface
     ''' <remarks>If the user is not relevant for the family no comments will be returned</remarks>
     Public Function GetCommentHistory(ByVal memId As Long, ByVal famId As Long, ByVal usrId As Long) As FamCommentList
 
-        ' This uses the usrId argument, not the id stored by Init.
-        Return ServerDocComment.GetCommentHistory(memId, famId, usrId)
+        ' The server knows the user from the session; usrId is not sent.
+        Return ServerDocComment.GetCommentHistory(memId, famId)
 
     End Function
 
@@ -58,9 +58,9 @@ Public Class ExtendedInterface
     ''' <param name="memIds">Collection of member id´s</param>
     ''' <returns>List of matching family id´s</returns>
     ''' <remarks>no remarks</remarks>
-    Public Function GetSvrTabFromMemId(ByVal memIds() As Long) As BeltetoResultSet
+    Public Function GetSvrTabFromMemId(ByVal memIds() As Long) As SipResultSet
         ' Uses the id stored by Init, which is 0 if Init was never called.
-        Return BeltetoUploadMember.GetServerTab(Me.meUsrId, memIds)
+        Return SipUploadMember.GetServerTab(Me.meUsrId, memIds)
     End Function
 
 
@@ -73,7 +73,7 @@ Public Class ExtendedInterface
     Public Function UploadMember(ByVal memIds() As Long) As String
 
         ' Callers should treat any returned text as a failure message.
-        Return BeltetoUploadMember.Upload(Me.meUsrId, memIds)
+        Return SipUploadMember.Upload(Me.meUsrId, memIds)
 
     End Function
 
@@ -84,7 +84,7 @@ Public Class ExtendedInterface
     ''' <returns>additional field list of the server</returns>
     Public Function GetAddFieldList() As AdditionalFieldList
 
-        GetAddFieldList = InAdditionalField.GetFieldList(Me.meUsrId)
+        GetAddFieldList = InAdditionalField.GetFieldList()
 
     End Function
 

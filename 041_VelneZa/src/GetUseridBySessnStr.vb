@@ -1,5 +1,5 @@
 Imports VelneZa.SimpleInterface
-Imports IxsaLix.Data.XML
+Imports Common.Data.XML
 
 Public Class GetUseridBySessnStr
 
@@ -18,7 +18,7 @@ Public Class GetUseridBySessnStr
 
     Private Function CreateServerXML(inUsrId As Long, sessnStr As String) As String
         Dim serverXML As String = ""
-        Dim data As IxsaLix.Data.XML.Manager = New IxsaLix.Data.XML.Manager
+        Dim data As Common.Data.XML.Manager = New Common.Data.XML.Manager
         ' One Info row is built; both fields are declared before AddNew creates the row that
         ' receives their values.
         data.AddTable(VelneZa.TableNames.XMLTBL_Info)
@@ -33,7 +33,7 @@ Public Class GetUseridBySessnStr
 
     Private Function ReadPubKey(resStr As String) As Long
         Dim userId As Long = 0
-        Dim data As IxsaLix.Data.XML.Manager = New IxsaLix.Data.XML.Manager (resStr)
+        Dim data As Common.Data.XML.Manager = New Common.Data.XML.Manager (resStr)
         If Not data.IsValid Then
             Return userId
         End if

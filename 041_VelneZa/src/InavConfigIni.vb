@@ -86,8 +86,7 @@ Public Class InavConfigIni
     End Sub
     ''' <summary>
     ''' Reads every current value through m_Instance, so Default must have been accessed first. Only
-    ''' the keys written below survive the rewrite; any other entries, such as gototestserver, are
-    ''' dropped.
+    ''' the keys written below survive the rewrite; any other entries are dropped.
     ''' </summary>
     Public Sub CheckFormat()
         Try
@@ -106,6 +105,8 @@ Public Class InavConfigIni
             Dim useproxy As String = ""
             Dim updateUrl As String = _defUpdateURL
             Dim updateVorlage As String = _defUpdateVorlage
+            Dim gotoTest As Boolean = False
+            Dim gotoLocal As Boolean = False
 
             ' All values must be read before the file is deleted. Read afterwards, every getter
             ' would return its default.
@@ -131,6 +132,8 @@ Public Class InavConfigIni
                 End If
                 updateUrl = m_Instance.UpdateURL
                 updateVorlage = m_Instance.UpdateVorlage
+                gotoTest = m_Instance.GotoTestServer()
+                gotoLocal = m_Instance.GotoLocalServerObjDalrotia()
                 System.IO.File.Delete(m_strInifilepath)
                 FileOpen(mFnr, m_strInifilepath, OpenMode.Output)
                 Print(mFnr, "[Format]" & vbCrLf)
@@ -138,7 +141,9 @@ Public Class InavConfigIni
                 Print(mFnr, "[Server]" & vbCrLf)
                 Print(mFnr, "Host=" & hostname & vbCrLf)
                 Print(mFnr, "Port=" & CStr(PortNo) & vbCrLf)
-                Print(mFnr, "2ndServerPort=" & CStr(Port2No) & vbCrLf & vbCrLf)
+                Print(mFnr, "2ndServerPort=" & CStr(Port2No) & vbCrLf)
+                Print(mFnr, "gototestserver=" & If(gotoTest, "1", "0") & vbCrLf)
+                Print(mFnr, "gotolocalsvrobjhatl=" & If(gotoLocal, "1", "0") & vbCrLf & vbCrLf)
                 Print(mFnr, "[ImageServer]" & vbCrLf)
                 Print(mFnr, "URL=" & ImageServerURL & vbCrLf)
                 Print(mFnr, "Port=" & CStr(ImageServerPort) & vbCrLf)

@@ -1,4 +1,4 @@
-Imports Common.Types
+Imports IxsaLix.Types
 Imports Common.Data.XML
 
 Public Class SegmentAssign

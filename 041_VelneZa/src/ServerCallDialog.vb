@@ -81,7 +81,7 @@ Public Class ServerCallDialog
                 txtReqXML.selectAll()
             End If
         Catch ex As Exception
-            IxsaLix.Diagnostics.ErrorReporting.ReportError (ex)
+            Common.Diagnostics.ErrorReporting.ReportError (ex)
             MsgBox(ex.Message)
         End Try
     End Sub
@@ -96,7 +96,7 @@ Public Class ServerCallDialog
             sw = New Stopwatch
             sw.Start()
         Catch ex As Exception
-            IxsaLix.Diagnostics.ErrorReporting.ReportError (ex)
+            Common.Diagnostics.ErrorReporting.ReportError (ex)
             MsgBox(ex.Message)
             Exit Sub
         End Try
@@ -109,7 +109,7 @@ Public Class ServerCallDialog
             procno = CType(Long.Parse (txtProcno.Text), ServerObject.Type)
             ExecuteProcess (procno, txtReqXML.Text, sResp, retCode)
         Catch ex As Exception
-            IxsaLix.Diagnostics.ErrorReporting.ReportError (ex)
+            Common.Diagnostics.ErrorReporting.ReportError (ex)
             MsgBox (ex.Message)
         End Try
 
@@ -125,7 +125,7 @@ Public Class ServerCallDialog
             sw.Stop()
             txtRetTime.Text = sw.ElapsedMilliseconds.ToString
         Catch ex As Exception
-            IxsaLix.Diagnostics.ErrorReporting.ReportError (ex)
+            Common.Diagnostics.ErrorReporting.ReportError (ex)
             MsgBox (ex.Message)
         End Try
 

@@ -118,5 +118,104 @@ Public Class ServerObject
 
         'Other
         GetClientIpAddress = 182
+
+        'Second names of the processes above, as their callers write them
+        AccintSuClsPYr = AnlTopIpcNew
+        AccintSuLegalstate = AnlTopRs
+        AccintSuPPerYr = AnlTopMemPerYear
+        ActionItemGlobals = InpWorkFlowHistory
+        AddressBook = NetworkGroupManager
+        AdvEvaluation = AdvancedEvaluation
+        CreateSvrTabFromSgt = InSgtTreeToSvrTab
+        DataBaseSrv = SBOSegmentLinkBrowser
+        Desktop_Login_UserPwd = SBOPortableLogin
+        DocumentLinkVirtual = SBODocumentLink
+        DoSql = InDocComment
+        DownloadProc = SBODownloadCSV
+        ErrorReport = InErrorReport
+        ExecSearchPatNmbrLst = SBOSearchPatList
+        ExecSearchPatNmbrLstWithAddFam = SBOPatNumSearch
+        ExistingUsers = SBORstPublishChkUsr
+        free_important_17 = SBORstOverview
+        Get_ServerDownTime_WebService = SBOGetPlannedTimes
+        getAddFldVal = InAddFldNew
+        GetClientIP = GetClientIpAddress
+        getCommentList = InDocComment
+        GetCount = InGetSgtTree
+        getDocCmtStat = InDocComment
+        GetNetworkLogo = NetworkLogo
+        GetPatent = SBOGetDocData
+        GetResPubUser = SBORstPublishInfo
+        GetServerDownTimes = SBOGetPlannedTimes
+        GETTOPCOUNTRYS = AnlTopCc
+        GETTOPSEGMENTS = AnlTopSegmAnl
+        HelpLinks = HelpLink
+        InavWordListCreate = SBOGetWordList
+        InChangePw = SBOChangePw
+        InChangeSgt = InSgtDetail
+        InCopySgt = InCopySgtTree
+        InDelSgtTree = InDropSegment
+        InLogout = SBOLogout
+        InSetNtfy = InNtfyOnSgtAss
+        jLinkSbox = InGlobalSearch6
+        Link = SBONetworkOptions
+        MULTI_REQ_SVR_OBJ = SBORequestManager
+        PatentGroup = SBORstCompare
+        Patents = SBOGetPatentInfo
+        PN_DOC_DOWNLOAD_SEGMENTS = SBOGetDocData
+        Process_51_AssignsMemIdToFamList = InSetFamSgt
+        Process_63_DeAssignsMemIdsFromMemList = InDeassignFam
+        RemoveResulSet = SBORstRemove
+        resultAppend = SBORstAppend
+        ResultHeaderList = SBORstOverview
+        ResultListRename = SBORstRename
+        results = SBORstRemove
+        resultSave = SBORstSave
+        ResultSetAppend = SBORstAppend
+        resultSetRename = SBORstRename
+        ResultSetSave = SBORstSave
+        resultsget = SBORstOverview
+        SBODbAnalyse = AnlTopEv
+        SBOPortableHistory = SBOSearchHistory
+        Search = InGlobalSearch6
+        SearchCitations = SBORef
+        SearchHistory = SBOSearchHistory
+        SearchMore = SBODbSearchMore
+        session_ExecuteInav = SBODbSearch
+        SetMemstatList = InAdditionalField
+        sip_ass = sbosipassStandard
+        SIP_CLEVER_SEARCH = SBOSemantikSearch
+        SipMemCmt = InCmt
+        SipServerClassification = SBOAssCls
+        SipServerController = InGetSgtTree
+        SipSgt = InGetSgtTree
+        subServer = AdvancedEvaluation
+        textsearch = SBODbSearchAss
+        user_GetInfosByNames = SBORstPublishChkUsr
+
+        'Numbers that no caller shows: free numbers
+        InGetUseridBySession = 183
+        PatFam
+        SBOUploadPatents
+        searchreq
+        Sql
+        SRV_ExplainQuery
+        UserConfig
     End Enum
+End Class
+
+''' <summary>
+''' The processes that RequestManager batches, named by their job.
+''' </summary>
+Public Enum ServerCalls
+    GetDocCmts = ServerObject.Type.InDocComment
+    GetFamAnnotation = ServerObject.Type.InCmt
+    GetFieldValues = ServerObject.Type.InAddFldNew
+End Enum
+
+''' <summary>
+''' Process numbers sent through IMessageComp.ExecuteProcess directly.
+''' </summary>
+Public NotInheritable Class TypeCommandId
+    Public Const COMMAND_ID_GET_OBJECT As Integer = ServerObject.Type.BuLogic
 End Class

@@ -1,5 +1,5 @@
 Imports VelneZa.MessageCompClient
-Imports VelneZa.INavOptions
+Imports INavOptions
 Imports System.ServiceModel
 Imports VelneZa.PatDownload
 
@@ -22,8 +22,8 @@ Public Class SimpleInterface
     Private Shared m_FallBackURL As String
 
     ''' <summary>
-    ''' Only the production branch of InitServer calls this. TestImageServer builds its addresses
-    ''' from these values.
+    ''' InitServer calls this for the production and the TCP branch. TestImageServer builds its
+    ''' addresses from these values.
     ''' </summary>
     Public Shared Sub InitImgServer()
         m_Iurl = InavConfigIni.Default.ImageServerURL
@@ -208,7 +208,7 @@ Public Class SimpleInterface
 
     ''' <summary>
     ''' The return value is the proxy result. Only the TCP branch skips proxy setup and returns True
-    ''' directly, and only the production branch loads the image server settings.
+    ''' directly; the TCP and the production branch load the image server settings.
     ''' </summary>
     Public Shared Function InitServer(ByRef AuthErrorMsg As String) As Boolean
         GetCfgHost()
@@ -218,6 +218,7 @@ Public Class SimpleInterface
                 Dim msgc As New TcpMessageComp(m_host, m_port, 0, -1, -1)
                 _HostNamePort = String.Format("{0},{1}", msgc.IP, msgc.Port)
                 msgCmp = msgc
+                InitImgServer()
                 Return True
             Else
                 Dim msgc As New WcfMsgCompSymetric(m_host, m_port, False, InavUserIni.Instance.TimeOut)
@@ -257,6 +258,7 @@ Public Class SimpleInterface
 
         m_port = InavConfigIni.Default.SipServerPort
         m_2nd_port = InavConfigIni.Default.Sip2ndServerPort
+        _gotoTestServer = CInt(InavConfigIni.Default.GotoTestServer()) : _gotoLocalSrvDalrotia = CInt(InavConfigIni.Default.GotoLocalServerObjDalrotia())
 
     End Sub
 
@@ -317,7 +319,7 @@ Public Class SimpleInterface
 
     Private Shared Function GetBasicHttpBinding() As BasicHttpBinding
         Dim bind As New BasicHttpBinding
-        bind.Security.Transport.ClientCredentialType = HttpClientCredentialType.Windows
+        bind.Security.Transport.ClientCredentialType = HttpClientCredentialType.None
         bind.Security.Mode = BasicHttpSecurityMode.None
         ' Streamed transfer with an Int64 size limit is used only without a proxy. Through a proxy
         ' the message is buffered and capped at Int32.MaxValue bytes.

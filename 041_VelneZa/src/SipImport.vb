@@ -35,9 +35,9 @@ Public Class SipImport
     x.AddTable("patlist")
     For Each patNo In inPatNoList
       x.AddNew()
-      x("cc") = patNo.cc
-      x("dn") = patNo.docno
-      x("kd") = patNo.kd
+      x.ValStr("cc") = patNo.cc
+      x.ValStr("dn") = patNo.docno
+      x.ValStr("kd") = patNo.kd
     Next patNo
 
     Return x.Source

@@ -241,15 +241,15 @@ Public Class SipPatentMember
   ''' capitalisation only when the selected language is DE.
   ''' </summary>
   Public Shared Function GetLsName(ByVal ls As LSType) As String
-    If ls = LSType.NotSpecified Then Return ExtendedInterface.NotSpecified.ToLower
-    If ls = LSType.Published Then Return ExtendedInterface.Published.ToLower
-    If ls = LSType.Granted Then Return ExtendedInterface.Granted.ToLower
-    If ls = LSType.Dead Then Return ExtendedInterface.Dead.ToLower
+    If ls = LSType.NotSpecified Then Return LngSelect.ExtendedInterface.NotSpecified.ToLower
+    If ls = LSType.Published Then Return LngSelect.ExtendedInterface.Published.ToLower
+    If ls = LSType.Granted Then Return LngSelect.ExtendedInterface.Granted.ToLower
+    If ls = LSType.Dead Then Return LngSelect.ExtendedInterface.Dead.ToLower
     If ls = LSType.Utility Then
-      If LocalisationDb.SelectedLng.ToUpper = "DE" Then Return ExtendedInterface.Utility
-      Return ExtendedInterface.Utility.ToLower
+      If LocalisationDb.SelectedLng.ToUpper = "DE" Then Return LngSelect.ExtendedInterface.Utility
+      Return LngSelect.ExtendedInterface.Utility.ToLower
     End If
-    Return ExtendedInterface.NotSpecified.ToLower
+    Return LngSelect.ExtendedInterface.NotSpecified.ToLower
   End Function
 
   Public Shared Function GetLsColor(ByVal ls As LSType) As Color

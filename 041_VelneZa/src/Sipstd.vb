@@ -1,6 +1,6 @@
 Imports InavBasics
 Imports Common
-Imports Common.Types
+Imports IxsaLix.Types
 
 Public Class SipStd
     ''' <summary>

@@ -1,6 +1,6 @@
-Imports IxsaLix.Data.XML
-Imports IxsaLix.Diagnostics
-Imports MessageCompClient
+Imports Common.Data.XML
+Imports Common.Diagnostics
+Imports VelneZa.MessageCompClient
 
 Public Class UserDataInterface
     ''' <summary>
@@ -18,7 +18,7 @@ Public Class UserDataInterface
         Try
             Return g_userDataServer.ExecuteProcess(procNo, inXML)
         Catch ex As Exception
-            IxsaLix.Diagnostics.ErrorReporting.ReportError(ex, "Error while contacting user data server")
+            Common.Diagnostics.ErrorReporting.ReportError(ex, "Error while contacting user data server")
             Throw ex
         End Try
     End Function

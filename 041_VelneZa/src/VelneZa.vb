@@ -1,7 +1,7 @@
 Imports System.Windows.Forms
 Imports IxsaLix.Types
-Imports IxsaLix.Data.XML
-Imports IxsaLix.Diagnostics
+Imports Common.Data.XML
+Imports Common.Diagnostics
 
 ''' <summary>
 ''' Loads a user's saved search history sessions from the server and picks the default session.
@@ -90,7 +90,7 @@ Public Class SearchHistoryManager
     ''' Attaches each SHEntries row to the session with the same shid. Rows whose shid matches no
     ''' session are dropped.
     ''' </summary>
-    Private Sub ParseEntryList(ByVal x As IxsaLix.Data.XML.Manager, ByVal sessions As List(Of Session))
+    Private Sub ParseEntryList(ByVal x As Common.Data.XML.Manager, ByVal sessions As List(Of Session))
         If x.SetTable("SHEntries") Then
             While Not x.EOF
                 Dim shid As Long = x.ValNum("shid")
@@ -113,7 +113,7 @@ Public Class SearchHistoryManager
                 ' The cond column is itself an XML document. If it has no shEntry row, the item
                 ' keeps only CondXML, svrtabid and Time.
                 Dim cond As String = x.ValStr("cond")
-                Dim y As New IxsaLix.Data.XML.Manager(cond)
+                Dim y As New Common.Data.XML.Manager(cond)
                 If y.SetTable("shEntry") AndAlso Not y.EOF Then
                     ' For example, idx 5 gives "R5".
                     si.Identifier = "R" & y.ValStr("idx")
@@ -146,7 +146,7 @@ Public Class SearchHistoryManager
     ''' Reads the SHIndex table, then the entries from the same document. Entries are parsed even
     ''' without SHIndex, but with no sessions every entry is dropped.
     ''' </summary>
-    Private Function ParseSessionList(ByVal x As IxsaLix.Data.XML.Manager) As List(Of Session)
+    Private Function ParseSessionList(ByVal x As Common.Data.XML.Manager) As List(Of Session)
         Dim sessions As New List(Of Session)
 
         If x.SetTable("SHIndex") Then
@@ -172,7 +172,7 @@ Public Class SearchHistoryManager
     Private m_sessions As New List(Of Session)
 
     Public Sub LoadSessionList()
-        Dim xOut As New IxsaLix.Data.XML.Manager
+        Dim xOut As New Common.Data.XML.Manager
         xOut.AddTable("info")
         xOut.AddField("usrId")
         xOut.AddField("action")
@@ -182,7 +182,7 @@ Public Class SearchHistoryManager
         xOut.ValNum("action") = 1
         Dim xIn As String = ""
         SimpleInterface.ExecuteProcess(ServerObject.Type.SBOSearchHistory, xOut.Source, xIn)
-        Dim x As New IxsaLix.Data.XML.Manager(xIn)
+        Dim x As New Common.Data.XML.Manager(xIn)
         ' An invalid response throws with the raw response text and leaves the current session
         ' list unchanged.
         If Not x.IsValid Then
@@ -235,7 +235,7 @@ Public Class ServerLogin
     ''' outRes throws before anything else is checked. outXml is only set when the response is valid
     ''' XML.
     ''' </summary>
-    Public Shared Function GetUserInfo(ByVal inName As String, ByVal inPw As String, ByVal parForm As IWin32Window, ByVal ver As Integer, ByRef outXml As String) As User
+    Public Shared Function GetUserInfo(ByVal inName As String, ByVal inPw As String, ByVal parForm As IWin32Window, ByVal ver As Integer, ByRef outXml As String) As IxsaLix.Types.User
         Dim xSendText As String = CreateLoginXML(inName, inPw, ver)
         Dim xRecText As String = ""
         Dim xUsr As New IxsaLix.Types.User
@@ -246,7 +246,7 @@ Public Class ServerLogin
             Throw New Exception(xRecText)
         End If
         If res Then
-            Dim xManagerObject As New IxsaLix.Data.XML.Manager(xRecText)
+            Dim xManagerObject As New Common.Data.XML.Manager(xRecText)
             xUsr.Id = 0
             If xManagerObject.IsValid Then
                 outXml = xRecText
@@ -275,14 +275,14 @@ Public Class ServerLogin
                     End If
                 End If
             Else
-                Dim xDialogBox As New IxsaLix.Forms.DialogBox
+                Dim xDialogBox As New Common.Forms.DialogBox
                 If parForm IsNot Nothing Then
                     xDialogBox.OwnerForm = parForm
                 End If
                 xDialogBox.ShowOk(xRecText, "SIP")
             End If
         Else
-            Dim xDialogBox As New IxsaLix.Forms.DialogBox
+            Dim xDialogBox As New Common.Forms.DialogBox
             If parForm IsNot Nothing Then
                 xDialogBox.OwnerForm = parForm
             End If
@@ -295,7 +295,7 @@ Public Class ServerLogin
     ''' Fields must be added before AddNew. Values are then set by the same field names.
     ''' </summary>
     Private Shared Function CreateLoginXML(ByVal inName As String, ByVal inPw As String, ByVal ver As Integer) As String
-        Dim xManagerObject As New IxsaLix.Data.XML.Manager
+        Dim xManagerObject As New Common.Data.XML.Manager
         xManagerObject.AddTable("info")
         xManagerObject.AddField("usrnme")
         xManagerObject.AddField("pw")
@@ -328,7 +328,7 @@ Public Class SipNetworkGroup
 
     Private Function CreateNetworkGroupFromXML(ByVal xml As String) As NetworkGroupList
         Dim groupList As New NetworkGroupList
-        Dim xmlManager As New IxsaLix.Data.XML.Manager(xml)
+        Dim xmlManager As New Common.Data.XML.Manager(xml)
         If xmlManager.IsValid Then
             If xmlManager.SetTable("inusrgrp") Then
                 While Not xmlManager.EOF
@@ -345,7 +345,7 @@ Public Class SipNetworkGroup
                     id = xmlManager.ValNum("usrGrpId")
                     If groupList.ContainsKey(id) Then
                         If Not groupList.Item(id).UserList.ContainsKey(xmlManager.ValNum("usrId")) Then
-                            groupList.Item(id).UserList.Add(xmlManager.ValNum("usrId"), New User(xmlManager.ValNum("usrId"), ""))
+                            groupList.Item(id).UserList.Add(xmlManager.ValNum("usrId"), New IxsaLix.Types.User(xmlManager.ValNum("usrId"), ""))
                         End If
                     End If
                     xmlManager.MoveNext()
@@ -356,7 +356,7 @@ Public Class SipNetworkGroup
     End Function
 
     Private Function CreateReqXML(ByVal usrId As Long) As String
-        Dim xmlManager As New IxsaLix.Data.XML.Manager()
+        Dim xmlManager As New Common.Data.XML.Manager()
         xmlManager.AddTable("info")
         xmlManager.AddField("usrid")
         xmlManager.AddNew()
@@ -373,17 +373,17 @@ End Class
 Public Class NetworkGroup
     Public Id As Long
     Public Name As String
-    Public UserList As Dictionary(Of Long, User)
+    Public UserList As Dictionary(Of Long, IxsaLix.Types.User)
     Public Sub New()
         Id = 0
         Name = ""
-        UserList = New Dictionary(Of Long, User)
+        UserList = New Dictionary(Of Long, IxsaLix.Types.User)
     End Sub
 
     Public Sub New(ByVal inId As Long, ByVal inName As String)
         Id = 0
         Name = ""
-        UserList = New Dictionary(Of Long, User)
+        UserList = New Dictionary(Of Long, IxsaLix.Types.User)
         Id = inId
         Name = inName
     End Sub
@@ -410,7 +410,7 @@ Public Class SipUploadMember
     End Function
 
     Private Shared Function UploadMemIds(usrId As Long, memIds As Long(), loadContent As Boolean) As String
-        Dim x As New IxsaLix.Data.XML.Manager
+        Dim x As New Common.Data.XML.Manager
         Dim successful As Boolean
         Dim outXml As String = ""
         Dim outLong As Long = 0
@@ -440,7 +440,7 @@ Public Class SipUploadMember
     End Function
 
     Private Shared Function GetSvrTabFromXML(inXml As String) As SipResultSet
-        Dim x As New IxsaLix.Data.XML.Manager(inXml)
+        Dim x As New Common.Data.XML.Manager(inXml)
         Dim res As SipResultSet = New SipResultSet(-99L, "<NotSet>", 0)
         If x.IsValid AndAlso x.SetTable("info") AndAlso Not x.EOF Then
             res = New SipResultSet(x.ValNum("svrtabid"), x.ValNum("max"))

@@ -57,6 +57,7 @@ static class Server
         }
         Data = Store.Load(data);
         SessionProcesses.Register();
+        PatentProcesses.Register();
 
         var listener = new TcpListener(IPAddress.Loopback, port);
         listener.Start();

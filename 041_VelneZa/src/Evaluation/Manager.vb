@@ -53,7 +53,7 @@ Namespace Evaluation
             Next
             ' The sort key is the field name "_value" given as a string, so renaming that field in
             ' Status.Model breaks this sort.
-            Dim sortStats As New Common.Collections.SortedObjectList(info, "_value", Common.Collections.SortedObjectList.AttributeType.Int64)
+            Dim sortStats As New Common.Collections.SortedObjectList(info, "_value", Common.Collections.SortedObjectList.AttributeType.field)
             Dim res As New Generic.Dictionary(Of Integer, Status.Model)
             Dim statusItem As Status.Model = sortStats.First
             ' The loop ends when Next returns Nothing.

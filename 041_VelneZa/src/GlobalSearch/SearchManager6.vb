@@ -1,7 +1,7 @@
 Imports System.Xml
 Imports Common
 Imports Common.Diagnostics
-Imports Common.Types.Search
+Imports IxsaLix.Types.Search
 
 Namespace GlobalSearch
 

@@ -1,6 +1,6 @@
 Imports Common
 Imports Common.Diagnostics
-Imports Common.Types.Search
+Imports IxsaLix.Types.Search
 Imports System.Xml
 
 Namespace GlobalSearch

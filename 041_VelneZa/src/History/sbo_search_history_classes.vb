@@ -414,7 +414,7 @@ Public Class Creator
             ' A saved entry without a key, or no parsable saved entry, gets a freshly created key.
             ' Otherwise the old key is kept so the entry keeps its identity.
             If oldkey = 0 Then
-                xShEntry.ValNum("key") = Common.Tools.UniqueKey_Old.CreateKey()
+                xShEntry.ValNum("key") = Common.Tools.UniqueKey.CreateKey()
             Else
                 xShEntry.ValNum("key") = oldkey
             End If

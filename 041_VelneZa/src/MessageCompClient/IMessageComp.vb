@@ -3,6 +3,7 @@ Imports Common
 Namespace MessageCompClient
 	Public Interface IMessageComp
 		Property UserId As Int32
+		Property RequestReturnState As Integer
 
 		Function ExecuteProcess(ByVal procNo As Int32, ByVal inXML As String) As MessageCompResponse
 

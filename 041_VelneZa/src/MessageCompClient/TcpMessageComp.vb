@@ -142,6 +142,6 @@ Public Class TcpMessageComp
             End If
         End If
     End Sub
-    Protected Property RequestReturnState As Integer
+    Public Property RequestReturnState As Integer Implements IMessageComp.RequestReturnState
 End Class
 End Namespace

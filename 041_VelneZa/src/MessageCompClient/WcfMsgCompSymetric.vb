@@ -55,7 +55,7 @@ Public Class WcfMsgCompSymetric
         End Set
     End Property
 
-    Protected Property RequestReturnState As Integer
+    Public Property RequestReturnState As Integer Implements IMessageComp.RequestReturnState
         Get
             Return _syncEncRequestReturn
         End Get

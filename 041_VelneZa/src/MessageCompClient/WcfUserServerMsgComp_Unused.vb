@@ -30,7 +30,7 @@ Namespace MessageCompClient
         Private _nSendTimeOut As Integer
 
 #End Region
-        Protected Property RequestReturnState As Integer
+        Public Property RequestReturnState As Integer Implements IMessageComp.RequestReturnState
             Get
                 Return Me._syncEncRequestReturn
             End Get

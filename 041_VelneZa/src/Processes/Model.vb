@@ -57,7 +57,7 @@ Namespace Processes
         Public Sub Edit(ByVal inName As String, ByVal inAdminUserIds As List(Of Long))
             ' The server call runs first. If ExecuteProcess throws, the cached name and admin list
             ' keep their old values.
-            ExecuteProcess(ServerObject.Type.InpProcess, XML.Creator.EditProcess(Id, inName, inAdminUserIds))
+            GetServerResponse(ServerObject.Type.InpProcess, XML.Creator.EditProcess(Id, inName, inAdminUserIds))
 
             _name = inName
             ' The ids are copied into the existing list, so code holding AdminUserIds sees the new

@@ -41,7 +41,7 @@ Namespace Processes
         End Function
 
         Public Shared Sub DeleteProcess(ByVal model As Model)
-            ExecuteProcess(ServerObject.Type.InpProcess, Processes.XML.Creator.DeleteProcess(model))
+            GetServerResponse(ServerObject.Type.InpProcess, Processes.XML.Creator.DeleteProcess(model))
             ' The same loaded-cache precondition applies here. Removing an id that is not cached
             ' does nothing.
             _processes.Remove(model.Id)

@@ -88,7 +88,7 @@ Namespace Projects
                           ByVal inGroups As List(Of Group.Model), ByVal segments As List(Of Long))
             ' The server is updated first, and the cache changes only if ExecuteProcess returns.
             ' Locally only the name, groups and segments are stored.
-            ExecuteProcess(ServerObject.Type.InpProject, XML.Creator.Modify(Me, inName, inDescription, evalShowOpt, inGroups, segments))
+            GetServerResponse(ServerObject.Type.InpProject, XML.Creator.Modify(Me, inName, inDescription, evalShowOpt, inGroups, segments))
             _name = inName
             If Not inGroups Is Nothing Then
                 ' The list contents are replaced in place, so references to Groups held elsewhere

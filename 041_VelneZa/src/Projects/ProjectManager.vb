@@ -129,7 +129,7 @@ Namespace Projects
         Public Shared Sub DeleteProject(ByVal project As Model)
             ' The server delete runs first. A project missing from the cache is ignored there.
             ' ActiveProject is not cleared.
-            ExecuteProcess(ServerObject.Type.InpProject, XML.Creator.Delete(project.Id))
+            GetServerResponse(ServerObject.Type.InpProject, XML.Creator.Delete(project.Id))
             If _projects.ContainsKey(project.Id) Then
                 _projects.Remove(project.Id)
             End If

@@ -92,7 +92,7 @@ Public Class RequestManager_Itf
     Private Function CreateXML() As String
         Dim xm As New Common.Data.XML.Manager
         ' Sorting by id sends the requests in the order they were added.
-        Dim sortedRequestList As New Common.Collections.SortedListOf(Of ServerRequest)(reqList.ToArray, "id")
+        Dim sortedRequestList As New Common.Collections.SortedListOf(Of ServerRequest)(reqList.ToArray, "id", Common.Collections.SortedListOf.AttributeType.field)
         Dim req As ServerRequest = sortedRequestList.First
 
         xm.AddTable("Info")

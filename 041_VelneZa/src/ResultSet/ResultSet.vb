@@ -5,7 +5,7 @@ Imports Common.Core.FileOperations
 Imports Common.Data
 Imports Common.Diagnostics
 Imports Common.Forms
-Imports Common.Types
+Imports IxsaLix.Types
 Imports INavOptions.TempDirectory
 Imports LngSelect.LocalisationDb
 Imports LngSelect.Parameters
@@ -200,7 +200,7 @@ Public Class ResulSet
     ''' Nothing means no match.
     ''' </summary>
     Public Function ItemFromName(inName As String) As TypeResult
-        For Each res As Common.Types.TypeResult In _resultSets.Values
+        For Each res As IxsaLix.Types.TypeResult In _resultSets.Values
             If CType(res, KeyNameType).Name.ToString().Trim().ToLower().Equals(inName.Trim().ToLower()) Then
                 Return res
             End If
@@ -297,7 +297,7 @@ Public Class ResulSet
                          srchAllCnt As Long, usr As User.Model) As Boolean
         Dim ikey As Integer = key
         Dim isvrTabId As String = ""
-        Dim resultSet As Common.Types.TypeResult
+        Dim resultSet As IxsaLix.Types.TypeResult
         Dim done As Boolean = False
         ' When key and svrTabId are equal, 0 is sent as svrTabId.
         If ikey = svrTabId Then
@@ -316,7 +316,7 @@ Public Class ResulSet
                 resultSet = _resultSets(key)
                 _resultSets.Remove(key)
             Else
-                resultSet = New Common.Types.TypeResult()
+                resultSet = New IxsaLix.Types.TypeResult()
             End If
             CType(resultSet, KeyNameType).Name = name
             resultSet.Key = key
@@ -356,7 +356,7 @@ Public Class ResulSet
     ''' <returns></returns>
     ''' <remarks></remarks>
     Public Function Rename(name As String, key As Long) As Boolean
-        Dim resultSet As Common.Types.TypeResult
+        Dim resultSet As IxsaLix.Types.TypeResult
         Dim done As Boolean = False
 
         Dim iKey As Integer = CInt(key)
@@ -383,9 +383,9 @@ Public Class ResulSet
 
     End Function
 
-    Public Function GetItemByName(n As String) As Common.Types.TypeResult
-        Dim res As Common.Types.TypeResult = Nothing
-        For Each r As Common.Types.TypeResult In Me._resultSets.Values
+    Public Function GetItemByName(n As String) As IxsaLix.Types.TypeResult
+        Dim res As IxsaLix.Types.TypeResult = Nothing
+        For Each r As IxsaLix.Types.TypeResult In Me._resultSets.Values
             If CType(r, KeyNameType).Name.Trim().ToLower().Equals(n.Trim().ToLower()) Then
                 res = r
                 Exit For
@@ -401,7 +401,7 @@ Public Class ResulSet
     Public Function GetServerTabId(ByVal resultName As String) As Integer
 
 
-        For Each res As Common.Types.TypeResult In Me._resultSets.Values
+        For Each res As IxsaLix.Types.TypeResult In Me._resultSets.Values
             If CType(res, KeyNameType).Name.Equals(resultName) Then
                 Return CType(res, KeyNameType).Id
             End If
@@ -433,7 +433,7 @@ Public Class ResultSetList
     End Property
 
 
-    Default Public ReadOnly Property Item(key As Long) As Common.Types.TypeResult
+    Default Public ReadOnly Property Item(key As Long) As IxsaLix.Types.TypeResult
         Get
             ' Returns Nothing for an unknown key instead of throwing.
             If Me.orgResultSet.ResultSets.ContainsKey(key) Then
@@ -449,7 +449,7 @@ Public Class ResultSetList
     ''' Live view of the cache dictionary, so changing the cache while enumerating it throws
     ''' InvalidOperationException.
     ''' </summary>
-    Public ReadOnly Property List As Dictionary(Of Long, Common.Types.TypeResult).ValueCollection
+    Public ReadOnly Property List As Dictionary(Of Long, IxsaLix.Types.TypeResult).ValueCollection
         Get
             Return Me.orgResultSet.ResultSets.Values
         End Get

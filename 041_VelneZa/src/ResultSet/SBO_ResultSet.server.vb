@@ -64,7 +64,7 @@ Public Class Server
         Dim x As New Common.Data.XML.Manager
         Dim resp As DialogResult
 
-        resp = MessageBox.Show(My.Resources.strings.deleteResultlist, "", MessageBoxButtons.YesNo, MessageBoxIcon.Question)
+        resp = MessageBox.Show(LngSelect.My.Resources.strings.deleteResultlist, "", MessageBoxButtons.YesNo, MessageBoxIcon.Question)
 
         If (resp = DialogResult.Yes) Then
             Dim msg As String = ""

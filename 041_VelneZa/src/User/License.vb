@@ -12,6 +12,11 @@ Public Class License
 		Professional = 16
 		Premium = 32
 		Portable = 1024
+		Basic = Low
+		PowerUser = Professional
+		PremiumUser = Premium
+		' Added by the program after every login; it is no licence level and passes no check.
+		SupportCenterPr = 0
 	End Enum
 
 	''' <summary>
@@ -50,13 +55,13 @@ Public Class License
 	End Property
 
 	Public Function IsHigher(ByVal inLic As LicenseType) As Boolean
-		' Compares the numeric flag value after toggling the Portable bit, so Portable with
-		' Standard (1028) compares as plain Standard (4).
-		Return ((mLic Xor LicenseType.Portable) > inLic)
+		' Compares the numeric flag value without the Portable bit, so Portable with Standard
+		' (1028) compares as plain Standard (4).
+		Return ((mLic And Not LicenseType.Portable) > inLic)
 	End Function
 
 	Public Function IsLower(ByVal inLic As LicenseType) As Boolean
-		Return ((mLic Xor LicenseType.Portable) < inLic)
+		Return ((mLic And Not LicenseType.Portable) < inLic)
 	End Function
 
 	Public ReadOnly Property SessionsAllowed() As Boolean

@@ -21,6 +21,23 @@ Public Class Login
 		End If
 	End Function
 
+	''' <summary>
+	''' Logs in as Init does. A refusal or a failed call returns False with the server's or the
+	''' connection's message in errorCode.
+	''' </summary>
+	Public Shared Function Login(ByVal userName As String, ByVal password As String, <Runtime.InteropServices.Out()> ByRef errorCode As String, <Runtime.InteropServices.Out()> ByRef xmlManager As Common.Data.XML.Manager) As Boolean
+		Dim outXml As String = ""
+		errorCode = ""
+		xmlManager = Nothing
+		Try
+			If Init(userName, password, outXml, xmlManager) Then Return True
+			errorCode = outXml
+		Catch ex As Exception
+			errorCode = ex.Message
+		End Try
+		Return False
+	End Function
+
 	Public Shared Function IsProcessServiceActive() As Boolean
 		Dim res As Boolean = False
 

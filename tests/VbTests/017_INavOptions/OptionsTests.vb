@@ -1,22 +1,16 @@
 Imports INavOptions
 
 ''' <summary>
-''' Points the user's application data folder (XDG_CONFIG_HOME under Mono) at a fresh folder, so
-''' the options database and user.ini of these tests start from nothing.
+''' Points the user's application data folder (XDG_CONFIG_HOME under Mono) at one fresh folder for
+''' the whole test run, so the options database and user.ini start from nothing. It is set once:
+''' the option singletons keep the paths they first read.
 ''' </summary>
 Public Class UserAppDataFixture
-    Implements IDisposable
-    Private ReadOnly folder As String = Path.Combine(Path.GetTempPath(), "inavopt_" & Guid.NewGuid().ToString("N"))
-    Private ReadOnly before As String = Environment.GetEnvironmentVariable("XDG_CONFIG_HOME")
+    Private Shared ReadOnly folder As String = Path.Combine(Path.GetTempPath(), "inavopt_" & Guid.NewGuid().ToString("N"))
 
-    Public Sub New()
+    Shared Sub New()
         Directory.CreateDirectory(folder)
         Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", folder)
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", before)
-        Directory.Delete(folder, True)
     End Sub
 End Class
 

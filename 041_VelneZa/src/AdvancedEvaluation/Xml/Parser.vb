@@ -10,13 +10,13 @@ Friend Class Parser
     ''' Returns one Evaluation per "evaluationOverview" row, or an empty list when that table is
     ''' absent.
     ''' </summary>
-    Public Shared Function ParseGetOverview(ByVal inXml As String) As List(Of Evaluation)
-        Dim ret As List(Of Evaluation) = New List(Of Evaluation)()
+    Public Shared Function ParseGetOverview(ByVal inXml As String) As List(Of Models.Evaluation)
+        Dim ret As List(Of Models.Evaluation) = New List(Of Models.Evaluation)()
         Dim mng As Manager = New Manager(inXml)
 
         If mng.SetTable("evaluationOverview") Then
             While (mng.Next())
-                ret.Add(New Evaluation(mng.ValNum("evalId"), mng.ValStr("name"), mng.ValNum("crUser"), mng.ValDate("crTime"), mng.ValNum("lModUser"), mng.ValDate("lModTime")))
+                ret.Add(New Models.Evaluation(mng.ValNum("evalId"), mng.ValStr("name"), mng.ValNum("crUser"), mng.ValDate("crTime"), mng.ValNum("lModUser"), mng.ValDate("lModTime")))
             End While
         End If
         Return ret
@@ -25,10 +25,10 @@ Friend Class Parser
     ''' <summary>
     ''' Only the first "evaluation" row is read. Returns Nothing when there is no row.
     ''' </summary>
-    Public Shared Function ParseNewEvaluationXml(ByVal inXml As String) As Evaluation
+    Public Shared Function ParseNewEvaluationXml(ByVal inXml As String) As Models.Evaluation
         Dim mng As Manager = New Manager(inXml)
         If mng.SetTable("evaluation") And mng.[Next]() Then
-            Return New Evaluation(mng.ValNum("evalid"), mng.ValStr("name"), mng.ValNum("crUser"), mng.ValDate("crTime"), mng.ValNum("lModUser"), mng.ValDate("lModTime"))
+            Return New Models.Evaluation(mng.ValNum("evalid"), mng.ValStr("name"), mng.ValNum("crUser"), mng.ValDate("crTime"), mng.ValNum("lModUser"), mng.ValDate("lModTime"))
         End If
         Return Nothing
     End Function
@@ -37,7 +37,7 @@ Friend Class Parser
     ''' Rebuilds the categories, fields, point values and flags of an existing evaluation in place
     ''' from the server XML.
     ''' </summary>
-    Public Shared Sub ParseGetWholeEvaluationForm(ByVal evaluationFormular As Evaluation, ByVal inXml As String)
+    Public Shared Sub ParseGetWholeEvaluationForm(ByVal evaluationFormular As Models.Evaluation, ByVal inXml As String)
         ' Clearing first means a second call replaces the form instead of adding to it.
         evaluationFormular.Categories.Clear()
         evaluationFormular.Flags.Clear()
@@ -209,12 +209,12 @@ Friend Class Parser
     ''' Builds a complete evaluation with its saved answers, temporary answers and history. Returns
     ''' Nothing when the "evaluation" row is missing.
     ''' </summary>
-    Public Shared Function ParseGetEvaluation(ByVal result As String) As Evaluation
-        Dim eval As Evaluation = Nothing
+    Public Shared Function ParseGetEvaluation(ByVal result As String) As Models.Evaluation
+        Dim eval As Models.Evaluation = Nothing
         Dim mng As Manager = New Manager(result)
 
         If (mng.SetTable("evaluation") AndAlso mng.[Next]()) Then
-            eval = New Evaluation(mng.ValNum("evalId"), mng.ValStr("name"), mng.ValNum("crUser"), mng.ValDate("crTime"), mng.ValNum("lModUser"), mng.ValDate("lModTime"))
+            eval = New Models.Evaluation(mng.ValNum("evalId"), mng.ValStr("name"), mng.ValNum("crUser"), mng.ValDate("crTime"), mng.ValNum("lModUser"), mng.ValDate("lModTime"))
         End If
 
         ' The categories and fields steps require that the evaluation row was present, because

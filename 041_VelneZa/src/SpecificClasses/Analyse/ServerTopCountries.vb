@@ -53,7 +53,7 @@ Public Class ServerTopCountries
 
 
         ' For any other analysis type, no actionId is written.
-        If anlType = CountryAnalise.MostSeenCountrys Then
+        If anlType = CountryAnalise.Countrys Then
             xmlMng.Value("actionId") = 3
         ElseIf anlType = CountryAnalise.PrioCountrys Then
             xmlMng.Value("actionId") = 4

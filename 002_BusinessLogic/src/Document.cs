@@ -332,7 +332,7 @@ namespace BusinessLogic
 		/// The list counts as changed if the list itself reports a change, or if any one item does.
 		/// The loop stops at the first changed item.
 		/// </summary>
-		public static bool ListChanged(VelneZa.SList<Document> list) {
+		public static bool ListChanged(SList<Document> list) {
 			if(list.Changed()) return true;
 			foreach(Document item in list.GetItems()) {
 				if(item.Changed) return true;

@@ -197,7 +197,7 @@ namespace BusinessLogic
 		/// <summary>
 		/// The list counts as changed if the list itself reports a change, or if any one item does.
 		/// </summary>
-		public static bool ListChanged(VelneZa.SList<DocumentLink> list) {
+		public static bool ListChanged(SList<DocumentLink> list) {
 			if(list.Changed()) return true;
 			foreach(DocumentLink item in list.GetItems()) {
 				if(item.Changed) return true;

@@ -31,25 +31,25 @@ Partial Public Class ExportSubDialog_FamilySelectionForm
     End Sub
 
     Public Sub Translate()
-        Me.Text = My.Resources.strings.selectFamilyMembers
-        btnClearAll.Text = My.Resources.strings.clearAll
-        btnReset.Text = My.Resources.strings.reset
-        btnSelAll.Text = My.Resources.strings.selectAll
-        btnShowAll.Text = My.Resources.strings.showAll
-        btnSelectionAssistant.Text = My.Resources.strings.selectionAssistant
-        cmdPatNoSelect.Text = My.Resources.strings.patentNumber & " " & My.Resources.strings.selection
-        btnFamMem.Text = My.Resources.strings.famMember
-        btnOK.Text = My.Resources.strings.ok
-        btnCancel.Text = My.Resources.strings.cancel
-        lblSelection.Text = My.Resources.strings.selection
-        AllPatentsOfZenvaTec.Text = My.Resources.strings.selectAll
-        _ttip.SetToolTip(btnClearAll, My.Resources.strings.clearAll)
-        _ttip.SetToolTip(btnReset, My.Resources.strings.reset)
-        _ttip.SetToolTip(btnSelAll, My.Resources.strings.selectAll)
-        _ttip.SetToolTip(btnShowAll, My.Resources.strings.showAll)
-        _ttip.SetToolTip(btnSelectionAssistant, My.Resources.strings.selectionAssistant)
-        _ttip.SetToolTip(cmdPatNoSelect, My.Resources.strings.patentNumber & " " & My.Resources.strings.selection)
-        _ttip.SetToolTip(btnFamMem, My.Resources.strings.filterTheFamilyMembers)
+        Me.Text = LngSelect.My.Resources.strings.selectFamilyMembers
+        btnClearAll.Text = LngSelect.My.Resources.strings.clearAll
+        btnReset.Text = LngSelect.My.Resources.strings.reset
+        btnSelAll.Text = LngSelect.My.Resources.strings.selectAll
+        btnShowAll.Text = LngSelect.My.Resources.strings.showAll
+        btnSelectionAssistant.Text = LngSelect.My.Resources.strings.selectionAssistant
+        cmdPatNoSelect.Text = LngSelect.My.Resources.strings.patentNumber & " " & LngSelect.My.Resources.strings.selection
+        btnFamMem.Text = LngSelect.My.Resources.strings.famMember
+        btnOK.Text = LngSelect.My.Resources.strings.ok
+        btnCancel.Text = LngSelect.My.Resources.strings.cancel
+        lblSelection.Text = LngSelect.My.Resources.strings.selection
+        AllPatentsOfZenvaTec.Text = LngSelect.My.Resources.strings.selectAll
+        _ttip.SetToolTip(btnClearAll, LngSelect.My.Resources.strings.clearAll)
+        _ttip.SetToolTip(btnReset, LngSelect.My.Resources.strings.reset)
+        _ttip.SetToolTip(btnSelAll, LngSelect.My.Resources.strings.selectAll)
+        _ttip.SetToolTip(btnShowAll, LngSelect.My.Resources.strings.showAll)
+        _ttip.SetToolTip(btnSelectionAssistant, LngSelect.My.Resources.strings.selectionAssistant)
+        _ttip.SetToolTip(cmdPatNoSelect, LngSelect.My.Resources.strings.patentNumber & " " & LngSelect.My.Resources.strings.selection)
+        _ttip.SetToolTip(btnFamMem, LngSelect.My.Resources.strings.filterTheFamilyMembers)
     End Sub
 
     Private Sub GetDocidsFromSearch(ByVal lst As List(Of Long), ByVal lng As List(Of Long)) Handles m_frmfilter.sendDocIds
@@ -63,14 +63,14 @@ Partial Public Class ExportSubDialog_FamilySelectionForm
         Dim selDoc As New SelectedDocuments(FamilyViewCtrl1)
         Translate()
 
-        selDoc.SetRepresentative(Glob6.DocIdsLst)
+        selDoc.SetRepresentative(Glob.DocIdsLst)
         AdaptFamViewheight()
         BringToFront()
     End Sub
 
     Private Sub btnClearAll_click(sender As System.Object, e As System.EventArgs) Handles btnClearAll.Click
         Dim idx As Integer
-        idx = MsgBox(My.Resources.strings.doYouWantToRemoveAllSelection, MsgBoxStyle.YesNo Or MsgBoxStyle.Question, Application.ProductName)
+        idx = MsgBox(LngSelect.My.Resources.strings.doYouWantToRemoveAllSelection, MsgBoxStyle.YesNo Or MsgBoxStyle.Question, Application.ProductName)
         If idx = MsgBoxResult.Yes Then
             Dim selDoc As New SelectedDocuments(FamilyViewCtrl1)
             selDoc.ClearAll()
@@ -109,7 +109,7 @@ Partial Public Class ExportSubDialog_FamilySelectionForm
         Me.DialogResult = Windows.Forms.DialogResult.OK
         lstSelectedIDs = sd.GetSelectedDocIds()
         If lstSelectedIDs Is Nothing Then
-            MsgBox(My.Resources.strings.pleaseSelectAPatent)
+            MsgBox(LngSelect.My.Resources.strings.pleaseSelectAPatent)
             Exit Sub
         End If
         ' The event is raised before Close, so handlers receive the IDs while the form still
@@ -146,11 +146,11 @@ Partial Public Class ExportSubDialog_FamilySelectionForm
         If m_manuel = True Then
             m_manuel = False
             sd.SetVisible(m_manuel)
-            btnShowAll.Text = My.Resources.strings.showAll
+            btnShowAll.Text = LngSelect.My.Resources.strings.showAll
         Else
             m_manuel = True
             sd.SetVisible(m_manuel)
-            btnShowAll.Text = My.Resources.strings.showSelected
+            btnShowAll.Text = LngSelect.My.Resources.strings.showSelected
         End If
         FamilyViewCtrl1.Invalidate()
     End Sub
@@ -250,14 +250,14 @@ Partial Public Class ExportSubDialog_FamilySelectionForm
             Dim typeId As Long = -100
             ' Labels map to type ids this way: application 0, utility model 1, grant 2. They must
             ' match the Type values in FkdMatList.
-            If doctype = My.Resources.strings.publicationOfTheApplication Then
+            If doctype = LngSelect.My.Resources.strings.publicationOfTheApplication Then
                 typeId = 0
             End If
-            If doctype = My.Resources.strings.publicationOfTheGrant Then
+            If doctype = LngSelect.My.Resources.strings.publicationOfTheGrant Then
                 typeId = 2
 
             End If
-            If doctype = My.Resources.strings.publicationOfUtilityModel Then
+            If doctype = LngSelect.My.Resources.strings.publicationOfUtilityModel Then
                 typeId = 1
             End If
             If typeId >= 0 Then
@@ -278,7 +278,7 @@ Partial Public Class ExportSubDialog_FamilySelectionForm
                     For Each d As Document In f.AllDocs
                         ' The "other" label matches a document of any country, as long as the
                         ' table has its country and kind with this type.
-                        If cc = My.Resources.strings.other Then
+                        If cc = LngSelect.My.Resources.strings.other Then
                             For Each fkdIsm As FkdMat In fkdLst
                                 If fkdIsm.Cc = d.CC And fkdIsm.Kd = d.Kd AndAlso fkdIsm.Type = typeId Then
                                     If typeId = 0 Then
@@ -328,7 +328,7 @@ Partial Public Class ExportSubDialog_FamilySelectionForm
     ''' </summary>
     Private Sub SetToTopSelectAll(fkDlst As List(Of FkdMat), cc As String, typeId As Integer, f As Family)
         For Each d As Document In f.AllDocs
-            If cc = My.Resources.strings.other Then
+            If cc = LngSelect.My.Resources.strings.other Then
                 For Each fkdIsm As FkdMat In fkDlst
                     If fkdIsm.Cc = d.CC And fkdIsm.Kd = d.Kd AndAlso fkdIsm.Type = typeId Then
                         If typeId = 0 Then

@@ -53,9 +53,9 @@ Public Class FamVwMngr
 
         'Define infopars
         Dim infds As New List(Of VelneZa.Patent.InfoPar)
-        infds.Add(VelneZa.Patent.InfoPar.BibliographicData)
-        infds.Add(VelneZa.Patent.InfoPar.TitleData)
-        infds.Add(VelneZa.Patent.InfoPar.DocRelData)
+        infds.Add(VelneZa.Patent.InfoPar.Bib)
+        infds.Add(VelneZa.Patent.InfoPar.Title)
+        infds.Add(VelneZa.Patent.InfoPar.DocRel)
 
         ' Fill docidlist
         Dim lstDocId As New List(Of Long)

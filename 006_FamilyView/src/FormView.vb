@@ -67,7 +67,7 @@ Public Class FormView
 
     Private Sub btnClearAll_click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnClearAll.Click
         ' Clear All asks for confirmation, while Reset below does not.
-        If IxsaLix.Dialogs.SipDialog.Show(LocalisationDb.GetLng(7074), "", MessageBoxButtons.YesNo) = DialogResult.Yes Then
+        If Common.Dialogs.SipDialog.Show(LocalisationDb.GetLng(7074), "", MessageBoxButtons.YesNo) = DialogResult.Yes Then
 
             Dim seldoc As New SelectedDocuments(FamilyViewCtrl1)
 
@@ -283,7 +283,7 @@ Public Class FormView
         Next
 
         Dim lststd As List(Of SIPConst.FkdMat) = New List(Of SIPConst.FkdMat)
-        lststd = ExtendedInterface.Default.ConstXml.FkdMatList
+        lststd = INavOptions.ExtendedInterface.Default.ConstXml.FkdMatList
         lststd.Sort(New SIPConst.FkdMatCcComparer())
 
         Dim lstFamilies As List(Of Long) = New List(Of Long)

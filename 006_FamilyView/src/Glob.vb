@@ -6,12 +6,12 @@ Module Glob
 
 #Region "Functions"
 
-  Public Function GetRecordset(ByVal inConnector As IxsaLix.Data.Database.Connector, _
+  Public Function GetRecordset(ByVal inConnector As Common.Data.Database.Connector, _
                                ByVal inSQLQuery As String, _
-                               ByRef outRecordset As IxsaLix.Data.Database.RecordSet) As Boolean
+                               ByRef outRecordset As Common.Data.Database.RecordSet) As Boolean
     GetRecordset = False
     Try
-      Dim tmpRecordset As IxsaLix.Data.Database.RecordSet = inConnector.GetRecordSet(inSQLQuery)
+      Dim tmpRecordset As Common.Data.Database.RecordSet = inConnector.GetRecordSet(inSQLQuery)
       ' Returns True only for a non-null recordset that has rows. Otherwise outRecordset keeps
       ' whatever was passed in.
       If (tmpRecordset IsNot Nothing) AndAlso (tmpRecordset.HasRows) Then
@@ -19,7 +19,7 @@ Module Glob
         outRecordset = tmpRecordset
       End If
     Catch ex As Exception
-      IxsaLix.Diagnostics.ErrorReporting.ReportError(ex)
+      Common.Diagnostics.ErrorReporting.ReportError(ex)
       GetRecordset = False
     End Try
   End Function

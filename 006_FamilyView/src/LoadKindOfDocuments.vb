@@ -137,7 +137,7 @@ Public Class LoadKindOfDocuments
         Next
 
         If ((contains = False)) Then
-            IxsaLix.Dialogs.SipDialog.Show(LngSelect.LocalisationDb.GetLng(7078), "", MessageBoxButtons.OK)
+            Common.Dialogs.SipDialog.Show(LngSelect.LocalisationDb.GetLng(7078), "", MessageBoxButtons.OK)
         End If
 
 

@@ -135,7 +135,7 @@ Public Class FormConfirmDeleteOrMoveModelView
 
         Title = Glob4(2832)
         Description = Glob4(686) & delSgt.Name & Glob4(687)
-        CheckBoxDeassignParentsInfo = My.Resources.strings.deassignParentsOnDeleteInfo
+        CheckBoxDeassignParentsInfo = LngSelect.My.Resources.strings.deassignParentsOnDeleteInfo
         DeassignParents = bDeassignFromParents
 
     End Sub
@@ -144,7 +144,7 @@ Public Class FormConfirmDeleteOrMoveModelView
 
         Title = String.Format("{0} {1}", Glob4(2836), Glob4(2595).ToLower)
         Description = String.Format(Glob4(2475), sgtMove.Name, sgtNewParent.Name)
-        CheckBoxDeassignParentsInfo = My.Resources.strings.deassignParentsOnMoveInfo
+        CheckBoxDeassignParentsInfo = LngSelect.My.Resources.strings.deassignParentsOnMoveInfo
 
         ' When the segment already has the same ParId as the new parent, the checkbox is hidden
         ' and its text cleared. Hidden still reserves its layout space.

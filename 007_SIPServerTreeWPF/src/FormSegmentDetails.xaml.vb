@@ -2,8 +2,8 @@ Imports System.ComponentModel
 Imports System.Windows.Input
 Imports WPFCommon
 Imports System.Collections.Generic
-Imports VelneZa.SearchModule
-Imports Common.Types.Search
+Imports SIPServerTreeWPF.SearchModule
+Imports IxsaLix.Types.Search
 
 
 Public Class FormSegmentSearch
@@ -85,13 +85,13 @@ Public Class FormSegmentSearchModelView
     ''' <summary>
     ''' selId preselects the search with that id; without a match, ActualSearch stays Nothing.
     ''' </summary>
-    Public Sub New(ByVal inSrchLst As Dictionary(Of Int32, Common.Types.Search.Object), ByVal selId As Int64)
+    Public Sub New(ByVal inSrchLst As Dictionary(Of Int32, IxsaLix.Types.Search.Object), ByVal selId As Int64)
         m_title = Glob4.Language(113)
         meSelectedId = selId
         InitSearchList(inSrchLst)
     End Sub
 
-    Private Sub InitSearchList(ByVal srchLst As Dictionary(Of Int32, Common.Types.Search.Object))
+    Private Sub InitSearchList(ByVal srchLst As Dictionary(Of Int32, IxsaLix.Types.Search.Object))
         For Each srch In srchLst.Values
             AddSearch(srch)
         Next
@@ -107,7 +107,7 @@ Public Class FormSegmentSearchModelView
         meSrchLst.Sort(New SearchComparer)
     End Sub
 
-    Private Sub AddSearch(ByVal sObj As Common.Types.Search.Object)
+    Private Sub AddSearch(ByVal sObj As IxsaLix.Types.Search.Object)
 
         Dim srchItem = New Search
         ' Entries with id 0 get Date.MinValue as their modification time instead of the

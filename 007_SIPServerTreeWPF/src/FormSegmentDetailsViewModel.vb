@@ -4,7 +4,7 @@ Imports System.Collections.Generic
 Imports System.Windows.Input
 Imports VelneZa
 Imports WPFCommon
-Imports Common.Types.Search
+Imports SIPServerTreeWPF.SearchModule
 Imports Common.Diagnostics
 Imports Common.Dialogs
 
@@ -25,7 +25,7 @@ Public Class FormSegmentDetailsViewModel
     ''' <summary>
     ''' Raised with the saved-search object whose id matches the current selection.
     ''' </summary>
-    Public Event OpenSearchEvent(ByVal ety As Common.Types.Search.Object)
+    Public Event OpenSearchEvent(ByVal ety As IxsaLix.Types.Search.Object)
 
     ''' <summary>
     ''' While True, AddChange ignores changes. It is set while the search combo is being
@@ -49,7 +49,7 @@ Public Class FormSegmentDetailsViewModel
     ''' Maps filter id to filter name and is filled by GetFilterAndUser.
     ''' </summary>
     Private _filterList As Dictionary(Of Int32, String) = New Dictionary(Of Int32, String)
-    Private _srchList As Dictionary(Of Int32, Common.Types.Search.Object) = New Dictionary(Of Int32, Common.Types.Search.Object)
+    Private _srchList As Dictionary(Of Int32, IxsaLix.Types.Search.Object) = New Dictionary(Of Int32, IxsaLix.Types.Search.Object)
     Private _changeList As New List(Of String)
 
     Public Sub New(ByVal inSgt As SegmentModel, ByVal isProcessVersion As Boolean)
@@ -224,7 +224,7 @@ Public Class FormSegmentDetailsViewModel
     Public ReadOnly Property AllowedToChange As Boolean
         Get
             ' Relies on the numeric order of Pms values: ProtectLevel4 and above may edit.
-            Return Me._sgt.Pms >= Pms.ProtectLevel4
+            Return Me._sgt.Pms >= SegmentPermissionType.Write
         End Get
     End Property
 
@@ -487,7 +487,7 @@ Public Class FormSegmentDetailsViewModel
         Me._srchList = gSrch.OpenSearchList6("")
         ' An empty dictionary keeps the later loops over _srchList valid when the server
         ' returns Nothing.
-        If Me._srchList Is Nothing Then Me._srchList = New Dictionary(Of Int32, Common.Types.Search.Object)
+        If Me._srchList Is Nothing Then Me._srchList = New Dictionary(Of Int32, IxsaLix.Types.Search.Object)
     End Sub
 
     Private Sub UpdateDropDownSearch()

@@ -1,4 +1,5 @@
 Module GlobModule
+    Public Glob As New GlobalDeclarations
     Public Glob4 As New GlobalDeclarations4
     Public WithEvents GlobSegmentTree As New SegmentTree
 End Module

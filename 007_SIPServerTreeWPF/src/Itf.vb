@@ -27,7 +27,7 @@ Public Class Itf
 
         'create Server connection
         'this is used from the form - it's necessary to bypass an error
-        Glob.NewServer = New VelneZa.SegmentFunctions(inUserInfo.Id)
+        Glob.NewServer = New VelneZa.SegmentFunctions()
     End Sub
 
     ''' <summary>
@@ -359,7 +359,7 @@ Public Class Itf
     ''' <param name="memIds">list of member Ids</param>
     ''' <remarks></remarks>
     Public Sub AssignMemIds(ByVal sgtId As Long, ByVal memIds() As Long)
-        GlobSegmentTree.AssignMemIds(GlobSegmentTree.GetSegment(sgtId), memIds, True)
+        GlobSegmentTree.AssignMemIds(GlobSegmentTree.GetSegment(sgtId), Array.ConvertAll(memIds, Function(m) CInt(m)), True)
     End Sub
 
     ''' <summary>
@@ -404,7 +404,7 @@ Public Class Itf
                 frmDtCtxt.LockSegmentClick(isLock)
             End If
         Catch ex As Exception
-            IxsaLix.Diagnostics.ErrorReporting.ReportError(ex)
+            Common.Diagnostics.ErrorReporting.ReportError(ex)
         End Try
     End Sub
 

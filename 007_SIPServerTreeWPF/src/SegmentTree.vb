@@ -146,7 +146,7 @@ Public Class SegmentTree
         m_SegmentTreeReady = True
         SetSegmentSelection()
 
-        If User.Login.StartMode = User.InavStartType.modCustMapping Then
+        If User.Login.StartMode = User.InavStartType.TaskProject Then
             SetTaskSelection()
         End If
     End Sub
@@ -168,7 +168,7 @@ Public Class SegmentTree
 
             'CTS View Selection
             If Tasks.TaskManager.ActiveTask IsNot Nothing Then
-                For Each tskFolder In CType(Tasks.TaskManager.ActiveTask, Tasks.Task).Folders
+                For Each tskFolder In CType(Tasks.TaskManager.ActiveTask, VelneZa.Tasks.Task).Folders
                     If m_SgtTreeBuilder.SgtViewList.ContainsKey(tskFolder) Then
                         m_SgtTreeBuilder.SgtViewList(tskFolder).FontWeight = Windows.FontWeights.Bold
                         Dim currSgt As Int64 = m_SgtTreeBuilder.SgtViewList(tskFolder).SegmentModel.ParId
@@ -506,7 +506,7 @@ Public Class SegmentTree
                 ' method returns with no message. Answering No cancels the move. The thread always
                 ' passes True, so every move also deassigns from the old parents.
                 Dim cap As String = String.Format("{0} {1}", GlobModule.Glob4(2836), GlobModule.Glob4(2595).ToLower)
-                If SipDialog.Show(String.Format(GlobModule.Glob4(2475), sgtToMove.SegmentModel.Name, sgtTarget.SegmentModel.Name) & vbNewLine & vbNewLine & My.Resources.strings.deassignParentsOnMoveInfo, cap, Forms.MessageBoxButtons.YesNo, Forms.MessageBoxIcon.Question) = Forms.DialogResult.Yes Then
+                If SipDialog.Show(String.Format(GlobModule.Glob4(2475), sgtToMove.SegmentModel.Name, sgtTarget.SegmentModel.Name) & vbNewLine & vbNewLine & LngSelect.My.Resources.strings.deassignParentsOnMoveInfo, cap, Forms.MessageBoxButtons.YesNo, Forms.MessageBoxIcon.Question) = Forms.DialogResult.Yes Then
 
                     Dim _tske1 As New ThreadStart(Sub() THREAD_MoveServerSegment(sgtToMove.SegmentModel, sgtTarget.Id, True))
                     Dim _thread As New Thread(_tske1)
@@ -594,7 +594,7 @@ Public Class SegmentTree
         sgtToDel.SelectBorderBrush = Brushes.Black
 
         Dim cap As String = GlobModule.Glob4(2832) 'Löschen ordner
-        If SipDialog.Show(GlobModule.Glob4(686) & sgtToDel.SegmentModel.Name & GlobModule.Glob4(687) & vbNewLine & vbNewLine & My.Resources.strings.deassignParentsOnDeleteInfo, cap, Forms.MessageBoxButtons.YesNo, Forms.MessageBoxIcon.Question) = Forms.DialogResult.Yes Then
+        If SipDialog.Show(GlobModule.Glob4(686) & sgtToDel.SegmentModel.Name & GlobModule.Glob4(687) & vbNewLine & vbNewLine & LngSelect.My.Resources.strings.deassignParentsOnDeleteInfo, cap, Forms.MessageBoxButtons.YesNo, Forms.MessageBoxIcon.Question) = Forms.DialogResult.Yes Then
             Dim _tske1 As New ThreadStart(Sub() THREAD_DeleteSegment(sgtToDel, True))
             Dim _thread As New Thread(_tske1)
             _thread.Name = "DeleteSegment"
@@ -920,7 +920,7 @@ Public Class SegmentTree
     Public Sub PasteStructSegment(ByVal pasteSegment As SegmentViewModel)
         If Not Me.SegmentStructToCopy Is Nothing Then
 
-            If SipDialog.Show(My.Resources.strings.doYouReallyWantToCopy & vbNewLine & Me.SegmentStructToCopy.SegmentModel.Name & " in " & pasteSegment.SegmentModel.Name, "", Forms.MessageBoxButtons.YesNo, Forms.MessageBoxIcon.Question) = Forms.DialogResult.Yes Then
+            If SipDialog.Show(LngSelect.My.Resources.strings.doYouReallyWantToCopy & vbNewLine & Me.SegmentStructToCopy.SegmentModel.Name & " in " & pasteSegment.SegmentModel.Name, "", Forms.MessageBoxButtons.YesNo, Forms.MessageBoxIcon.Question) = Forms.DialogResult.Yes Then
                 ' True copies the structure; PasteSegment passes False.
                 Dim newSgt As SegmentModel = SegmentFunctions.CopyServerSegment(Me.SegmentStructToCopy.Id, pasteSegment.Id, True, Me.SegmentStructToCopy.SegmentModel)
                 Me.RebuildLocalTree()
@@ -958,7 +958,7 @@ Public Class SegmentTree
 
 
             If SipDialog.Show( _
-            My.Resources.strings.doYouReallyWantToCopy & vbNewLine & Me.SegmentToCopy.SegmentModel.Name & " in " & targetSegment.SegmentModel.Name, "", _
+            LngSelect.My.Resources.strings.doYouReallyWantToCopy & vbNewLine & Me.SegmentToCopy.SegmentModel.Name & " in " & targetSegment.SegmentModel.Name, "", _
             Forms.MessageBoxButtons.YesNo, Forms.MessageBoxIcon.Question) = Forms.DialogResult.Yes Then
 
                 Dim newSgt As SegmentModel = SegmentFunctions.CopyServerSegment(Me.SegmentToCopy.Id, targetSegment.Id, False, Me.SegmentToCopy.SegmentModel)
@@ -1072,9 +1072,9 @@ Public Class SegmentTree
             ' public top, or whenever it is the top My folder, whatever its permission.
             If sgt.SegmentModel.Pms >= minPms And sgt.Id <> pubTopSgt Or sgt.SegmentModel.IsTopMyFolder Then
 
-                ' When assigning, a folder with only display permission is kept only if some
-                ' descendant has attach permission.
-                If Not (sgt.SegmentModel.Pms = SegmentPermissionType.display And isAssign) OrElse SegmentHasChild(svrLst, sgt, SegmentPermissionType.attach) Then retList.Add(sgt.Id, sgt.CloneServerSegment)
+                ' When assigning, a folder with only read permission is kept only if some
+                ' descendant has assign permission.
+                If Not (sgt.SegmentModel.Pms = SegmentPermissionType.Read And isAssign) OrElse SegmentHasChild(svrLst, sgt, SegmentPermissionType.Assign) Then retList.Add(sgt.Id, sgt.CloneServerSegment)
 
             End If
         Next

@@ -128,7 +128,7 @@ Public Class SegmentTreeBuilder
     Private Sub CreateNtwViewModelTree()
         Dim NtwFolder As SegmentViewModel = GetTopNtwFolder()
         ' If there is no top network folder, no network segment is nested at all.
-        Dim NtwSgtLst As Dictionary(Of Long, SegmentViewModel) = GetSegmentsFromType(SegmentType.Network)
+        Dim NtwSgtLst As Dictionary(Of Long, SegmentViewModel) = GetSegmentsFromType(SegmentType.Regular)
 
         If NtwFolder IsNot Nothing Then
 
@@ -382,13 +382,13 @@ Public Class SegmentTreeBuilder
 
         ' Because And binds tighter than Or, the filter is (permission at least MinPms and not the
         ' top network folder) or the top MyFolder. During an assignment, a segment with only
-        ' Assign permission is kept only if some descendant has at least ReadOnly.
+        ' Assign permission is kept only if some descendant has at least Read.
         For Each Sgt In _sgtViewList.Values
 
             'Größer gleich Minspms, kein Ltwsegment, oder MyFolder -> ansonsten nicht speichern
             If Sgt.SegmentModel.pms >= MinPms And Not Sgt.SegmentModel.IsTopNtwFolder Or Sgt.SegmentModel.isTopMyFolder Then
                 'Bei Assign: Nur, wenn Kind vorhanden
-                If Not (Sgt.SegmentModel.Pms = SegmentPermissionType.Assign And isAssign) OrElse SegmentHasChild(SegLst, Sgt, SegmentPermissionType.ReadOnly) Then
+                If Not (Sgt.SegmentModel.Pms = SegmentPermissionType.Assign And isAssign) OrElse SegmentHasChild(SegLst, Sgt, SegmentPermissionType.Read) Then
                     ' Re-parenting later acts on these CloneServerSegment results, not on the view
                     ' models.
                     RetDic.Add(Sgt.Id, Sgt.CloneServerSegment)

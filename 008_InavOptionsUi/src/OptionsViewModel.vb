@@ -708,9 +708,9 @@ Public Class OptionsViewModel
                 Dim proxy As IWebProxy = MessageCompClient.CustomProxyCfg.Default().GetProxy()
                 Dim errorMessage As String = ""
                 If (MessageCompClient.CustomProxyCfg.Default().TestProxy(proxy, errorMessage)) Then
-                    _proxyStatus = My.Resources.strings.succesfullProxyConnect
+                    _proxyStatus = LngSelect.My.Resources.strings.succesfullProxyConnect
                 Else
-                    _proxyStatus = My.Resources.strings.cannotConnect & ": " & errorMessage
+                    _proxyStatus = LngSelect.My.Resources.strings.cannotConnect & ": " & errorMessage
                 End If
                 'Save Proxy
                 MessageCompClient.CustomProxyCfg.Default().SaveCfg()

@@ -79,24 +79,24 @@ Public Class ServerOptions
             ' Network settings take precedence over user settings. When neither enables the image
             ' server, both fields keep whatever values they already hold.
             If srvNetwork.ValBool("UseNewImageServer") Then
-                IxsaLix.Diagnostics.Log.Write("ImageServer: Use network settings = TRUE")
+                Common.Diagnostics.Log.Write("ImageServer: Use network settings = TRUE")
                 sh_UseNewImageServer = True
                 sh_PatDownloadURL = srvNetwork.ValStr("PatDownloadURL")
                 bOk = True
             ElseIf srvUser.ValBool("UseNewImageServer") Then
-                IxsaLix.Diagnostics.Log.Write("ImageServer: Use user settings = TRUE")
+                Common.Diagnostics.Log.Write("ImageServer: Use user settings = TRUE")
                 sh_UseNewImageServer = True
                 sh_PatDownloadURL = srvUser.ValStr("PatDownloadURL")
                 bOk = True
             End If
             If bOk = True Then
-                IxsaLix.Diagnostics.Log.Write("ImageServer: PatDownloadURL = " & sh_PatDownloadURL)
+                Common.Diagnostics.Log.Write("ImageServer: PatDownloadURL = " & sh_PatDownloadURL)
             Else
-                IxsaLix.Diagnostics.Log.Write("ImageServer: Use image server = FALSE")
+                Common.Diagnostics.Log.Write("ImageServer: Use image server = FALSE")
 
             End If
         Catch ex As Exception
-            IxsaLix.Diagnostics.Log.Write("ImageDownload::ServerOptions: " & ex.Message)
+            Common.Diagnostics.Log.Write("ImageDownload::ServerOptions: " & ex.Message)
         End Try
     End Sub
 End Class

@@ -27,7 +27,7 @@ Public Class FileCache
             System.IO.File.WriteAllBytes(fl, data)
             AddFileToList(fl)
         Catch ex As Exception
-            IxsaLix.Diagnostics.ErrorReporting.ReportError(ex)
+            Common.Diagnostics.ErrorReporting.ReportError(ex)
         End Try
     End Sub
 
@@ -65,7 +65,7 @@ Public Class FileCache
                 Return New Byte() {}
             End If
         Catch ex As Exception
-            IxsaLix.Diagnostics.ErrorReporting.ReportError(ex)
+            Common.Diagnostics.ErrorReporting.ReportError(ex)
             Return New Byte() {}
         End Try
     End Function
@@ -82,7 +82,7 @@ Public Class FileCache
                 Return Nothing
             End If
         Catch ex As Exception
-            IxsaLix.Diagnostics.ErrorReporting.ReportError(ex)
+            Common.Diagnostics.ErrorReporting.ReportError(ex)
             Return Nothing
         End Try
     End Function
@@ -97,7 +97,7 @@ Public Class FileCache
                 System.IO.File.Delete(GetFilePath(doc, page))
             End If
         Catch ex As Exception
-            IxsaLix.Diagnostics.ErrorReporting.ReportError(ex)
+            Common.Diagnostics.ErrorReporting.ReportError(ex)
         End Try
     End Sub
 
@@ -106,7 +106,7 @@ Public Class FileCache
             ' On an exception the function falls through and returns False.
             Return System.IO.File.Exists(GetFilePath(doc, page))
         Catch ex As Exception
-            IxsaLix.Diagnostics.ErrorReporting.ReportError(ex)
+            Common.Diagnostics.ErrorReporting.ReportError(ex)
 
         End Try
     End Function
@@ -153,7 +153,7 @@ Public Class FileCache
                 End While
             End If
         Catch ex As Exception
-            IxsaLix.Diagnostics.ErrorReporting.ReportError(ex)
+            Common.Diagnostics.ErrorReporting.ReportError(ex)
         End Try
     End Sub
 
@@ -163,7 +163,7 @@ Public Class FileCache
                 System.IO.File.Delete(fl)
             End If
         Catch ex As Exception
-            IxsaLix.Diagnostics.ErrorReporting.ReportError(ex)
+            Common.Diagnostics.ErrorReporting.ReportError(ex)
         End Try
     End Sub
 

@@ -1,6 +1,6 @@
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class FormPDFProgress
-    Inherits IxsaLix.Forms.SipSimpleForm
+    Inherits Common.Forms.SipSimpleForm
 
     'Das Formular überschreibt den Löschvorgang, um die Komponentenliste zu bereinigen.
     <System.Diagnostics.DebuggerNonUserCode()> _
@@ -22,8 +22,8 @@ Partial Class FormPDFProgress
     'Das Bearbeiten mit dem Code-Editor ist nicht möglich.
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
-        Me.prgDownload = New IxsaLix.Controls.SipProgressBar()
-        Me.btnCancel = New IxsaLix.Controls.SipSimpleButton()
+        Me.prgDownload = New Common.Controls.SipProgressBar()
+        Me.btnCancel = New Common.Controls.SipSimpleButton()
         Me.lblMessage = New System.Windows.Forms.Label()
         CType(Me.btnCancel, System.ComponentModel.ISupportInitialize).BeginInit()
         Me.SuspendLayout()
@@ -46,17 +46,17 @@ Partial Class FormPDFProgress
         Me.btnCancel.AllowDrag = False
         Me.btnCancel.BackColor = System.Drawing.Color.FromArgb(CType(CType(240, Byte), Integer), CType(CType(240, Byte), Integer), CType(CType(240, Byte), Integer))
         Me.btnCancel.BackgroundGradientStyle = System.Drawing.Drawing2D.LinearGradientMode.Vertical
-        Me.btnCancel.ButtonStyle = IxsaLix.Controls.SipSimpleButton.SipSimpleButtonStyle.sbs360
+        Me.btnCancel.ButtonStyle = Common.Controls.SipSimpleButton.SipSimpleButtonStyle.normal
         Me.btnCancel.ButtonText = ""
         Me.btnCancel.Checked = False
-        Me.btnCancel.ColorStyle = IxsaLix.Controls.Constants.Colors.ColorStyle.SipClassicBlue
+        Me.btnCancel.ColorStyle = Common.Controls.Constants.Colors.ColorStyle.blue
         Me.btnCancel.DrawEdge = True
         Me.btnCancel.FixedBackColor = System.Drawing.Color.FromArgb(CType(CType(240, Byte), Integer), CType(CType(240, Byte), Integer), CType(CType(240, Byte), Integer))
-        Me.btnCancel.FixedMStat = IxsaLix.Controls.Constants.MouseState.Normal
+        Me.btnCancel.FixedMStat = Common.Controls.Constants.MouseState.Normal
         Me.btnCancel.Font = New System.Drawing.Font("Verdana", 9.75!)
         Me.btnCancel.GlowEnabled = False
         Me.btnCancel.Image = Nothing
-        Me.btnCancel.ImageAlign = IxsaLix.Controls.SipSimpleButton.SipButtonImageAlign.Right
+        Me.btnCancel.ImageAlign = Common.Controls.SipSimpleButton.SipButtonImageAlign.Right
         Me.btnCancel.Location = New System.Drawing.Point(283, 64)
         Me.btnCancel.Name = "btnCancel"
         Me.btnCancel.PaintBorder = True
@@ -64,7 +64,7 @@ Partial Class FormPDFProgress
         Me.btnCancel.Size = New System.Drawing.Size(110, 20)
         Me.btnCancel.TabIndex = 1
         Me.btnCancel.Text = "Cancel"
-        Me.btnCancel.TextAlign = IxsaLix.Controls.SipSimpleButton.SipButtonTextAlign.Center
+        Me.btnCancel.TextAlign = Common.Controls.SipSimpleButton.SipButtonTextAlign.Center
         Me.btnCancel.ToolTip = ""
         Me.btnCancel.UseFixedBackColor = False
         '
@@ -99,7 +99,7 @@ Partial Class FormPDFProgress
         Me.PerformLayout()
 
     End Sub
-    Friend WithEvents prgDownload As IxsaLix.Controls.SipProgressBar
-    Friend WithEvents btnCancel As IxsaLix.Controls.SipSimpleButton
+    Friend WithEvents prgDownload As Common.Controls.SipProgressBar
+    Friend WithEvents btnCancel As Common.Controls.SipSimpleButton
     Friend WithEvents lblMessage As System.Windows.Forms.Label
 End Class

@@ -1,5 +1,5 @@
 Partial Public Class FormPDFProgress
-    Inherits IxsaLix.Forms.SipSimpleForm
+    Inherits Common.Forms.SipSimpleForm
 
     ''' <summary>
     ''' Raised on the UI thread by the Cancel button before the form hides, so handlers run while it
@@ -11,7 +11,7 @@ Partial Public Class FormPDFProgress
         ' Calls made while the form is visible leave the label showing the first document's
         ' number.
         If Me.Visible = False Then
-            TaskProgressState = IxsaLix.WindowsAPI.Constants.TBPFLAG.TBPF_NORMAL
+            TaskProgressState = Common.WindowsAPI.Constants.TBPFLAG.TBPF_NORMAL
             lblMessage.Text = "PDF download for " & (cc & " " & docNo & " " & kd).ToUpper() & " in progress . . ."
             MyBase.Show()
         End If
@@ -73,7 +73,7 @@ Partial Public Class FormPDFProgress
         prgDownload.RedPercent = 100
         TaskProgressMax = 100
         TaskProgressVal = 100
-        TaskProgressState = IxsaLix.WindowsAPI.Constants.TBPFLAG.TBPF_ERROR
+        TaskProgressState = Common.WindowsAPI.Constants.TBPFLAG.TBPF_ERROR
         ' A blank or Nothing message keeps the current label text.
         If inMessage IsNot Nothing AndAlso inMessage.Trim.Length > 0 Then lblMessage.Text = inMessage
     End Sub

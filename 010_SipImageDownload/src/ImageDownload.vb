@@ -159,7 +159,7 @@ Public Class ImageDownload
                 RaiseEvent DocumentAvailable(False)
             End If
         Catch ex As Exception
-            IxsaLix.Diagnostics.ErrorReporting.ReportError(ex)
+            Common.Diagnostics.ErrorReporting.ReportError(ex)
         End Try
     End Sub
 

@@ -1,5 +1,5 @@
 Imports System.IO
-Imports SipImageDownload.Common
+Imports SipImageDownload.DownLoadCommon
 Imports INavOptions
 
 Public Class PDFCreator
@@ -8,7 +8,7 @@ Public Class PDFCreator
     ''' Supplies the bookmark titles for pages where a section of the document starts.
     ''' </summary>
     Private Class TiffToPdf
-        Inherits Common.Tiff2Pdf
+        Inherits DownLoadCommon.Tiff2Pdf
 
         Private mDoc As Document = Nothing
         Private mPgSectList() As PageSection = Nothing
@@ -44,7 +44,12 @@ Public Class PDFCreator
         Dim l As New List(Of String)
         CreateTiffs(doc, l)
         ' If G4TifToPdf throws, DeleteTiffs is never reached and the temp files remain.
-        pdf.G4TifToPdf(filePath, l.ToArray)
+        ' Bookmarks: per page the type of the section that starts there, else 0.
+        Dim sections(l.Count - 1) As Integer
+        For Each ps As PageSection In doc.ImageInfo.Sections.GetSections(PageType.None)
+            If ps.Start <= l.Count Then sections(ps.Start - 1) = ps.Type
+        Next
+        pdf.G4TifToPdf(filePath, l.ToArray, sections)
         DeleteTiffs(l)
     End Sub
     Private Shared Sub CreateTiffs(ByVal doc As Document, ByRef l As List(Of String))

@@ -87,6 +87,7 @@ End Interface
 ''' </summary>
 Public Enum PageType
     'values should match with SipGui.PatentPage.PageType
+    None = 0
     Report = 1
     Bib = 2
     Abst = 3

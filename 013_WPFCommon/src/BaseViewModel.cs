@@ -68,7 +68,7 @@ namespace WPFCommon
         /// プロパティグループの変更を通知する。
         /// </summary>
         /// <param name="names">変更するプロパティ名の配列</param>
-        protected virtual void OnPropertiesChanged(string[] names)
+        protected virtual void OnPropertiesChanged(params string[] names)
         {
             // A null array throws here; an empty array raises nothing. Each name raises its own
             // event, in array order.

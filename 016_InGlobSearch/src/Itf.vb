@@ -77,7 +77,7 @@ Public Class Itf
         Dim tmpResStr As String = ""
         Dim tmpHt As Hashtable = OpenSearch6(tmpResStr)
 
-        Dim iXmlMan As New IxsaLix.Data.XML.Manager
+        Dim iXmlMan As New Common.Data.XML.Manager
         iXmlMan.AddTable("SearchIndex")
         iXmlMan.AddField("id")
         iXmlMan.AddField("name")
@@ -156,7 +156,7 @@ Public Class Itf
 	''' </summary>
 	Public Sub CheckInitDone()
 		If Not Me.initDone Then
-			Throw New IxsaLix.Exceptions.SipNotInitializedException
+			Throw New Common.Exceptions.SipNotInitializedException
 		End If
 	End Sub
 

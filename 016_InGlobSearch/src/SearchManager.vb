@@ -4,14 +4,14 @@
 ''' </summary>
 Public Class SearchManager
 	Private svr As New SvrComm
-	Private db As New IxsaLix.Data.Database.Connector
+	Private db As New Common.Data.Database.Connector
 	Private oraPfx As String
 	
 	Public Sub New(ByVal cSrchPath As String)
 		db.Connect(cSrchPath)
 		' On Oracle the search tables carry "srch_" in front, e.g. srch_SrchFld14, so every query
 		' here must put oraPfx before the table name.
-		If db.DatabaseType = IxsaLix.Data.Database.SipConnection.ConnectionType.Oracle Then
+		If db.DatabaseType = Common.Data.Database.SipConnection.ConnectionType.Oracle Then
 			oraPfx = "srch_"
 		Else
 			oraPfx = ""
@@ -19,7 +19,7 @@ Public Class SearchManager
 	End Sub
 
 	Public Function OpenSearch(ByVal usrId As Long) As ArrayList
-		Dim xmlMngr As New IxsaLix.Data.XML.Manager
+		Dim xmlMngr As New Common.Data.XML.Manager
 		Dim res As String = ""
         Dim srchRes As IxsaLix.Types.Search.Object
 		Dim searches As New ArrayList
@@ -43,9 +43,9 @@ Public Class SearchManager
                 srchRes.ownerName = xmlMngr.ValStr("usrnme")
                 srchRes.srchXml = xmlMngr.Value("srch")
                 srchRes.type = IxsaLix.Types.Search.Location.Srch
-                ' Replies in the vSIP1_60 format yield Version1 searches, and any other format is
+                ' Replies in the SIP 1.60 (attribute) format yield Version1 searches, and any other format is
                 ' taken as Version2.
-                If xmlMngr.XMLVersion = IxsaLix.Data.XML.Version.vSIP1_60 Then
+                If xmlMngr.XMLVersion = Common.Data.XML.Version.AttributeValue Then
                     srchRes.version = IxsaLix.Types.Search.Format.Version1
                 Else
                     srchRes.version = IxsaLix.Types.Search.Format.Version2
@@ -62,7 +62,7 @@ Public Class SearchManager
 	Public Function ModifySearch(ByVal usrId As Long, _
 								  ByVal srchId As Long, _
 								  ByVal newName As String) As String
-		Dim xmlMngr As New IxsaLix.Data.XML.Manager
+		Dim xmlMngr As New Common.Data.XML.Manager
 		Dim res As String = ""
 		AddInfo(xmlMngr, usrId, newName, srchId, InGlobSearchGlob.GlobSearchAction.modify)
 		xmlMngr.AddTable("srchtbl")
@@ -85,7 +85,7 @@ Public Class SearchManager
 	Public Sub RenameSearch(ByVal usrId As Long, _
 							 ByVal srchId As Long, _
 							 ByVal newName As String)
-		Dim xmlMngr As New IxsaLix.Data.XML.Manager
+		Dim xmlMngr As New Common.Data.XML.Manager
 		AddInfo(xmlMngr, usrId, newName, srchId, InGlobSearchGlob.GlobSearchAction.rename)
 		svr.RenameSearch(xmlMngr.Source)
 	End Sub
@@ -93,13 +93,13 @@ Public Class SearchManager
 	Public Function DeleteSearch(ByVal usrId As Long, _
 								  ByVal srchId As Long, _
 								  ByRef resStr As String) As Boolean
-		Dim xmlMngr As New IxsaLix.Data.XML.Manager
+		Dim xmlMngr As New Common.Data.XML.Manager
 		AddInfo(xmlMngr, usrId, "", srchId, InGlobSearchGlob.GlobSearchAction.delete)
 		Return svr.DeleteSearch(xmlMngr.Source, resStr)
 	End Function
 
 	Public Sub SetUsrPms(ByVal pmsXmlStr As String)
-        Dim xml As New IxsaLix.Data.XML.Manager
+        Dim xml As New Common.Data.XML.Manager
 		Dim res As String = ""
 
 		xml.Source = pmsXmlStr
@@ -112,7 +112,7 @@ Public Class SearchManager
     End Sub
 
 	Public Function GetUserPms(ByVal srchId As Long, ByVal usrId As Long) As String
-		Dim xmlMngr As New IxsaLix.Data.XML.Manager
+		Dim xmlMngr As New Common.Data.XML.Manager
 		AddInfo(xmlMngr, usrId, "", srchId, InGlobSearchGlob.GlobSearchAction.getusrpms)
 		Return svr.GetUsrPms(xmlMngr.Source)
 	End Function
@@ -121,7 +121,7 @@ Public Class SearchManager
 								 ByVal newName As String, _
 								 ByVal usrId As Long, _
 								 ByVal usrPmsXml As String) As String
-		Dim xmlMngr As New IxsaLix.Data.XML.Manager
+		Dim xmlMngr As New Common.Data.XML.Manager
 		Dim res As String = ""
 		AddInfo(xmlMngr, usrId, newName, srchId, InGlobSearchGlob.GlobSearchAction.save)
 		xmlMngr.AddTable("srchtbl")
@@ -143,10 +143,10 @@ Public Class SearchManager
 	''' Copies usrid and pms from each usrLst row of iXml into a usrPms table and tags every row
 	''' with idx. Empty or invalid XML, or XML without usrLst, adds no usrPms table at all.
 	''' </summary>
-	Private Sub AddUserPms(ByRef iXm As IxsaLix.Data.XML.Manager, _
+	Private Sub AddUserPms(ByRef iXm As Common.Data.XML.Manager, _
 						   ByVal iXml As String, _
 						   ByVal idx As Long)
-		Dim xm As New IxsaLix.Data.XML.Manager(iXml)
+		Dim xm As New Common.Data.XML.Manager(iXml)
         If iXml.Length = 0 Then
             Exit Sub
         End If
@@ -175,9 +175,9 @@ Public Class SearchManager
 	''' into each. Returns True only if srchId itself had such a relation. For srchId 0 the function
 	''' returns the default False.
 	''' </summary>
-	Private Function AddSrchRel(ByRef xm As IxsaLix.Data.XML.Manager, _
+	Private Function AddSrchRel(ByRef xm As Common.Data.XML.Manager, _
 								  ByVal srchId As Long) As Boolean
-		Dim rs As IxsaLix.Data.Database.RecordSet = Nothing
+		Dim rs As Common.Data.Database.RecordSet = Nothing
 		Dim hasNewRel As Boolean = False
 		If srchId <> 0 Then
 			rs = db.GetRecordSet("select idx, srchIdx from " & oraPfx & _
@@ -200,9 +200,9 @@ Public Class SearchManager
 	''' Adds one row for srchId and one for each search it refers to, recursively. A srchId of 0
 	''' adds nothing.
 	''' </summary>
-	Private Sub AddSearch(ByRef xm As IxsaLix.Data.XML.Manager, _
+	Private Sub AddSearch(ByRef xm As Common.Data.XML.Manager, _
 							ByVal srchId As Long)
-		Dim rs As IxsaLix.Data.Database.RecordSet = Nothing
+		Dim rs As Common.Data.Database.RecordSet = Nothing
 		If srchId <> 0 Then
 			xm.AddNew()
 			Dim result As String = ""
@@ -249,7 +249,7 @@ Public Class SearchManager
 	''' Every request starts with this one-row info table. It must be added first, because fields
 	''' and rows go to the table added last.
 	''' </summary>
-	Private Sub AddInfo(ByRef xm As IxsaLix.Data.XML.Manager, _
+	Private Sub AddInfo(ByRef xm As Common.Data.XML.Manager, _
 						  ByVal usrId As Long, _
 						  ByVal srchNme As String, _
 						  ByVal srchIdx As Long, _

@@ -4,7 +4,7 @@
 ''' </summary>
 Public Class SearchManager5
   Private svr As New SvrComm
-  Private db As New IxsaLix.Data.Database.Connector
+  Private db As New Common.Data.Database.Connector
 
   ''' <summary>
   ''' These numbers go into the action field of each request, so changing a value changes what the
@@ -25,7 +25,7 @@ Public Class SearchManager5
   End Sub
 
   Public Function OpenSearch(ByVal usrId As Long) As String
-    Dim xmlMngr As New IxsaLix.Data.XML.Manager
+    Dim xmlMngr As New Common.Data.XML.Manager
     Dim res As String = ""
     AddInfo(xmlMngr, usrId, "", 0, GlobSearchAction.open)
     res = svr.GetSearch(xmlMngr.Source)
@@ -33,7 +33,7 @@ Public Class SearchManager5
   End Function
 
 	Public Function ModifySearch(ByVal usrId As Long, ByVal srchId As Long, ByVal newName As String) As String
-		Dim xmlMngr As New IxsaLix.Data.XML.Manager
+		Dim xmlMngr As New Common.Data.XML.Manager
 		Dim res As String = ""
 		MsgBox("Modify Search, search id: " & srchId)
 		AddInfo(xmlMngr, usrId, newName, srchId, GlobSearchAction.modify)
@@ -57,7 +57,7 @@ Public Class SearchManager5
 	Public Sub RenameSearch(ByVal usrId As Long, _
 							 ByVal srchId As Long, _
 							 ByVal newName As String)
-		Dim xmlMngr As New IxsaLix.Data.XML.Manager
+		Dim xmlMngr As New Common.Data.XML.Manager
 		AddInfo(xmlMngr, usrId, newName, srchId, GlobSearchAction.rename)
 		svr.RenameSearch(xmlMngr.Source)
 	End Sub
@@ -65,13 +65,13 @@ Public Class SearchManager5
 	Public Function DeleteSearch(ByVal usrId As Long, _
 								  ByVal srchId As Long, _
 								  ByRef resStr As String) As Boolean
-		Dim xmlMngr As New IxsaLix.Data.XML.Manager
+		Dim xmlMngr As New Common.Data.XML.Manager
 		AddInfo(xmlMngr, usrId, "", srchId, GlobSearchAction.delete)
 		Return svr.DeleteSearch(xmlMngr.Source, resStr)
 	End Function
 
 	Public Sub SetUsrPms(ByVal pmsXmlStr As String)
-        Dim xml As New IxsaLix.Data.XML.Manager
+        Dim xml As New Common.Data.XML.Manager
 		Dim res As String = ""
 		xml.Source = pmsXmlStr
         ' If the given XML has no info table, it is sent on without an action value being set.
@@ -85,7 +85,7 @@ Public Class SearchManager5
     End Sub
 
 	Public Function GetUserPms(ByVal srchId As Long, ByVal usrId As Long) As String
-		Dim xmlMngr As New IxsaLix.Data.XML.Manager
+		Dim xmlMngr As New Common.Data.XML.Manager
 		AddInfo(xmlMngr, usrId, "", srchId, GlobSearchAction.getusrpms)
 		Return svr.GetUsrPms(xmlMngr.Source)
 	End Function
@@ -93,7 +93,7 @@ Public Class SearchManager5
 	Public Function SaveSearch(ByVal srchId As Long, _
 								 ByVal newName As String, _
 								 ByVal usrId As Long) As String
-		Dim xmlMngr As New IxsaLix.Data.XML.Manager
+		Dim xmlMngr As New Common.Data.XML.Manager
 		Dim res As String = ""
 		AddInfo(xmlMngr, usrId, newName, srchId, GlobSearchAction.save)
 		xmlMngr.AddTable("SearchList")
@@ -117,9 +117,9 @@ Public Class SearchManager5
 	''' had a relation with srchIdx above 0, and the nested results are ignored. With srchId 0
 	''' nothing is read and the default False comes back.
 	''' </summary>
-	Private Function AddSrchRel(ByRef xm As IxsaLix.Data.XML.Manager, _
+	Private Function AddSrchRel(ByRef xm As Common.Data.XML.Manager, _
 								  ByVal srchId As Long) As Boolean
-		Dim rs As IxsaLix.Data.Database.RecordSet = Nothing
+		Dim rs As Common.Data.Database.RecordSet = Nothing
 		Dim hasNewRel As Boolean = False
 		If srchId <> 0 Then
             rs = db.GetRecordSet("select idx, srchIdx from srchFld14 where idx = " & srchId)
@@ -141,9 +141,9 @@ Public Class SearchManager5
 	''' Adds one row for srchId and one for each search it refers to, recursively. A srchId of 0
 	''' adds nothing.
 	''' </summary>
-	Private Sub AddSearch(ByRef xm As IxsaLix.Data.XML.Manager, _
+	Private Sub AddSearch(ByRef xm As Common.Data.XML.Manager, _
 							ByVal srchId As Long)
-		Dim rs As IxsaLix.Data.Database.RecordSet = Nothing
+		Dim rs As Common.Data.Database.RecordSet = Nothing
 		If srchId <> 0 Then
 			xm.AddNew()
 			Dim result As String = ""
@@ -188,7 +188,7 @@ Public Class SearchManager5
     ''' Every request starts with this one-row info table. Fields and rows go to the table added
     ''' last, so it must be added before any other table.
     ''' </summary>
-    Private Sub AddInfo(ByRef xm As IxsaLix.Data.XML.Manager, _
+    Private Sub AddInfo(ByRef xm As Common.Data.XML.Manager, _
 						  ByVal usrId As Long, _
 						  ByVal srchNme As String, _
 						  ByVal srchIdx As Long, _

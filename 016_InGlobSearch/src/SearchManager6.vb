@@ -1,7 +1,7 @@
-Imports IxsaLix.Data.Database
-Imports IxsaLix.Data.XML
+Imports Common.Data.Database
+Imports Common.Data.XML
 Imports IxsaLix.Types.Search
-Imports IxsaLix.Diagnostics
+Imports Common.Diagnostics
 
 ''' <summary>
 ''' Clase que se encarga de las actividades de almacenamiento y recuperación de 
@@ -26,6 +26,8 @@ Public Class SearchManager6
     ''' <remarks>Esta clase es provisional y darà paso a la nueva versión que dará soporte
     ''' a la aplicación InGlobSearch Web</remarks>
     Public Sub New(ByVal cSrchPath As String)
+        ' Itf's XML conversions pass an empty path: they need no database.
+        If cSrchPath = "" Then Return
         db.Connect(cSrchPath)
         If db.DatabaseType = SipConnection.ConnectionType.Oracle Then
             oraPfx = "srch_"
@@ -296,7 +298,7 @@ Public Class SearchManager6
             While fldEnum.MoveNext
                 fldRel = fldEnum.Current
                 If fldRel.parId = sObj.id Then
-                    fldRel.subSrchValType = SubSearchValueType.subSearchId
+                    fldRel.subSrchValType = SubSearchValueType.SearchObj
                     fldRel.subSearchObj = MakeSearchTree(fldRel.subSearchObj.Clone)
                     sObjRet.fields.Add(fldRel.pos, fldRel)
                 End If
@@ -341,8 +343,8 @@ Public Class SearchManager6
                     sObj.ownerName = xmlMngr.ValStr("ownerName")
                     sObj.lModUsrName = xmlMngr.ValStr("lModUserName")
                     sObj.citOptions = xmlMngr.ValStr("citoptions")
-                    sObj.type = Location.Server
-                    sObj.version = Format.noDiff
+                    sObj.type = Location.Database
+                    sObj.version = Format.current
                     sObj.searchInPublicSegments = xmlMngr.ValBool("searchInNetwork")
                     ' The condition may arrive as plain text or as nested XML, so the text value
                     ' is tried first and the XML content only when it is empty.

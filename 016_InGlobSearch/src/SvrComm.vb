@@ -1,4 +1,4 @@
-Imports IxsaLix.Diagnostics
+Imports Common.Diagnostics
 
 ''' <summary>
 ''' Sends request XML to the SIP server; every method reports an exception and turns it into a

@@ -1,7 +1,7 @@
 Imports VelneZa
-Imports Common.Types
+Imports IxsaLix.Types
 
-Public Class SelectUserAsGroupDialog
+Public Class SelectUserAssGroupDialog
 #Region "Variables"
 
     Public Delegate Sub AfterGroupsLoadedDelegate()
@@ -27,6 +27,13 @@ Public Class SelectUserAsGroupDialog
             _IsSipStd = value
         End Set
     End Property
+
+    ''' <summary>
+    ''' Opened from the search form: OK then adds the checked groups to the search and says so.
+    ''' </summary>
+    Public Sub IsFromSearch(ByVal fromSearch As Boolean)
+        cmdOK.Text = If(fromSearch, LngSelect.My.Resources.strings.addToSearch, LngSelect.My.Resources.strings.ok)
+    End Sub
 
 #End Region
 
@@ -67,11 +74,11 @@ Public Class SelectUserAsGroupDialog
 
 #Region "Translte"
     Public Sub Translate()
-        Me.Text = My.Resources.strings.selectGroupsFromManualApplicantGrouping
-        Me.lblInfo.Text = My.Resources.strings.pleaseSelectOneOrMoreApplicantGroups
+        Me.Text = LngSelect.My.Resources.strings.selectGroupsFromManualApplicantGrouping
+        Me.lblInfo.Text = LngSelect.My.Resources.strings.pleaseSelectOneOrMoreApplicantGroups
 
-        lblSearchGrp.Text = My.Resources.strings.search
-        Me.cmdCancel.Text = My.Resources.strings.cancel
+        lblSearchGrp.Text = LngSelect.My.Resources.strings.search
+        Me.cmdCancel.Text = LngSelect.My.Resources.strings.cancel
 
 
     End Sub
@@ -122,7 +129,7 @@ Public Class SelectUserAsGroupDialog
         End If
 
 
-        lblGroupedApplicants.Text = My.Resources.strings.groupedApplicants
+        lblGroupedApplicants.Text = LngSelect.My.Resources.strings.groupedApplicants
         panelAssGroups.Controls.Add(m_groupTree)
         m_groupTree.Sort()
     End Sub

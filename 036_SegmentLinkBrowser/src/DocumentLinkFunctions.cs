@@ -1,5 +1,5 @@
 using System;
-using IxsaLix.Diagnostics;
+using Common.Diagnostics;
 using VelneZa;
 using System.Windows.Forms;
 using System.Drawing;

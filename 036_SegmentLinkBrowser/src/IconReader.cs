@@ -57,4 +57,33 @@ namespace SegmentLinkBrowser
         [DllImport("User32.dll")]
         public static extern int DestroyIcon(IntPtr hIcon);
     }
+
+    /// <summary>
+    /// The Shell32.dll declarations IconReader needs (Windows only; elsewhere the call throws and
+    /// the callers fall back to their own images).
+    /// </summary>
+    public class Shell32
+    {
+        public const uint SHGFI_ICON = 0x100;
+        public const uint SHGFI_LARGEICON = 0x0;
+        public const uint SHGFI_SMALLICON = 0x1;
+        public const uint SHGFI_USEFILEATTRIBUTES = 0x10;
+        public const uint SHGFI_LINKOVERLAY = 0x8000;
+        public const uint FILE_ATTRIBUTE_NORMAL = 0x80;
+
+        [StructLayout(LayoutKind.Sequential, CharSet = CharSet.Auto)]
+        public struct SHFILEINFO
+        {
+            public IntPtr hIcon;
+            public int iIcon;
+            public uint dwAttributes;
+            [MarshalAs(UnmanagedType.ByValTStr, SizeConst = 260)]
+            public string szDisplayName;
+            [MarshalAs(UnmanagedType.ByValTStr, SizeConst = 80)]
+            public string szTypeName;
+        }
+
+        [DllImport("Shell32.dll", CharSet = CharSet.Auto)]
+        public static extern IntPtr SHGetFileInfo(string pszPath, uint dwFileAttributes, ref SHFILEINFO psfi, uint cbFileInfo, uint uFlags);
+    }
 }

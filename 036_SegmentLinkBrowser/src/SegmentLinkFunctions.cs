@@ -1,7 +1,7 @@
 using System;
 using VelneZa;
-using IxsaLix.Diagnostics;
-using IxsaLix.Dialogs;
+using Common.Diagnostics;
+using Common.Dialogs;
 using WPFCommon;
 using System.Drawing;
 

@@ -1,4 +1,4 @@
-Imports Common.Types
+Imports IxsaLix.Types
 Imports WPFCommon
 Imports System.ComponentModel
 

@@ -1,11 +1,11 @@
-Imports Common.Types
+Imports IxsaLix.Types
 
 Public Class ResultSetViewModel 
 	Inherits WPFCommon.BaseViewModel
 
-    Dim m_resultset As Common.Types.TypeResult
+    Dim m_resultset As IxsaLix.Types.TypeResult
 
-    Public Sub New(r As Common.Types.TypeResult)
+    Public Sub New(r As IxsaLix.Types.TypeResult)
         m_resultset = r
     End Sub
 

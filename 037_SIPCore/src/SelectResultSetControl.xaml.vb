@@ -1,4 +1,4 @@
-Imports Common.Types
+Imports IxsaLix.Types
 
 Public Partial Class SelectResultSetControl
     Inherits System.Windows.Controls.UserControl

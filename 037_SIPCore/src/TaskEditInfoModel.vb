@@ -113,3 +113,16 @@ Public Class TaskEditInfoModel
         End Get
     End Property
 End Class
+
+''' <summary>
+''' Kind of a row in the task info window; headers sort before their items (005 writes Header and
+''' CmtHeader for the two headers).
+''' </summary>
+Public Enum TaskEditInfoModelType
+    TaskHeader
+    TaskStat
+    DocCmtHeader
+    DocCmt
+    Header = TaskHeader
+    CmtHeader = DocCmtHeader
+End Enum

@@ -8,7 +8,7 @@ Imports Common.Data.XML
 Public Class SegmentLink
 
     Private m_LinkId As Long
-    Private m_Icon As ImageSource
+    Private m_Icon As Object ' an ImageSource; typed Object so the class also loads without WPF (Mono)
     Private m_Title As String
     Private m_docPath As String
     Private m_Description As String

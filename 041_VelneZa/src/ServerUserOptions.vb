@@ -69,7 +69,7 @@ Public Class ServerUserOptions
             Return Me("DownloadNetworkDistributedData")
         End Get
         Set(ByVal value As Boolean)
-            MyBase.DownloadNetworkDistributedData = value
+            Me("DownloadNetworkDistributedData") = value
         End Set
     End Property
 

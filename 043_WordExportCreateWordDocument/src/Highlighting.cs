@@ -1,4 +1,5 @@
-using BELTETO.TextFormatting;
+using SIP.TextFormatting;
+using SIP.TextHighlighting;
 using BELTETO.TextHighlighting;
 using System;
 using System.Collections.Generic;
@@ -49,9 +50,9 @@ namespace WordExport.CreateWordDocument
                 if (Options.Word.TemplatePath == "")
                     p.Append(new Run(
                     runProps(),
-                    new Text(txt.Substring(0, sections[0].Start))
+                    new Text(txt.Substring(0, (int)sections[0].Start))
                     { Space = SpaceProcessingModeValues.Preserve }));
-                else p.Append(new Run(new Text(txt.Substring(0, sections[0].Start))
+                else p.Append(new Run(new Text(txt.Substring(0, (int)sections[0].Start))
                 { Space = SpaceProcessingModeValues.Preserve }));
 
                 foreach (FormatSection section in OrderSections(sections))
@@ -62,7 +63,7 @@ namespace WordExport.CreateWordDocument
                         {
                             p.Append(new Run(
                                 PropsConverter(section),
-                                new Text(txt.Substring(section.Start, section.Lenght))));
+                                new Text(txt.Substring((int)section.Start, section.Lenght))));
                         }
 
                         // Gap text runs from this section's end to the next section's start, e.g.
@@ -74,9 +75,9 @@ namespace WordExport.CreateWordDocument
                                 if (Options.Word.TemplatePath == "")
                                     p.Append(new Run(
                                     runProps(),
-                                    new Text(txt.Substring(section.End, sections[i].Start - section.End))
+                                    new Text(txt.Substring((int)section.End, (int)(sections[i].Start - section.End)))
                                     { Space = SpaceProcessingModeValues.Preserve }));
-                                else p.Append(new Run(new Text(txt.Substring(section.End, sections[i].Start - section.End))
+                                else p.Append(new Run(new Text(txt.Substring((int)section.End, (int)(sections[i].Start - section.End)))
                                 { Space = SpaceProcessingModeValues.Preserve }));
                             }
                             i++;
@@ -86,10 +87,10 @@ namespace WordExport.CreateWordDocument
                             if (Options.Word.TemplatePath == "")
                                 p.Append(new Run(
                                 runProps(),
-                                new Text(txt.Substring(section.End, txt.Length - section.End))
+                                new Text(txt.Substring((int)section.End, (int)(txt.Length - section.End)))
                                 { Space = SpaceProcessingModeValues.Preserve }));
                             else p.Append(new Run(
-                                new Text(txt.Substring(section.End, txt.Length - section.End))
+                                new Text(txt.Substring((int)section.End, (int)(txt.Length - section.End)))
                                 { Space = SpaceProcessingModeValues.Preserve }));
                         }
                     }

@@ -2,7 +2,7 @@ using System;
 using System.IO;
 using System.Diagnostics;
 
-using Common.SingletonObserver;
+using DocumentFormat.OpenXml;
 
 using DocumentFormat.OpenXml.Packaging;
 using DocumentFormat.OpenXml.Wordprocessing;

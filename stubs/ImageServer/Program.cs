@@ -5,7 +5,8 @@
 // operations GetFirstPages, GetAllPages, GetFigures and GetBookMarkInfo from its data file
 // (data.xml beside it, or --data FILE), on any path (the client's address is
 // [ImageServer] URL:Port/ServiceName of config.ini). The page images are blank placeholders made
-// here (BlankPage.cs): the real page art can't be had.
+// here (BlankPage.cs): the real page art can't be had. The older contract IPatDownload of
+// 010_SipImageDownload is answered in PatDownload.cs.
 // Start: dotnet run --project stubs/ImageServer -- --port N   (default 18183; 0 picks a free port)
 using System.Net;
 using System.Net.Sockets;
@@ -36,10 +37,10 @@ static class Server
     static readonly XNamespace Arrays = "http://schemas.microsoft.com/2003/10/Serialization/Arrays";
     static readonly XNamespace Xsi = "http://www.w3.org/2001/XMLSchema-instance";
 
-    static Dictionary<int, Patent> Patents = new();
+    internal static Dictionary<int, Patent> Patents = new();
 
     /// <summary>Every page is the same blank page: A4 at 100 dpi.</summary>
-    static readonly byte[] Page = BlankPage.Tiff(827, 1169, 100);
+    internal static readonly byte[] Page = BlankPage.Tiff(827, 1169, 100);
 
     static void Main(string[] args)
     {
@@ -80,7 +81,9 @@ static class Server
         XElement body;
         try
         {
-            var call = XDocument.Load(context.Request.InputStream).Root!.Element(Soap + "Body")!.Elements().First();
+            var request = XDocument.Load(context.Request.InputStream).Root!;
+            if (request.Name.Namespace == PatDownload.Soap12) { PatDownload.Serve(request, response); return; }
+            var call = request.Element(Soap + "Body")!.Elements().First();
             body = Answer(call);
             response.StatusCode = 200;
             Console.WriteLine($"{call.Name.LocalName}: ok");

@@ -28,6 +28,8 @@ static class PatentProcesses
     static Reply FamilyData(Request r)
     {
         var t = new Tables();
+        // The client parses every table of the reply, asked for or not: each is there, maybe empty.
+        foreach (var name in new[] { "SIPFam", "SIPMem", "docrel", "bib", "prio", "prs", "rsDsgCc", "title" }) t.Table(name);
         var families = new SortedSet<int>();
         var asked = new Dictionary<int, int>(); // docid -> par bits
         foreach (var q in r.Rows("docIdLst"))

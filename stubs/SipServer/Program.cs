@@ -58,6 +58,13 @@ static class Server
         Data = Store.Load(data);
         SessionProcesses.Register();
         PatentProcesses.Register();
+        BusinessProcesses.Register();
+        DocumentProcesses.Register();
+        LinkProcesses.Register();
+        ApplicantProcesses.Register();
+        SavedProcesses.Register();
+        FolderProcesses.Register();
+        CoreProcesses.Register();
 
         var listener = new TcpListener(IPAddress.Loopback, port);
         listener.Start();

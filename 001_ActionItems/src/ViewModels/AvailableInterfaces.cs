@@ -1,5 +1,4 @@
 using BusinessLogic;
-using BusinessLogic.DataLayer;
 using System.Collections.ObjectModel;
 
 namespace ActionItems.ViewModels

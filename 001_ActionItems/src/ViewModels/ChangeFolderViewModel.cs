@@ -1,3 +1,5 @@
+using System.Collections.Generic;
+using System.Linq;
 using WPFCommon;
 using VelneZa;
 using SIP.Core.NetworkTree;
@@ -58,6 +60,25 @@ namespace ActionItems.ViewModels
                     path = f.Name + " \\ " + path;
                 }
                 return path;
+            }
+        }
+
+        List<FolderViewModel> m_availableFolders;
+
+        /// <summary>
+        /// The folders the picker offers, by name: the server's folders, loaded on first use.
+        /// </summary>
+        public List<FolderViewModel> AvailableFolders
+        {
+            get
+            {
+                if (m_availableFolders == null)
+                {
+                    m_availableFolders = (from f in new BusinessLogic.Folder.FolderQuery().Execute()
+                                          orderby f.Name
+                                          select new FolderViewModel(new SegmentModel(f.ID) { Name = f.Name, Description = f.Text })).ToList();
+                }
+                return m_availableFolders;
             }
         }
 

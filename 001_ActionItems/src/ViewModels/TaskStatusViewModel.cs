@@ -39,7 +39,8 @@ namespace ActionItems.ViewModels
             }
         }
 
-        ImageSource m_convertedIcon;
+        // Held as object, so the class also loads where WPF's ImageSource is missing (Mono).
+        object m_convertedIcon;
         public System.Windows.Media.ImageSource Icon
         {
             get
@@ -56,7 +57,7 @@ namespace ActionItems.ViewModels
                     }
                     catch (Exception) { m_convertedIcon = null; }
                 }
-                return m_convertedIcon;
+                return (ImageSource)m_convertedIcon;
             }
         }
 

@@ -1,5 +1,4 @@
 using System;
-using BusinessLogic.Workflow;
 using System.Collections.ObjectModel;
 
 namespace ActionItems.ViewModels

@@ -198,11 +198,11 @@ namespace BusinessLogic.ActionItems
 
                 x.WriteStartElement("AssignToTaskGroupRelationReference");
                 x.WriteStartElement("AssignToTask");
-                // The linked objects are handed to WriteValue as they are, not as their IDs.
-                x.WriteValue(u.AssignToTask);
+                // Each linked object is written as its reference inside its field element.
+                ActionItems.AssignToTask.AssignToTaskConverter.ToReferenceXml(u.AssignToTask, x);
                 x.WriteEndElement();
                 x.WriteStartElement("Group");
-                x.WriteValue(u.Group);
+                Project.ProjectGroup.ProjectGroupConverter.ToReferenceXml(u.Group, x);
                 x.WriteEndElement();
                 x.WriteEndElement();
                 return true;
@@ -221,10 +221,10 @@ namespace BusinessLogic.ActionItems
                 bool retValue = false;
                 x.WriteStartElement("AssignToTaskGroupRelation");
               x.WriteStartElement("AssignToTask");
-              x.WriteValue(u.AssignToTask);
+              ActionItems.AssignToTask.AssignToTaskConverter.ToReferenceXml(u.AssignToTask, x);
               x.WriteEndElement();
               x.WriteStartElement("Group");
-              x.WriteValue(u.Group);
+              Project.ProjectGroup.ProjectGroupConverter.ToReferenceXml(u.Group, x);
               x.WriteEndElement();
               x.WriteEndElement();
                 return retValue;
@@ -251,16 +251,15 @@ namespace BusinessLogic.ActionItems
 
                     isReference = false};
                }
-               // In the reference form the wrapper elements themselves are passed to the
-               // converters, not their first child as in the full form.
+               // The reference form holds the linked references inside the same field elements.
                if (x.Name.Equals("AssignToTaskGroupRelationReference"))
                {
                    return new AssignToTaskGroupRelation()
                 {
 
-                    AssignToTask = ActionItems.AssignToTask.AssignToTaskConverter.FromXml(x["AssignToTask"]), 
+                    AssignToTask = ActionItems.AssignToTask.AssignToTaskConverter.FromXml(x["AssignToTask"].FirstChild), 
 
-                    Group = Project.ProjectGroup.ProjectGroupConverter.FromXml(x["Group"]), 
+                    Group = Project.ProjectGroup.ProjectGroupConverter.FromXml(x["Group"].FirstChild), 
 
                     isReference = true};
                }
@@ -283,9 +282,9 @@ namespace BusinessLogic.ActionItems
                 {
                 // The full form refreshes the linked objects in place and ignores the return
                 // values, so a null linked object is not filled.
-                ActionItems.AssignToTask.AssignToTaskConverter.FromXml(u.AssignToTask, x["AssignToTask"]);
+                ActionItems.AssignToTask.AssignToTaskConverter.FromXml(u.AssignToTask, x["AssignToTask"].FirstChild);
 
-                Project.ProjectGroup.ProjectGroupConverter.FromXml(u.Group, x["Group"]);
+                Project.ProjectGroup.ProjectGroupConverter.FromXml(u.Group, x["Group"].FirstChild);
 
                 u.isReference = false;
                    return u;
@@ -293,10 +292,10 @@ namespace BusinessLogic.ActionItems
                else if (x.Name.Equals("AssignToTaskGroupRelationReference"))
                {
                    // The reference form replaces the linked objects with new instances built from
-                   // the wrapper elements.
-                   u.AssignToTask = ActionItems.AssignToTask.AssignToTaskConverter.FromXml(x["AssignToTask"]);
+                   // the field elements.
+                   u.AssignToTask = ActionItems.AssignToTask.AssignToTaskConverter.FromXml(x["AssignToTask"].FirstChild);
 
-                   u.Group = Project.ProjectGroup.ProjectGroupConverter.FromXml(x["Group"]);
+                   u.Group = Project.ProjectGroup.ProjectGroupConverter.FromXml(x["Group"].FirstChild);
 
                     u.isReference = true;
                    return u;

@@ -5,8 +5,8 @@ using System.IO;
 
 namespace BusinessLogic.ActionItems
 {
-	using Action;
-	using MailTemplate;
+	using static Action;
+	using static MailTemplate;
 	
 	
 	public class SendMail : ActionItem

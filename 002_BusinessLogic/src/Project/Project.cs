@@ -8,7 +8,7 @@ using System.Runtime.CompilerServices;
 
 namespace BusinessLogic.Project
 {
-    using User = BusinessLogic.User.User;
+    using User = BusinessLogic.User;
 
     /// <summary>
     /// Business model for the Project table in the database.

@@ -65,9 +65,8 @@ namespace BusinessLogic.Tasks
         public class ProcessTaskRelationConverter
         {
             /// <summary>
-            /// A null relation writes nothing. Process and Task are passed whole to WriteValue
-            /// instead of being written as elements, so their content depends on how the writer
-            /// handles those types.
+            /// A null relation writes nothing. Process and Task are written as references inside
+            /// their field elements.
             /// </summary>
             public static void ToXml(ProcessTaskRelation u, XmlWriter x)
             {
@@ -76,8 +75,8 @@ namespace BusinessLogic.Tasks
                     return;
                 }
                 x.WriteStartElement("ProcessTaskRelation");
-                x.WriteStartElement("Process"); x.WriteValue(u.Process); x.WriteEndElement();
-                x.WriteStartElement("Task"); x.WriteValue(u.Task); x.WriteEndElement();
+                x.WriteStartElement("Process"); Process.ProcessConverter.ToReferenceXml(u.Process, x); x.WriteEndElement();
+                x.WriteStartElement("Task"); Task.TaskConverter.ToReferenceXml(u.Task, x); x.WriteEndElement();
                 x.WriteEndElement();
             }
 						
@@ -94,13 +93,13 @@ namespace BusinessLogic.Tasks
                 if (x.Name.Equals("ProcessTaskRelation"))
                 {
                     ProcessTaskRelation u = new ProcessTaskRelation();
-                    u.Process = Process.ProcessConverter.FromXml(x["Process"]);
-                    u.Task = Task.TaskConverter.FromXml(x["Task"]);
+                    u.Process = Process.ProcessConverter.FromXml(x["Process"].FirstChild);
+                    u.Task = Task.TaskConverter.FromXml(x["Task"].FirstChild);
                     return u;
                 }
                 else if (x.Name.Equals("ProcessTaskRelationReference"))
                 {
-                    return new ProcessTaskRelation { Process = Process.ProcessConverter.FromXml(x["Process"]), Task = Task.TaskConverter.FromXml(x["Task"]) };
+                    return new ProcessTaskRelation { Process = Process.ProcessConverter.FromXml(x["Process"].FirstChild), Task = Task.TaskConverter.FromXml(x["Task"].FirstChild) };
                 }
                 throw new System.Exception("XML Error");
             }
@@ -113,13 +112,13 @@ namespace BusinessLogic.Tasks
             {
                 if (x.Name.Equals("ProcessTaskRelation"))
                 {
-                    u.Process = Process.ProcessConverter.FromXml(x["Process"]);
-                    u.Task = Task.TaskConverter.FromXml(x["Task"]);
+                    u.Process = Process.ProcessConverter.FromXml(x["Process"].FirstChild);
+                    u.Task = Task.TaskConverter.FromXml(x["Task"].FirstChild);
                 }
                 if (x.Name.Equals("ProcessTaskRelationReference"))
                 {
-                    u.Process = Process.ProcessConverter.FromXml(x["Process"]);
-                    u.Task = Task.TaskConverter.FromXml(x["Task"]);
+                    u.Process = Process.ProcessConverter.FromXml(x["Process"].FirstChild);
+                    u.Task = Task.TaskConverter.FromXml(x["Task"].FirstChild);
                 }
             }
         }

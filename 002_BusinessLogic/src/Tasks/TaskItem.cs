@@ -195,10 +195,10 @@ namespace BusinessLogic.Tasks {
         if (u == null) return true;
         x.WriteStartElement("TaskItemReference");
         x.WriteStartElement("Task");
-        x.WriteValue(u.Task);
+        BusinessLogic.Tasks.Task.TaskConverter.ToReferenceXml(u.Task, x);
         x.WriteEndElement();
         x.WriteStartElement("Document");
-        x.WriteValue(u.Document);
+        BusinessLogic.Document.DocumentConverter.ToReferenceXml(u.Document, x);
         x.WriteEndElement();
         x.WriteEndElement();
         return true;
@@ -214,10 +214,10 @@ namespace BusinessLogic.Tasks {
         bool hasAttributes = false;
         x.WriteStartElement("TaskItem");
         x.WriteStartElement("Task");
-        x.WriteValue(u.Task);
+        BusinessLogic.Tasks.Task.TaskConverter.ToReferenceXml(u.Task, x);
         x.WriteEndElement();
         x.WriteStartElement("Document");
-        x.WriteValue(u.Document);
+        BusinessLogic.Document.DocumentConverter.ToReferenceXml(u.Document, x);
         x.WriteEndElement();
 
 
@@ -265,8 +265,7 @@ namespace BusinessLogic.Tasks {
       }
 
       /// <summary>
-      /// Full elements hold the Task and Document inside a child node, while reference elements
-      /// pass the Task and Document nodes themselves. Every field element must be present: a
+      /// Full and reference elements both hold the Task and Document inside a child node. Every field element must be present: a
       /// missing one throws a NullReferenceException and a bad number a FormatException.
       /// </summary>
       public static TaskItem FromXml(XmlNode x) {
@@ -293,8 +292,8 @@ namespace BusinessLogic.Tasks {
             isReference = false };
         if (x.Name.Equals("TaskItemReference"))
                     return new TaskItem() {
-            Task = BusinessLogic.Tasks.Task.TaskConverter.FromXml((XmlNode)x["Task"]),
-            Document = BusinessLogic.Document.DocumentConverter.FromXml((XmlNode)x["Document"]),isReference = true };
+            Task = BusinessLogic.Tasks.Task.TaskConverter.FromXml((XmlNode)x["Task"].FirstChild),
+            Document = BusinessLogic.Document.DocumentConverter.FromXml((XmlNode)x["Document"].FirstChild),isReference = true };
         throw new Exception("XML Error");
       }
 
@@ -306,8 +305,8 @@ namespace BusinessLogic.Tasks {
         if (x == null) return null;
         if (u == null) return FromXml(x);
         if (x.Name.Equals("TaskItem")) {
-          BusinessLogic.Tasks.Task.TaskConverter.FromXml(u.Task, (XmlNode)x["Task"]);
-          BusinessLogic.Document.DocumentConverter.FromXml(u.Document, (XmlNode)x["Document"]);
+          BusinessLogic.Tasks.Task.TaskConverter.FromXml(u.Task, (XmlNode)x["Task"].FirstChild);
+          BusinessLogic.Document.DocumentConverter.FromXml(u.Document, (XmlNode)x["Document"].FirstChild);
           u.m_StatusComment = x["StatusComment"].InnerText;
           u.m_StatusComment_changed = false;
           u.m_Priority = Int32.Parse(x["Priority"].InnerText);
@@ -324,8 +323,8 @@ namespace BusinessLogic.Tasks {
           return u;
         }
         if (x.Name.Equals("TaskItemReference")) {
-          u.Task = BusinessLogic.Tasks.Task.TaskConverter.FromXml((XmlNode)x["Task"]);
-          u.Document = BusinessLogic.Document.DocumentConverter.FromXml((XmlNode)x["Document"]);
+          u.Task = BusinessLogic.Tasks.Task.TaskConverter.FromXml((XmlNode)x["Task"].FirstChild);
+          u.Document = BusinessLogic.Document.DocumentConverter.FromXml((XmlNode)x["Document"].FirstChild);
           u.isReference = true;
           return u;
         } 

@@ -99,10 +99,10 @@ namespace BusinessLogic.Tasks {
         if (u == null) return true;
         x.WriteStartElement("TaskStatusRelReference");
         x.WriteStartElement("Task");
-        x.WriteValue(u.Task);
+        BusinessLogic.Tasks.Task.TaskConverter.ToReferenceXml(u.Task, x);
         x.WriteEndElement();
         x.WriteStartElement("TaskStatus");
-        x.WriteValue(u.TaskStatus);
+        BusinessLogic.Tasks.TaskStatus.TaskStatusConverter.ToReferenceXml(u.TaskStatus, x);
         x.WriteEndElement();
         x.WriteEndElement();
         return true;
@@ -117,10 +117,10 @@ namespace BusinessLogic.Tasks {
         bool hasAttributes = false;
         x.WriteStartElement("TaskStatusRel");
         x.WriteStartElement("Task");
-        x.WriteValue(u.Task);
+        BusinessLogic.Tasks.Task.TaskConverter.ToReferenceXml(u.Task, x);
         x.WriteEndElement();
         x.WriteStartElement("TaskStatus");
-        x.WriteValue(u.TaskStatus);
+        BusinessLogic.Tasks.TaskStatus.TaskStatusConverter.ToReferenceXml(u.TaskStatus, x);
         x.WriteEndElement();
 
         x.WriteEndElement();
@@ -128,8 +128,7 @@ namespace BusinessLogic.Tasks {
       }
 
       /// <summary>
-      /// Full elements hold the Task and TaskStatus inside a child node, while reference elements
-      /// pass those nodes themselves.
+      /// Full and reference elements both hold the Task and TaskStatus inside a child node.
       /// </summary>
       public static TaskStatusRel FromXml(XmlNode x) {
         if (x == null) return null;
@@ -141,8 +140,8 @@ namespace BusinessLogic.Tasks {
             isReference = false };
         if (x.Name.Equals("TaskStatusRelReference"))
                     return new TaskStatusRel() {
-            Task = BusinessLogic.Tasks.Task.TaskConverter.FromXml((XmlNode)x["Task"]),
-            TaskStatus = BusinessLogic.Tasks.TaskStatus.TaskStatusConverter.FromXml((XmlNode)x["TaskStatus"]),isReference = true };
+            Task = BusinessLogic.Tasks.Task.TaskConverter.FromXml((XmlNode)x["Task"].FirstChild),
+            TaskStatus = BusinessLogic.Tasks.TaskStatus.TaskStatusConverter.FromXml((XmlNode)x["TaskStatus"].FirstChild),isReference = true };
         throw new Exception("XML Error");
       }
 
@@ -154,14 +153,14 @@ namespace BusinessLogic.Tasks {
         if (x == null) return null;
         if (u == null) return FromXml(x);
         if (x.Name.Equals("TaskStatusRel")) {
-          BusinessLogic.Tasks.Task.TaskConverter.FromXml(u.Task, (XmlNode)x["Task"]);
-          BusinessLogic.Tasks.TaskStatus.TaskStatusConverter.FromXml(u.TaskStatus, (XmlNode)x["TaskStatus"]);
+          BusinessLogic.Tasks.Task.TaskConverter.FromXml(u.Task, (XmlNode)x["Task"].FirstChild);
+          BusinessLogic.Tasks.TaskStatus.TaskStatusConverter.FromXml(u.TaskStatus, (XmlNode)x["TaskStatus"].FirstChild);
           u.isReference = false;
           return u;
         }
         if (x.Name.Equals("TaskStatusRelReference")) {
-          u.Task = BusinessLogic.Tasks.Task.TaskConverter.FromXml((XmlNode)x["Task"]);
-          u.TaskStatus = BusinessLogic.Tasks.TaskStatus.TaskStatusConverter.FromXml((XmlNode)x["TaskStatus"]);
+          u.Task = BusinessLogic.Tasks.Task.TaskConverter.FromXml((XmlNode)x["Task"].FirstChild);
+          u.TaskStatus = BusinessLogic.Tasks.TaskStatus.TaskStatusConverter.FromXml((XmlNode)x["TaskStatus"].FirstChild);
           u.isReference = true;
           return u;
         } 

@@ -176,11 +176,16 @@ Public Class SipFlatTextBox
             Return TextBox.SelectedRtf
         End Get
         Set(ByVal value As String)
-            ' An empty value removes the selection; Mono's RichTextBox throws on an empty RTF.
+            ' An empty value, or an RTF that holds no text, removes the selection; Mono's
+            ' RichTextBox throws on both.
             If String.IsNullOrEmpty(value) Then
                 TextBox.SelectedText = ""
             Else
-                TextBox.SelectedRtf = value
+                Try
+                    TextBox.SelectedRtf = value
+                Catch ex As NullReferenceException
+                    TextBox.SelectedText = ""
+                End Try
             End If
         End Set
     End Property

@@ -351,6 +351,7 @@ Namespace Data
 
             End Property
             Private Function GetFieldValue(ByVal inFieldName As String, ByVal returnXml As Boolean) As String
+                If meActRow Is Nothing AndAlso meRowNo = -1 AndAlso meActTab IsNot Nothing Then MoveFirst() ' after SetTable the first row is current
 
                 ' A field is read as a child element if either the document or the active table
                 ' carries a version marker. Otherwise it is read as an attribute of the row.

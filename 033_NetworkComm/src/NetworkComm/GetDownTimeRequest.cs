@@ -20,7 +20,7 @@ namespace NetworkComm
 		private GetDownTimeRequest()
 		{ }
 
-		public static GetDownTimeResponse Send(ref string errMsg)
+		public static GetDownTimeResponse Send(out string errMsg)
 		{
 			errMsg = "";
 			string response = "";

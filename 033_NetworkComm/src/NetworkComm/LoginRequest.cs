@@ -1,5 +1,5 @@
 using System;
-using Common.Data.XML;
+using Manager = Common.Data.XML.Manager;
 
 namespace NetworkComm
 {

@@ -3,13 +3,11 @@ using WPFCommon;
 using VelneZa;
 using LngSelect;
 using System.Diagnostics;
-using IxsaLix.Diagnostics;
+using Common.Diagnostics;
 using Microsoft.VisualBasic;
 using System.Windows.Forms.Integration;
 using System.Windows.Controls;
 using System.Windows.Forms;
-using Ressources;
-using IxsaLix.Diagnostics.EventLogging;
 using System.Collections.ObjectModel;
 using SegmentLinkBrowser;
 
@@ -21,7 +19,7 @@ namespace SegmentLinkBrowser.ViewModeling
         private ServerUserOptions _options;
 
         public ObservableCollection<SegmentLinkBrowser.ViewModeling.DocumentLink.DocumentLinkRow> DocumentLinkList { get; set; }
-        public VelneZa.SegmentLink SelectedDocLink { get; set; }
+        public SegmentLinkBrowser.ViewModeling.DocumentLink.DocumentLinkRow SelectedDocLink { get; set; }
 
         public string AddIsEnabled
         {
@@ -83,6 +81,14 @@ namespace SegmentLinkBrowser.ViewModeling
             // Sets the user on the shared DocumentLinkEditor instance, so this affects every later
             // call that goes through Default.
             p.UserId = usrid;
+            DocumentLinkList = new ObservableCollection<SegmentLinkBrowser.ViewModeling.DocumentLink.DocumentLinkRow>();
+            CmdAdd = new RelayCommand(Add);
+            CmdEdit = new RelayCommand(Edit);
+            CmdDelete = new RelayCommand(Delete);
+            CmdOpenDocument = new RelayCommand(OpenLink);
+            CmdOpenDocumentStandard = CmdOpenDocument;
+            CmdHelp = new RelayCommand(() => mitHelp_Click(this, EventArgs.Empty));
+            CmdClose = new RelayCommand(() => Cancel(null));
             _options = opt;
             string LsNames = _options.get_ValStr("dlb_ColumnsOrder");
             if (String.IsNullOrEmpty(LsNames)) return;
@@ -124,9 +130,51 @@ namespace SegmentLinkBrowser.ViewModeling
             CloseAction.Invoke();
         }
 
+        /// <summary>
+        /// Add and Edit open the link dialog for the shown document; the list is read again when
+        /// it closes.
+        /// </summary>
+        private void Add()
+        {
+            var vm = new SegmentLinkBrowser.ViewModeling.DocumentLink.AddDocumentLinkViewModel(DocumentLinkEditor.Default.UserId, _docid);
+            ShowMenu(new SegmentLinkBrowser.Windows.DocumentMenu(vm), a => vm.CloseAction = a);
+        }
+
+        private void Edit()
+        {
+            if (SelectedDocLink == null) return;
+            var vm = new SegmentLinkBrowser.ViewModeling.DocumentLink.EditDocumentLinkViewModel(DocumentLinkEditor.Default.UserId,
+                _docid, SelectedDocLink.linkid, SelectedDocLink.Title, SelectedDocLink.Link, SelectedDocLink.Info);
+            ShowMenu(new SegmentLinkBrowser.Windows.DocumentMenu(vm), a => vm.CloseAction = a);
+        }
+
+        private void ShowMenu(System.Windows.Window menu, Action<Action> setClose)
+        {
+            ElementHost.EnableModelessKeyboardInterop(menu);
+            setClose(menu.Close);
+            menu.ShowDialog();
+            RefreshLinkList();
+        }
+
+        private void Delete()
+        {
+            if (SelectedDocLink == null) return;
+            DocumentLinkFunctions.DeleteLink(SelectedDocLink.linkid);
+            RefreshLinkList();
+        }
+
+        /// <summary>
+        /// Patent links open in the patent viewer, all others with the program the system names.
+        /// </summary>
+        private void OpenLink()
+        {
+            if (SelectedDocLink == null) return;
+            string link = SelectedDocLink.Link;
+            NavigateURL(link.StartsWith("patent://") ? new PatentLink().GetPatentUrl(link) : link);
+        }
+
         private void FillLinkList(VelneZa.DocumentLink[] links)
         {
-            // Throws when DocumentLinkList is null; it is never created in this class.
             DocumentLinkList.Clear();
 
             // Throws when links is null, which GetAllLinksForDocument returns after a server
@@ -155,6 +203,7 @@ namespace SegmentLinkBrowser.ViewModeling
                     ChangedAt = link.LastModDate,
                     Info = link.Info,
                     docid = link.DocId,
+                    Link = link.Link,
                     linkid = link.LinkId
                 });
             }

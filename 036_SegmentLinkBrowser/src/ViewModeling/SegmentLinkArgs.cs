@@ -11,4 +11,9 @@ namespace SegmentLinkBrowser.ViewModeling
     {
         public SegmentLink segmentLink { get; set; }
     }
+
+    /// <summary>
+    /// Raised by the add/edit dialog with the link the server returned.
+    /// </summary>
+    public delegate void SegmentLinkEventHandler(object sender, SegmentLinkArgs e);
 }

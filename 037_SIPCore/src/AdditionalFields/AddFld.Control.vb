@@ -24,7 +24,7 @@ Public Class AddFldTabCol
 	Name = inName
 	Dock = DockStyle.Left
 	mHeader.Text = inHeader
-	mHeader.TextAlign = Common.Controls.SipSimpleButton.SipButtonTextAlign.MiddleLeft
+	mHeader.TextAlign = Common.Controls.SipSimpleButton.SipButtonTextAlign.left
 	mHeader.Dock = DockStyle.Fill
 
 	mTextPanel.Dock = DockStyle.Bottom
@@ -33,7 +33,7 @@ Public Class AddFldTabCol
 	mSaveButton.Dock = DockStyle.Right
 	' The button is square, as wide as the text box is tall.
 	mSaveButton.Width = mText.Height
-	mSaveButton.ButtonStyle = Common.Controls.SipSimpleButton.SipSimpleButtonStyle.SipButtonStyleFlat
+	mSaveButton.ButtonStyle = Common.Controls.SipSimpleButton.SipSimpleButtonStyle.save
 
 	' The bottom panel is sized to the text box so the header fills the rest.
 	mTextPanel.Height = mText.Height

@@ -164,7 +164,7 @@ Public MustInherit Class BaseFieldViewModel
             ' The suffix is display only. Save writes _name, so the stored name never carries it.
             ' For example, "Speed" is shown as "Speed (" plus the template text plus ")".
             If _mode = BaseFieldViewModel.Mode.Creation AndAlso _model.IsTemplate Then
-                Return _name + " (" + My.Resources.strings.template + ")"
+                Return _name + " (" + LngSelect.My.Resources.strings.template + ")"
             Else
                 Return _name
             End If
@@ -216,7 +216,7 @@ Public MustInherit Class BaseFieldViewModel
 
     Private Sub Rename()
         ' Cancel or empty input keeps the old name. A new name reaches the model only on Save.
-        Dim name = InputBox(My.Resources.strings.pleaseEnterName, My.Resources.strings.create, _name)
+        Dim name = InputBox(LngSelect.My.Resources.strings.pleaseEnterName, LngSelect.My.Resources.strings.create, _name)
         If Not String.IsNullOrEmpty(name) Then
             Me.Name = name
         End If
@@ -235,7 +235,7 @@ Public MustInherit Class BaseFieldViewModel
     ''' listed.
     ''' </summary>
     Private Sub Delete()
-        If Common.Dialogs.SipDialog.Show(My.Resources.strings.doYouReallyWantToDeleteThisEvaluationFormular, "", System.Windows.Forms.MessageBoxButtons.YesNo, System.Windows.Forms.MessageBoxIcon.Question) = System.Windows.Forms.DialogResult.Yes Then
+        If Common.Dialogs.SipDialog.Show(LngSelect.My.Resources.strings.doYouReallyWantToDeleteThisEvaluationFormular, "", System.Windows.Forms.MessageBoxButtons.YesNo, System.Windows.Forms.MessageBoxIcon.Question) = System.Windows.Forms.DialogResult.Yes Then
             If _model.Delete Then
                 _parent.DeleteField(Me)
             End If
@@ -308,14 +308,14 @@ Public Class CheckBoxCategoryValueViewModel
     End Sub
 
     Private Sub Rename()
-        Dim name = InputBox(My.Resources.strings.pleaseEnterName, My.Resources.strings.create, Me.Name)
+        Dim name = InputBox(LngSelect.My.Resources.strings.pleaseEnterName, LngSelect.My.Resources.strings.create, Me.Name)
         If Not String.IsNullOrEmpty(name) Then
             Me.Name = name
         End If
     End Sub
 
     Private Sub Delete()
-        If Common.Dialogs.SipDialog.Show(My.Resources.strings.doYouReallyWantToDeleteThisEvaluationFormular, "", System.Windows.Forms.MessageBoxButtons.YesNo, System.Windows.Forms.MessageBoxIcon.Question) = System.Windows.Forms.DialogResult.Yes Then
+        If Common.Dialogs.SipDialog.Show(LngSelect.My.Resources.strings.doYouReallyWantToDeleteThisEvaluationFormular, "", System.Windows.Forms.MessageBoxButtons.YesNo, System.Windows.Forms.MessageBoxIcon.Question) = System.Windows.Forms.DialogResult.Yes Then
             If _model.Delete Then
                 ' Removed from both the view model list and the model's Values dictionary keyed by
                 ' Id, so a rebuild from the model does not bring it back.
@@ -396,7 +396,7 @@ Public Class CheckBoxFieldViewModel
     Public Overrides Property Points As Long
         Get
             Dim ret As Long = 0
-            For Each val In Values
+            For Each val As CheckBoxCategoryValueViewModel In Values
                 ret += val.Points
             Next
             Return ret
@@ -414,13 +414,13 @@ Public Class CheckBoxFieldViewModel
         Get
             If AllowMultilpleSelection Then
                 Dim ret As Long = 0
-                For Each val In Values
+                For Each val As CheckBoxCategoryValueViewModel In Values
                     ret += val.Points
                 Next
                 Return ret
             Else
                 Dim ret As Long = 0
-                For Each val In Values
+                For Each val As CheckBoxCategoryValueViewModel In Values
                     If val.Points > ret Then ret = val.Points
                 Next
                 Return ret
@@ -430,7 +430,7 @@ Public Class CheckBoxFieldViewModel
 
     Public Overloads Property AddValueCommand As New WPFCommon.RelayCommand(AddressOf AddValue)
     Private Sub AddValue()
-        Dim name = InputBox(My.Resources.strings.pleaseEnterName, My.Resources.strings.create, "")
+        Dim name = InputBox(LngSelect.My.Resources.strings.pleaseEnterName, LngSelect.My.Resources.strings.create, "")
         If Not String.IsNullOrEmpty(name) Then
             Dim value = CType(_model, Models.FieldCheckBox).AddValue(name)
             If value IsNot Nothing Then
@@ -451,7 +451,7 @@ Public Class CheckBoxFieldViewModel
 
     Public Overrides Sub Save()
         MyBase.Save()
-        For Each val In Values
+        For Each val As CheckBoxCategoryValueViewModel In Values
             val.Save()
         Next
     End Sub
@@ -462,7 +462,7 @@ Public Class CheckBoxFieldViewModel
     ''' </summary>
     Public Overrides Sub OpenTemporary()
         _model.OpenTemporary()
-        For Each val In Values
+        For Each val As CheckBoxCategoryValueViewModel In Values
             val.ValueChanged()
         Next
     End Sub
@@ -473,7 +473,7 @@ Public Class CheckBoxFieldViewModel
     ''' </summary>
     Public Overrides Function CanSave() As Boolean
         If Required Then
-            For Each val In Values
+            For Each val As CheckBoxCategoryValueViewModel In Values
                 If val.Value Then Return True
             Next
             Return False

@@ -108,7 +108,7 @@ Public Class CategoryViewModel
     End Sub
 
     Public Sub Delete()
-        If Common.Dialogs.SipDialog.Show(My.Resources.strings.doYouReallyWantToDeleteThisEvaluationFormular, "", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes Then
+        If Common.Dialogs.SipDialog.Show(LngSelect.My.Resources.strings.doYouReallyWantToDeleteThisEvaluationFormular, "", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes Then
             ' The local lists change only after the model delete succeeds, so a refused delete
             ' leaves the category in place.
             If _model.Delete() Then
@@ -142,7 +142,7 @@ Public Class CategoryViewModel
     End Sub
 
     Private Sub Rename()
-        Dim response As String = InputBox(My.Resources.strings.pleaseEnterName, My.Resources.strings.create, Name)
+        Dim response As String = InputBox(LngSelect.My.Resources.strings.pleaseEnterName, LngSelect.My.Resources.strings.create, Name)
         ' An empty or cancelled input keeps the old name.
         If Not String.IsNullOrEmpty(response) Then
             Name = response

@@ -73,11 +73,11 @@ End Property
 Public ReadOnly Property Type As FieldTypes
     Get
         ' If more than one flag is set, CheckBox wins over Slider and Slider over TextBox. With no
-        ' flag set, the type is None.
+        ' flag set, the type is 0 (no field type).
         If IsCheckBox Then Return FieldTypes.CheckBox
         If IsSlider Then Return FieldTypes.Slider
         If IsTextBox Then Return FieldTypes.TextBox
-        Return FieldTypes.None
+        Return CType(0, FieldTypes)
     End Get
 End Property
 

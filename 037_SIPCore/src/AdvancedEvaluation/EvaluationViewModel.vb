@@ -9,12 +9,12 @@ Namespace AdvancedEvaluation
 Public Class EvaluationViewModel
     Inherits WPFCommon.BaseViewModel
 
-    Private _model As Evaluation
+    Private _model As VelneZa.AdvancedEvaluation.Models.Evaluation
     Private _categories As WPFCommon.ThreadsafeObservableCollection(Of CategoryViewModel)
     Private _flags As WPFCommon.ThreadsafeObservableCollection(Of FlagViewModel)
     Private _mode As BaseFieldViewModel.Mode
 
-    Public Sub New(inModel As Evaluation, inMode As BaseFieldViewModel.Mode)
+    Public Sub New(inModel As VelneZa.AdvancedEvaluation.Models.Evaluation, inMode As BaseFieldViewModel.Mode)
         _model = inModel
         _categories = New WPFCommon.ThreadsafeObservableCollection(Of CategoryViewModel)
         _flags = New WPFCommon.ThreadsafeObservableCollection(Of FlagViewModel)
@@ -45,7 +45,7 @@ Public Class EvaluationViewModel
             If u IsNot Nothing Then
                 Return u.Name
             Else
-                Return My.Resources.strings.unknownUser
+                Return LngSelect.My.Resources.strings.unknownUser
             End If
         End Get
     End Property
@@ -62,7 +62,7 @@ Public Class EvaluationViewModel
             If u IsNot Nothing Then
                 Return u.Name
             Else
-                Return My.Resources.strings.unknownUser
+                Return LngSelect.My.Resources.strings.unknownUser
             End If
         End Get
     End Property
@@ -72,7 +72,7 @@ Public Class EvaluationViewModel
             Return _model.LastModifiedTime
         End Get
     End Property
-    Public ReadOnly Property Model As Evaluation
+    Public ReadOnly Property Model As VelneZa.AdvancedEvaluation.Models.Evaluation
         Get
             Return _model
         End Get
@@ -134,7 +134,7 @@ Public Class EvaluationViewModel
     End Sub
 
     Public Sub Delete()
-        If Common.Dialogs.SipDialog.Show(My.Resources.strings.doYouReallyWantToDeleteThisEvaluationFormular, "", System.Windows.Forms.MessageBoxButtons.YesNo, System.Windows.Forms.MessageBoxIcon.Question) = System.Windows.Forms.DialogResult.Yes Then
+        If Common.Dialogs.SipDialog.Show(LngSelect.My.Resources.strings.doYouReallyWantToDeleteThisEvaluationFormular, "", System.Windows.Forms.MessageBoxButtons.YesNo, System.Windows.Forms.MessageBoxIcon.Question) = System.Windows.Forms.DialogResult.Yes Then
             _model.Delete()
         End If
     End Sub
@@ -175,7 +175,7 @@ Public Class EvaluationViewModel
     Public Sub CreateNewCategory()
         ' InputBox returns an empty string on Cancel, so Cancel and blank input both create
         ' nothing.
-        Dim name = InputBox(My.Resources.strings.pleaseEnterName, My.Resources.strings.createCategory)
+        Dim name = InputBox(LngSelect.My.Resources.strings.pleaseEnterName, LngSelect.My.Resources.strings.createCategory)
         If Not String.IsNullOrEmpty(name) Then
             Dim cat = _model.CreateNewCategory(name)
             ' A Nothing result from the model adds no view model.

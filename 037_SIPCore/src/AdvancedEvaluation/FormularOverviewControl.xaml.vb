@@ -81,7 +81,7 @@ Public Class FormularOverviewControl
     End Sub
 
     Private Sub CreateNewEvaluation()
-        Dim evaluationName As String = InputBox(My.Resources.strings.pleaseEnterName, My.Resources.strings.createEvaluation)
+        Dim evaluationName As String = InputBox(LngSelect.My.Resources.strings.pleaseEnterName, LngSelect.My.Resources.strings.createEvaluation)
 
         ' A cancelled InputBox returns an empty string, so cancelling creates nothing.
         If Not String.IsNullOrEmpty(evaluationName) Then

@@ -40,10 +40,10 @@ Namespace AdvancedEvaluation
       Dim shortcutList = New Shortcuts.ShortcutList()
       ' Shortcut keys are read once here; changed user options need a new view model.
       shortcutList.FromXml(VelneZa.ServerUserOptions.UserOptions.ValClob("Shortcuts"))
-      _moveForewardKey = GetInputKey(shortcutList.GetFromType(Shortcuts.ShortcutType.GoToNextEvaluationPosition).KeyData)
-      _moveForewardModifiers = GetInputModifiers(shortcutList.GetFromType(Shortcuts.ShortcutType.GoToNextEvaluationPosition).KeyData)
-      _moveBackwardKey = GetInputKey(shortcutList.GetFromType(Shortcuts.ShortcutType.GoToLastEvaluationPosition).KeyData)
-      _moveBackwardModifiers = GetInputModifiers(shortcutList.GetFromType(Shortcuts.ShortcutType.GoToLastEvaluationPosition).KeyData)
+      _moveForewardKey = GetInputKey(shortcutList.GetFromType(Shortcuts.ShortcutType.NEXT_PATENT).KeyData)
+      _moveForewardModifiers = GetInputModifiers(shortcutList.GetFromType(Shortcuts.ShortcutType.NEXT_PATENT).KeyData)
+      _moveBackwardKey = GetInputKey(shortcutList.GetFromType(Shortcuts.ShortcutType.PREV_PATENT).KeyData)
+      _moveBackwardModifiers = GetInputModifiers(shortcutList.GetFromType(Shortcuts.ShortcutType.PREV_PATENT).KeyData)
     End Sub
 
 #Region "Commands"
@@ -154,7 +154,7 @@ Namespace AdvancedEvaluation
     Private Sub LoadInformation_Async()
       ' Each call starts its own thread, and the result replaces _eval and the history list when
       ' it ends.
-      Dim loadThread = New Threading.Thread(Sub() LoadInformation()) With {.Name = "ShowEvaluationViewModel::LoadInformation_Async"}
+      Dim loadThread = New System.Threading.Thread(Sub() LoadInformation()) With {.Name = "ShowEvaluationViewModel::LoadInformation_Async"}
       loadThread.Start()
     End Sub
 

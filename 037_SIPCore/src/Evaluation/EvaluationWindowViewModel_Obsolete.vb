@@ -76,7 +76,7 @@ Namespace Evaluation
         ''' </summary>
         Public ReadOnly Property TaskVisibility As Visibility
             Get
-                If User.Login.StartMode = User.InavStartType.normal Then
+                If User.Login.StartMode = User.InavStartType.Regular Then
                     Return Visibility.Collapsed
                 End If
                 Return Visibility.Visible
@@ -290,10 +290,10 @@ Namespace Evaluation
             ' its modifiers for input bindings.
             Dim shortcuts As New ShortcutList
             shortcuts.FromXml(ServerUserOptions.UserOptions.ValClob("Shortcuts"))
-            _moveForewardKey = GetInputKey(shortcuts.GetFromType(ShortcutType.MoveForeward).KeyData)
-            _moveForewardModifiers = GetInputModifiers(shortcuts.GetFromType(ShortcutType.MoveForeward).KeyData)
-            _moveBackwardKey = GetInputKey(shortcuts.GetFromType(ShortcutType.MoveBackward).KeyData)
-            _moveBackwardModifiers = GetInputModifiers(shortcuts.GetFromType(ShortcutType.MoveBackward).KeyData)
+            _moveForewardKey = GetInputKey(shortcuts.GetFromType(ShortcutType.NEXT_PATENT).KeyData)
+            _moveForewardModifiers = GetInputModifiers(shortcuts.GetFromType(ShortcutType.NEXT_PATENT).KeyData)
+            _moveBackwardKey = GetInputKey(shortcuts.GetFromType(ShortcutType.PREV_PATENT).KeyData)
+            _moveBackwardModifiers = GetInputModifiers(shortcuts.GetFromType(ShortcutType.PREV_PATENT).KeyData)
 
             _comments = New ThreadsafeObservableCollection(Of ViewModel)
             _status = New ThreadsafeObservableCollection(Of StatusViewModel)
@@ -336,7 +336,7 @@ Namespace Evaluation
                 ' _isEditMode, so it is discarded without asking.
                 If _isEditMode = True AndAlso _somethingChanged = True Then
                     Dim msg As New DialogBox
-                    msg.ShowYesNo(My.Resources.strings.saveChanges & "?")
+                    msg.ShowYesNo(LngSelect.My.Resources.strings.saveChanges & "?")
                     If msg.ClickedButton Is msg.Buttons.Yes Then
                         Save()
                     Else
@@ -350,11 +350,11 @@ Namespace Evaluation
                 SetMode()
 
                 _docId = docId : _memId = memId : _famId = famId
-                WindowTitle = My.Resources.strings.commentHistory & " - " & cc & docNo & kd
+                WindowTitle = LngSelect.My.Resources.strings.commentHistory & " - " & cc & docNo & kd
                 ' Loading runs on a separate thread. DoUpdate takes a lock on this instance, so
                 ' loads started by quick navigation run one after another rather than
                 ' interleaving.
-                Dim t As New Threading.Thread(Sub() DoUpdate())
+                Dim t As New System.Threading.Thread(Sub() DoUpdate())
                 t.Name = "EvaluationWindowViewModel::DoUpdate"
                 t.Start()
             Catch ex As Exception
@@ -364,26 +364,26 @@ Namespace Evaluation
 
         ''' <summary>
         ''' Starts read-only and unlocks only for known cases. Normal mode is always editable. Task
-        ''' mode is editable only for a task of type task whose action flags include t_is_data or
-        ''' t_iseval. Research mode is editable only when the research task lists at least one
+        ''' mode is editable only for a task of type task whose action flags include EvaluateOptional or
+        ''' Evaluate. Research mode is editable only when the research task lists at least one
         ''' status.
         ''' </summary>
         Private Sub SetMode()
             _isReadonly = True
-            If User.Login.StartMode = User.InavStartType.normal Then
+            If User.Login.StartMode = User.InavStartType.Regular Then
                 _isReadonly = False
-            ElseIf User.Login.StartMode = User.InavStartType.task Then
+            ElseIf User.Login.StartMode = User.InavStartType.TaskProject Then
                 If VelneZa.Tasks.TaskManager.ActiveTask.Type = VelneZa.Tasks.BaseTask.TaskType.task Then
                     With DirectCast(VelneZa.Tasks.TaskManager.ActiveTask, VelneZa.Tasks.Task)
-                        ' Bit-mask tests. For example, an action type holding t_iseval plus other
+                        ' Bit-mask tests. For example, an action type holding Evaluate plus other
                         ' flags still passes the second test.
-                        If (.TaskActionType And VelneZa.Tasks.Task.TaskActionTypes.t_is_data) = VelneZa.Tasks.Task.TaskActionTypes.t_is_data OrElse
-                           (.TaskActionType And VelneZa.Tasks.Task.TaskActionTypes.t_iseval) = VelneZa.Tasks.Task.TaskActionTypes.t_iseval Then
+                        If (.TaskActionType And VelneZa.Tasks.TaskActionType.EvaluateOptional) = VelneZa.Tasks.TaskActionType.EvaluateOptional OrElse
+                           (.TaskActionType And VelneZa.Tasks.TaskActionType.Evaluate) = VelneZa.Tasks.TaskActionType.Evaluate Then
                             _isReadonly = False
                         End If
                     End With
                 End If
-            ElseIf User.Login.StartMode = User.InavStartType.research Then
+            ElseIf User.Login.StartMode = User.InavStartType.ResearchTask Then
                 If DirectCast(VelneZa.Tasks.TaskManager.ActiveTask, VelneZa.Tasks.Research.ResearchTask).DocCmtStatus.Any Then
                     _isReadonly = False
                 End If
@@ -430,14 +430,14 @@ Namespace Evaluation
             Dim allowedStatus As New List(Of StatusViewModel)
             ' In task mode with an active task of another type, no branch matches. The status list
             ' stays empty.
-            If User.Login.StartMode = User.InavStartType.task AndAlso
+            If User.Login.StartMode = User.InavStartType.TaskProject AndAlso
                 VelneZa.Tasks.TaskManager.ActiveTask.Type = VelneZa.Tasks.BaseTask.TaskType.task Then
                 For Each s As VelneZa.Evaluation.Status.Model In allStatus.Values
                     If DirectCast(VelneZa.Tasks.TaskManager.ActiveTask, VelneZa.Tasks.Task).DocCmtStatus.ContainsKey(s.Id) Then
                         allowedStatus.Add(New StatusViewModel(s))
                     End If
                 Next
-            ElseIf User.Login.StartMode = User.InavStartType.normal Then
+            ElseIf User.Login.StartMode = User.InavStartType.Regular Then
                 ' In normal mode, only statuses with Pms above 1 are offered. For example, Pms 2
                 ' is listed and Pms 1 is not.
                 For Each s As VelneZa.Evaluation.Status.Model In allStatus.Values
@@ -445,7 +445,7 @@ Namespace Evaluation
                         allowedStatus.Add(New StatusViewModel(s))
                     End If
                 Next
-            ElseIf User.Login.StartMode = User.InavStartType.research Then
+            ElseIf User.Login.StartMode = User.InavStartType.ResearchTask Then
                 For Each s As VelneZa.Evaluation.Status.Model In allStatus.Values
                     If DirectCast(VelneZa.Tasks.TaskManager.ActiveTask, VelneZa.Tasks.Research.ResearchTask).DocCmtStatus.Contains(s.Id) Then
                         allowedStatus.Add(New StatusViewModel(s))
@@ -550,7 +550,7 @@ Namespace Evaluation
                 ' In task mode, the task's DocCmtStatus maps a status id to whether a text is
                 ' required. Statuses offered in this mode come from its keys, so the lookup finds
                 ' them. Both operands of And are always evaluated.
-                If User.Login.StartMode = User.InavStartType.task AndAlso
+                If User.Login.StartMode = User.InavStartType.TaskProject AndAlso
                     VelneZa.Tasks.TaskManager.ActiveTask.Type = VelneZa.Tasks.BaseTask.TaskType.task AndAlso
                     DirectCast(VelneZa.Tasks.TaskManager.ActiveTask, VelneZa.Tasks.Task).DocCmtStatus(SelectedStatus.Id) And String.IsNullOrEmpty(CommentText) Then
                     MsgBox("A comment is required!")
@@ -589,7 +589,7 @@ Namespace Evaluation
             Dim chngAddFldData As AdditionalFieldDataList = Nothing
             ' Start values are moved up only after a successful save. A later Cancel then resets
             ' to the saved values, not to the values loaded first.
-            If AdditionalFields.Save.SaveValues(_docId, _memId, AddFields, chngAddFldData) Then
+            If AdditionalFields.Save.SaveChangedFields(_docId, _memId, AddFields, chngAddFldData) Then
                 For Each afGuiValue As AdditionalFields.ValueViewModel In AddFields
                     afGuiValue.SetStartValue(afGuiValue.FieldValue)
                 Next

@@ -1,4 +1,4 @@
-Imports Common.Types.Search
+Imports IxsaLix.Types.Search
 Imports WPFCommon
 
 Namespace History
@@ -113,19 +113,19 @@ Namespace History
         ''' </summary>
         Public Function GetEntryName() As String
             Dim typeTxt As String
-            If Type = VelneZa.History.Entry.EntryType.PatNoSearch Then
+            If Type = VelneZa.History.Entry.EntryType.PatNumSearch Then
                 typeTxt = "Nummernsuche"
-            ElseIf Type = VelneZa.History.Entry.EntryType.FullSearch Then
+            ElseIf Type = VelneZa.History.Entry.EntryType.Search Then
                 typeTxt = "Suche"
-            ElseIf Type = VelneZa.History.Entry.EntryType.Similarity Then
+            ElseIf Type = VelneZa.History.Entry.EntryType.CleverSearch Then
                 typeTxt = "Clever search"
-            ElseIf Type = VelneZa.History.Entry.EntryType.ReTabCompare Then
+            ElseIf Type = VelneZa.History.Entry.EntryType.ResultCompare Then
                 typeTxt = "Ergebnisvergleich"
-            ElseIf Type = VelneZa.History.Entry.EntryType.ResultList Then
+            ElseIf Type = VelneZa.History.Entry.EntryType.ResultSet Then
                 typeTxt = "Ergebnisliste"
-            ElseIf Type = VelneZa.History.Entry.EntryType.Citation Then
+            ElseIf Type = VelneZa.History.Entry.EntryType.CitationSearch Then
                 typeTxt = "Zitierungssuche"
-            ElseIf Type = VelneZa.History.Entry.EntryType.ResTab Then
+            ElseIf Type = VelneZa.History.Entry.EntryType.MultipleResultCompare Then
                 typeTxt = "Ergebnisvergleich"
             Else
                 typeTxt = "To implement"
@@ -139,19 +139,19 @@ Namespace History
         ''' </summary>
         Public ReadOnly Property DocCnt() As String
             Get
-                Return Common.Text.FormatNum(_model.DocCnt)
+                Return Common.Tools.Text.FormatNum(_model.DocCnt)
             End Get
         End Property
 
         Public ReadOnly Property MemCnt() As String
             Get
-                Return Common.Text.FormatNum(_model.MemCnt)
+                Return Common.Tools.Text.FormatNum(_model.MemCnt)
             End Get
         End Property
 
         Public ReadOnly Property FamCnt() As String
             Get
-                Return Common.Text.FormatNum(_model.FamCnt)
+                Return Common.Tools.Text.FormatNum(_model.FamCnt)
             End Get
         End Property
 

@@ -84,7 +84,7 @@ Public Class HistoryWindowViewModel
             If Not _selectedEntry Is Nothing Then
                 ' Only multiple-compare results overwrite CompareResultText; selecting any other
                 ' entry type or Nothing keeps the previous text.
-                If _selectedEntry.Type = Entry.EntryType.ET_MultipleCompareResult Then
+                If _selectedEntry.Type = Entry.EntryType.MultipleResultCompare Then
                     CompareResultText = _selectedEntry.Text
                 End If
             End If
@@ -241,7 +241,7 @@ Public Class HistoryWindowViewModel
 
         ' Choosing the session that is already active changes nothing and keeps the current list.
         If _session.Id = overviewVM.SelectedSession.Id Then Exit Sub ' Session already active -> no changes
-        Manager.SetActiveSession(DirectCast(overviewVM.SelectedSession, HistorySessionViewModel).Model)
+        Manager.SetActiveSession(DirectCast(overviewVM.SelectedSession, SessionViewModel).Model)
 
         ' Now update
         Init()
@@ -404,8 +404,8 @@ Public Class HistoryWindowViewModel
         If SelectedEntry Is Nothing Then Return False
         If GetSelectedEntries().Count() <> 1 Then Return False
 
-        Return SelectedEntry.Type = VelneZa.History.Entry.EntryType.ET_DocNumberSearch _
-            OrElse SelectedEntry.Type = VelneZa.History.Entry.EntryType.ET_EntrySearch
+        Return SelectedEntry.Type = VelneZa.History.Entry.EntryType.PatNumSearch _
+            OrElse SelectedEntry.Type = VelneZa.History.Entry.EntryType.Search
 
     End Function
 
@@ -432,31 +432,31 @@ Public Class HistoryWindowViewModel
 
 
     Public Function AddResultSet(ByVal rstId As Long, ByVal rstName As String) As ResultSet
-        Return DirectCast(AddEntry(EntryType.ET_ResultSet, rstName), ResultSet)
+        Return DirectCast(AddEntry(EntryType.ResultSet, rstName), ResultSet)
     End Function
 
     Public Function AddCitationSearch(ByVal cond As String) As CitationSearch
-        Return DirectCast(AddEntry(EntryType.ET_CitSearch, cond), CitationSearch)
+        Return DirectCast(AddEntry(EntryType.CitationSearch, cond), CitationSearch)
     End Function
 
     Public Function AddResultCompare(ByVal cond As String) As ResultCompare
-        Return DirectCast(AddEntry(EntryType.ET_CompareResult, cond), ResultCompare)
+        Return DirectCast(AddEntry(EntryType.ResultCompare, cond), ResultCompare)
     End Function
 
     Public Function AddMultipleResultCompare(ByVal cond As String) As MultipleResultCompare
-        Return DirectCast(AddEntry(EntryType.ET_MultipleCompareResult, cond), MultipleResultCompare)
+        Return DirectCast(AddEntry(EntryType.MultipleResultCompare, cond), MultipleResultCompare)
     End Function
 
     Public Function AddCleverSearch(ByVal cond As String) As CleverSearch
-        Return DirectCast(AddEntry(EntryType.ET_ExpertSearch, cond), CleverSearch)
+        Return DirectCast(AddEntry(EntryType.CleverSearch, cond), CleverSearch)
     End Function
 
     Public Function AddPatNumSearch(ByVal cond As String) As PatNoSearch
-        Return DirectCast(AddEntry(EntryType.ET_DocNumberSearch, cond), PatNoSearch)
+        Return DirectCast(AddEntry(EntryType.PatNumSearch, cond), PatNoSearch)
     End Function
 
-    Public Function AddSearch(ByVal cond As String) As Search
-        Return DirectCast(AddEntry(EntryType.ET_EntrySearch, cond), Search)
+    Public Function AddSearch(ByVal cond As String) As VelneZa.History.Entry.Search
+        Return DirectCast(AddEntry(EntryType.Search, cond), VelneZa.History.Entry.Search)
     End Function
 
 
@@ -464,7 +464,7 @@ Public Class HistoryWindowViewModel
 
         Dim newEty As Entry.Base
         ' A result set's name is stored as both condition and text.
-        If type = Entry.EntryType.ET_ResultSet Then
+        If type = Entry.EntryType.ResultSet Then
             ' No need for decoding with rst name
             newEty = Manager.AddEntry(cond, cond, type)
         Else
@@ -501,13 +501,13 @@ Public Class HistoryWindowViewModel
     Public Sub Update()
 
         ' The filter follows the login start mode; every mode not listed falls back to None.
-        If Login.StartMode = InavStartType.It_Citation OrElse Login.StartMode = InavStartType.It_CleverSearch Then
+        If Login.StartMode = InavStartType.TaskProject OrElse Login.StartMode = InavStartType.ResearchTask Then
             _filter = FilterType.Task
-        ElseIf Login.StartMode = InavStartType.It_Process Then
+        ElseIf Login.StartMode = InavStartType.Process Then
             _filter = FilterType.Process
-        ElseIf Login.StartMode = InavStartType.It_Project Then
+        ElseIf Login.StartMode = InavStartType.Project Then
             _filter = FilterType.Project
-        ElseIf Login.StartMode = InavStartType.It_PCM OrElse Login.StartMode = InavStartType.It_Main Then
+        ElseIf Login.StartMode = InavStartType.Regular OrElse Login.StartMode = InavStartType.SuperAdmin Then
             _filter = FilterType.None
         Else
             _filter = FilterType.None

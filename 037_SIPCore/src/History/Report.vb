@@ -55,22 +55,22 @@ Namespace History
             Try
                 sEntryText = sEntryText & ety.Idx.ToString & " "
 
-                If ety.Type = VelneZa.History.Entry.EntryType.Citation Then
+                If ety.Type = VelneZa.History.Entry.EntryType.CitationSearch Then
                     sEntryText = sEntryText & GetLng(978) & ":"
-                ElseIf ety.Type = VelneZa.History.Entry.EntryType.FullSearch Then
+                ElseIf ety.Type = VelneZa.History.Entry.EntryType.Search Then
                     ' Reworks the localised label text. Labels that lack "Suchen" pass through
                     ' unchanged.
                     sEntryText = sEntryText & GetLng(305).Replace("Suchen", "Suche") & ":"
-                ElseIf ety.Type = VelneZa.History.Entry.EntryType.PatNoSearch Then
+                ElseIf ety.Type = VelneZa.History.Entry.EntryType.PatNumSearch Then
                     sEntryText = sEntryText & GetLng(2293).Replace(" Nummer", "nummer").Replace(":", "") & ":"
-                ElseIf ety.Type = VelneZa.History.Entry.EntryType.ReTabCompare Then
+                ElseIf ety.Type = VelneZa.History.Entry.EntryType.ResultCompare Then
                     sEntryText = sEntryText & GetLng(2379).Replace(":", "") & ":"
-                ElseIf ety.Type = VelneZa.History.Entry.EntryType.ResTab Then
+                ElseIf ety.Type = VelneZa.History.Entry.EntryType.MultipleResultCompare Then
                     ' ResTab uses the same label as ReTabCompare.
                     sEntryText = sEntryText & GetLng(2379).Replace(":", "") & ":"
-                ElseIf ety.Type = VelneZa.History.Entry.EntryType.ResultList Then
+                ElseIf ety.Type = VelneZa.History.Entry.EntryType.ResultSet Then
                     sEntryText = sEntryText & GetLng(1646).Replace(":", "") & ":"
-                ElseIf ety.Type = VelneZa.History.Entry.EntryType.Similarity Then
+                ElseIf ety.Type = VelneZa.History.Entry.EntryType.CleverSearch Then
                     sEntryText = sEntryText & GetLng(2742) & ":"
                 End If
 
@@ -90,9 +90,9 @@ Namespace History
                     sEntryText = sEntryText & ety.Text.Trim
 
 
-                ElseIf ety.Type = VelneZa.History.Entry.EntryType.ResultList Then
+                ElseIf ety.Type = VelneZa.History.Entry.EntryType.ResultSet Then
                     sEntryText = sEntryText & StrDup(4, Convert.ToChar(32)) & ety.GetEntryName
-                ElseIf ety.Type = VelneZa.History.Entry.EntryType.FullSearch Then
+                ElseIf ety.Type = VelneZa.History.Entry.EntryType.Search Then
                     Dim strCond = SearchEntryEncoder.GetSearchString(ety.Cond)
                     sEntryText += strCond.Trim
                 Else
@@ -133,20 +133,20 @@ Namespace History
         ''' Never returns Nothing. Empty XML, unparsable XML or a null parse result all give an
         ''' empty search object.
         ''' </summary>
-        Private Shared Function GetSearchObject(ByVal xml As String) As Common.Types.Search.Object
+        Private Shared Function GetSearchObject(ByVal xml As String) As IxsaLix.Types.Search.Object
             Try
                 If xml.Length > 0 Then
                     Dim so = SearchEntryEncoder.SearchObjectFromXml(xml)
                     If so Is Nothing Then
-                        Return New Common.Types.Search.Object
+                        Return New IxsaLix.Types.Search.Object
                     Else
                         Return so
                     End If
                 Else
-                    Return New Common.Types.Search.Object
+                    Return New IxsaLix.Types.Search.Object
                 End If
             Catch
-                Return New Common.Types.Search.Object
+                Return New IxsaLix.Types.Search.Object
             End Try
         End Function
 

@@ -1,4 +1,4 @@
-Imports Common.Types.Search
+Imports IxsaLix.Types.Search
 Imports Common.Data
 Imports Common.Data.XML
 Imports WPFCommon
@@ -18,23 +18,23 @@ Namespace History
             Dim str As String = ""
             Try
 
-                If etyType = VelneZa.History.Entry.EntryType.PatNoSearch Then
+                If etyType = VelneZa.History.Entry.EntryType.PatNumSearch Then
                     Dim strCond = GetPatNoString(cond)
                     Return strCond
-                ElseIf etyType = VelneZa.History.Entry.EntryType.Citation Then
+                ElseIf etyType = VelneZa.History.Entry.EntryType.CitationSearch Then
                     Dim strCond = GetCitationString(cond)
                     Return strCond
-                ElseIf etyType = VelneZa.History.Entry.EntryType.FullSearch Then
+                ElseIf etyType = VelneZa.History.Entry.EntryType.Search Then
                     Dim strCond = GetSearchString(cond)
                     Return strCond
-                ElseIf etyType = VelneZa.History.Entry.EntryType.ReTabCompare Then
+                ElseIf etyType = VelneZa.History.Entry.EntryType.ResultCompare Then
                     Return GetResultCompare((cond), allEty)
-                ElseIf etyType = VelneZa.History.Entry.EntryType.Similarity Then
+                ElseIf etyType = VelneZa.History.Entry.EntryType.CleverSearch Then
                     Return GetSimilarityString(cond)
-                ElseIf etyType = VelneZa.History.Entry.EntryType.ResultList Then
+                ElseIf etyType = VelneZa.History.Entry.EntryType.ResultSet Then
                     ' ResultList and ResTab conditions are returned as stored, without parsing.
                     Return (cond)
-                ElseIf etyType = VelneZa.History.Entry.EntryType.ResTab Then
+                ElseIf etyType = VelneZa.History.Entry.EntryType.MultipleResultCompare Then
                     Return (cond)
                 Else
 
@@ -53,22 +53,22 @@ Namespace History
             Dim str As String = ""
             Try
 
-                If ety.Type() = VelneZa.History.Entry.EntryType.PatNoSearch Then
+                If ety.Type() = VelneZa.History.Entry.EntryType.PatNumSearch Then
                     Dim strCond = GetPatNoString(ety.Cond)
                     Return strCond
-                ElseIf ety.Type() = VelneZa.History.Entry.EntryType.Citation Then
+                ElseIf ety.Type() = VelneZa.History.Entry.EntryType.CitationSearch Then
                     Dim strCond = GetCitationString(ety.Cond)
                     Return strCond
-                ElseIf ety.Type() = VelneZa.History.Entry.EntryType.FullSearch Then
+                ElseIf ety.Type() = VelneZa.History.Entry.EntryType.Search Then
                     Dim strCond = GetSearchString(ety.Cond)
                     Return strCond
-                ElseIf ety.Type() = VelneZa.History.Entry.EntryType.ReTabCompare Then
+                ElseIf ety.Type() = VelneZa.History.Entry.EntryType.ResultCompare Then
                     Return GetResultCompare(ety.Cond(), allEty)
-                ElseIf ety.Type() = VelneZa.History.Entry.EntryType.Similarity Then
+                ElseIf ety.Type() = VelneZa.History.Entry.EntryType.CleverSearch Then
                     Return GetSimilarityString(ety.Cond)
-                ElseIf ety.Type() = VelneZa.History.Entry.EntryType.ResultList Then
+                ElseIf ety.Type() = VelneZa.History.Entry.EntryType.ResultSet Then
                     Return (ety.Cond)
-                ElseIf ety.Type = VelneZa.History.Entry.EntryType.ResTab Then
+                ElseIf ety.Type = VelneZa.History.Entry.EntryType.MultipleResultCompare Then
                     Return (ety.Cond)
                 Else
 
@@ -285,10 +285,10 @@ Namespace History
         ''' <summary>
         ''' Marks a parsed object with the History Pms value. Nothing is passed through unmarked.
         ''' </summary>
-        Public Shared Function SearchObjectFromXml(ByVal xml As String) As Common.Types.Search.Object
-            Dim so = VelneZa.GlobalSearch.GlobalSearch_Itf.Instance.XmlToSearchObject(xml)
+        Public Shared Function SearchObjectFromXml(ByVal xml As String) As IxsaLix.Types.Search.Object
+            Dim so = New VelneZa.GlobalSearch.SearchManager6().SObjFromXml(xml)
             If Not so Is Nothing Then
-                so.Pms = Common.Types.Search.Object.Pms.History
+                so.Pms = IxsaLix.Types.Search.Object.PmsType.History
             End If
             Return so
         End Function

@@ -18,7 +18,7 @@ Namespace History
             If viewModel.IsSaveMode Then
                 Dim newName = viewModel.TextboxText
                 If NameAlreadyExists(newName) Then
-                    If MessageBox.Show(My.Resources.strings.nameAlreadyExistsWantToReplace, My.Resources.strings.nameAlreadyExists, MessageBoxButton.YesNo, MessageBoxImage.Question, MessageBoxResult.Yes) = System.Windows.MessageBoxResult.No Then
+                    If MessageBox.Show(LngSelect.My.Resources.strings.nameAlreadyExistsWantToReplace, LngSelect.My.Resources.strings.nameAlreadyExists, MessageBoxButton.YesNo, MessageBoxImage.Question, MessageBoxResult.Yes) = System.Windows.MessageBoxResult.No Then
                         Return
                     End If
                 End If

@@ -17,11 +17,11 @@ Namespace History
         Sub New(bIsSaveMode As Boolean)
             _IsSaveMode = bIsSaveMode
             If bIsSaveMode Then
-                Me.DialogContextTitle = My.Resources.strings.saveSession
+                Me.DialogContextTitle = LngSelect.My.Resources.strings.saveSession
                 Me.TextboxVisibility = Windows.Visibility.Visible
                 Me.TextboxText = "Neue Session"
             Else
-                Me.DialogContextTitle = My.Resources.strings.openSession
+                Me.DialogContextTitle = LngSelect.My.Resources.strings.openSession
                 Me.TextboxVisibility = Windows.Visibility.Hidden
             End If
             ' get items

@@ -178,7 +178,7 @@ Namespace Process
             ' The command parameter must be a TaskViewModel or Nothing. Any other type fails on
             ' this conversion.
             Dim t As TaskViewModel = value
-            Dim inputMessage As String = Resources.strings.task_confirmdelete
+            Dim inputMessage As String = LngSelect.My.Resources.strings.task_confirmdelete
             If t IsNot Nothing Then
                 ' The resource text carries a %TASKNAME% marker that is replaced with the task's
                 ' name.
@@ -203,7 +203,7 @@ Namespace Process
         Private Sub AddNewTask()
             ' InputBox returns an empty string on Cancel, so both Cancel and an empty name skip
             ' creation.
-            Dim taskname As String = InputBox(Resources.strings.pleaseEnterName, Resources.strings.createNewTask)
+            Dim taskname As String = InputBox(LngSelect.My.Resources.strings.pleaseEnterName, LngSelect.My.Resources.strings.createNewTask)
             If Not String.IsNullOrEmpty(taskname) Then
                 Dim t As VelneZa.Tasks.Task = TaskManager.AddNewTask(_model.Id, taskname)
                 If t IsNot Nothing Then

@@ -257,7 +257,7 @@ Namespace Projects
             ' %PROJECTNAME% in the resource text is replaced by the project name. The project is
             ' removed on the server first, then from the list. List removal matches by Id.
             ' Answering No leaves both unchanged.
-            If MessageBox.Show(My.Resources.strings.project_confirmDelete.Replace("%PROJECTNAME%", projectVm.Name),
+            If MessageBox.Show(LngSelect.My.Resources.strings.project_confirmDelete.Replace("%PROJECTNAME%", projectVm.Name),
                                "",
                                MessageBoxButton.YesNo) = MessageBoxResult.Yes Then
                 'delete from database

@@ -21,7 +21,7 @@ Namespace Projects
             'Init list
             _taskGroups = New Collections.ObjectModel.ObservableCollection(Of GroupViewModel)
             ' inModel must not be Nothing, because the constructor reads its groups at once.
-            For Each group In Me._model.Groups
+            For Each group As VelneZa.Projects.Group.Model In Me._model.Groups
                 TaskGroups.Add(New GroupViewModel(group))
             Next
             ' Task groups are shown sorted by group name.

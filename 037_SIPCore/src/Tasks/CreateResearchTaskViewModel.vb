@@ -29,7 +29,7 @@ Public Class CreateResearchTaskViewModel
         For Each status In TaskStatusManager.GetTaskStatus.Values
             ' Only research-type statuses are offered, and each starts selected, so at first OK
             ' needs just a name and a unit.
-            If status.Type = TaskStatType.research Then
+            If status.Type = TaskStatType.ResearchTask Then
                 Dim model As New TaskStatusViewModel(status)
                 'Standard ist research also auswählen
                 model.Selected = True
@@ -40,6 +40,11 @@ Public Class CreateResearchTaskViewModel
         For Each Org As Model In ProjectManager.GetProjectList.Values
             OrganisationUnits.Add(New ProjectViewModel(Org))
         Next    'laden aller Projekte
+        ' The comment statuses a research task may use, those meant for research tasks ticked.
+        _statusList = New ObservableCollection(Of StatusViewModel)
+        For Each s In VelneZa.Evaluation.DocCmt.GetStatusList().Values
+            _statusList.Add(New StatusViewModel(s) With {.IsSelected = s.ForResearchTask})
+        Next
     End Sub
 
     Public Property Name As String

@@ -87,7 +87,7 @@ Public Partial Class SelectTaskStatusControl
 #Region "Methods"
 
     Private Sub LoadInformation_Async()
-        Dim t As New Threading.Thread(AddressOf LoadInformation)
+        Dim t As New System.Threading.Thread(AddressOf LoadInformation)
         t.Name = "SelectTaskStatusControl::LoadInformation_Async"
         t.Start()
     End Sub
@@ -139,11 +139,11 @@ Public Partial Class SelectTaskStatusControl
         Dim selectedstatus As TaskStatusViewModel = DirectCast(status, TaskStatusViewModel)
         selectedstatus.Selected = Not selectedstatus.Selected
 
-        If selectedstatus.Type = TaskStatType.Completed OrElse selectedstatus.Type = TaskStatType.Locked Then
+        If selectedstatus.Type = TaskStatType.Finish OrElse selectedstatus.Type = TaskStatType.NotRelevant Then
             If selectedstatus.Selected Then
                 Dim statType As TaskStatType = selectedstatus.Type
                 For Each stat As TaskStatusViewModel In StatusList
-                    If stat.Type <> statType AndAlso (stat.Type = TaskStatType.Completed OrElse stat.Type = TaskStatType.Locked) Then
+                    If stat.Type <> statType AndAlso (stat.Type = TaskStatType.Finish OrElse stat.Type = TaskStatType.NotRelevant) Then
                         stat.Selected = False
                     End If
                 Next

@@ -43,8 +43,36 @@ Public Class TaskAssignWindowViewModel
         taskStatus.Highlight = True     'Wenn nur über TaskManager der Status gesetzt wird, muss isSelected vorher auf false gesetzt werden
     End Sub
 
+    ''' <summary>
+    ''' The tasks whose statuses the window offers, by name.
+    ''' </summary>
+    Public ReadOnly Property Tasks As List(Of TaskViewModel)
+        Get
+            If _tasks Is Nothing Then
+                _tasks = (From t In VelneZa.Tasks.TaskManager.GetTaskList().Values Order By t.Name Select New TaskViewModel(t)).ToList
+            End If
+            Return _tasks
+        End Get
+    End Property
+    Private _tasks As List(Of TaskViewModel)
+
+    ''' <summary>
+    ''' Shows how the first selected document stands in the task of a TaskItemResult row: its
+    ''' status, the status comment, when it was set and changed, and the comments of the source tasks.
+    ''' </summary>
     Private Sub ShowTaskStatusDetails(ByVal obj As Object)
-        Throw New NotImplementedException()
+        Dim result = DirectCast(obj, TaskItemResult)
+        Dim prj = VelneZa.Projects.ProjectManager.ActiveProject
+        Dim item = ItemManager.GetPatentUserTaskItem(result.TaskId, If(prj Is Nothing, 0, prj.Id), _selDocIds(0))
+        Dim stat = VelneZa.Tasks.TaskStatusManager.GetTaskStatus(result.StatId)
+        Dim txt As String = If(stat Is Nothing, "", stat.Text)
+        If item IsNot Nothing Then
+            txt &= vbCrLf & item.StatCmt & vbCrLf & item.CreateStamp.Time.ToString() & " / " & item.LModStamp.Time.ToString()
+            For Each c In item.Comments
+                txt &= vbCrLf & c.Task & " (" & c.User & "): " & c.Cmt
+            Next
+        End If
+        System.Windows.MessageBox.Show(txt)
     End Sub
 
     Public Sub SetSelDocIds(ByVal docIds() As Integer)

@@ -76,9 +76,8 @@ Namespace Tasks
             End If
 
             _taskStatusOption = inTask.TaskStatusOption
-            ' An empty mask is shown as EnabledMask, so saving writes EnabledMask back instead of
-            ' EmptyMask.
-            If _taskStatusOption = TaskStatusOption.EmptyMask Then _taskStatusOption = TaskStatusOption.EnabledMask
+            ' No option (0) is shown as AnyUser, so saving writes AnyUser back instead of 0.
+            If _taskStatusOption = 0 Then _taskStatusOption = TaskStatusOption.AnyUser
 
             _selectedProjects = New ObservableCollection(Of ProjectViewModel)
             wsProjects = New Dictionary(Of Long, ProjectViewModel)
@@ -134,7 +133,7 @@ Namespace Tasks
             ' Custom_Evaluation statuses are never listed, so TaskStatusIds never returns them,
             ' even when the task had them.
             For Each item As TaskStat In TaskStatusManager.GetTaskStatus().Values
-                If Not item.Type = TaskStatType.Custom_Evaluation Then
+                If Not item.Type = TaskStatType.Edit Then
                     Dim tsvm As New TaskStatusViewModel(item)
                     If _task.TaskStatusIds.Contains(item.ID) Then
                         tsvm.Selected = True
@@ -143,6 +142,13 @@ Namespace Tasks
                 End If
             Next
 
+
+            ' The comment statuses to offer, the task's own ones ticked; its folders as chosen so far.
+            _statusList = New ObservableCollection(Of Evaluation.StatusViewModel)
+            For Each s In VelneZa.Evaluation.DocCmt.GetStatusList().Values
+                _statusList.Add(New Evaluation.StatusViewModel(s) With {.IsSelected = PreSelectedStatusIds.Contains(s.Id)})
+            Next
+            _selectedFolders = (From id In PreSelectedFolderIds Select New FolderViewModel(New SegmentModel(id))).ToList
 
             ' Runs on a worker thread, so SelectedAdvancedEvaluation can still be Nothing when the
             ' constructor returns.
@@ -532,7 +538,7 @@ Namespace Tasks
             If (_task.Type And TaskActionType.Evaluate) = TaskActionType.Evaluate Then _evaluate = True
             If (_task.Type And TaskActionType.AdvanceEvaluate) = TaskActionType.AdvanceEvaluate Then _advanceEvaluate = True
             ' EvaluationOpt also turns Evaluate on; EvaluateOptional only refines it.
-            If (_task.Type And TaskActionType.EvaluationOpt) = TaskActionType.EvaluationOpt Then
+            If (_task.Type And TaskActionType.EvaluateOptional) = TaskActionType.EvaluateOptional Then
                 _evaluate = True
                 _evaluateOptional = True
             End If
@@ -546,7 +552,7 @@ Namespace Tasks
 
             If _read = True Then type = type Or TaskActionType.Read
             If _assign = True Then type = type Or TaskActionType.Assign
-            If _evaluate = True AndAlso _evaluateOptional = True Then type = type Or TaskActionType.EvaluationOpt
+            If _evaluate = True AndAlso _evaluateOptional = True Then type = type Or TaskActionType.EvaluateOptional
             If _evaluate = True AndAlso _evaluateOptional = False Then type = type Or TaskActionType.Evaluate
             If _advanceEvaluate = True Then type = type Or TaskActionType.AdvanceEvaluate
 
@@ -556,7 +562,7 @@ Namespace Tasks
         Private Sub LoadInformation_Async()
             ' The thread is not marked IsBackground, so it keeps the process alive until the
             ' server call returns.
-            Dim th As New Threading.Thread(Sub() LoadInformation()) With {.Name = "TaskDetailsViewModel::LoadInformation_Async"}
+            Dim th As New System.Threading.Thread(Sub() LoadInformation()) With {.Name = "TaskDetailsViewModel::LoadInformation_Async"}
 
             th.Start()
 

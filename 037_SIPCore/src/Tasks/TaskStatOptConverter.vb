@@ -11,9 +11,9 @@ Public Class TaskStatOptConverter
     Public Function Convert(value As Object, targetType As System.Type, parameter As Object, culture As System.Globalization.CultureInfo) As Object Implements System.Windows.Data.IValueConverter.Convert
         Dim taskStatOpt As TaskStatusOption = DirectCast(value, TaskStatusOption)
 
-        If taskStatOpt = TaskStatusOption.AllUserResponsibleOrg_Proc Then Return My.Resources.strings.allUsers
-        If taskStatOpt = TaskStatusOption.Anybody_Proc Then Return My.Resources.strings.anyUser
-        If taskStatOpt = TaskStatusOption.Somebody_Proc Then Return My.Resources.strings.anyUserAllOrganisationUnit
+        If taskStatOpt = TaskStatusOption.AllUser Then Return LngSelect.My.Resources.strings.allUsers
+        If taskStatOpt = TaskStatusOption.AnyUser Then Return LngSelect.My.Resources.strings.anyUser
+        If taskStatOpt = TaskStatusOption.AnyUserAllProject Then Return LngSelect.My.Resources.strings.anyUserAllOrganisationUnit
 
         Return ""
     End Function

@@ -435,6 +435,11 @@ Public Class Text
 
     End Function
 
+    ''' <summary>A count with group separators of the current culture, e.g. 12345 as "12,345".</summary>
+    Public Shared Function FormatNum(ByVal num As Long) As String
+        Return num.ToString("#,##0")
+    End Function
+
 #Region "Sorter"
 
     ''' <summary>

@@ -7,7 +7,6 @@ using ActionItems.Windows;
 
 using WPFCommon;
 using BusinessLogic;
-using BusinessLogic.DataLayer;
 using System.Collections.ObjectModel;
 using VelneZa;
 using SIP.Core.NetworkTree;

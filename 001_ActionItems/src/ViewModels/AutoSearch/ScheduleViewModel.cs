@@ -5,7 +5,6 @@ using WPFCommon;
 using BusinessLogic;
 using System.Windows;
 using Common;
-using ActionItems.ViewModels.MyGedcom;
 using LngSelect;
 
 namespace ActionItems.ViewModels.AutoSearch

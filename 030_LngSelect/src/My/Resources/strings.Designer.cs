@@ -228,6 +228,7 @@ namespace LngSelect.My.Resources
         public static string noFiguresAvailable { get { return ResourceManager.GetString("noFiguresAvailable", resourceCulture); } }
         public static string noFurtherImages { get { return ResourceManager.GetString("noFurtherImages", resourceCulture); } }
         public static string noPermission { get { return ResourceManager.GetString("noPermission", resourceCulture); } }
+        public static string nodeInfoType { get { return ResourceManager.GetString("nodeInfoType", resourceCulture); } }
         public static string none { get { return ResourceManager.GetString("none", resourceCulture); } }
         public static string notEnoughMemoryToDisplayAllPages { get { return ResourceManager.GetString("notEnoughMemoryToDisplayAllPages", resourceCulture); } }
         public static string notRelevant { get { return ResourceManager.GetString("notRelevant", resourceCulture); } }
@@ -329,6 +330,7 @@ namespace LngSelect.My.Resources
         public static string template { get { return ResourceManager.GetString("template", resourceCulture); } }
         public static string theComparisonBroughtNoResult { get { return ResourceManager.GetString("theComparisonBroughtNoResult", resourceCulture); } }
         public static string thisSiteCanBeOpenedInTheMenuBar { get { return ResourceManager.GetString("thisSiteCanBeOpenedInTheMenuBar", resourceCulture); } }
+        public static string time { get { return ResourceManager.GetString("time", resourceCulture); } }
         public static string title { get { return ResourceManager.GetString("title", resourceCulture); } }
         public static string tools { get { return ResourceManager.GetString("tools", resourceCulture); } }
         public static string topApplicantsAutoGrouping { get { return ResourceManager.GetString("topApplicantsAutoGrouping", resourceCulture); } }

@@ -2,9 +2,9 @@ using System;
 using WPFCommon;
 using SegmentLinkBrowser;
 using Microsoft.VisualBasic;
-using IxsaLix.Diagnostics;
+using Common.Diagnostics;
 using System.Windows.Forms.Integration;
-using IxsaLix.Dialogs;
+using Common.Dialogs;
 
 namespace SegmentLinkBrowser.ViewModeling.DocumentLink
 {

@@ -17,6 +17,7 @@ namespace SegmentLinkBrowser.ViewModeling.DocumentLink
         public DateTime ChangedAt { get; set; }
         public string ChangedFrom { get; set; }
         public string Info { get; set; }
+        public string Link { get; set; }
         public int linkid { get; set; }
         public int docid { get; set; }
     }

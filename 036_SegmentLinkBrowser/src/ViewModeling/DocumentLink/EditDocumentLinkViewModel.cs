@@ -3,7 +3,7 @@ using WPFCommon;
 using LngSelect;
 using System.Windows.Forms;
 using Microsoft.VisualBasic;
-using IxsaLix.Diagnostics;
+using Common.Diagnostics;
 
 namespace SegmentLinkBrowser.ViewModeling.DocumentLink
 {
@@ -44,10 +44,7 @@ namespace SegmentLinkBrowser.ViewModeling.DocumentLink
             set { SetValue("TxtDescription", value); }
         }
 
-        /// <summary>
-        /// Private constructor, so instances can only be created from inside this class.
-        /// </summary>
-        private EditDocumentLinkViewModel(int usrid, int docid, int linkid, string title, string href, string info)
+        public EditDocumentLinkViewModel(int usrid, int docid, int linkid, string title, string href, string info)
         {
             _usrid = usrid;
             _docid = docid;

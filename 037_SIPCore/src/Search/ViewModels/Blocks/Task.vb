@@ -171,6 +171,7 @@ Public Class Task
     Public Enum TaskSearchType As Long
         ProcessTask
         ResearchTask
+        Task = ProcessTask ' the name 032's SBTask uses
     End Enum
     ''' <summary>
     ''' Any value other than ProcessTask maps to tab 1.

@@ -6,7 +6,7 @@ Public Class SelectSipStdDialog
     ''' True after btnOk_Click closes the dialog, False after btnAddOrginalNamesToSearch_Click;
     ''' Cancel leaves it unchanged.
     ''' </summary>
-    Public _isSipStd As Boolean
+    Public IsSipStd As Boolean
     Protected m_addToSearch As InavBasics.IAddApplicantToSearch
     Private m_searchThread As Thread
     ''' <summary>
@@ -39,19 +39,19 @@ Public Class SelectSipStdDialog
 
 
     Public Sub Translate()
-        Me.Text = My.Resources.strings.selectSIPStandardApplicants 'SelectSipStdDialog liegt auf form
-        lblFoundCount1.Text = My.Resources.strings.count & ":"
-        lblFoundCount2.Text = My.Resources.strings.count & ":"
-        lblSelectedCount1.Text = My.Resources.strings.selected & ":"
-        LabelSelectAllOrNone1.Text = My.Resources.strings.selection
-        LabelSelectAllOrNone2.Text = My.Resources.strings.selection
-        btnSelAll1.Text = My.Resources.strings.selectAll
-        btnSelAll2.Text = My.Resources.strings.selectAll
-        btnAdd.Text = My.Resources.strings.add
-        btnRemove.Text = My.Resources.strings.remove
-        btnOk.Text = My.Resources.strings.addToSearch
-        btnAddOrginalNamesToSearch.Text = My.Resources.strings.addOriginalNamesToSearch
-        btnCancel.Text = My.Resources.strings.cancel
+        Me.Text = LngSelect.My.Resources.strings.selectSIPStandardApplicants 'SelectSipStdDialog liegt auf form
+        lblFoundCount1.Text = LngSelect.My.Resources.strings.count & ":"
+        lblFoundCount2.Text = LngSelect.My.Resources.strings.count & ":"
+        lblSelectedCount1.Text = LngSelect.My.Resources.strings.selected & ":"
+        LabelSelectAllOrNone1.Text = LngSelect.My.Resources.strings.selection
+        LabelSelectAllOrNone2.Text = LngSelect.My.Resources.strings.selection
+        btnSelAll1.Text = LngSelect.My.Resources.strings.selectAll
+        btnSelAll2.Text = LngSelect.My.Resources.strings.selectAll
+        btnAdd.Text = LngSelect.My.Resources.strings.add
+        btnRemove.Text = LngSelect.My.Resources.strings.remove
+        btnOk.Text = LngSelect.My.Resources.strings.addToSearch
+        btnAddOrginalNamesToSearch.Text = LngSelect.My.Resources.strings.addOriginalNamesToSearch
+        btnCancel.Text = LngSelect.My.Resources.strings.cancel
 
         btnSelAll1.InitializeTooltip(m_toolTip, "")
         btnSelAll2.InitializeTooltip(m_toolTip, "")
@@ -93,12 +93,12 @@ Public Class SelectSipStdDialog
         If _tlvc IsNot Nothing Then
             Dim cnt As Long = GetApplicantCount()
             Dim cntSel As Long = _tlvc.TreeView1.CheckedNodes(False).Count
-            lblFoundCount1.Text = My.Resources.strings.count & ": " & cnt.ToString()
+            lblFoundCount1.Text = LngSelect.My.Resources.strings.count & ": " & cnt.ToString()
 
 
-            lblSelectedCount1.Text = My.Resources.strings.selected & ": " & cntSel.ToString()
-            lblSelectedCount2.Text = My.Resources.strings.selected & ": " & BottomTLV.CheckedNodes(False).Count.ToString()
-            lblFoundCount2.Text = My.Resources.strings.count & ": " & BottomTLV.Nodes.Count.ToString()
+            lblSelectedCount1.Text = LngSelect.My.Resources.strings.selected & ": " & cntSel.ToString()
+            lblSelectedCount2.Text = LngSelect.My.Resources.strings.selected & ": " & BottomTLV.CheckedNodes(False).Count.ToString()
+            lblFoundCount2.Text = LngSelect.My.Resources.strings.count & ": " & BottomTLV.Nodes.Count.ToString()
 
         End If
     End Sub
@@ -127,13 +127,13 @@ Public Class SelectSipStdDialog
             Next
         Next
     End Sub
-    Public Sub SetListAuid(ByVal inList As List(Of Common.Types.KeyNameType))
+    Public Sub SetListAuid(ByVal inList As List(Of IxsaLix.Types.KeyNameType))
         Dim terms As List(Of VelneZa.UserAss.SipStdTerm) = New List(Of VelneZa.UserAss.SipStdTerm)
 
         ' An empty list skips the server call but still clears the bottom list.
         If inList.Count > 0 Then
             Dim lAssList As List(Of Long) = New List(Of Long)()
-            For Each knt As Common.Types.KeyNameType In inList
+            For Each knt As IxsaLix.Types.KeyNameType In inList
                 lAssList.Add(CLng(knt.Id))
             Next
 
@@ -151,15 +151,15 @@ Public Class SelectSipStdDialog
         Return t
     End Function
 
-    Public Function GetBottomList() As List(Of Common.Types.KeyNameType)
-        Dim lst As List(Of Common.Types.KeyNameType) = New List(Of Common.Types.KeyNameType)()
+    Public Function GetList() As List(Of IxsaLix.Types.KeyNameType)
+        Dim lst As List(Of IxsaLix.Types.KeyNameType) = New List(Of IxsaLix.Types.KeyNameType)()
 
         ' Unlike GetAssDict this returns only checked groups; applicant children are skipped
         ' because their Tag is an Ass, not a SipStdTerm.
         For Each topLvl As TreeNode In BottomTLV.CheckedNodes(False)
             Dim tTerm = GetSipStdTermFromNode(topLvl)
             If tTerm IsNot Nothing Then
-                Dim knt As Common.Types.KeyNameType = New Common.Types.KeyNameType()
+                Dim knt As IxsaLix.Types.KeyNameType = New IxsaLix.Types.KeyNameType()
                 knt.Id = tTerm.AtId
                 knt.Name = tTerm.Name
                 lst.Add(knt)
@@ -201,14 +201,14 @@ Public Class SelectSipStdDialog
     ''' </returns>
     ''' <remarks>
     ''' </remarks>
-    Public Function GetBottomListAsOriginal() As List(Of Common.Types.KeyNameType)
+    Public Function GetListOriginal() As List(Of IxsaLix.Types.KeyNameType)
         'get Applicant ids
-        Dim lst As List(Of Common.Types.KeyNameType) = New List(Of Common.Types.KeyNameType)()
+        Dim lst As List(Of IxsaLix.Types.KeyNameType) = New List(Of IxsaLix.Types.KeyNameType)()
         For Each topLvl As TreeNode In BottomTLV.Nodes
             Dim tTerm = GetSipStdTermFromNode(topLvl)
             If tTerm IsNot Nothing Then
                 For Each tass In tTerm.GetApplicants
-                    Dim knt As Common.Types.KeyNameType = New Common.Types.KeyNameType()
+                    Dim knt As IxsaLix.Types.KeyNameType = New IxsaLix.Types.KeyNameType()
                     ' CInt throws OverflowException if AuId is outside the Int32 range.
                     knt.Id = CInt(tass.AuId)
                     knt.Name = tass.Name
@@ -415,7 +415,7 @@ Public Class SelectSipStdDialog
             isAllSelSelList = True
         Else
             BottomTLV.CheckAll(False)
-            btnSelAll2.Text = My.Resources.strings.selectAll
+            btnSelAll2.Text = LngSelect.My.Resources.strings.selectAll
             isAllSelSelList = False
         End If
 
@@ -454,7 +454,7 @@ Public Class SelectSipStdDialog
             For Each nde As TreeNode In _tlvc.TreeView1.Nodes
                 nde.Checked = False
             Next
-            btnSelAll1.Text = My.Resources.strings.selectAll
+            btnSelAll1.Text = LngSelect.My.Resources.strings.selectAll
             isAllSelFoundList = False
         End If
 
@@ -464,14 +464,14 @@ Public Class SelectSipStdDialog
     Private Function GetSipAssMigrated() As Dictionary(Of Integer, String)
         Dim list As Dictionary(Of Long, String) = GetAssDict()
 
-        Dim tList As List(Of Common.Types.KeyNameType) = New List(Of Common.Types.KeyNameType)()
+        Dim tList As List(Of IxsaLix.Types.KeyNameType) = New List(Of IxsaLix.Types.KeyNameType)()
         For Each x As KeyValuePair(Of Long, String) In list
-            tList.Add(New Common.Types.KeyNameType(x.Key, x.Value))
+            tList.Add(New IxsaLix.Types.KeyNameType(x.Key, x.Value))
         Next
         tList = (New VelneZa.SipStd()).MigrateInstant(tList)
 
         Dim newList As Dictionary(Of Integer, String) = New Dictionary(Of Integer, String)(tList.Count)
-        For Each knt As Common.Types.KeyNameType In tList
+        For Each knt As IxsaLix.Types.KeyNameType In tList
             ' A repeated Id in the migrated list makes Add throw, which btnOk_Click reports.
             newList.Add(knt.Id, knt.Name)
         Next
@@ -481,7 +481,7 @@ Public Class SelectSipStdDialog
 
     Private Sub btnOk_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnOk.Click
         Try
-            ' With no AddToSearch target set the dialog still closes with OK and _isSipStd True,
+            ' With no AddToSearch target set the dialog still closes with OK and IsSipStd True,
             ' handing nothing over.
             If m_addToSearch IsNot Nothing Then
                 Dim list As Dictionary(Of Int32, String) = GetSipAssMigrated()
@@ -499,7 +499,7 @@ Public Class SelectSipStdDialog
             Return
         End Try
 
-        _isSipStd = True
+        IsSipStd = True
         Me.DialogResult = System.Windows.Forms.DialogResult.OK
         Me.Close()
     End Sub
@@ -527,7 +527,7 @@ Public Class SelectSipStdDialog
             MsgBox(ex.Message, MsgBoxStyle.Critical)
             Return
         End Try
-        _isSipStd = False
+        IsSipStd = False
         Me.DialogResult = System.Windows.Forms.DialogResult.OK
         Me.Close()
     End Sub

@@ -1,0 +1,55 @@
+using System;
+using System.IO;
+using DocumentFormat.OpenXml.Packaging;
+using WordExport;
+using WDExport = WordExport.CreateWordDocument.WDExport;
+using Xunit;
+
+namespace CsTests.WordExportTests
+{
+    /// <summary>
+    /// The Word export of documents read from the running stand-in server (process 128).
+    /// </summary>
+    [Collection("SipServer")]
+    public class WordExportTests
+    {
+        public WordExportTests(SipServerFixture fx)
+        {
+            fx.LogIn();
+        }
+
+        /// <summary>
+        /// Two patents with the chosen parts: each gets its heading (number and title), abstract,
+        /// publication, application and applicant; parts not chosen are left out.
+        /// </summary>
+        [Fact]
+        public void ExportOfTwoPatentsWritesTheirTitlesAbstractsAndChosenFields()
+        {
+            string file = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") + ".docx");
+            WordOptions o = Options.Word;
+            o.TemplatePath = "";
+            o.ExportDirectory = o.ExportShortForm = o.ExportLink = o.PDFLink = false;
+            o.ExportDocNo = o.ExportApplNo = o.ExportApplicants = o.ExportAbstract = true;
+            o.ExportPriority = o.ExportLegalStatus = o.ExportInventors = o.ExportIpc = o.ExportCpc = o.ExportFamily = false;
+            o.ExportImage = o.ExportClaims = o.ExportDescription = o.ExportFigures = o.ExportDocumentComment = false;
+            // The written file is then opened with the system's program for .docx files, which
+            // Mono finds none of here: only that last step may fail.
+            Exception open = Record.Exception(() => new WDExport().CreateWordDocument(file, new DataDownload(new[] { 101, 103 })));
+            Assert.True(open == null || open.Message.StartsWith("Error in function OpenWord"), open?.Message);
+
+            string text;
+            using (WordprocessingDocument doc = WordprocessingDocument.Open(file, false))
+                text = doc.MainDocumentPart.Document.Body.InnerText;
+            Assert.Contains("EP1120001A1 - Mounting rail for solar modules on pitched roofs", text);
+            Assert.Contains("US6500001B1 - Solar module mounting rail", text);
+            Assert.Contains("The rail has a groove for clamps that hold the modules.", text);
+            Assert.Contains("A solar module mounting rail with a groove receives sliding clamps", text);
+            Assert.Contains("EP 1120001 A1 (", text);
+            Assert.Contains("US 09765432 A (", text);
+            Assert.Contains("Sunfix AG", text);
+            Assert.DoesNotContain("DE 10001234 A", text); // the priority was not chosen
+            Assert.DoesNotContain("Mounting rail according to claim 1", text); // nor the claims
+            File.Delete(file);
+        }
+    }
+}

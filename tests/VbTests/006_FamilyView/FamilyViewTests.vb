@@ -1,0 +1,80 @@
+Imports System.Windows.Forms
+
+''' <summary>
+''' The family view of the stand-in server's data, opened from its facade as the Excel and PDF
+''' exports do with the EP application 101 (family 1: DE A1 100, EP A1 101, EP B1 102, US B1 103,
+''' WO A1 104, JP A 105) and the FR application 202 (family 4, a kind the catalogue lacks). A timer
+''' answers each dialog that opens.
+''' </summary>
+<Collection("SipServer")>
+Public Class FamilyViewTests
+    Implements IClassFixture(Of UserAppDataFixture)
+
+    Public Sub New(ByVal server As SipServerFixture)
+        Assert.True(VelneZa.SimpleInterface.InitServer(""))
+        Assert.True(VelneZa.User.Login.Login("demo", "demo", Nothing, Nothing))
+    End Sub
+
+    Private Shared Sub Click(ByVal f As Form, ByVal name As String)
+        CType(f.Controls.Find(name, True)(0), Button).PerformClick()
+    End Sub
+
+    ''' <summary>Opens the view for docIds; each step acts on the dialog of its type once that is on top.</summary>
+    Private Shared Function Pick(ByVal docIds() As Integer, ParamArray steps() As Tuple(Of Type, Action(Of Form))) As Integer()
+        Dim done As Integer = 0
+        Dim deadline As Date = Now.AddSeconds(60)
+        Dim timer As New Timer With {.Interval = 100}
+        AddHandler timer.Tick,
+            Sub()
+                Dim top As Form = Application.OpenForms.Cast(Of Form).LastOrDefault(Function(f) f.Visible)
+                If Now > deadline AndAlso top IsNot Nothing Then top.Close()
+                If top Is Nothing OrElse done >= steps.Length OrElse Not steps(done).Item1.IsInstanceOfType(top) Then Return
+                Dim act As Action(Of Form) = steps(done).Item2
+                done += 1
+                ' Posted, not run in the tick: a dialog it opens would stop the timer until closed.
+                top.BeginInvoke(act, top)
+            End Sub
+        timer.Start()
+        Dim ids() As Integer = New FamilyView.FamilyView_Itf(New Integer() {}, docIds).GetDocids()
+        timer.Dispose()
+        Assert.Equal(steps.Length, done)
+        Return ids
+    End Function
+
+    Private Shared Function [Step](Of T As Form)(ByVal act As Action(Of Form)) As Tuple(Of Type, Action(Of Form))
+        Return Tuple.Create(GetType(T), act)
+    End Function
+
+    <Fact>
+    Public Sub FilterKeepsTheDocumentsOfTheChosenKinds()
+        Dim ids = Pick({101, 202},
+            [Step](Of FamilyView.FormView)(Sub(f) Click(f, "btnFamMem")),
+            [Step](Of FamilyView.FormFilter)(
+                Sub(f)
+                    Dim kinds = CType(f.Controls.Find("lstAllDcmnts", True)(0), DataGridView)
+                    kinds.ClearSelection()
+                    For Each r As DataGridViewRow In kinds.Rows
+                        r.Selected = CStr(r.Cells(2).Value) = "B1"
+                    Next
+                    Click(f, "btnAdd")
+                    Click(f, "btnOK")
+                End Sub),
+            [Step](Of FamilyView.FormView)(Sub(f) Click(f, "btnOK")))
+        ' EP B1 and US B1 of family 1; family 4 keeps none and keeps its representative.
+        Assert.Equal({102, 103, 202}, ids.OrderBy(Function(i) i))
+    End Sub
+
+    <Fact>
+    Public Sub NumberListReplacesTheSelection()
+        Dim ids = Pick({101, 202},
+            [Step](Of FamilyView.FormView)(Sub(f) Click(f, "cmdPatNoSelect")),
+            [Step](Of FamilyView.PatNoSelectForm)(
+                Sub(f)
+                    f.Controls.Find("txtPatNo", True)(0).Text = "EP1120001" & vbCrLf & "US6500001B1, DE999A1"
+                    Click(f, "btnOK")
+                End Sub),
+            [Step](Of FamilyView.FormView)(Sub(f) Click(f, "btnOK")))
+        ' A number without kind names all kinds of it; 202 is no longer selected.
+        Assert.Equal({101, 102, 103}, ids.OrderBy(Function(i) i))
+    End Sub
+End Class

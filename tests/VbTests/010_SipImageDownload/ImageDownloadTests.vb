@@ -1,0 +1,63 @@
+Imports System.Collections.Concurrent
+Imports System.Drawing
+Imports SipImageDownload
+Imports VelneZa
+
+''' <summary>
+''' Page and figure images of a patent through ImageDownload, from the image server that the network
+''' options (UseNewImageServer, PatDownloadURL) name: the stand-in stubs/ImageServer.
+''' </summary>
+<Collection("SipServer")>
+Public Class ImageDownloadTests
+    Private ReadOnly pages As New BlockingCollection(Of Integer)
+    Private ReadOnly available As New BlockingCollection(Of Boolean)
+
+    Public Sub New(ByVal fixture As SipServerFixture)
+        Assert.True(SimpleInterface.InitServer(""))
+        Dim xml As Common.Data.XML.Manager = Nothing
+        Assert.True(User.Login.Login("demo", "demo", Nothing, xml))
+        ServerUserOptions.CreateOptions(User.Login.ActiveUser.Id, xml, "UserOptionList")
+        ServerNetworkOptions.CreateOptions(User.Login.ActiveUser.Id, xml, "NetworkOptionList")
+        ServerNetworkOptions.NetworkOptions.ValStr("PatDownloadURL") = "http://127.0.0.1:" & fixture.ImagePort & "/PatDownload"
+        ServerNetworkOptions.NetworkOptions.Upload()
+        SipImageDownload.ServerOptions.Reset()
+    End Sub
+
+    Private Function Start(ByVal cc As String, ByVal docNo As String, ByVal kd As String) As ImageDownload
+        Dim dl As New ImageDownload(cc, docNo, kd)
+        AddHandler dl.PageLoaded, Sub(page, img)
+                                      Using bmp = Image.FromStream(New MemoryStream(img))
+                                          If bmp.Width > 0 Then pages.Add(page)
+                                      End Using
+                                  End Sub
+        AddHandler dl.DocumentAvailable, Sub(isAvailable) available.Add(isAvailable)
+        Return dl
+    End Function
+
+    Private Function Take(ByVal col As BlockingCollection(Of Integer)) As Integer
+        Dim page As Integer
+        Assert.True(col.TryTake(page, 20000))
+        Return page
+    End Function
+
+    <Fact>
+    Public Sub FirstPageAndFiguresComeAsImages()
+        Dim dl = Start("EP", "1120001", "A1")
+        dl.StartDownloadFigures()
+        Dim avail As Boolean
+        Assert.True(available.TryTake(avail, 20000) AndAlso avail)
+        Assert.Equal({9, 10, 11}, {Take(pages), Take(pages), Take(pages)})
+        Assert.Equal(13, dl.ImageInfo.Count)
+
+        dl.StartDownloadPage(1)
+        Assert.Equal(1, Take(pages))
+    End Sub
+
+    <Fact>
+    Public Sub UnknownDocumentIsNotAvailable()
+        Start("XX", "1", "A").StartDownloadFigures()
+        Dim avail As Boolean = True
+        Assert.True(available.TryTake(avail, 20000))
+        Assert.False(avail)
+    End Sub
+End Class

@@ -1,5 +1,5 @@
 Imports System.Xml
-Imports IxsaLix.Types.Analyse
+Imports VelneZa.Analyse
 ''' <summary>
 ''' Reads per-applicant year counts below the "RN" element and hands them to ChartCreator; clicks on
 ''' the chart come back as appPerYear.
@@ -44,7 +44,7 @@ Public Class ApplicantPerYearAnalise
 
                 ' Name and Id are set again for every year node of the applicant, so the values
                 ' from its last year node remain.
-                anl.Name = IxsaLix.Data.XML.EntityConverter.Convert(xtxt.ChildNodes(0).InnerText, True)
+                anl.Name = Common.Data.XML.EntityConverter.Convert(xtxt.ChildNodes(0).InnerText, True)
                 anl.Id = xtxt.ChildNodes(1).InnerText
 
             Next

@@ -52,23 +52,23 @@ Public Class ChartCreator
     '**************************************************
     '(all)
     'application per year
-    Public Sub CreateAppPerYearChart(ByVal svrTabId As Long, ByVal lst As List(Of IxsaLix.Types.Analyse.AnalyseEntry), ByVal isMemberbased As Boolean, ByVal cummulated As Boolean, ByVal dteType As IxsaLix.Types.Analyse.AnalyseDate)
+    Public Sub CreateAppPerYearChart(ByVal svrTabId As Long, ByVal lst As List(Of VelneZa.Analyse.AnalyseEntry), ByVal isMemberbased As Boolean, ByVal cummulated As Boolean, ByVal dteType As VelneZa.Analyse.AnalyseDate)
 
         Dim intv As Long = 0
         Dim affix As String = ""
         Dim cnt As Long = 0
 
         'create title affix
-        If dteType = IxsaLix.Types.Analyse.AnalyseDate.Application Then
+        If dteType = VelneZa.Analyse.AnalyseDate.Filed Then
             ' Any date type not listed leaves affix empty, so the title ends with "()".
             affix = LocalisationDb.GetLng(2419)
-        ElseIf dteType = IxsaLix.Types.Analyse.AnalyseDate.Family Then
+        ElseIf dteType = VelneZa.Analyse.AnalyseDate.FirstPublished Then
             affix = LocalisationDb.GetLng(1862)
-        ElseIf dteType = IxsaLix.Types.Analyse.AnalyseDate.Priority Then
+        ElseIf dteType = VelneZa.Analyse.AnalyseDate.Priority Then
             affix = LocalisationDb.GetLng(2228)
-        ElseIf dteType = IxsaLix.Types.Analyse.AnalyseDate.Publication Then
+        ElseIf dteType = VelneZa.Analyse.AnalyseDate.Published Then
             affix = LocalisationDb.GetLng(190)
-        ElseIf dteType = IxsaLix.Types.Analyse.AnalyseDate.Grant Then
+        ElseIf dteType = VelneZa.Analyse.AnalyseDate.Granted Then
             affix = LocalisationDb.GetLng(2420)
         End If
 
@@ -90,19 +90,19 @@ Public Class ChartCreator
         End If
         ModifyArea()
         'find max
-        For Each ety As IxsaLix.Types.Analyse.AnalyseEntry In lst
+        For Each ety As VelneZa.Analyse.AnalyseEntry In lst
             ' The maximum has to match what is drawn. In cumulated mode the last point is the sum
             ' of all years; otherwise the highest single year counts. For years 3, 5, 2 that is 10
             ' or 5.
             If cummulated Then
                 cnt = 0
-                For Each y As IxsaLix.Types.Analyse.AnalyseEntry.YearEntry In ety.Years
+                For Each y As VelneZa.Analyse.AnalyseEntry.YearEntry In ety.Years
                     cnt += y.Count
                 Next
                 If cnt > intv Then intv = cnt
             Else
                 cnt = 0
-                For Each y As IxsaLix.Types.Analyse.AnalyseEntry.YearEntry In ety.Years
+                For Each y As VelneZa.Analyse.AnalyseEntry.YearEntry In ety.Years
                     If cnt < y.Count Then cnt = y.Count
                 Next
                 If cnt > intv Then intv = cnt
@@ -118,21 +118,21 @@ Public Class ChartCreator
     '**************************************************
     '(all)
     'member per year
-    Public Sub CreateMemPerYearChart(ByVal lst As List(Of IxsaLix.Types.Analyse.AnalyseEntry), ByVal isMembased As Boolean, ByVal dteType As IxsaLix.Types.Analyse.AnalyseDate, ByVal svrTabId As Long)
+    Public Sub CreateMemPerYearChart(ByVal lst As List(Of VelneZa.Analyse.AnalyseEntry), ByVal isMembased As Boolean, ByVal dteType As VelneZa.Analyse.AnalyseDate, ByVal svrTabId As Long)
 
         Dim intv As Long = 0
         Dim affix As String = ""
 
         'create title affix
-        If dteType = IxsaLix.Types.Analyse.AnalyseDate.Application Then
+        If dteType = VelneZa.Analyse.AnalyseDate.Filed Then
             affix = LocalisationDb.GetLng(2419)
-        ElseIf dteType = IxsaLix.Types.Analyse.AnalyseDate.Family Then
+        ElseIf dteType = VelneZa.Analyse.AnalyseDate.FirstPublished Then
             affix = LocalisationDb.GetLng(1862)
-        ElseIf dteType = IxsaLix.Types.Analyse.AnalyseDate.Priority Then
+        ElseIf dteType = VelneZa.Analyse.AnalyseDate.Priority Then
             affix = LocalisationDb.GetLng(2228)
-        ElseIf dteType = IxsaLix.Types.Analyse.AnalyseDate.Publication Then
+        ElseIf dteType = VelneZa.Analyse.AnalyseDate.Published Then
             affix = LocalisationDb.GetLng(190)
-        ElseIf dteType = IxsaLix.Types.Analyse.AnalyseDate.Grant Then
+        ElseIf dteType = VelneZa.Analyse.AnalyseDate.Granted Then
             affix = LocalisationDb.GetLng(2420)
         End If
 
@@ -146,7 +146,7 @@ Public Class ChartCreator
         End If
         ModifyArea()
         'find max
-        For Each ety As IxsaLix.Types.Analyse.AnalyseEntry In lst
+        For Each ety As VelneZa.Analyse.AnalyseEntry In lst
             ' Each entry is a single column, so the plain count is the maximum.
             If ety.Count > intv Then intv = ety.Count
         Next
@@ -160,22 +160,22 @@ Public Class ChartCreator
     '**************************************************
     '(all)
     'Segment Chart
-    Public Sub CreateSegmAnlChart(ByVal lst As List(Of IxsaLix.Types.Analyse.AnalyseEntry), ByVal dteType As IxsaLix.Types.Analyse.AnalyseDate, ByVal chrtType As GlobalDeclarations.ChartType)
+    Public Sub CreateSegmAnlChart(ByVal lst As List(Of VelneZa.Analyse.AnalyseEntry), ByVal dteType As VelneZa.Analyse.AnalyseDate, ByVal chrtType As GlobalDeclarations.ChartType)
 
         Dim intv As Integer = 0
         Dim affix As String = ""
         Dim cnt As Integer = 0
 
         'create title affix
-        If dteType = IxsaLix.Types.Analyse.AnalyseDate.Application Then
+        If dteType = VelneZa.Analyse.AnalyseDate.Filed Then
             affix = LocalisationDb.GetLng(2419)
-        ElseIf dteType = IxsaLix.Types.Analyse.AnalyseDate.Family Then
+        ElseIf dteType = VelneZa.Analyse.AnalyseDate.FirstPublished Then
             affix = LocalisationDb.GetLng(1862)
-        ElseIf dteType = IxsaLix.Types.Analyse.AnalyseDate.Priority Then
+        ElseIf dteType = VelneZa.Analyse.AnalyseDate.Priority Then
             affix = LocalisationDb.GetLng(2228)
-        ElseIf dteType = IxsaLix.Types.Analyse.AnalyseDate.Publication Then
+        ElseIf dteType = VelneZa.Analyse.AnalyseDate.Published Then
             affix = LocalisationDb.GetLng(190)
-        ElseIf dteType = IxsaLix.Types.Analyse.AnalyseDate.Grant Then
+        ElseIf dteType = VelneZa.Analyse.AnalyseDate.Granted Then
             affix = LocalisationDb.GetLng(2420)
         End If
 
@@ -192,9 +192,9 @@ Public Class ChartCreator
         CreateTitle(LocalisationDb.GetLng(2659) & " (" & affix & ")")
         ModifyArea()
         'find max
-        For Each ety As IxsaLix.Types.Analyse.AnalyseEntry In lst
+        For Each ety As VelneZa.Analyse.AnalyseEntry In lst
             cnt = 0
-            For Each y As IxsaLix.Types.Analyse.AnalyseEntry.YearEntry In ety.Years
+            For Each y As VelneZa.Analyse.AnalyseEntry.YearEntry In ety.Years
                 cnt += y.Count
             Next
             If cnt > intv Then intv = cnt
@@ -215,7 +215,7 @@ Public Class ChartCreator
     '**************************************************
     'Show Searchresults (Notebyid, Notebygroup)
     'member per segment
-    Public Sub CreateSegmAnlChartSimple(ByVal lst As List(Of IxsaLix.Types.Analyse.AnalyseEntry), ByVal chrtTyp As GlobalDeclarations.ChartType)
+    Public Sub CreateSegmAnlChartSimple(ByVal lst As List(Of VelneZa.Analyse.AnalyseEntry), ByVal chrtTyp As GlobalDeclarations.ChartType)
 
         Dim intv As Long = 0
 
@@ -230,7 +230,7 @@ Public Class ChartCreator
         CreateTitle(LocalisationDb.GetLng(2665))
         ModifyArea()
         'find max
-        For Each ety As IxsaLix.Types.Analyse.AnalyseEntry In lst
+        For Each ety As VelneZa.Analyse.AnalyseEntry In lst
             If ety.Count > intv Then intv = ety.Count
         Next
         'change interval
@@ -243,7 +243,7 @@ Public Class ChartCreator
     '**************************************************
     '(Analysis)
     'legal status
-    Public Sub CreateRsPie(ByVal lst As List(Of IxsaLix.Types.Analyse.LegalStatusEntry), ByVal isMemberbased As Boolean, ByVal svrTabId As Long)
+    Public Sub CreateRsPie(ByVal lst As List(Of VelneZa.Analyse.LegalStatusEntry), ByVal isMemberbased As Boolean, ByVal svrTabId As Long)
 
         Dim intv As Long = 0
 
@@ -257,7 +257,7 @@ Public Class ChartCreator
         End If
         ModifyArea()
         'find max
-        For Each ety As IxsaLix.Types.Analyse.LegalStatusEntry In lst
+        For Each ety As VelneZa.Analyse.LegalStatusEntry In lst
             ' Each status is a separate slice, so the largest of the four over all entries is
             ' taken.
             If ety.Dead > intv Then intv = ety.Dead
@@ -275,7 +275,7 @@ Public Class ChartCreator
     '**************************************************
     'Show Searchresults (Notebyid, Notebygroup)
     'patent number
-    Public Sub CreateSegmAnlChartSimplePie(ByVal lst As List(Of IxsaLix.Types.Analyse.AnalyseEntry), ByVal chrtTyp As GlobalDeclarations.ChartType)
+    Public Sub CreateSegmAnlChartSimplePie(ByVal lst As List(Of VelneZa.Analyse.AnalyseEntry), ByVal chrtTyp As GlobalDeclarations.ChartType)
 
         Dim intv As Long = 0
 
@@ -288,7 +288,7 @@ Public Class ChartCreator
         CreateTitle(LocalisationDb.GetLng(2665))
         ModifyArea()
         'find max
-        For Each ety As IxsaLix.Types.Analyse.AnalyseEntry In lst
+        For Each ety As VelneZa.Analyse.AnalyseEntry In lst
             If ety.Count > intv Then intv = ety.Count
         Next
         'change interval
@@ -301,7 +301,7 @@ Public Class ChartCreator
     '**************************************************
     '(all)
     'Evaluation Pie
-    Public Sub CreateEvAnlChartPie(ByVal lst As List(Of IxsaLix.Types.Analyse.AnalyseEntry), ByVal svrTabId As Long)
+    Public Sub CreateEvAnlChartPie(ByVal lst As List(Of VelneZa.Analyse.AnalyseEntry), ByVal svrTabId As Long)
 
         Dim intv As Long = 0
 
@@ -312,7 +312,7 @@ Public Class ChartCreator
         ModifyArea()
 
         'find max
-        For Each ety As IxsaLix.Types.Analyse.AnalyseEntry In lst
+        For Each ety As VelneZa.Analyse.AnalyseEntry In lst
             If ety.Count > intv Then intv = ety.Count
         Next
         'change interval
@@ -325,21 +325,21 @@ Public Class ChartCreator
     '**************************************************
     '(all)
     'Evaluation Years
-    Public Sub CreateEvAnlChartYears(ByVal lst As List(Of IxsaLix.Types.Analyse.AnalyseEntry), ByVal dteType As IxsaLix.Types.Analyse.AnalyseDate, ByVal svrTabId As Long)
+    Public Sub CreateEvAnlChartYears(ByVal lst As List(Of VelneZa.Analyse.AnalyseEntry), ByVal dteType As VelneZa.Analyse.AnalyseDate, ByVal svrTabId As Long)
 
         Dim intv As Long = 0
         Dim affix As String = ""
 
         'create title affix
-        If dteType = IxsaLix.Types.Analyse.AnalyseDate.Application Then
+        If dteType = VelneZa.Analyse.AnalyseDate.Filed Then
             affix = LocalisationDb.GetLng(2419)
-        ElseIf dteType = IxsaLix.Types.Analyse.AnalyseDate.Family Then
+        ElseIf dteType = VelneZa.Analyse.AnalyseDate.FirstPublished Then
             affix = LocalisationDb.GetLng(1862)
-        ElseIf dteType = IxsaLix.Types.Analyse.AnalyseDate.Priority Then
+        ElseIf dteType = VelneZa.Analyse.AnalyseDate.Priority Then
             affix = LocalisationDb.GetLng(2228)
-        ElseIf dteType = IxsaLix.Types.Analyse.AnalyseDate.Publication Then
+        ElseIf dteType = VelneZa.Analyse.AnalyseDate.Published Then
             affix = LocalisationDb.GetLng(190)
-        ElseIf dteType = IxsaLix.Types.Analyse.AnalyseDate.Grant Then
+        ElseIf dteType = VelneZa.Analyse.AnalyseDate.Granted Then
             affix = LocalisationDb.GetLng(2420)
         End If
 
@@ -350,7 +350,7 @@ Public Class ChartCreator
         CreateTitle(LocalisationDb.GetLng(2788) & " (" & affix & ")")
         ModifyArea()
         'find max
-        For Each ety As IxsaLix.Types.Analyse.AnalyseEntry In lst
+        For Each ety As VelneZa.Analyse.AnalyseEntry In lst
             If ety.GetCountFromYears > intv Then intv = ety.GetCountFromYears
         Next
         'change interval
@@ -363,21 +363,21 @@ Public Class ChartCreator
     '**************************************************
     '(all)
     'Members of a country per year
-    Public Sub CreateCountrysPerYearChart(ByVal lst As List(Of IxsaLix.Types.Analyse.CountriesPerYearsYear), ByVal anlType As IxsaLix.Types.Analyse.CountryAnalise, ByVal isMemberbased As Boolean, ByVal dteType As IxsaLix.Types.Analyse.AnalyseDate, ByVal svrTabId As Long)
+    Public Sub CreateCountrysPerYearChart(ByVal lst As List(Of VelneZa.Analyse.CountriesPerYearsYear), ByVal anlType As VelneZa.Analyse.CountryAnalise, ByVal isMemberbased As Boolean, ByVal dteType As VelneZa.Analyse.AnalyseDate, ByVal svrTabId As Long)
 
         Dim intv As Integer = 0
         Dim affix As String = ""
 
         'create title affix
-        If dteType = IxsaLix.Types.Analyse.AnalyseDate.Application Then
+        If dteType = VelneZa.Analyse.AnalyseDate.Filed Then
             affix = LocalisationDb.GetLng(2419)
-        ElseIf dteType = IxsaLix.Types.Analyse.AnalyseDate.Family Then
+        ElseIf dteType = VelneZa.Analyse.AnalyseDate.FirstPublished Then
             affix = LocalisationDb.GetLng(1862)
-        ElseIf dteType = IxsaLix.Types.Analyse.AnalyseDate.Priority Then
+        ElseIf dteType = VelneZa.Analyse.AnalyseDate.Priority Then
             affix = LocalisationDb.GetLng(2228)
-        ElseIf dteType = IxsaLix.Types.Analyse.AnalyseDate.Publication Then
+        ElseIf dteType = VelneZa.Analyse.AnalyseDate.Published Then
             affix = LocalisationDb.GetLng(190)
-        ElseIf dteType = IxsaLix.Types.Analyse.AnalyseDate.Grant Then
+        ElseIf dteType = VelneZa.Analyse.AnalyseDate.Granted Then
             affix = LocalisationDb.GetLng(2420)
         End If
 
@@ -386,13 +386,13 @@ Public Class ChartCreator
         InsertCountryPerYearValues(lst)
         ' Member-based with Published, and any other unlisted combination, sets no title.
         If isMemberbased Then
-            If anlType = IxsaLix.Types.Analyse.CountryAnalise.Application Then
+            If anlType = VelneZa.Analyse.CountryAnalise.Countrys Then
                 CreateTitle(LocalisationDb.GetLng(2790) & " (" & affix & ")")
             End If
         Else
-            If anlType = IxsaLix.Types.Analyse.CountryAnalise.Application Then
+            If anlType = VelneZa.Analyse.CountryAnalise.Countrys Then
                 CreateTitle(LocalisationDb.GetLng(2781) & " (" & affix & ")")
-            ElseIf anlType = IxsaLix.Types.Analyse.CountryAnalise.Published Then
+            ElseIf anlType = VelneZa.Analyse.CountryAnalise.NamedCountrys Then
                 CreateTitle(LocalisationDb.GetLng(2792) & " (" & affix & ")")
             End If
         End If
@@ -403,8 +403,8 @@ Public Class ChartCreator
         chrtFrm.Chart.Series(0)("DrawingStyle") = "Cylinder"
 
         'find max
-        For Each ety As IxsaLix.Types.Analyse.CountriesPerYearsYear In lst
-            For Each cc As IxsaLix.Types.Analyse.CountriesPerYearsYear.CountriesPerYearCountry In ety.ccLst
+        For Each ety As VelneZa.Analyse.CountriesPerYearsYear In lst
+            For Each cc As VelneZa.Analyse.CountriesPerYearsYear.CountriesPerYearCountry In ety.ccLst
                 ' Only countries flagged use count, matching the series actually drawn.
                 If cc.use AndAlso cc.cnt > intv Then intv = cc.cnt
             Next
@@ -419,7 +419,7 @@ Public Class ChartCreator
     '**************************************************
     'Show Searchresults (Notebyid, Notebygroup)
     'Members of a country
-    Public Sub CreateCountrysChart(ByVal lst As List(Of IxsaLix.Types.Analyse.AnalyseEntry), ByVal anlType As IxsaLix.Types.Analyse.CountryAnalise, ByVal isMemberbased As Boolean, ByVal svrTabId As Long)
+    Public Sub CreateCountrysChart(ByVal lst As List(Of VelneZa.Analyse.AnalyseEntry), ByVal anlType As VelneZa.Analyse.CountryAnalise, ByVal isMemberbased As Boolean, ByVal svrTabId As Long)
 
         Dim intv As Long = 0
 
@@ -427,19 +427,19 @@ Public Class ChartCreator
         CreateArea()
         InsertCountryPieValues(lst)
         If isMemberbased Then
-            If anlType = IxsaLix.Types.Analyse.CountryAnalise.Application Then
+            If anlType = VelneZa.Analyse.CountryAnalise.Countrys Then
                 CreateTitle(LocalisationDb.GetLng(2791))
             End If
         Else
-            If anlType = IxsaLix.Types.Analyse.CountryAnalise.Application Then
+            If anlType = VelneZa.Analyse.CountryAnalise.Countrys Then
                 CreateTitle(LocalisationDb.GetLng(2782))
-            ElseIf anlType = IxsaLix.Types.Analyse.CountryAnalise.Published Then
+            ElseIf anlType = VelneZa.Analyse.CountryAnalise.NamedCountrys Then
                 CreateTitle(LocalisationDb.GetLng(2795))
             End If
         End If
         ModifyArea()
         'find max
-        For Each ety As IxsaLix.Types.Analyse.AnalyseEntry In lst
+        For Each ety As VelneZa.Analyse.AnalyseEntry In lst
             If ety.Count > intv Then intv = ety.Count
         Next
         'change interval
@@ -451,21 +451,21 @@ Public Class ChartCreator
 
     '**************************************************
     'Classiffication per year
-    Public Sub CreateIpcClassesPerYearChart(ByVal lst As Dictionary(Of Long, IxsaLix.Types.Analyse.ClassPerYearEty), ByVal isMemberbased As Boolean, ByVal isIpc As Boolean, ByVal isCummulated As Boolean, ByVal dteType As IxsaLix.Types.Analyse.AnalyseDate, ByVal svrTabId As Long)
+    Public Sub CreateIpcClassesPerYearChart(ByVal lst As Dictionary(Of Long, VelneZa.Analyse.ClassPerYearEty), ByVal isMemberbased As Boolean, ByVal isIpc As Boolean, ByVal isCummulated As Boolean, ByVal dteType As VelneZa.Analyse.AnalyseDate, ByVal svrTabId As Long)
 
         Dim intv As Integer = 0
         Dim affix As String = ""
 
         'create title affix
-        If dteType = IxsaLix.Types.Analyse.AnalyseDate.Application Then
+        If dteType = VelneZa.Analyse.AnalyseDate.Filed Then
             affix = LocalisationDb.GetLng(2419)
-        ElseIf dteType = IxsaLix.Types.Analyse.AnalyseDate.Family Then
+        ElseIf dteType = VelneZa.Analyse.AnalyseDate.FirstPublished Then
             affix = LocalisationDb.GetLng(1862)
-        ElseIf dteType = IxsaLix.Types.Analyse.AnalyseDate.Priority Then
+        ElseIf dteType = VelneZa.Analyse.AnalyseDate.Priority Then
             affix = LocalisationDb.GetLng(2228)
-        ElseIf dteType = IxsaLix.Types.Analyse.AnalyseDate.Publication Then
+        ElseIf dteType = VelneZa.Analyse.AnalyseDate.Published Then
             affix = LocalisationDb.GetLng(190)
-        ElseIf dteType = IxsaLix.Types.Analyse.AnalyseDate.Grant Then
+        ElseIf dteType = VelneZa.Analyse.AnalyseDate.Granted Then
             affix = LocalisationDb.GetLng(2420)
         End If
 
@@ -494,7 +494,7 @@ Public Class ChartCreator
         If isCummulated = False Then chrtFrm.Chart.Series(0)("DrawingStyle") = "Cylinder"
 
         'find max
-        For Each ety As IxsaLix.Types.Analyse.ClassPerYearEty In lst.Values
+        For Each ety As VelneZa.Analyse.ClassPerYearEty In lst.Values
             ' Both modes scale the axis by GetAllYearsCummulated. Entries whose use flag is off
             ' are included as well.
             If ety.GetAllYearsCummulated > intv Then intv = ety.GetAllYearsCummulated
@@ -509,7 +509,7 @@ Public Class ChartCreator
     '**************************************************
     'Show Searchresults (Notebyid, Notebygroup)
     'Classiffication
-    Public Sub CreateIpcClassesChart(ByVal lst As List(Of IxsaLix.Types.Analyse.ClassEty), ByVal isMemberbased As Boolean, ByVal isIpc As Boolean, ByVal svrTabId As Long)
+    Public Sub CreateIpcClassesChart(ByVal lst As List(Of VelneZa.Analyse.ClassEty), ByVal isMemberbased As Boolean, ByVal isIpc As Boolean, ByVal svrTabId As Long)
 
         Dim intv As Integer = 0
 
@@ -536,7 +536,7 @@ Public Class ChartCreator
         chrtFrm.Chart.Series(0)("DrawingStyle") = "Cylinder"
 
         'find max
-        For Each ety As IxsaLix.Types.Analyse.ClassEty In lst
+        For Each ety As VelneZa.Analyse.ClassEty In lst
             If ety.Cnt > intv Then intv = ety.Cnt
         Next
         'change interval
@@ -728,11 +728,11 @@ Public Class ChartCreator
 
     '************************************************************************************************************
     'insert values into the chart of a member per year analysis
-    Private Sub InsertMemPerYearAnlValues(ByVal lst As List(Of IxsaLix.Types.Analyse.AnalyseEntry))
+    Private Sub InsertMemPerYearAnlValues(ByVal lst As List(Of VelneZa.Analyse.AnalyseEntry))
         Dim x As Integer = 0
         Dim j As Integer = 0
 
-        For Each name As IxsaLix.Types.Analyse.AnalyseEntry In lst
+        For Each name As VelneZa.Analyse.AnalyseEntry In lst
             Dim pointStart As Double = 0.8
             Dim pointEnd As Double = 1.2
             pointStart = pointStart + x
@@ -755,7 +755,7 @@ Public Class ChartCreator
         'create points
         j = 0
         x = 0
-        For Each mem As IxsaLix.Types.Analyse.AnalyseEntry In lst
+        For Each mem As VelneZa.Analyse.AnalyseEntry In lst
             ' j starts counting at 1, so each column sits under its label at 0.8–1.2 plus its
             ' index.
             j = j + 1
@@ -769,7 +769,7 @@ Public Class ChartCreator
 
     '************************************************************************************************************
     'insert values into the chart of a segment analysis
-    Private Sub InsertSegmAnlValues(ByVal lst As List(Of IxsaLix.Types.Analyse.AnalyseEntry))
+    Private Sub InsertSegmAnlValues(ByVal lst As List(Of VelneZa.Analyse.AnalyseEntry))
         Dim x As Integer = 0
         Dim y As Integer = 0
         Dim j As Integer = 0
@@ -783,7 +783,7 @@ Public Class ChartCreator
         End If
 
         'create labels x
-        For Each segmY As IxsaLix.Types.Analyse.AnalyseEntry.YearEntry In lst(0).Years
+        For Each segmY As VelneZa.Analyse.AnalyseEntry.YearEntry In lst(0).Years
             Dim pointStart As Double = 0.8
             Dim pointEnd As Double = 1.2
             pointStart = pointStart + x
@@ -793,7 +793,7 @@ Public Class ChartCreator
         Next
 
         'creates series
-        For Each ety As IxsaLix.Types.Analyse.AnalyseEntry In lst
+        For Each ety As VelneZa.Analyse.AnalyseEntry In lst
             Dim serie As New DataVisualization.Charting.Series
             ' Series names must be unique within the chart, so two entries with the same Name
             ' throw on Add. The Id goes into AxisLabel, not the name.
@@ -809,10 +809,10 @@ Public Class ChartCreator
 
         'create points
         x = 0
-        For Each ety As IxsaLix.Types.Analyse.AnalyseEntry In lst
+        For Each ety As VelneZa.Analyse.AnalyseEntry In lst
             j = 0
             y = 0
-            For Each segmY As IxsaLix.Types.Analyse.AnalyseEntry.YearEntry In ety.Years
+            For Each segmY As VelneZa.Analyse.AnalyseEntry.YearEntry In ety.Years
                 j = j + 1
                 ' Running total per year, so the last point is the entry's sum. Overflow past the
                 ' Integer range throws.
@@ -828,11 +828,11 @@ Public Class ChartCreator
 
     '************************************************************************************************************
     'insert values into the chart of a legal status analysis
-    Private Sub InsertRsAnlValuesPie(ByVal lst As List(Of IxsaLix.Types.Analyse.LegalStatusEntry))
+    Private Sub InsertRsAnlValuesPie(ByVal lst As List(Of VelneZa.Analyse.LegalStatusEntry))
         Dim x As Integer = 0
         Dim j As Integer = 0
 
-        For Each name As IxsaLix.Types.Analyse.LegalStatusEntry In lst
+        For Each name As VelneZa.Analyse.LegalStatusEntry In lst
             Dim pointStart As Double = 0.8
             Dim pointEnd As Double = 1.2
             pointStart = pointStart + x
@@ -863,7 +863,7 @@ Public Class ChartCreator
         'create points
         j = 0
         x = 0
-        For Each rs As IxsaLix.Types.Analyse.LegalStatusEntry In lst
+        For Each rs As VelneZa.Analyse.LegalStatusEntry In lst
             Dim pnt As New DataPoint
 
             ' Four slices per entry, in the order Utility, Dead, Published, Granted, so X runs
@@ -924,11 +924,11 @@ Public Class ChartCreator
 
     '************************************************************************************************************
     'Segment Chart of segment patente
-    Private Sub InsertSegmAnlValuesSimplePie(ByVal lst As List(Of IxsaLix.Types.Analyse.AnalyseEntry))
+    Private Sub InsertSegmAnlValuesSimplePie(ByVal lst As List(Of VelneZa.Analyse.AnalyseEntry))
         Dim x As Integer = 0
         Dim j As Integer = 0
 
-        For Each ety As IxsaLix.Types.Analyse.AnalyseEntry In lst
+        For Each ety As VelneZa.Analyse.AnalyseEntry In lst
             Dim pointStart As Double = 0.8
             Dim pointEnd As Double = 1.2
             pointStart = pointStart + x
@@ -951,7 +951,7 @@ Public Class ChartCreator
         'create points
         j = 0
         x = 0
-        For Each segm As IxsaLix.Types.Analyse.AnalyseEntry In lst
+        For Each segm As VelneZa.Analyse.AnalyseEntry In lst
 
             Dim pnt As New DataPoint
             j = j + 1
@@ -978,7 +978,7 @@ Public Class ChartCreator
 
     '************************************************
     'insert values into chart of Evaluation analysis
-    Private Sub InsertEvAnlValuesYears(ByVal lst As List(Of IxsaLix.Types.Analyse.AnalyseEntry))
+    Private Sub InsertEvAnlValuesYears(ByVal lst As List(Of VelneZa.Analyse.AnalyseEntry))
         Dim x As Integer = 0
         Dim isAllreadyInList As Boolean
         Dim y As Integer = 0
@@ -992,8 +992,8 @@ Public Class ChartCreator
         isAllreadyInList = False
         ' Collects every year that occurs in any entry exactly once and then sorts them, so the
         ' axis covers the union of all entries' years.
-        For Each ety As IxsaLix.Types.Analyse.AnalyseEntry In lst
-            For Each year As IxsaLix.Types.Analyse.AnalyseEntry.YearEntry In ety.Years
+        For Each ety As VelneZa.Analyse.AnalyseEntry In lst
+            For Each year As VelneZa.Analyse.AnalyseEntry.YearEntry In ety.Years
                 Dim yrAsNbr As Long = year.Year
                 isAllreadyInList = False
                 For Each yr As Long In yLst
@@ -1019,10 +1019,10 @@ Public Class ChartCreator
             chrtFrm.Chart.ChartAreas(0).AxisX.CustomLabels.Add(pointStart, pointEnd, yr.ToString)
             x = 1
             isAllreadyInList = False
-            For Each ety As IxsaLix.Types.Analyse.AnalyseEntry In lst
+            For Each ety As VelneZa.Analyse.AnalyseEntry In lst
                 isAllreadyInList = False
                 'check if year is allready in enty list
-                For Each ye As IxsaLix.Types.Analyse.AnalyseEntry.YearEntry In ety.Years
+                For Each ye As VelneZa.Analyse.AnalyseEntry.YearEntry In ety.Years
                     If yr = ye.Year Then
                         isAllreadyInList = True
                     End If
@@ -1030,7 +1030,7 @@ Public Class ChartCreator
                 ' Pads the entry with a zero count for each missing year, so every series has one
                 ' point per axis year. The caller's entries are changed.
                 If isAllreadyInList = False Then
-                    Dim nwYear As New IxsaLix.Types.Analyse.AnalyseEntry.YearEntry
+                    Dim nwYear As New VelneZa.Analyse.AnalyseEntry.YearEntry
                     nwYear.Count = 0
                     nwYear.Year = yr
                     ety.Years.Add(nwYear)
@@ -1039,7 +1039,7 @@ Public Class ChartCreator
         Next
 
         'sort years of each entry
-        For Each ety As IxsaLix.Types.Analyse.AnalyseEntry In lst
+        For Each ety As VelneZa.Analyse.AnalyseEntry In lst
             ' Padded years were appended at the end, so each entry is re-sorted by year before
             ' points are built.
             ety.Years.Sort(New ChartCreatorICompare.EvEtyYearComparer())
@@ -1049,7 +1049,7 @@ Public Class ChartCreator
         lst.Sort(New ChartCreatorICompare.EvEntryComparer())
 
         'creates series
-        For Each srs As IxsaLix.Types.Analyse.AnalyseEntry In lst
+        For Each srs As VelneZa.Analyse.AnalyseEntry In lst
             Dim serie As New DataVisualization.Charting.Series
             serie.Name = srs.Name
             serie.AxisLabel = srs.Name
@@ -1063,10 +1063,10 @@ Public Class ChartCreator
 
         'create points
         x = 0
-        For Each ety As IxsaLix.Types.Analyse.AnalyseEntry In lst
+        For Each ety As VelneZa.Analyse.AnalyseEntry In lst
             j = 0
             cntv = 0
-            For Each segmY As IxsaLix.Types.Analyse.AnalyseEntry.YearEntry In ety.Years
+            For Each segmY As VelneZa.Analyse.AnalyseEntry.YearEntry In ety.Years
                 ' Running total, so the last point of each series is that entry's sum over all
                 ' years.
                 cntv = CInt(cntv + segmY.Count)
@@ -1083,7 +1083,7 @@ Public Class ChartCreator
 
     '************************************************
     'insert values into chart of Evaluation analysis
-    Private Sub InsertEvAnlValuesPie(ByVal lst As List(Of IxsaLix.Types.Analyse.AnalyseEntry))
+    Private Sub InsertEvAnlValuesPie(ByVal lst As List(Of VelneZa.Analyse.AnalyseEntry))
 
         Dim x As Integer = 0
         Dim j As Integer = 0
@@ -1091,7 +1091,7 @@ Public Class ChartCreator
         Dim pointEnd As Double = 1.2
         Dim cnt As Integer = 0
 
-        For Each ety As IxsaLix.Types.Analyse.AnalyseEntry In lst
+        For Each ety As VelneZa.Analyse.AnalyseEntry In lst
             pointStart = pointStart + x
             pointEnd = pointEnd + x
             chrtFrm.Chart.ChartAreas(0).AxisX.CustomLabels.Add(pointStart, pointEnd, ety.Name)
@@ -1113,7 +1113,7 @@ Public Class ChartCreator
         'create points
         j = 0
         x = 0
-        For Each ety As IxsaLix.Types.Analyse.AnalyseEntry In lst
+        For Each ety As VelneZa.Analyse.AnalyseEntry In lst
             Dim pnt As New DataPoint
             j = j + 1
             pnt.XValue = j
@@ -1142,7 +1142,7 @@ Public Class ChartCreator
 
     '************************************************************************************************************
     'insert values into the chart of a countries analysis
-    Private Sub InsertCountryPieValues(ByVal lst As List(Of IxsaLix.Types.Analyse.AnalyseEntry))
+    Private Sub InsertCountryPieValues(ByVal lst As List(Of VelneZa.Analyse.AnalyseEntry))
 
         Dim x As Integer = 0
         Dim j As Integer = 0
@@ -1151,7 +1151,7 @@ Public Class ChartCreator
         Dim cnt As Integer = 0
 
         'create labels
-        For Each ety As IxsaLix.Types.Analyse.AnalyseEntry In lst
+        For Each ety As VelneZa.Analyse.AnalyseEntry In lst
             ' Entries with a count of 0 or less get neither a label nor a slice, and the numbering
             ' skips them so X values stay consecutive.
             If ety.Count > 0 Then
@@ -1177,7 +1177,7 @@ Public Class ChartCreator
         'create points
         j = 0
         x = 0
-        For Each cc As IxsaLix.Types.Analyse.AnalyseEntry In lst
+        For Each cc As VelneZa.Analyse.AnalyseEntry In lst
             ' Same filter as the labels, so the nth label and the nth slice belong to the same
             ' country.
             If cc.Count > 0 Then
@@ -1210,12 +1210,12 @@ Public Class ChartCreator
 
     '************************************************************************************************************
     'Segment Chart of sngle patent
-    Private Sub InserSegmAnlValuesSimple(ByVal lst As List(Of IxsaLix.Types.Analyse.AnalyseEntry))
+    Private Sub InserSegmAnlValuesSimple(ByVal lst As List(Of VelneZa.Analyse.AnalyseEntry))
         Dim i As Integer = 0
         Dim j As Integer = 0
         Dim x As Integer = 0
 
-        For Each ety As IxsaLix.Types.Analyse.AnalyseEntry In lst
+        For Each ety As VelneZa.Analyse.AnalyseEntry In lst
             Dim pointStart As Double = 0.8
             Dim pointEnd As Double = 1.2
             pointStart = pointStart + x
@@ -1253,7 +1253,7 @@ Public Class ChartCreator
         x = 0
         ' The loop casts each element to AnalyseLegalStatusEntry, so the list must hold only that
         ' type; any other AnalyseEntry throws InvalidCastException.
-        For Each rs As IxsaLix.Types.Analyse.AnalyseLegalStatusEntry In lst
+        For Each rs As VelneZa.Analyse.AnalyseLegalStatusEntry In lst
             j = j + 1
             chrtFrm.Chart.Series(0).Points.AddXY(j, rs.UtilityModelCount)
             chrtFrm.Chart.Series(1).Points.AddXY(j, rs.DeadCount)
@@ -1268,7 +1268,7 @@ Public Class ChartCreator
 
     '************************************************
     'insert values into chart of application analysis
-    Private Sub InsertAppAnlValues(ByVal lst As List(Of IxsaLix.Types.Analyse.AnalyseEntry), ByVal cummulated As Boolean)
+    Private Sub InsertAppAnlValues(ByVal lst As List(Of VelneZa.Analyse.AnalyseEntry), ByVal cummulated As Boolean)
 
         ' The labels below come only from lst(0), so every entry must carry the same years in the
         ' same order. An empty list throws before any series exists.
@@ -1277,7 +1277,7 @@ Public Class ChartCreator
         Dim cnt As Long = 0
 
         'create labels
-        For Each year As IxsaLix.Types.Analyse.AnalyseEntry.YearEntry In lst(0).Years
+        For Each year As VelneZa.Analyse.AnalyseEntry.YearEntry In lst(0).Years
             Dim pointStart As Double = 0.8
             Dim pointEnd As Double = 1.2
             ' Each label spans 0.8 to 1.2 around the position 1 + x, where the matching point is
@@ -1290,7 +1290,7 @@ Public Class ChartCreator
 
         'creates series
         x = 0
-        For Each ety As IxsaLix.Types.Analyse.AnalyseEntry In lst
+        For Each ety As VelneZa.Analyse.AnalyseEntry In lst
             Dim serie As New DataVisualization.Charting.Series
             serie.Name = ety.Name
             serie.AxisLabel = ety.Id.ToString
@@ -1313,11 +1313,11 @@ Public Class ChartCreator
         'create points
         x = 0
         If cummulated Then
-            For Each ety As IxsaLix.Types.Analyse.AnalyseEntry In lst
+            For Each ety As VelneZa.Analyse.AnalyseEntry In lst
                 ' X values start at 1 to line up with the labels, which begin at 0.8–1.2.
                 j = 1
                 cnt = 0
-                For Each year As IxsaLix.Types.Analyse.AnalyseEntry.YearEntry In ety.Years
+                For Each year As VelneZa.Analyse.AnalyseEntry.YearEntry In ety.Years
                     ' Running total per entry. Years 3, 5, 2 give points 3, 8, 10.
                     cnt = cnt + CLng(year.Count)
                     chrtFrm.Chart.Series(x).Points.AddXY(j, cnt)
@@ -1326,9 +1326,9 @@ Public Class ChartCreator
                 x = x + 1
             Next
         Else
-            For Each ety As IxsaLix.Types.Analyse.AnalyseEntry In lst
+            For Each ety As VelneZa.Analyse.AnalyseEntry In lst
                 j = 1
-                For Each year As IxsaLix.Types.Analyse.AnalyseEntry.YearEntry In ety.Years
+                For Each year As VelneZa.Analyse.AnalyseEntry.YearEntry In ety.Years
                     chrtFrm.Chart.Series(x).Points.AddXY(j, year.Count)
                     j = j + 1
                 Next
@@ -1342,13 +1342,13 @@ Public Class ChartCreator
 
     '************************************************************************************************************
     'insert values into the chart of a countries analysis
-    Private Sub InsertCountryPerYearValues(ByVal lst As List(Of IxsaLix.Types.Analyse.CountriesPerYearsYear))
+    Private Sub InsertCountryPerYearValues(ByVal lst As List(Of VelneZa.Analyse.CountriesPerYearsYear))
 
         Dim x As Integer = 0
         Dim j As Integer = 0
 
         'create labels
-        For Each year As IxsaLix.Types.Analyse.CountriesPerYearsYear In lst
+        For Each year As VelneZa.Analyse.CountriesPerYearsYear In lst
             Dim pointStart As Double = 0.8
             Dim pointEnd As Double = 1.2
             pointStart = pointStart + x
@@ -1362,7 +1362,7 @@ Public Class ChartCreator
         ' Series are created from the first year's country list, so every year must list the same
         ' countries in the same order with the same use flags. The points below map the nth used
         ' country to series n. An empty list throws here.
-        For Each cc As IxsaLix.Types.Analyse.CountriesPerYearsYear.CountriesPerYearCountry In lst(0).ccLst
+        For Each cc As VelneZa.Analyse.CountriesPerYearsYear.CountriesPerYearCountry In lst(0).ccLst
             If cc.use Then
                 Dim serie As New DataVisualization.Charting.Series
                 serie.Name = cc.ccNme
@@ -1380,11 +1380,11 @@ Public Class ChartCreator
         'create points
         j = 0
         x = 0
-        For Each year As IxsaLix.Types.Analyse.CountriesPerYearsYear In lst
+        For Each year As VelneZa.Analyse.CountriesPerYearsYear In lst
             j = j + 1
             ' x restarts for each year because it counts the used countries within that year.
             x = 0
-            For Each cc As IxsaLix.Types.Analyse.CountriesPerYearsYear.CountriesPerYearCountry In year.ccLst
+            For Each cc As VelneZa.Analyse.CountriesPerYearsYear.CountriesPerYearCountry In year.ccLst
                 If cc.use Then
                     chrtFrm.Chart.Series(x).Points.AddXY(j, cc.cnt)
                     x = x + 1
@@ -1398,7 +1398,7 @@ Public Class ChartCreator
 
     '************************************************************************************************************
     'insert values into the chart of ipc class per year analysis
-    Private Sub InsertIpcPerYearValues(ByVal lst As Dictionary(Of Long, IxsaLix.Types.Analyse.ClassPerYearEty), ByVal isCummulated As Boolean)
+    Private Sub InsertIpcPerYearValues(ByVal lst As Dictionary(Of Long, VelneZa.Analyse.ClassPerYearEty), ByVal isCummulated As Boolean)
 
         ' The labels below come from the first dictionary value's years, so all classes must share
         ' the same years. An empty dictionary yields Nothing there and throws on years.
@@ -1408,7 +1408,7 @@ Public Class ChartCreator
         Dim j As Integer = 0
 
         'create labels x
-        For Each year As IxsaLix.Types.Analyse.ClassPerYearEty.IpcYearEty In lst.Values.ElementAtOrDefault(0).years
+        For Each year As VelneZa.Analyse.ClassPerYearEty.IpcYearEty In lst.Values.ElementAtOrDefault(0).years
             Dim pointStart As Double = 0.8
             Dim pointEnd As Double = 1.2
             pointStart = pointStart + x
@@ -1419,7 +1419,7 @@ Public Class ChartCreator
 
         'get names of ids
         iLst = New List(Of Integer)
-        For Each y As IxsaLix.Types.Analyse.ClassPerYearEty In lst.Values
+        For Each y As VelneZa.Analyse.ClassPerYearEty In lst.Values
             If y.use Then
                 iLst.Add(y.id)
             End If
@@ -1428,7 +1428,7 @@ Public Class ChartCreator
         iId = IPCSelect.IPCList.GetItemsById(iLst.ToArray)
 
         'creates series
-        For Each ety As IxsaLix.Types.Analyse.ClassPerYearEty In lst.Values
+        For Each ety As VelneZa.Analyse.ClassPerYearEty In lst.Values
             If ety.use Then
                 Dim serie As New DataVisualization.Charting.Series
                 Dim obj As IPCSelect.IPCItem = Nothing
@@ -1455,11 +1455,11 @@ Public Class ChartCreator
         'create points
         x = 0
         If isCummulated = True Then
-            For Each ety As IxsaLix.Types.Analyse.ClassPerYearEty In lst.Values
+            For Each ety As VelneZa.Analyse.ClassPerYearEty In lst.Values
                 If ety.use Then
                     Dim cnt As Long = 0
                     j = 1
-                    For Each year As IxsaLix.Types.Analyse.ClassPerYearEty.IpcYearEty In ety.years
+                    For Each year As VelneZa.Analyse.ClassPerYearEty.IpcYearEty In ety.years
                         ' Running total per class. Year counts 4, 0, 6 give points 4, 4, 10.
                         cnt = cnt + year.cnt
                         'chart series(xValue, yValue)
@@ -1472,10 +1472,10 @@ Public Class ChartCreator
                 End If
             Next
         Else
-            For Each ety As IxsaLix.Types.Analyse.ClassPerYearEty In lst.Values
+            For Each ety As VelneZa.Analyse.ClassPerYearEty In lst.Values
                 If ety.use Then
                     j = 1
-                    For Each year As IxsaLix.Types.Analyse.ClassPerYearEty.IpcYearEty In ety.years
+                    For Each year As VelneZa.Analyse.ClassPerYearEty.IpcYearEty In ety.years
                         'chart series(xValue, yValue)
                         chrtFrm.Chart.Series(x).Points.AddXY(j, year.cnt)
                         j = j + 1
@@ -1491,7 +1491,7 @@ Public Class ChartCreator
 
     '************************************************************************************************************
     'insert values into the chart of an ipc class analysis
-    Private Sub InsertIpcValues(ByVal lst As List(Of IxsaLix.Types.Analyse.ClassEty), ByVal isIpc As Boolean)
+    Private Sub InsertIpcValues(ByVal lst As List(Of VelneZa.Analyse.ClassEty), ByVal isIpc As Boolean)
 
         Dim x As Integer = 0
         Dim iId As Dictionary(Of Integer, IPCSelect.IPCItem)
@@ -1500,7 +1500,7 @@ Public Class ChartCreator
 
         'get names of ids
         iLst = New List(Of Integer)
-        For Each cls As IxsaLix.Types.Analyse.ClassEty In lst
+        For Each cls As VelneZa.Analyse.ClassEty In lst
             If cls.Use Then
                 iLst.Add(cls.IpcId)
             End If
@@ -1509,7 +1509,7 @@ Public Class ChartCreator
         iId = IPCSelect.IPCList.GetItemsById(iLst.ToArray)
 
         'create labels x
-        For Each cls As IxsaLix.Types.Analyse.ClassEty In lst
+        For Each cls As VelneZa.Analyse.ClassEty In lst
             If cls.Use Then
                 Dim pointStart As Double = 0.8
                 Dim pointEnd As Double = 1.2
@@ -1551,7 +1551,7 @@ Public Class ChartCreator
         x = 1
         ' x is reused for X values and starts at 1, matching labels that began at 0.8–1.2. The
         ' same use filter as the labels keeps the nth label and the nth column on the same class.
-        For Each cls As IxsaLix.Types.Analyse.ClassEty In lst
+        For Each cls As VelneZa.Analyse.ClassEty In lst
             If cls.Use Then
                 chrtFrm.Chart.Series(0).Points.AddXY(x, cls.Cnt)
                 x = x + 1

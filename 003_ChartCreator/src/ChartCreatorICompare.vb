@@ -5,8 +5,8 @@ Public Class ChartCreatorICompare
     ''' the other two.
     ''' </summary>
     Public Class SegmentEntryComparer
-        Implements IComparer(Of IxsaLix.Types.Analyse.AnalyseEntry)
-        Public Function Compare(x As IxsaLix.Types.Analyse.AnalyseEntry, y As IxsaLix.Types.Analyse.AnalyseEntry) As Integer Implements System.Collections.Generic.IComparer(Of IxsaLix.Types.Analyse.AnalyseEntry).Compare
+        Implements IComparer(Of VelneZa.Analyse.AnalyseEntry)
+        Public Function Compare(x As VelneZa.Analyse.AnalyseEntry, y As VelneZa.Analyse.AnalyseEntry) As Integer Implements System.Collections.Generic.IComparer(Of VelneZa.Analyse.AnalyseEntry).Compare
 
             ' Returning -1 when x has the larger total sorts highest first: totals 5 and 3
             ' give -1, so the 5-count entry leads.
@@ -26,8 +26,8 @@ Public Class ChartCreatorICompare
     End Class
 
     Public Class AppEtyComparer
-        Implements IComparer(Of IxsaLix.Types.Analyse.AnalyseEntry)
-        Public Function Compare(x As IxsaLix.Types.Analyse.AnalyseEntry, y As IxsaLix.Types.Analyse.AnalyseEntry) As Integer Implements System.Collections.Generic.IComparer(Of IxsaLix.Types.Analyse.AnalyseEntry).Compare
+        Implements IComparer(Of VelneZa.Analyse.AnalyseEntry)
+        Public Function Compare(x As VelneZa.Analyse.AnalyseEntry, y As VelneZa.Analyse.AnalyseEntry) As Integer Implements System.Collections.Generic.IComparer(Of VelneZa.Analyse.AnalyseEntry).Compare
             If x.GetCountFromYears > y.GetCountFromYears Then
                 Return -1
             ElseIf y.GetCountFromYears > x.GetCountFromYears Then
@@ -40,8 +40,8 @@ Public Class ChartCreatorICompare
     End Class
 
     Public Class EvEtyYearComparer
-        Implements IComparer(Of IxsaLix.Types.Analyse.AnalyseEntry.YearEntry)
-        Public Function Compare(x As IxsaLix.Types.Analyse.AnalyseEntry.YearEntry, y As IxsaLix.Types.Analyse.AnalyseEntry.YearEntry) As Integer Implements System.Collections.Generic.IComparer(Of IxsaLix.Types.Analyse.AnalyseEntry.YearEntry).Compare
+        Implements IComparer(Of VelneZa.Analyse.AnalyseEntry.YearEntry)
+        Public Function Compare(x As VelneZa.Analyse.AnalyseEntry.YearEntry, y As VelneZa.Analyse.AnalyseEntry.YearEntry) As Integer Implements System.Collections.Generic.IComparer(Of VelneZa.Analyse.AnalyseEntry.YearEntry).Compare
             ' Comparing instead of subtracting the Year values cannot overflow, and earlier
             ' years sort first.
             If x.Year < y.Year Then
@@ -57,8 +57,8 @@ Public Class ChartCreatorICompare
     End Class
 
     Public Class EvEntryComparer
-        Implements IComparer(Of IxsaLix.Types.Analyse.AnalyseEntry)
-        Public Function Compare(x As IxsaLix.Types.Analyse.AnalyseEntry, y As IxsaLix.Types.Analyse.AnalyseEntry) As Integer Implements System.Collections.Generic.IComparer(Of IxsaLix.Types.Analyse.AnalyseEntry).Compare
+        Implements IComparer(Of VelneZa.Analyse.AnalyseEntry)
+        Public Function Compare(x As VelneZa.Analyse.AnalyseEntry, y As VelneZa.Analyse.AnalyseEntry) As Integer Implements System.Collections.Generic.IComparer(Of VelneZa.Analyse.AnalyseEntry).Compare
             If x.GetCountFromYears > y.GetCountFromYears Then
                 Return -1
             ElseIf y.GetCountFromYears > x.GetCountFromYears Then

@@ -60,7 +60,7 @@ Public Class ChartCreator_Itf
 
     Public Sub CreateAppPerYearAnl(xml As String, svrtabId As Long, isMemberbased As Boolean, cummulated As Boolean, dteType As AnalyseDate, isUserAss As Boolean)
         If _appPerYear Is Nothing Then _appPerYear = New ApplicantPerYearAnalise()
-        _appPerYear.start(svrtabId, xml, isMemberbased, cummulated, dteType, isUserAss)
+        _appPerYear.start(svrtabId, xml, isMemberbased, cummulated, dteType)
     End Sub
 
     Public Sub CreateTopEval(xml As String, svrTabId As Long, yearChart As Boolean, dteType As AnalyseDate)

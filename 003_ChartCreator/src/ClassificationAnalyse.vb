@@ -1,9 +1,9 @@
-Imports IxsaLix.Types
+Imports VelneZa
 Imports IPCSelect
 Imports LngSelect
 Imports VelneZa.SpecificClasses.Analyse
-Imports IxsaLix.Controls
-Imports IxsaLix.Diagnostics
+Imports Common.Controls
+Imports Common.Diagnostics
 
 ''' <summary>
 ''' Drives the top-class analysis: fetches classes from the server on the calling thread, fills
@@ -26,14 +26,13 @@ Public Class ClassificationAnalyse
 
     ''' <summary>
     ''' These fields keep the last request so a level change on the form can run it again with the
-    ''' same years, date type, user and tab.
+    ''' same years, date type and tab.
     ''' </summary>
     Private _dteType As Analyse.AnalyseDate
     Private _isMemberbased As Boolean
     Private _isIpc As Boolean
     Private _startYear As Short ' holds the startyear of the period
     Private _endYear As Short ' holds the endyear of the period
-    Private _user As IxsaLix.Types.User
     Private _svrTabId As Long
     Private _isYearAnalise As Boolean
 
@@ -62,7 +61,6 @@ Public Class ClassificationAnalyse
     ''' <param name="range">the range of the patents</param>
     ''' <param name="memLst">the member list</param>
     ''' <param name="serverTabId">server table id</param>
-    ''' <param name="user">the user</param>
     ''' <remarks></remarks>
     Public Sub StartIpcPerYear(ByVal isMemberbased As Boolean, _
                                ByVal startYear As Long, _
@@ -71,9 +69,8 @@ Public Class ClassificationAnalyse
                                ByVal ipcLvl As Short, _
                                ByVal dteType As Analyse.AnalyseDate, _
                                ByVal range As Long, _
-                               ByVal memLst As Long(), _
-                               ByVal serverTabId As Long, _
-                               ByVal user As IxsaLix.Types.User)
+                               ByVal memLst As Integer(), _
+                               ByVal serverTabId As Long)
         _isYearAnalise = True
         _isMemberbased = isMemberbased
         _isIpc = isIpc
@@ -81,7 +78,6 @@ Public Class ClassificationAnalyse
         ' -32768..32767 throw OverflowException here.
         _startYear = startYear
         _endYear = endYear
-        _user = user
         _dteType = dteType
         _svrTabId = serverTabId
 
@@ -90,8 +86,8 @@ Public Class ClassificationAnalyse
         If _svrTopCls Is Nothing Then _svrTopCls = New ServerTopClassification
         ' The server call blocks the caller until it returns. On failure only an error dialog is
         ' shown, and the form and stored results stay as they were.
-        If Not _svrTopCls.GetClassesPerYear(serverTabId, _user.Id, isIpc, isMemberbased, ipcLvl, startYear, endYear, _clxLst, dteType, range, memLst) Then
-            Dim _dlg As New IxsaLix.Forms.DialogBox
+        If Not _svrTopCls.GetClassesPerYear(serverTabId, isIpc, isMemberbased, ipcLvl, startYear, endYear, _clxLst, dteType, range, memLst) Then
+            Dim _dlg As New Common.Forms.DialogBox
             _dlg.ShowError("Server Error in Analyse")
             Exit Sub
         End If
@@ -124,25 +120,22 @@ Public Class ClassificationAnalyse
     ''' <param name="range">the range of patents</param>
     ''' <param name="memLst">the list of the members, can also be nothing</param>
     ''' <param name="serverTabId">the server tab id</param>
-    ''' <param name="user">the user</param>
     Public Sub StartIpc(ByVal isIpc As Boolean, _
                         ByVal isMemberbased As Boolean, _
                         ByVal range As Long, _
-                        ByVal memLst As Long(), _
+                        ByVal memLst As Integer(), _
                         ByVal serverTabId As Long, _
-                        ByVal user As IxsaLix.Types.User, _
                         ByVal ipcLvl As Long)
         _isYearAnalise = False
         _isMemberbased = isMemberbased
         _isIpc = isIpc
-        _user = user
         _svrTabId = serverTabId
 
         Dim _clxLst As New List(Of Analyse.ClassEty)
 
         If _svrTopCls Is Nothing Then _svrTopCls = New ServerTopClassification
-        If Not _svrTopCls.GetClasses(serverTabId, _user.Id, isIpc, isMemberbased, ipcLvl, _clxLst, range, memLst) Then
-            Dim _dlg As New IxsaLix.Forms.DialogBox
+        If Not _svrTopCls.GetClasses(serverTabId, isIpc, isMemberbased, ipcLvl, _clxLst, range, memLst) Then
+            Dim _dlg As New Common.Forms.DialogBox
             _dlg.ShowError("Server Error in Analyse")
             Exit Sub
         End If
@@ -165,7 +158,7 @@ Public Class ClassificationAnalyse
     ''' Resets the form for a new run. Rows and columns are cleared because BuildColumns adds all
     ''' five columns again each time, and a level change reuses the same form.
     ''' </summary>
-    Private Sub PrepareForm(ByVal memIds As Long(), ByVal svrTabId As Long, ByVal isIpc As Boolean)
+    Private Sub PrepareForm(ByVal memIds As Integer(), ByVal svrTabId As Long, ByVal isIpc As Boolean)
         Dim _title As String
         If isIpc Then
             _title = "Top IPC"
@@ -733,7 +726,7 @@ Public Class ClassificationAnalyse
                     End If
                 Next
                 If i < 1 Then
-                    Dim _dlg As New IxsaLix.Forms.DialogBox
+                    Dim _dlg As New Common.Forms.DialogBox
                     _dlg.ShowError("Nothing selected")
                     Exit Sub
                 Else
@@ -752,7 +745,7 @@ Public Class ClassificationAnalyse
                     End If
                 Next
                 If i < 1 Then
-                    Dim _dlg As New IxsaLix.Forms.DialogBox
+                    Dim _dlg As New Common.Forms.DialogBox
                     _dlg.ShowError("Nothing selected")
                     Exit Sub
                 Else
@@ -774,19 +767,19 @@ Public Class ClassificationAnalyse
     ''' </summary>
     Private Sub IpcLvlChanged(ByVal ipcLvl As Short, ByVal svrTabId As Long, ByVal range As Long) Handles _topClassFrm.IpcLvlChanged
         If _isYearAnalise Then
-            StartIpcPerYear(_isMemberbased, _startYear, _endYear, _isIpc, ipcLvl, _dteType, range, Nothing, svrTabId, _user)
+            StartIpcPerYear(_isMemberbased, _startYear, _endYear, _isIpc, ipcLvl, _dteType, range, Nothing, svrTabId)
         Else
-            StartIpc(_isIpc, _isMemberbased, range, Nothing, svrTabId, _user, ipcLvl)
+            StartIpc(_isIpc, _isMemberbased, range, Nothing, svrTabId, ipcLvl)
         End If
     End Sub
     ''' <summary>
     ''' Same as IpcLvlChanged, but keeps the member list so the re-run stays member-based.
     ''' </summary>
-    Private Sub IpcLvlMemLstChanged(ByVal ipcLvl As Short, ByVal memLst As Long(), ByVal svrTabId As Long, ByVal range As Long) Handles _topClassFrm.IpcLvlChangedMemLst
+    Private Sub IpcLvlMemLstChanged(ByVal ipcLvl As Short, ByVal memLst As Integer(), ByVal svrTabId As Long, ByVal range As Long) Handles _topClassFrm.IpcLvlChangedMemLst
         If _isYearAnalise Then
-            StartIpcPerYear(_isMemberbased, _startYear, _endYear, _isIpc, ipcLvl, _dteType, range, memLst, svrTabId, _user)
+            StartIpcPerYear(_isMemberbased, _startYear, _endYear, _isIpc, ipcLvl, _dteType, range, memLst, svrTabId)
         Else
-            StartIpc(_isIpc, _isMemberbased, range, memLst, svrTabId, _user, ipcLvl)
+            StartIpc(_isIpc, _isMemberbased, range, memLst, svrTabId, ipcLvl)
         End If
     End Sub
 

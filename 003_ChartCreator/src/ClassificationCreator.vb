@@ -1,6 +1,6 @@
 Imports VelneZa.SpecificClasses.Analyse
 Imports IxsaLix.Types
-Imports IxsaLix.Types.Analyse
+Imports VelneZa.Analyse
 Imports IPCSelect
 
 ''' <summary>
@@ -64,7 +64,7 @@ Public MustInherit Class ClassificationCreator
         frm.progressbar.GrayPercent = CInt(prgr)
     End Sub
 
-    Protected Sub PrepareForm(ByVal inFrm As FormTopIpc, ByVal memIds() As Long, ByVal svrTabId As Long, ByVal refresh As Boolean)
+    Protected Sub PrepareForm(ByVal inFrm As FormTopIpc, ByVal memIds() As Integer, ByVal svrTabId As Long, ByVal refresh As Boolean)
         'Settings the params (first time)
         If memIds Is Nothing Then
             inFrm.SetParams(False, svrTabId, Nothing)
@@ -137,13 +137,13 @@ Public MustInherit Class ClassificationCreator
         Dim clmClass As New DataGridViewColumn
         Dim clmClassTxt As New DataGridViewColumn
         Dim clmCount As New DataGridViewColumn
-        Dim clmPrgr As New IxsaLix.Controls.SipProgressColumn
-        clmRank.HeaderCell = New IxsaLix.Controls.SipSortArrowColumnHeaderCell
+        Dim clmPrgr As New Common.Controls.SipProgressColumn
+        clmRank.HeaderCell = New Common.Controls.SipSortArrowColumnHeaderCell
         clmRank.Width = 55
         clmRank.SortMode = DataGridViewColumnSortMode.Automatic
         clmRank.HeaderText = LngSelect.LocalisationDb.GetLng(1021)
         clmRank.Name = "clmRank"
-        clmClass.HeaderCell = New IxsaLix.Controls.SipSortArrowColumnHeaderCell
+        clmClass.HeaderCell = New Common.Controls.SipSortArrowColumnHeaderCell
         clmClass.SortMode = DataGridViewColumnSortMode.Automatic
         Dim tmp As String
         If Type = ClassType.Ipc Then
@@ -157,16 +157,16 @@ Public MustInherit Class ClassificationCreator
         End If
         clmClass.HeaderText = tmp
         clmClass.Name = "clmClass"
-        clmClassTxt.HeaderCell = New IxsaLix.Controls.SipSortArrowColumnHeaderCell
+        clmClassTxt.HeaderCell = New Common.Controls.SipSortArrowColumnHeaderCell
         clmClassTxt.SortMode = DataGridViewColumnSortMode.Automatic
         clmClassTxt.HeaderText = LngSelect.LocalisationDb.GetLng(65)
         clmClassTxt.Name = "clmClassTxt"
-        clmCount.HeaderCell = New IxsaLix.Controls.SipSortArrowColumnHeaderCell
+        clmCount.HeaderCell = New Common.Controls.SipSortArrowColumnHeaderCell
         clmCount.Width = 60
         clmCount.SortMode = DataGridViewColumnSortMode.Automatic
         clmCount.HeaderText = LngSelect.LocalisationDb.GetLng(1050)
         clmCount.Name = "clmCount"
-        clmPrgr.HeaderCell = New IxsaLix.Controls.SipSortArrowColumnHeaderCell
+        clmPrgr.HeaderCell = New Common.Controls.SipSortArrowColumnHeaderCell
         clmPrgr.Width = 175
         clmPrgr.SortMode = DataGridViewColumnSortMode.Automatic
         clmPrgr.HeaderText = LngSelect.LocalisationDb.GetLng(2654)

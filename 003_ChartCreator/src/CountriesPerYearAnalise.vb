@@ -6,13 +6,13 @@ Imports System.Xml
 Public Class CountriesPerYearAnalise
 
 
-    Dim lst As New List(Of IxsaLix.Types.Analyse.CountriesPerYearsYear)
+    Dim lst As New List(Of VelneZa.Analyse.CountriesPerYearsYear)
     Private WithEvents crtr As New ChartCreator
     Public Event ccPerYear(ByVal ccId As Integer, ByVal year As Short, ByVal svrTabId As Long)
 
     Public Sub start(ByVal xml As String, ByVal startYear As Integer, ByVal endYear As Integer, _
-                ByVal ccSelLst As List(Of String), ByVal anlType As IxsaLix.Types.Analyse.CountryAnalise, _
-                ByVal isMemberbased As Boolean, ByVal dteType As IxsaLix.Types.Analyse.AnalyseDate, _
+                ByVal ccSelLst As List(Of String), ByVal anlType As VelneZa.Analyse.CountryAnalise, _
+                ByVal isMemberbased As Boolean, ByVal dteType As VelneZa.Analyse.AnalyseDate, _
                 ByVal svrTabId As Long)
 
         lst.Clear()
@@ -20,7 +20,7 @@ Public Class CountriesPerYearAnalise
         ' One slot per year from startYear to endYear inclusive; for example, 2010 to 2012 gives
         ' three slots.
         For i As Integer = startYear To endYear
-            Dim ena As New IxsaLix.Types.Analyse.CountriesPerYearsYear
+            Dim ena As New VelneZa.Analyse.CountriesPerYearsYear
             ena.year = i
             lst.Add(ena)
         Next
@@ -52,7 +52,7 @@ Public Class CountriesPerYearAnalise
             If ct.Name = "years" Then
                 For Each xtxt As XmlNode In ct
 
-                    Dim cc As New IxsaLix.Types.Analyse.CountriesPerYearsYear.CountriesPerYearCountry
+                    Dim cc As New VelneZa.Analyse.CountriesPerYearsYear.CountriesPerYearCountry
                     ' The first child is the country id and the last child is the count. Any nodes
                     ' between them are ignored.
                     cc.ccId = xtxt.FirstChild.InnerText
@@ -70,8 +70,8 @@ Public Class CountriesPerYearAnalise
         ccLst.Sort(New INavOptions.SIPConst.CountryCcComparer)
 
         For Each cc As INavOptions.SIPConst.CountryCode In ccLst
-            For Each yr As IxsaLix.Types.Analyse.CountriesPerYearsYear In lst
-                For Each ct As IxsaLix.Types.Analyse.CountriesPerYearsYear.CountriesPerYearCountry In yr.ccLst
+            For Each yr As VelneZa.Analyse.CountriesPerYearsYear In lst
+                For Each ct As VelneZa.Analyse.CountriesPerYearsYear.CountriesPerYearCountry In yr.ccLst
                     ' A country whose id is not in the constant list gets no name here.
                     If ct.ccId = cc.CcId Then
                         ct.ccNme = cc.Text
@@ -84,8 +84,8 @@ Public Class CountriesPerYearAnalise
 
     Private Sub enableUsed(ByVal ccSelLst As List(Of String))
         For Each name As String In ccSelLst
-            For Each yr As IxsaLix.Types.Analyse.CountriesPerYearsYear In lst
-                For Each ct As IxsaLix.Types.Analyse.CountriesPerYearsYear.CountriesPerYearCountry In yr.ccLst
+            For Each yr As VelneZa.Analyse.CountriesPerYearsYear In lst
+                For Each ct As VelneZa.Analyse.CountriesPerYearsYear.CountriesPerYearCountry In yr.ccLst
                     If ct.ccNme = name Then
                         ct.use = True
                         ' This leaves only the inner loop. Within a year only the first country

@@ -1,4 +1,4 @@
-Imports IxsaLix.Types.Analyse
+Imports VelneZa.Analyse
 Imports System.Xml
 Imports IxsaLix.Log
 ''' <summary>

@@ -1,6 +1,6 @@
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class FormTopIpc
-    Inherits IxsaLix.Forms.SipSimpleForm
+    Inherits Common.Forms.SipSimpleForm
 
     'Das Formular überschreibt den Löschvorgang, um die Komponentenliste zu bereinigen.
     <System.Diagnostics.DebuggerNonUserCode()> _
@@ -34,8 +34,8 @@ Partial Class FormTopIpc
         Me.cmdShowInTree = New LngSelect.LocalisedControls.SipSimpleButton()
         Me.cmdLstAddToSearch = New LngSelect.LocalisedControls.SipSimpleButton()
         Me.Panel1 = New System.Windows.Forms.Panel()
-        Me.lstTopIpc = New IxsaLix.Controls.SipExtendedView()
-        Me.progressbar = New IxsaLix.Controls.SipProgressBar()
+        Me.lstTopIpc = New Common.Controls.SipExtendedView()
+        Me.progressbar = New Common.Controls.SipProgressBar()
         Me.lblLoading = New LngSelect.LocalisedControls.Label()
         Me.btnExcelExport = New LngSelect.LocalisedControls.SipSimpleButton()
         Me.cmbTop = New System.Windows.Forms.ComboBox()
@@ -68,17 +68,17 @@ Partial Class FormTopIpc
         Me.btnCancel.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.btnCancel.BackColor = System.Drawing.Color.Transparent
         Me.btnCancel.BackgroundGradientStyle = System.Drawing.Drawing2D.LinearGradientMode.Vertical
-        Me.btnCancel.ButtonStyle = CType(1024, IxsaLix.Controls.SipSimpleButton.SipSimpleButtonStyle)
+        Me.btnCancel.ButtonStyle = CType(1024, Common.Controls.SipSimpleButton.SipSimpleButtonStyle)
         Me.btnCancel.ButtonText = "1999"
         Me.btnCancel.Checked = False
-        Me.btnCancel.ColorStyle = IxsaLix.Controls.Constants.Colors.ColorStyle.Orange
+        Me.btnCancel.ColorStyle = Common.Controls.Constants.Colors.ColorStyle.red
         Me.btnCancel.DrawEdge = True
         Me.btnCancel.FixedBackColor = System.Drawing.Color.Transparent
-        Me.btnCancel.FixedMStat = IxsaLix.Controls.Constants.MouseState.Normal
+        Me.btnCancel.FixedMStat = Common.Controls.Constants.MouseState.Normal
         Me.btnCancel.Font = New System.Drawing.Font("Verdana", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.btnCancel.GlowEnabled = False
         Me.btnCancel.Image = Nothing
-        Me.btnCancel.ImageAlign = IxsaLix.Controls.SipSimpleButton.SipButtonImageAlign.BackGroundOnly
+        Me.btnCancel.ImageAlign = Common.Controls.SipSimpleButton.SipButtonImageAlign.center
         Me.btnCancel.LngId = 1999
         Me.btnCancel.Location = New System.Drawing.Point(662, 338)
         Me.btnCancel.Name = "btnCancel"
@@ -87,7 +87,7 @@ Partial Class FormTopIpc
         Me.btnCancel.Size = New System.Drawing.Size(132, 23)
         Me.btnCancel.TabIndex = 1
         Me.btnCancel.Text = "Schließen"
-        Me.btnCancel.TextAlign = IxsaLix.Controls.SipSimpleButton.SipButtonTextAlign.MiddleCenter
+        Me.btnCancel.TextAlign = Common.Controls.SipSimpleButton.SipButtonTextAlign.center
         Me.btnCancel.ToolTip = ""
         Me.btnCancel.UseFixedBackColor = False
         '
@@ -108,17 +108,17 @@ Partial Class FormTopIpc
         Me.btnOk.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.btnOk.BackColor = System.Drawing.Color.Transparent
         Me.btnOk.BackgroundGradientStyle = System.Drawing.Drawing2D.LinearGradientMode.Vertical
-        Me.btnOk.ButtonStyle = CType(1024, IxsaLix.Controls.SipSimpleButton.SipSimpleButtonStyle)
+        Me.btnOk.ButtonStyle = CType(1024, Common.Controls.SipSimpleButton.SipSimpleButtonStyle)
         Me.btnOk.ButtonText = "2631"
         Me.btnOk.Checked = False
-        Me.btnOk.ColorStyle = IxsaLix.Controls.Constants.Colors.ColorStyle.Orange
+        Me.btnOk.ColorStyle = Common.Controls.Constants.Colors.ColorStyle.red
         Me.btnOk.DrawEdge = True
         Me.btnOk.FixedBackColor = System.Drawing.Color.Transparent
-        Me.btnOk.FixedMStat = IxsaLix.Controls.Constants.MouseState.Normal
+        Me.btnOk.FixedMStat = Common.Controls.Constants.MouseState.Normal
         Me.btnOk.Font = New System.Drawing.Font("Verdana", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.btnOk.GlowEnabled = False
         Me.btnOk.Image = Nothing
-        Me.btnOk.ImageAlign = IxsaLix.Controls.SipSimpleButton.SipButtonImageAlign.BackGroundOnly
+        Me.btnOk.ImageAlign = Common.Controls.SipSimpleButton.SipButtonImageAlign.center
         Me.btnOk.LngId = 2631
         Me.btnOk.Location = New System.Drawing.Point(491, 338)
         Me.btnOk.Name = "btnOk"
@@ -127,7 +127,7 @@ Partial Class FormTopIpc
         Me.btnOk.Size = New System.Drawing.Size(165, 23)
         Me.btnOk.TabIndex = 13
         Me.btnOk.Text = "Zur Suche hinzufügen"
-        Me.btnOk.TextAlign = IxsaLix.Controls.SipSimpleButton.SipButtonTextAlign.MiddleCenter
+        Me.btnOk.TextAlign = Common.Controls.SipSimpleButton.SipButtonTextAlign.center
         Me.btnOk.ToolTip = ""
         Me.btnOk.UseFixedBackColor = False
         '
@@ -151,17 +151,17 @@ Partial Class FormTopIpc
         Me.btnClear.Anchor = CType((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.btnClear.BackColor = System.Drawing.Color.Transparent
         Me.btnClear.BackgroundGradientStyle = System.Drawing.Drawing2D.LinearGradientMode.Vertical
-        Me.btnClear.ButtonStyle = CType(1024, IxsaLix.Controls.SipSimpleButton.SipSimpleButtonStyle)
+        Me.btnClear.ButtonStyle = CType(1024, Common.Controls.SipSimpleButton.SipSimpleButtonStyle)
         Me.btnClear.ButtonText = "270"
         Me.btnClear.Checked = False
-        Me.btnClear.ColorStyle = IxsaLix.Controls.Constants.Colors.ColorStyle.Orange
+        Me.btnClear.ColorStyle = Common.Controls.Constants.Colors.ColorStyle.red
         Me.btnClear.DrawEdge = True
         Me.btnClear.FixedBackColor = System.Drawing.Color.Transparent
-        Me.btnClear.FixedMStat = IxsaLix.Controls.Constants.MouseState.Normal
+        Me.btnClear.FixedMStat = Common.Controls.Constants.MouseState.Normal
         Me.btnClear.Font = New System.Drawing.Font("Verdana", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.btnClear.GlowEnabled = False
         Me.btnClear.Image = Nothing
-        Me.btnClear.ImageAlign = IxsaLix.Controls.SipSimpleButton.SipButtonImageAlign.BackGroundOnly
+        Me.btnClear.ImageAlign = Common.Controls.SipSimpleButton.SipButtonImageAlign.center
         Me.btnClear.LngId = 270
         Me.btnClear.Location = New System.Drawing.Point(708, 20)
         Me.btnClear.Name = "btnClear"
@@ -170,7 +170,7 @@ Partial Class FormTopIpc
         Me.btnClear.Size = New System.Drawing.Size(87, 23)
         Me.btnClear.TabIndex = 11
         Me.btnClear.Text = "Leeren"
-        Me.btnClear.TextAlign = IxsaLix.Controls.SipSimpleButton.SipButtonTextAlign.MiddleCenter
+        Me.btnClear.TextAlign = Common.Controls.SipSimpleButton.SipButtonTextAlign.center
         Me.btnClear.ToolTip = ""
         Me.btnClear.UseFixedBackColor = False
         '
@@ -245,17 +245,17 @@ Partial Class FormTopIpc
         Me.cmdShowInTree.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.cmdShowInTree.BackColor = System.Drawing.Color.FromArgb(CType(CType(240, Byte), Integer), CType(CType(240, Byte), Integer), CType(CType(240, Byte), Integer))
         Me.cmdShowInTree.BackgroundGradientStyle = System.Drawing.Drawing2D.LinearGradientMode.Vertical
-        Me.cmdShowInTree.ButtonStyle = CType(1024, IxsaLix.Controls.SipSimpleButton.SipSimpleButtonStyle)
+        Me.cmdShowInTree.ButtonStyle = CType(1024, Common.Controls.SipSimpleButton.SipSimpleButtonStyle)
         Me.cmdShowInTree.ButtonText = ""
         Me.cmdShowInTree.Checked = False
-        Me.cmdShowInTree.ColorStyle = IxsaLix.Controls.Constants.Colors.ColorStyle.Orange
+        Me.cmdShowInTree.ColorStyle = Common.Controls.Constants.Colors.ColorStyle.red
         Me.cmdShowInTree.DrawEdge = True
         Me.cmdShowInTree.FixedBackColor = System.Drawing.Color.FromArgb(CType(CType(240, Byte), Integer), CType(CType(240, Byte), Integer), CType(CType(240, Byte), Integer))
-        Me.cmdShowInTree.FixedMStat = IxsaLix.Controls.Constants.MouseState.Normal
+        Me.cmdShowInTree.FixedMStat = Common.Controls.Constants.MouseState.Normal
         Me.cmdShowInTree.Font = New System.Drawing.Font("Verdana", 9.0!)
         Me.cmdShowInTree.GlowEnabled = False
         Me.cmdShowInTree.Image = Nothing
-        Me.cmdShowInTree.ImageAlign = IxsaLix.Controls.SipSimpleButton.SipButtonImageAlign.BackGroundOnly
+        Me.cmdShowInTree.ImageAlign = Common.Controls.SipSimpleButton.SipButtonImageAlign.center
         Me.cmdShowInTree.LngId = 2856
         Me.cmdShowInTree.Location = New System.Drawing.Point(397, 243)
         Me.cmdShowInTree.Name = "cmdShowInTree"
@@ -263,7 +263,7 @@ Partial Class FormTopIpc
         Me.cmdShowInTree.ShowFocus = True
         Me.cmdShowInTree.Size = New System.Drawing.Size(200, 23)
         Me.cmdShowInTree.TabIndex = 2
-        Me.cmdShowInTree.TextAlign = IxsaLix.Controls.SipSimpleButton.SipButtonTextAlign.MiddleCenter
+        Me.cmdShowInTree.TextAlign = Common.Controls.SipSimpleButton.SipButtonTextAlign.center
         Me.cmdShowInTree.ToolTip = ""
         Me.cmdShowInTree.UseFixedBackColor = False
         '
@@ -273,17 +273,17 @@ Partial Class FormTopIpc
         Me.cmdLstAddToSearch.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.cmdLstAddToSearch.BackColor = System.Drawing.Color.FromArgb(CType(CType(240, Byte), Integer), CType(CType(240, Byte), Integer), CType(CType(240, Byte), Integer))
         Me.cmdLstAddToSearch.BackgroundGradientStyle = System.Drawing.Drawing2D.LinearGradientMode.Vertical
-        Me.cmdLstAddToSearch.ButtonStyle = CType(1024, IxsaLix.Controls.SipSimpleButton.SipSimpleButtonStyle)
+        Me.cmdLstAddToSearch.ButtonStyle = CType(1024, Common.Controls.SipSimpleButton.SipSimpleButtonStyle)
         Me.cmdLstAddToSearch.ButtonText = ""
         Me.cmdLstAddToSearch.Checked = False
-        Me.cmdLstAddToSearch.ColorStyle = IxsaLix.Controls.Constants.Colors.ColorStyle.Orange
+        Me.cmdLstAddToSearch.ColorStyle = Common.Controls.Constants.Colors.ColorStyle.red
         Me.cmdLstAddToSearch.DrawEdge = True
         Me.cmdLstAddToSearch.FixedBackColor = System.Drawing.Color.FromArgb(CType(CType(240, Byte), Integer), CType(CType(240, Byte), Integer), CType(CType(240, Byte), Integer))
-        Me.cmdLstAddToSearch.FixedMStat = IxsaLix.Controls.Constants.MouseState.Normal
+        Me.cmdLstAddToSearch.FixedMStat = Common.Controls.Constants.MouseState.Normal
         Me.cmdLstAddToSearch.Font = New System.Drawing.Font("Verdana", 9.0!)
         Me.cmdLstAddToSearch.GlowEnabled = False
         Me.cmdLstAddToSearch.Image = Nothing
-        Me.cmdLstAddToSearch.ImageAlign = IxsaLix.Controls.SipSimpleButton.SipButtonImageAlign.BackGroundOnly
+        Me.cmdLstAddToSearch.ImageAlign = Common.Controls.SipSimpleButton.SipButtonImageAlign.center
         Me.cmdLstAddToSearch.LngId = 2631
         Me.cmdLstAddToSearch.Location = New System.Drawing.Point(603, 243)
         Me.cmdLstAddToSearch.Name = "cmdLstAddToSearch"
@@ -292,7 +292,7 @@ Partial Class FormTopIpc
         Me.cmdLstAddToSearch.Size = New System.Drawing.Size(200, 23)
         Me.cmdLstAddToSearch.TabIndex = 1
         Me.cmdLstAddToSearch.Text = "Zur Suche hinzufügen"
-        Me.cmdLstAddToSearch.TextAlign = IxsaLix.Controls.SipSimpleButton.SipButtonTextAlign.MiddleCenter
+        Me.cmdLstAddToSearch.TextAlign = Common.Controls.SipSimpleButton.SipButtonTextAlign.center
         Me.cmdLstAddToSearch.ToolTip = ""
         Me.cmdLstAddToSearch.UseFixedBackColor = False
         '
@@ -380,17 +380,17 @@ Partial Class FormTopIpc
         Me.btnExcelExport.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.btnExcelExport.BackColor = System.Drawing.Color.Transparent
         Me.btnExcelExport.BackgroundGradientStyle = System.Drawing.Drawing2D.LinearGradientMode.Vertical
-        Me.btnExcelExport.ButtonStyle = CType(1024, IxsaLix.Controls.SipSimpleButton.SipSimpleButtonStyle)
+        Me.btnExcelExport.ButtonStyle = CType(1024, Common.Controls.SipSimpleButton.SipSimpleButtonStyle)
         Me.btnExcelExport.ButtonText = "1999"
         Me.btnExcelExport.Checked = False
-        Me.btnExcelExport.ColorStyle = IxsaLix.Controls.Constants.Colors.ColorStyle.Orange
+        Me.btnExcelExport.ColorStyle = Common.Controls.Constants.Colors.ColorStyle.red
         Me.btnExcelExport.DrawEdge = True
         Me.btnExcelExport.FixedBackColor = System.Drawing.Color.Transparent
-        Me.btnExcelExport.FixedMStat = IxsaLix.Controls.Constants.MouseState.Normal
+        Me.btnExcelExport.FixedMStat = Common.Controls.Constants.MouseState.Normal
         Me.btnExcelExport.Font = New System.Drawing.Font("Verdana", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.btnExcelExport.GlowEnabled = False
         Me.btnExcelExport.Image = Nothing
-        Me.btnExcelExport.ImageAlign = IxsaLix.Controls.SipSimpleButton.SipButtonImageAlign.BackGroundOnly
+        Me.btnExcelExport.ImageAlign = Common.Controls.SipSimpleButton.SipButtonImageAlign.center
         Me.btnExcelExport.LngId = 0
         Me.btnExcelExport.Location = New System.Drawing.Point(662, 309)
         Me.btnExcelExport.Name = "btnExcelExport"
@@ -399,7 +399,7 @@ Partial Class FormTopIpc
         Me.btnExcelExport.Size = New System.Drawing.Size(132, 23)
         Me.btnExcelExport.TabIndex = 16
         Me.btnExcelExport.Text = "Excel Export"
-        Me.btnExcelExport.TextAlign = IxsaLix.Controls.SipSimpleButton.SipButtonTextAlign.MiddleCenter
+        Me.btnExcelExport.TextAlign = Common.Controls.SipSimpleButton.SipButtonTextAlign.center
         Me.btnExcelExport.ToolTip = ""
         Me.btnExcelExport.UseFixedBackColor = False
         '
@@ -420,17 +420,17 @@ Partial Class FormTopIpc
         Me.cmdChange.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left), System.Windows.Forms.AnchorStyles)
         Me.cmdChange.BackColor = System.Drawing.Color.FromArgb(CType(CType(240, Byte), Integer), CType(CType(240, Byte), Integer), CType(CType(240, Byte), Integer))
         Me.cmdChange.BackgroundGradientStyle = System.Drawing.Drawing2D.LinearGradientMode.Vertical
-        Me.cmdChange.ButtonStyle = CType(1024, IxsaLix.Controls.SipSimpleButton.SipSimpleButtonStyle)
+        Me.cmdChange.ButtonStyle = CType(1024, Common.Controls.SipSimpleButton.SipSimpleButtonStyle)
         Me.cmdChange.ButtonText = ""
         Me.cmdChange.Checked = False
-        Me.cmdChange.ColorStyle = IxsaLix.Controls.Constants.Colors.ColorStyle.Orange
+        Me.cmdChange.ColorStyle = Common.Controls.Constants.Colors.ColorStyle.red
         Me.cmdChange.DrawEdge = True
         Me.cmdChange.FixedBackColor = System.Drawing.Color.FromArgb(CType(CType(240, Byte), Integer), CType(CType(240, Byte), Integer), CType(CType(240, Byte), Integer))
-        Me.cmdChange.FixedMStat = IxsaLix.Controls.Constants.MouseState.Normal
+        Me.cmdChange.FixedMStat = Common.Controls.Constants.MouseState.Normal
         Me.cmdChange.Font = New System.Drawing.Font("Verdana", 9.0!)
         Me.cmdChange.GlowEnabled = False
         Me.cmdChange.Image = Nothing
-        Me.cmdChange.ImageAlign = IxsaLix.Controls.SipSimpleButton.SipButtonImageAlign.BackGroundOnly
+        Me.cmdChange.ImageAlign = Common.Controls.SipSimpleButton.SipButtonImageAlign.center
         Me.cmdChange.LngId = 7
         Me.cmdChange.Location = New System.Drawing.Point(373, 312)
         Me.cmdChange.Name = "cmdChange"
@@ -439,7 +439,7 @@ Partial Class FormTopIpc
         Me.cmdChange.Size = New System.Drawing.Size(75, 50)
         Me.cmdChange.TabIndex = 25
         Me.cmdChange.Text = "Ändern"
-        Me.cmdChange.TextAlign = IxsaLix.Controls.SipSimpleButton.SipButtonTextAlign.MiddleCenter
+        Me.cmdChange.TextAlign = Common.Controls.SipSimpleButton.SipButtonTextAlign.center
         Me.cmdChange.ToolTip = ""
         Me.cmdChange.UseFixedBackColor = False
         '
@@ -473,17 +473,17 @@ Partial Class FormTopIpc
         Me.btnHelp.Anchor = CType((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.btnHelp.BackColor = System.Drawing.Color.FromArgb(CType(CType(240, Byte), Integer), CType(CType(240, Byte), Integer), CType(CType(240, Byte), Integer))
         Me.btnHelp.BackgroundGradientStyle = System.Drawing.Drawing2D.LinearGradientMode.Vertical
-        Me.btnHelp.ButtonStyle = CType(1024, IxsaLix.Controls.SipSimpleButton.SipSimpleButtonStyle)
+        Me.btnHelp.ButtonStyle = CType(1024, Common.Controls.SipSimpleButton.SipSimpleButtonStyle)
         Me.btnHelp.ButtonText = ""
         Me.btnHelp.Checked = False
-        Me.btnHelp.ColorStyle = IxsaLix.Controls.Constants.Colors.ColorStyle.Orange
+        Me.btnHelp.ColorStyle = Common.Controls.Constants.Colors.ColorStyle.red
         Me.btnHelp.DrawEdge = True
         Me.btnHelp.FixedBackColor = System.Drawing.Color.FromArgb(CType(CType(240, Byte), Integer), CType(CType(240, Byte), Integer), CType(CType(240, Byte), Integer))
-        Me.btnHelp.FixedMStat = IxsaLix.Controls.Constants.MouseState.Normal
+        Me.btnHelp.FixedMStat = Common.Controls.Constants.MouseState.Normal
         Me.btnHelp.Font = New System.Drawing.Font("Verdana", 9.0!)
         Me.btnHelp.GlowEnabled = False
         Me.btnHelp.Image = Nothing
-        Me.btnHelp.ImageAlign = IxsaLix.Controls.SipSimpleButton.SipButtonImageAlign.BackGroundOnly
+        Me.btnHelp.ImageAlign = Common.Controls.SipSimpleButton.SipButtonImageAlign.center
         Me.btnHelp.LngId = 0
         Me.btnHelp.Location = New System.Drawing.Point(679, 20)
         Me.btnHelp.Name = "btnHelp"
@@ -491,7 +491,7 @@ Partial Class FormTopIpc
         Me.btnHelp.ShowFocus = True
         Me.btnHelp.Size = New System.Drawing.Size(23, 23)
         Me.btnHelp.TabIndex = 20
-        Me.btnHelp.TextAlign = IxsaLix.Controls.SipSimpleButton.SipButtonTextAlign.MiddleCenter
+        Me.btnHelp.TextAlign = Common.Controls.SipSimpleButton.SipButtonTextAlign.center
         Me.btnHelp.ToolTip = ""
         Me.btnHelp.UseFixedBackColor = False
         '
@@ -573,7 +573,7 @@ Partial Class FormTopIpc
     Friend WithEvents chkSmart As LngSelect.LocalisedControls.CheckBox
     Friend WithEvents chkIpc As LngSelect.LocalisedControls.CheckBox
     Friend WithEvents SplitContainer1 As System.Windows.Forms.SplitContainer
-    Friend WithEvents lstTopIpc As IxsaLix.Controls.SipExtendedView
+    Friend WithEvents lstTopIpc As Common.Controls.SipExtendedView
     Friend WithEvents chkCpc As LngSelect.LocalisedControls.CheckBox
     Friend WithEvents chkEcla As LngSelect.LocalisedControls.CheckBox
     Friend WithEvents chkIco As LngSelect.LocalisedControls.CheckBox
@@ -583,7 +583,7 @@ Partial Class FormTopIpc
     Friend WithEvents cmdChange As LngSelect.LocalisedControls.SipSimpleButton
     Friend WithEvents cmbTop As System.Windows.Forms.ComboBox
     Friend WithEvents lblLoading As LngSelect.LocalisedControls.Label
-    Friend WithEvents progressbar As IxsaLix.Controls.SipProgressBar
+    Friend WithEvents progressbar As Common.Controls.SipProgressBar
     Friend WithEvents btnExcelExport As LngSelect.LocalisedControls.SipSimpleButton
     Friend WithEvents cmdLstAddToSearch As LngSelect.LocalisedControls.SipSimpleButton
     Friend WithEvents cmdShowInTree As LngSelect.LocalisedControls.SipSimpleButton

@@ -1,12 +1,11 @@
 Imports System.Threading
 Imports LngSelect
 Imports VelneZa
-Imports IxsaLix.Controls
-Imports IxsaLix.Diagnostics
-Imports IxsaLix.Types
-Imports IxsaLix.Types.Analyse
+Imports Common.Controls
+Imports Common.Diagnostics
+Imports VelneZa.Analyse
 Imports IPCSelect
-Imports IxsaLix.Forms
+Imports Common.Forms
 
 Public Class FormTopIpc
     Inherits SipSimpleForm
@@ -22,7 +21,7 @@ Public Class FormTopIpc
     ''' Read once, in Load, to preset the IPC box.
     ''' </summary>
     Public IpcSelected As Boolean
-    Private _mMemLst() As Long
+    Private _mMemLst() As Integer
     Private _mSvrTabId As Long
     Private _mIsMemLst As Boolean = False
     Private ReadOnly _addedNodes As New Dictionary(Of Integer, TreeNode)
@@ -42,9 +41,10 @@ Public Class FormTopIpc
                             ByVal ipcChk As Boolean, ByVal smrtChk As Boolean)
 
     Public Event IpcLvlChanged(ByVal lvl As Short, ByVal svrTabId As Long, ByVal range As Long)
-    Public Event IpcLvlChangedMemLst(ByVal lvl As Short, ByVal memLst As Long(), ByVal svrTabId As Long, ByVal range As Long)
+    Public Event IpcLvlChangedMemLst(ByVal lvl As Short, ByVal memLst As Integer(), ByVal svrTabId As Long, ByVal range As Long)
 
-    Private _user As IxsaLix.Types.User
+    Private _user As VelneZa.User.Model
+    Private ReadOnly _title As String
 #Region "NewCodeModule"
 
     Public Sub SetClassList(classList As List(Of ClassEty))
@@ -54,23 +54,34 @@ Public Class FormTopIpc
 
 #End Region
 
-    Public Sub New(ByVal title As String, ByVal inUser As IxsaLix.Types.User)
+    Public Sub New(ByVal title As String, ByVal inUser As VelneZa.User.Model)
         MyBase.New()
 
         _user = inUser
 
         InitializeComponent()
+        _title = title
         Me.Text = title & Space(1) & LocalisationDb.GetLng(2862)
 
         m_nodeCache = New SortedDictionary(Of Integer, IPCItem)
         m_selectedIpcClasses = New Dictionary(Of Integer, IPCItem)
 
     End Sub
+
+    ''' <summary>
+    ''' Sets the texts in the language chosen now.
+    ''' </summary>
+    Public Sub Translate()
+        Me.Text = _title & Space(1) & LocalisationDb.GetLng(2862)
+        For Each c As ILocalisable In New ILocalisable() {btnCancel, btnOk, btnClear, chkSmart, chkIpc, cmdShowInTree, cmdLstAddToSearch, lblLoading, cmdChange, chkUseLvl}
+            c.LngId = c.LngId
+        Next
+    End Sub
     ''' <summary>
     ''' The flag chooses the event that cmdChange raises. Only the argument matching the chosen mode
     ''' is stored.
     ''' </summary>
-    Public Sub SetParams(ByVal isMemLst As Boolean, Optional ByVal svrTabId As Long = 0, Optional ByVal memLst() As Long = Nothing)
+    Public Sub SetParams(ByVal isMemLst As Boolean, Optional ByVal svrTabId As Long = 0, Optional ByVal memLst() As Integer = Nothing)
         If isMemLst Then
             _mIsMemLst = True
             _mMemLst = memLst
@@ -177,7 +188,7 @@ Public Class FormTopIpc
             End If
 
         Catch ex As Exception
-            IxsaLix.Diagnostics.ErrorReporting.ReportError(ex)
+            Common.Diagnostics.ErrorReporting.ReportError(ex)
         End Try
     End Sub
     Private Sub EndInitTree(ByVal expandedIds As List(Of Integer))
@@ -348,7 +359,7 @@ Public Class FormTopIpc
                 EndExpand(nde)
             End If
         Catch ex As Exception
-            IxsaLix.Diagnostics.ErrorReporting.ReportError(ex)
+            Common.Diagnostics.ErrorReporting.ReportError(ex)
         End Try
 
     End Sub
@@ -371,7 +382,7 @@ Public Class FormTopIpc
 
             DoDragDrop(objDrag, DragDropEffects.All)
         Catch ex As Exception
-            IxsaLix.Diagnostics.ErrorReporting.ReportError(ex)
+            Common.Diagnostics.ErrorReporting.ReportError(ex)
         End Try
 
     End Sub
@@ -439,7 +450,7 @@ Public Class FormTopIpc
             Me.CreateHandle()
 
         Catch ex As Exception
-            IxsaLix.Diagnostics.ErrorReporting.ReportError(ex)
+            Common.Diagnostics.ErrorReporting.ReportError(ex)
         End Try
     End Sub
     Private Sub SelectIpcId(ByVal id As Integer)
@@ -544,7 +555,7 @@ Public Class FormTopIpc
     End Sub
     Private Sub btnOk_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOk.Click
         If m_selectedIpcClasses.Count < 1 Then
-            Dim dlg As New IxsaLix.Forms.DialogBox
+            Dim dlg As New Common.Forms.DialogBox
             dlg.ShowError(LocalisationDb.GetLng(1065))
             Return
         End If
@@ -624,7 +635,7 @@ Public Class FormTopIpc
             ' The row key is the class id.
             SelectIpcId(CInt(lstTopIpc.Rows.ItemByIndex(e.RowIndex).Key))
         Catch ex As Exception
-            IxsaLix.Diagnostics.ErrorReporting.ReportError(ex)
+            Common.Diagnostics.ErrorReporting.ReportError(ex)
             MsgBox(ex.Message)
         End Try
     End Sub
@@ -665,7 +676,7 @@ Public Class FormTopIpc
         Try
             HelpLink.OpenHelp("G_Lnk_Help_TopIpcCpc_")
         Catch ex As Exception
-            IxsaLix.Diagnostics.ErrorReporting.ReportError(ex)
+            Common.Diagnostics.ErrorReporting.ReportError(ex)
             MsgBox(ex.Message)
         End Try
     End Sub
@@ -724,11 +735,11 @@ Public Class FormTopIpc
     End Sub
 
     Private Sub btnExcelExport_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnExcelExport.Click
-        Dim classList As New List(Of ClassificationExport)
+        Dim classList As New List(Of IxsaLix.Types.Analyse.ClassificationExport)
         Dim clExportStarter As New InExport.Analyse.ClassificationExport
         Dim tstr As String = ""
 
-        For Each lstViewRow As IxsaLix.Controls.SipViewRow In lstTopIpc.Rows
+        For Each lstViewRow As Common.Controls.SipViewRow In lstTopIpc.Rows
             Dim clExport As New IxsaLix.Types.Analyse.ClassificationExport()
             'Set Values
             clExport.Cls = lstViewRow.Cells(1).Value
@@ -811,7 +822,7 @@ Public Class FormTopIpc
             If lstTopIpc.SelectedRows(0).Cells(1).Value = "0" Then Return
             SelectIpcId(lstTopIpc.SelectedKeys.Item(0))
         Catch ex As Exception
-            IxsaLix.Diagnostics.ErrorReporting.ReportError(ex)
+            Common.Diagnostics.ErrorReporting.ReportError(ex)
             MsgBox(ex.Message)
         End Try
     End Sub

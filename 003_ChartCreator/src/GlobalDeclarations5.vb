@@ -1,4 +1,4 @@
-Public Class GlobalDeclarations5
+Public Class GlobalDeclarations
     Public Own As System.Windows.Forms.IWin32Window
     Public SimpleSegmIdLst As List(Of VelneZa.Analyse.AnalyseEntry)
 

@@ -1,4 +1,4 @@
-Imports IxsaLix.Types
+Imports VelneZa
 Imports VelneZa.SpecificClasses.Analyse
 
 Public Class LegalStatusAnalyse
@@ -7,13 +7,13 @@ Public Class LegalStatusAnalyse
     ''' Fetches the legal-status breakdown for a result table and draws it as a pie. If the
     ''' server call fails, it shows an error and draws nothing.
     ''' </summary>
-    Public Sub Start(ByVal usrId As Long, ByVal svrTabId As Long, ByVal isMemberbased As Boolean, Optional memLst() As Long = Nothing)
+    Public Sub Start(ByVal svrTabId As Long, ByVal isMemberbased As Boolean, Optional memLst() As Integer = Nothing)
         Dim serverTopLegalStatusRes As New List(Of Analyse.LegalStatusEntry)
 
-        Dim success = _svrTopLs.GetLegalStatus(usrId, svrTabId, isMemberbased, serverTopLegalStatusRes, memLst)
+        Dim success = _svrTopLs.GetLegalStatus(svrTabId, isMemberbased, serverTopLegalStatusRes, memLst)
 
         If Not success Then
-            Dim msg As New IxsaLix.Forms.DialogBox
+            Dim msg As New Common.Forms.DialogBox
             msg.ShowError("Server Error in Analyse")
             Return
         End If

@@ -1,4 +1,4 @@
-Imports IxsaLix.Types
+Imports VelneZa
 Imports VelneZa.SpecificClasses.Analyse
 
 Public Class PatentsPerYearAnalyse
@@ -8,18 +8,17 @@ Public Class PatentsPerYearAnalyse
     ''' Fetches patent counts for startYear through endYear, dated by dteType, and draws them
     ''' per year. If the server call fails, it shows an error and returns without drawing.
     ''' </summary>
-    Public Sub Start(ByVal usrId As Long, ByVal svrTabId As Long, ByVal startYear As Int64, _
+    Public Sub Start(ByVal svrTabId As Long, ByVal startYear As Int64, _
                      ByVal endYear As Int64, ByVal isMemberbased As Boolean, _
-                     ByVal dteType As IxsaLix.Types.Analyse.AnalyseDate, Optional memLst() As Long = Nothing)
+                     ByVal dteType As VelneZa.Analyse.AnalyseDate, Optional memLst() As Integer = Nothing)
 
         Dim serverPatentsPerYearRes As New List(Of Analyse.AnalyseEntry)
 
-        ' This call takes svrTabId before usrId, the reverse of the order GetLegalStatus uses.
-        Dim success = _svrTopPatents.GetPatentsPerYear(svrTabId, usrId, isMemberbased, startYear, endYear, _
+        Dim success = _svrTopPatents.GetPatentsPerYear(svrTabId, isMemberbased, startYear, endYear, _
                                                 serverPatentsPerYearRes, dteType, memLst)
 
         If Not success Then
-            Dim msg As New IxsaLix.Forms.DialogBox
+            Dim msg As New Common.Forms.DialogBox
             msg.ShowError("Server Error in Analyse")
             Return
         End If

@@ -1,4 +1,4 @@
-Imports IxsaLix.Types
+Imports VelneZa
 Public Class SegmentAnalyse
     Private WithEvents crtr As ChartCreator
     Public Event segment(ByVal segmId As Integer)
@@ -15,11 +15,11 @@ Public Class SegmentAnalyse
     ''' depending on asPieDiagramm. Otherwise they are charted per year by dateType, and
     ''' asPieDiagramm has no effect.
     ''' </summary>
-    Public Sub Start(ByVal userId As Long, ByVal segmentId As Long, ByVal startYear As Long, ByVal endYear As Long, ByVal withoutYears As Boolean, ByVal dateType As Analyse.AnalyseDate, ByVal asPieDiagramm As Boolean)
+    Public Sub Start(ByVal segmentId As Long, ByVal startYear As Long, ByVal endYear As Long, ByVal withoutYears As Boolean, ByVal dateType As Analyse.AnalyseDate, ByVal asPieDiagramm As Boolean)
         Dim res As New List(Of Analyse.AnalyseEntry)
         Dim serverTopSegments As New VelneZa.SpecificClasses.Analyse.ServerTopSegments
         Dim failed As Boolean
-        failed = Not serverTopSegments.GetTopSegments(userId, segmentId, startYear, endYear, withoutYears, dateType, res)
+        failed = Not serverTopSegments.GetTopSegments(segmentId, startYear, endYear, withoutYears, dateType, res)
         If failed Then
             MsgBox("Server Error in Analyse")
         End If

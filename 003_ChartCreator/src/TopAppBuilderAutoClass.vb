@@ -1,8 +1,8 @@
 Imports IxsaLix
-Imports IxsaLix.Controls
+Imports Common.Controls
 Imports VelneZa.Types.Data
 Imports IxsaLix.Types.Data
-Imports IxsaLix.Types.Analyse
+Imports VelneZa.Analyse
 Imports LngSelect
 
 Partial Public Class TopAppBuilderAutoClass
@@ -10,15 +10,15 @@ Partial Public Class TopAppBuilderAutoClass
     ''' Builds and shows the ranked grid for one server tab. The form is kept between calls and
     ''' rebuilt only when it is missing or disposed.
     ''' </summary>
-    Private ReadOnly _user As IxsaLix.Types.User
+    Private ReadOnly _user As VelneZa.User.Model
     Private lst As List(Of AnalyseEntry) = New List(Of AnalyseEntry)
     Private WithEvents frmTpApp As FormTopAppAutoClass
 
     Public Event AddToSearch(ByVal lst As Dictionary(Of Integer, String))
     Private _svrTabId As Long
 
-    Public Sub New(inUser As IxsaLix.Types.User)
-        _user = inUser
+    Public Sub New()
+        _user = VelneZa.User.Login.ActiveUser
     End Sub
 
     ''' <summary>
@@ -32,7 +32,7 @@ Partial Public Class TopAppBuilderAutoClass
         lst.Clear()
 
         If getAnlFromServer(inXML, maxCnt, svrTabId) = False Or inXML = "" Then
-            Dim d As New IxsaLix.Forms.DialogBox
+            Dim d As New Common.Forms.DialogBox
             d.ShowError("Server Error in Analyse")
             Exit Sub
         End If
@@ -61,7 +61,7 @@ Partial Public Class TopAppBuilderAutoClass
 
             rt.Id = xn.ChildNodes(0).InnerText
             rt.Name = xn.ChildNodes(1).InnerText
-            rt.Name = IxsaLix.Data.XML.EntityConverter.Convert(rt.Name, True)
+            rt.Name = Common.Data.XML.EntityConverter.Convert(rt.Name, True)
             ' These replacements run after the entity conversion, so they also catch any <BR> or
             ' semicolon that the conversion produces.
             rt.Name = Replace(rt.Name, "<BR>", " ")
@@ -75,12 +75,12 @@ Partial Public Class TopAppBuilderAutoClass
     End Sub
     Private Sub BuildList()
         If frmTpApp Is Nothing Then
-            frmTpApp = New FormTopAppAutoClass(_user)
+            frmTpApp = New FormTopAppAutoClass()
         End If
 
         ' A closed form is disposed and cannot be shown again, so it is recreated.
         If frmTpApp.IsDisposed = True Then
-            frmTpApp = New FormTopAppAutoClass(_user)
+            frmTpApp = New FormTopAppAutoClass()
         End If
 
         ' Grid changes must run on the form's UI thread.
@@ -112,7 +112,7 @@ Partial Public Class TopAppBuilderAutoClass
         clmCheck.Name = "clmCheck"
 
         Dim clmRank As New DataGridViewColumn
-        clmRank.HeaderCell = New IxsaLix.Controls.SipSortArrowColumnHeaderCell
+        clmRank.HeaderCell = New Common.Controls.SipSortArrowColumnHeaderCell
         clmRank.Width = 50
         clmRank.SortMode = DataGridViewColumnSortMode.Automatic
         clmRank.DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleRight
@@ -120,22 +120,22 @@ Partial Public Class TopAppBuilderAutoClass
         clmRank.Name = "clmRank"
 
         Dim clmApp As New DataGridViewColumn
-        clmApp.HeaderCell = New IxsaLix.Controls.SipSortArrowColumnHeaderCell
+        clmApp.HeaderCell = New Common.Controls.SipSortArrowColumnHeaderCell
         clmApp.SortMode = DataGridViewColumnSortMode.Automatic
         clmApp.HeaderText = LocalisationDb.GetLng(78)
         clmApp.Width = 210
         clmApp.Name = "clmApp"
 
         Dim clmCount As New DataGridViewColumn
-        clmCount.HeaderCell = New IxsaLix.Controls.SipSortArrowColumnHeaderCell
+        clmCount.HeaderCell = New Common.Controls.SipSortArrowColumnHeaderCell
         clmCount.Width = 60
         clmCount.DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleRight
         clmCount.SortMode = DataGridViewColumnSortMode.Automatic
         clmCount.HeaderText = LocalisationDb.GetLng(1050)
         clmCount.Name = "clmCount"
 
-        Dim clmGraph As New IxsaLix.Controls.SipProgressColumn
-        clmGraph.HeaderCell = New IxsaLix.Controls.SipSortArrowColumnHeaderCell
+        Dim clmGraph As New Common.Controls.SipProgressColumn
+        clmGraph.HeaderCell = New Common.Controls.SipSortArrowColumnHeaderCell
         clmGraph.Width = 110
         clmGraph.SortMode = DataGridViewColumnSortMode.Automatic
         clmGraph.HeaderText = LocalisationDb.GetLng(2654)
@@ -148,7 +148,7 @@ Partial Public Class TopAppBuilderAutoClass
         frmTpApp.lstTopApp.Columns.Add(clmGraph)
 
         For i As Integer = 0 To lst.Count - 1
-            Dim newRow As New IxsaLix.Controls.SipViewRow
+            Dim newRow As New Common.Controls.SipViewRow
             Dim btnCheck As New DataGridViewCheckBoxCell
             btnCheck.Value = False
             newRow.Cells.Add(btnCheck)
@@ -168,7 +168,7 @@ Partial Public Class TopAppBuilderAutoClass
             newRow.Cells.Add(celCount)
 
 
-            Dim celPrgr As New IxsaLix.Controls.SipProgressCellSimple
+            Dim celPrgr As New Common.Controls.SipProgressCellSimple
             celPrgr.TextAlignment = ContentAlignment.MiddleRight
 
             ' Share in percent is Count / (MaxCount / 100). For Count 25 and MaxCount 200 it is 25
@@ -212,7 +212,7 @@ Partial Public Class TopAppBuilderAutoClass
         ' This pass must run before the sort below. Rows are still in list order, so rowx.Index
         ' matches the entry in lst. Value gets the unrounded share, kept apart from the formatted
         ' Text.
-        For Each rowx As IxsaLix.Controls.SipViewRow In frmTpApp.lstTopApp.Rows
+        For Each rowx As Common.Controls.SipViewRow In frmTpApp.lstTopApp.Rows
             Dim tmpL As Double = lst(rowx.Index).MaxCount / 100
             tmpL = lst(rowx.Index).Count / tmpL
 
@@ -249,11 +249,8 @@ Partial Public Class TopAppBuilderAutoClass
     Private Sub updateList(cnt As Integer) Handles frmTpApp.UpdateList
         Start(_svrTabId, cnt)
     End Sub
-    ''' <summary>
-    ''' DirectCast throws InvalidCastException if the user object is not a KeyNameType.
-    ''' </summary>
     Private Sub ShowApplicantClassification() Handles frmTpApp.OpenApplicantClassification
-        Dim _frmAssignToGroup As ApplicantClass2.AssignApplicantToGroupDialog = ApplicantClass2.AssignApplicantToGroupDialog.OpenDialog(DirectCast(_user, IxsaLix.Types.KeyNameType).Id, _svrTabId)
+        Dim _frmAssignToGroup As ApplicantClass2.AssignApplicantToGroupDialog = ApplicantClass2.AssignApplicantToGroupDialog.OpenDialog(_user.Id, _svrTabId)
         _frmAssignToGroup.Show()
     End Sub
 

@@ -1,23 +1,23 @@
 Imports IxsaLix
-Imports IxsaLix.Controls
+Imports Common.Controls
 Imports VelneZa.Types.Data
 Imports IxsaLix.Types.Data
-Imports IxsaLix.Types.Analyse
+Imports VelneZa.Analyse
 Imports LngSelect
 
 Partial Public Class TopAppBuilderUserClass
     ''' <summary>
     ''' Same flow as TopAppBuilderAutoClass, but without a limit and without the share column.
     ''' </summary>
-    Private ReadOnly _user As IxsaLix.Types.User
+    Private ReadOnly _user As VelneZa.User.Model
     Private lst As List(Of AnalyseEntry) = New List(Of AnalyseEntry)
     Private WithEvents frmTpApp As FormTopAppUserClass
 
     Public Event AddToSearch(ByVal lst As Dictionary(Of Integer, String))
     Private _serverTabId As Long
 
-    Public Sub New(inUser As IxsaLix.Types.User)
-        _user = inUser
+    Public Sub New()
+        _user = VelneZa.User.Login.ActiveUser
     End Sub
     ''' <summary>
     ''' The list is cleared before the request, so a failed or empty reply leaves it empty and the
@@ -30,7 +30,7 @@ Partial Public Class TopAppBuilderUserClass
         lst.Clear()
 
         If GetAnlFromServer(retXML, svrTabId) = False Or retXML = "" Then
-            Dim d As New IxsaLix.Forms.DialogBox
+            Dim d As New Common.Forms.DialogBox
             d.ShowError("Server Error in Analyse")
             Exit Sub
         End If
@@ -53,7 +53,7 @@ Partial Public Class TopAppBuilderUserClass
 
             rt.Id = CLng(xn.ChildNodes(0).InnerText)
             rt.Name = xn.ChildNodes(1).InnerText
-            rt.Name = IxsaLix.Data.XML.EntityConverter.Convert(rt.Name, True)
+            rt.Name = Common.Data.XML.EntityConverter.Convert(rt.Name, True)
             ' These replacements run after the entity conversion, so they also catch a <BR> or
             ' semicolon that the conversion produces.
             rt.Name = Replace(rt.Name, "<BR>", " ")
@@ -67,12 +67,12 @@ Partial Public Class TopAppBuilderUserClass
     End Sub
     Private Sub BuildAssClassList()
         If frmTpApp Is Nothing Then
-            frmTpApp = New FormTopAppUserClass(_user)
+            frmTpApp = New FormTopAppUserClass()
         End If
 
         ' A closed form is disposed and cannot be shown again, so it is recreated.
         If frmTpApp.IsDisposed = True Then
-            frmTpApp = New FormTopAppUserClass(_user)
+            frmTpApp = New FormTopAppUserClass()
         End If
 
         ' The lambda takes no argument, because BuildTopAppAssClass reads the lst field directly.
@@ -103,7 +103,7 @@ Partial Public Class TopAppBuilderUserClass
 
 
         Dim clmRank As New DataGridViewColumn
-        clmRank.HeaderCell = New IxsaLix.Controls.SipSortArrowColumnHeaderCell
+        clmRank.HeaderCell = New Common.Controls.SipSortArrowColumnHeaderCell
         clmRank.Width = 55
         clmRank.SortMode = DataGridViewColumnSortMode.Automatic
         clmRank.HeaderText = LocalisationDb.GetLng(1021)
@@ -112,7 +112,7 @@ Partial Public Class TopAppBuilderUserClass
 
 
         Dim clmApp As New DataGridViewColumn
-        clmApp.HeaderCell = New IxsaLix.Controls.SipSortArrowColumnHeaderCell
+        clmApp.HeaderCell = New Common.Controls.SipSortArrowColumnHeaderCell
         clmApp.SortMode = DataGridViewColumnSortMode.Automatic
         clmApp.HeaderText = LocalisationDb.GetLng(78)
         clmApp.Name = "clmApp"
@@ -120,7 +120,7 @@ Partial Public Class TopAppBuilderUserClass
 
 
         Dim clmCount As New DataGridViewColumn
-        clmCount.HeaderCell = New IxsaLix.Controls.SipSortArrowColumnHeaderCell
+        clmCount.HeaderCell = New Common.Controls.SipSortArrowColumnHeaderCell
         clmCount.Width = 80
         clmCount.SortMode = DataGridViewColumnSortMode.Automatic
         clmCount.HeaderText = LocalisationDb.GetLng(1050)
@@ -133,7 +133,7 @@ Partial Public Class TopAppBuilderUserClass
         frmTpApp.lstTopApp.Columns.Add(clmCount)
 
         For i As Integer = 0 To lst.Count - 1
-            Dim newRow As New IxsaLix.Controls.SipViewRow
+            Dim newRow As New Common.Controls.SipViewRow
             Dim btnCheck As New DataGridViewCheckBoxCell
             btnCheck.Value = False
             newRow.Cells.Add(btnCheck)
@@ -179,8 +179,7 @@ Partial Public Class TopAppBuilderUserClass
         RaiseEvent AddToSearch(lst)
     End Sub
     Private Sub OpenApplicantClassification() Handles frmTpApp.OpenApplicantClassification
-        ' DirectCast throws InvalidCastException if the user is not a KeyNameType.
-        Dim _frmAssignToGroup As ApplicantClass2.AssignApplicantToGroupDialog = ApplicantClass2.AssignApplicantToGroupDialog.OpenDialog(DirectCast(_user, IxsaLix.Types.KeyNameType).Id, _serverTabId)
+        Dim _frmAssignToGroup As ApplicantClass2.AssignApplicantToGroupDialog = ApplicantClass2.AssignApplicantToGroupDialog.OpenDialog(_user.Id, _serverTabId)
         _frmAssignToGroup.Show()
 
     End Sub

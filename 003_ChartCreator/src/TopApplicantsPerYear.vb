@@ -2,13 +2,13 @@ Imports System.Xml
 Imports System.Text
 Imports IxsaLix
 Imports IxsaLix.Types
-Imports IxsaLix.Types.Analyse
-Imports IxsaLix.Data
-Imports IxsaLix.Data.XML
+Imports VelneZa.Analyse
+Imports Common.Data
+Imports Common.Data.XML
 Imports IxsaLix.Settings
-Imports IxsaLix.Controls
+Imports Common.Controls
 Imports IxsaLix.CommonStrings
-Imports IxsaLix.Forms
+Imports Common.Forms
 Imports INavOptions
 Imports LngSelect
 
@@ -20,20 +20,18 @@ Partial Public Class TopApplicantsPerYear
     Private m_AnlType As ApplicantAnalise
     Private m_Memberbased As Boolean
     Private m_DteType As AnalyseDate
-    Private _user As User
-    Private WithEvents _creator As ChartCreator.Itf
+    Private WithEvents _creator As ChartCreator_Itf
     Private _serverTabId As Long
     ''' <summary>
     ''' Raised with the applicant id, year and server tab id when a year is clicked in a chart.
     ''' </summary>
     Public Event appPerYear(ByVal atId As Long, ByVal year As Short, ByVal svrTabId As Long)
 
-    Public Sub New(ByVal inUser As User)
-        _user = inUser
-        _creator = New ChartCreator.Itf(_user)
+    Public Sub New()
+        _creator = New ChartCreator_Itf()
     End Sub
 
-    Public Sub Start(ByVal startYear As Short, ByVal endYear As Short, ByVal anlType As ApplicantAnalise, ByVal isMemberbased As Boolean, ByVal dteType As AnalyseDate, ByVal memLst As Long(), ByVal serverTabId As Long)
+    Public Sub Start(ByVal startYear As Short, ByVal endYear As Short, ByVal anlType As ApplicantAnalise, ByVal isMemberbased As Boolean, ByVal dteType As AnalyseDate, ByVal memLst As Integer(), ByVal serverTabId As Long)
         _serverTabId = serverTabId
         Dim XMLnode As String = ""
 
@@ -86,7 +84,7 @@ Partial Public Class TopApplicantsPerYear
             appEntry.Name = Replace(appEntry.Name, ";", " ") 'replace is workaround for bug 1929
             appEntry.Count = CLng(applicantNds.ChildNodes(2).InnerText)     'Anzahl Bewerber
 
-            If anlType = ApplicantAnalise.ApplicantCount Then
+            If anlType = ApplicantAnalise.AutomaticClassification Then
                 appEntry.MaxCount = CLng(applicantNds.ChildNodes(3).InnerText)    'Anzahl Bewerber
             End If
 
@@ -174,16 +172,16 @@ Partial Public Class TopApplicantsPerYear
 
         If isMemberbased Then
 
-            If anlType = ApplicantAnalise.ApplicantCount Then
+            If anlType = ApplicantAnalise.AutomaticClassification Then
                 myAppOverview.Text = LocalisationDb.GetLng(2785) '"Mitglieder mit den höchsten Anzahlen an Bewerber pro Jahr"
-            ElseIf anlType = ApplicantAnalise.PassedCount Then
+            ElseIf anlType = ApplicantAnalise.UserClassification Then
                 myAppOverview.Text = LocalisationDb.GetLng(2785)
             End If
         Else
 
-            If anlType = ApplicantAnalise.ApplicantCount Then
+            If anlType = ApplicantAnalise.AutomaticClassification Then
                 myAppOverview.Text = LocalisationDb.GetLng(2784) '"Top Bewerber pro Jahr"
-            ElseIf anlType = ApplicantAnalise.PassedCount Then
+            ElseIf anlType = ApplicantAnalise.UserClassification Then
                 myAppOverview.Text = LocalisationDb.GetLng(2784)
             End If
         End If
@@ -218,10 +216,10 @@ Partial Public Class TopApplicantsPerYear
 
         ' The creator is rebuilt if it is absent so chart requests still have a target.
         If _creator Is Nothing Then
-            _creator = New ChartCreator.Itf(_user)
+            _creator = New ChartCreator_Itf()
         End If
 
-        _creator.CreateAppPerYearAnl(xmlMultiAppStr, _serverTabId, m_Memberbased, myAppOverview.chkCummulated.Checked, m_DteType)
+        _creator.CreateAppPerYearAnl(xmlMultiAppStr, _serverTabId, m_Memberbased, myAppOverview.chkCummulated.Checked, m_DteType, m_AnlType = ApplicantAnalise.UserClassification)
     End Sub
 
     Private Sub ExcelExport() Handles myAppOverview.ExcelExport

@@ -3,7 +3,7 @@
 ''' each form update is sent to the UI thread through Invoke when needed.
 ''' </summary>
 Public Class TopCpcCreator
-    Inherits ChartCreator.ClassificationCreator
+    Inherits ClassificationCreator
 
 #Region "Variable Declaration"
 
@@ -17,24 +17,22 @@ Public Class TopCpcCreator
 
 #End Region
 
-    Private _user As IxsaLix.Types.User
 
 #Region "Constructors"
 
-    Public Sub New(ByVal inType As ClassificationCreator.ClassType, ByVal inUser As IxsaLix.Types.User)
+    Public Sub New(ByVal inType As ClassificationCreator.ClassType)
         Type = inType
-        _user = inUser
 
         ' The CPC creator reuses the IPC form class. Only the title passed here tells the two
         ' apart.
-        _topCpcFrm = New FormTopIpc("Top CPC", _user)
+        _topCpcFrm = New FormTopIpc("Top CPC", VelneZa.User.Login.ActiveUser)
     End Sub
 
 #End Region
 
 #Region "Create TopIpc Chart"
 
-    Public Sub CreateTopCpcList(ByVal svrTabId As Long, ByVal range As Long, Optional ByVal memIds() As Long = Nothing, Optional ByVal refresh As Boolean = False, Optional ByVal cpcLvl As Short = 0)
+    Public Sub CreateTopCpcList(ByVal svrTabId As Long, ByVal range As Long, Optional ByVal memIds() As Integer = Nothing, Optional ByVal refresh As Boolean = False, Optional ByVal cpcLvl As Short = 0)
         ' The form is reset on the UI thread before the worker starts, so rows from an earlier run
         ' are gone before new data arrives.
         If _topCpcFrm.InvokeRequired Then
@@ -49,14 +47,14 @@ Public Class TopCpcCreator
         threadTopCpcCreator.Start()
     End Sub
 
-    Private Sub THREAD_Start(ByVal svrTabId As Long, ByVal range As Long, ByVal memIds() As Long, ByVal cpcLvl As Short)
+    Private Sub THREAD_Start(ByVal svrTabId As Long, ByVal range As Long, ByVal memIds() As Integer, ByVal cpcLvl As Short)
         Try
-            Dim cpcLst As New List(Of IxsaLix.Types.Analyse.ClassEty)
+            Dim cpcLst As New List(Of VelneZa.Analyse.ClassEty)
 
-            ' The third argument is False here, where the IPC creator passes True. Otherwise the
+            ' The first flag (IPC) is False here, where the IPC creator passes True. Otherwise the
             ' two server calls are the same.
-            If Not SvrTopClassification.GetClasses(svrTabId, _user.Id, False, True, cpcLvl, cpcLst, range, memIds) Then
-                Dim dialogbox As New IxsaLix.Forms.DialogBox
+            If Not SvrTopClassification.GetClasses(svrTabId, False, True, cpcLvl, cpcLst, range, memIds) Then
+                Dim dialogbox As New Common.Forms.DialogBox
                 dialogbox.ShowError("Server Error in Analyse")
                 Exit Sub
             End If
@@ -65,11 +63,11 @@ Public Class TopCpcCreator
         Catch ex As Exception
             ' Exceptions are reported here because an unhandled exception on a worker thread would
             ' end the process.
-            IxsaLix.Diagnostics.ErrorReporting.ReportError(ex)
+            Common.Diagnostics.ErrorReporting.ReportError(ex)
         End Try
     End Sub
 
-    Private Sub BuildCpcLst(ByVal cpcLst As List(Of IxsaLix.Types.Analyse.ClassEty))
+    Private Sub BuildCpcLst(ByVal cpcLst As List(Of VelneZa.Analyse.ClassEty))
         BuildColumns(_topCpcFrm)
 
         If _topCpcFrm.InvokeRequired Then
@@ -96,7 +94,7 @@ Public Class TopCpcCreator
         End If
     End Sub
 
-    Private Sub BuildTopIpc(ByVal ipcLst As List(Of IxsaLix.Types.Analyse.ClassEty))
+    Private Sub BuildTopIpc(ByVal ipcLst As List(Of VelneZa.Analyse.ClassEty))
         Dim text, counterString, percentString As String
         ' The first half of the progress bar is counted as done. Each row adds 50 / Count, so the
         ' last row reaches 100. For example, with 4 rows the bar goes 62.5, 75, 87.5, 100. An
@@ -104,7 +102,7 @@ Public Class TopCpcCreator
         Dim controlLoadingPercentage As Double = 50
         Dim percentRate As Double
         For i As Integer = 0 To ipcLst.Count - 1
-            Dim row As New IxsaLix.Controls.SipViewRow
+            Dim row As New Common.Controls.SipViewRow
             Dim cell As New DataGridViewTextBoxCell
             cell.Value = i + 1
             row.Cells.Add(cell)
@@ -136,7 +134,7 @@ Public Class TopCpcCreator
 						End If
 
 					Catch ex As Exception
-						IxsaLix.Diagnostics.ErrorReporting.ReportError(ex)
+						Common.Diagnostics.ErrorReporting.ReportError(ex)
 					End Try
 					Dim strArr() As Char = text.ToCharArray
 					Dim firstLetterIndex As Integer
@@ -162,7 +160,7 @@ Public Class TopCpcCreator
 
             row.Cells.Add(cell)
 
-            Dim progrerssCell As New IxsaLix.Controls.SipProgressCellSimple
+            Dim progrerssCell As New Common.Controls.SipProgressCellSimple
             ' This gives Cnt as a percentage of MaxVal. For example, Cnt 25 and MaxVal 200 give
             ' 12.5. The division is Double, so a MaxVal of 0 yields Infinity or NaN instead of
             ' throwing.
@@ -212,7 +210,7 @@ Public Class TopCpcCreator
         ' The description column takes the remaining width.
         _topCpcFrm.lstTopIpc.Columns(2).AutoSizeMode = DataGridViewAutoSizeColumnMode.Fill
         _topCpcFrm.IpcSelected = True
-        For Each row As IxsaLix.Controls.SipViewRow In _topCpcFrm.lstTopIpc.Rows
+        For Each row As Common.Controls.SipViewRow In _topCpcFrm.lstTopIpc.Rows
             percentRate = ipcLst(row.Index).MaxVal / 100
             percentRate = ipcLst(row.Index).Cnt / percentRate
 
@@ -246,11 +244,20 @@ Public Class TopCpcCreator
         End Get
     End Property
 
+    ''' <summary>
+    ''' The list window, which the host keeps to show, hide and translate it.
+    ''' </summary>
+    Public ReadOnly Property TopCpcFrm() As FormTopIpc
+        Get
+            Return _topCpcFrm
+        End Get
+    End Property
+
     Private Sub IpcLvlChanged(ByVal ipcLvl As Short, ByVal svrTabId As Long, ByVal range As Long) Handles _topCpcFrm.IpcLvlChanged
         ' A level change reloads the list with refresh set and no member ids.
         CreateTopCpcList(svrTabId, range, , True, ipcLvl)
     End Sub
-    Private Sub IpcLvlChangedMemlst(ByVal ipcLvl As Short, ByVal memLst() As Long, ByVal svrTabId As Long, ByVal range As Long) Handles _topCpcFrm.IpcLvlChangedMemLst
+    Private Sub IpcLvlChangedMemlst(ByVal ipcLvl As Short, ByVal memLst() As Integer, ByVal svrTabId As Long, ByVal range As Long) Handles _topCpcFrm.IpcLvlChangedMemLst
         CreateTopCpcList(svrTabId, range, memLst, True, ipcLvl)
     End Sub
 
@@ -258,9 +265,9 @@ Public Class TopCpcCreator
 
     Private Delegate Sub DelegateBuildColumns(ByVal ipcFrm As FormTopIpc)
     Private Delegate Sub DelegateBuildLoading(ByVal frm As FormTopIpc)
-    Private Delegate Sub DelegateBuildTopIpc(ByVal ipcLst As List(Of IxsaLix.Types.Analyse.ClassEty))
+    Private Delegate Sub DelegateBuildTopIpc(ByVal ipcLst As List(Of VelneZa.Analyse.ClassEty))
     Private Delegate Sub DelegateHideLoading()
-    Private Delegate Sub DelegatePrepareForm(ByVal frm As FormTopIpc, ByVal memIds() As Long, ByVal svrTabId As Long, ByVal refresh As Boolean)
+    Private Delegate Sub DelegatePrepareForm(ByVal frm As FormTopIpc, ByVal memIds() As Integer, ByVal svrTabId As Long, ByVal refresh As Boolean)
 
 #End Region
 End Class

@@ -2,7 +2,7 @@
 ''' Shows the most frequent IPC classes in a FormTopIpc. The data is fetched on a worker thread, and
 ''' each form update is sent to the UI thread through Invoke when needed.
 ''' </summary>
-Public Class TopIpcCreator : Inherits ChartCreator.ClassificationCreator
+Public Class TopIpcCreator : Inherits ClassificationCreator
 
 #Region "Variable Declaration"
 
@@ -17,22 +17,20 @@ Public Class TopIpcCreator : Inherits ChartCreator.ClassificationCreator
 
 #End Region
 
-    Private _user As IxsaLix.Types.User
 
 #Region "Constructors"
 
-    Public Sub New(ByVal inType As ClassificationCreator.ClassType, ByVal inUser As IxsaLix.Types.User)
+    Public Sub New(ByVal inType As ClassificationCreator.ClassType)
         Type = inType
-        _user = inUser
 
-        _topIpcFrm = New FormTopIpc("Top IPC", _user)
+        _topIpcFrm = New FormTopIpc("Top IPC", VelneZa.User.Login.ActiveUser)
     End Sub
 
 #End Region
 
 #Region "Create TopIpc Chart"
 
-    Public Sub CreateTopIpcList(ByVal svrTabId As Long, ByVal range As Long, Optional ByVal memIds() As Long = Nothing, Optional ByVal refresh As Boolean = False, Optional ByVal ipcLvl As Short = 0)
+    Public Sub CreateTopIpcList(ByVal svrTabId As Long, ByVal range As Long, Optional ByVal memIds() As Integer = Nothing, Optional ByVal refresh As Boolean = False, Optional ByVal ipcLvl As Short = 0)
         ' The form is reset on the UI thread before the worker starts, so rows from an earlier run
         ' are gone before new data arrives.
         If _topIpcFrm.InvokeRequired Then
@@ -45,13 +43,13 @@ Public Class TopIpcCreator : Inherits ChartCreator.ClassificationCreator
         threadTopIpcCreator.Start()
     End Sub
 
-    Private Sub THREAD_Start(ByVal svrTabId As Long, ByVal range As Long, ByVal memIds() As Long, ByVal ipcLvl As Short)
+    Private Sub THREAD_Start(ByVal svrTabId As Long, ByVal range As Long, ByVal memIds() As Integer, ByVal ipcLvl As Short)
         Try
-            Dim ipcLst As New List(Of IxsaLix.Types.Analyse.ClassEty)
+            Dim ipcLst As New List(Of VelneZa.Analyse.ClassEty)
 
-            ' The third argument is True here, where the CPC creator passes False.
-            If Not SvrTopClassification.GetClasses(svrTabId, _user.Id, True, True, ipcLvl, ipcLst, range, memIds) Then
-                Dim dialogbox As New IxsaLix.Forms.DialogBox
+            ' The first flag (IPC) is True here, where the CPC creator passes False.
+            If Not SvrTopClassification.GetClasses(svrTabId, True, True, ipcLvl, ipcLst, range, memIds) Then
+                Dim dialogbox As New Common.Forms.DialogBox
                 dialogbox.ShowError("Server Error in Analyse")
                 Exit Sub
             End If
@@ -60,11 +58,11 @@ Public Class TopIpcCreator : Inherits ChartCreator.ClassificationCreator
         Catch ex As Exception
             ' Exceptions are reported here because an unhandled exception on a worker thread would
             ' end the process.
-            IxsaLix.Diagnostics.ErrorReporting.ReportError(ex)
+            Common.Diagnostics.ErrorReporting.ReportError(ex)
         End Try
     End Sub
 
-    Private Sub BuildIpcLst(ByVal ipcLst As List(Of IxsaLix.Types.Analyse.ClassEty))
+    Private Sub BuildIpcLst(ByVal ipcLst As List(Of VelneZa.Analyse.ClassEty))
 
         BuildColumns(_topIpcFrm)
 
@@ -90,14 +88,14 @@ Public Class TopIpcCreator : Inherits ChartCreator.ClassificationCreator
         End If
     End Sub
 
-    Private Sub BuildTopIpc(ByVal ipcLst As List(Of IxsaLix.Types.Analyse.ClassEty))
+    Private Sub BuildTopIpc(ByVal ipcLst As List(Of VelneZa.Analyse.ClassEty))
         Dim text, counterString, percentString As String
         ' The first half of the progress bar is counted as done. Each row adds 50 / Count, so the
         ' last row reaches 100. An empty list skips the loop.
         Dim controlLoadingPercentage As Double = 50
         Dim percentRate As Double
         For i As Integer = 0 To ipcLst.Count - 1
-            Dim row As New IxsaLix.Controls.SipViewRow
+            Dim row As New Common.Controls.SipViewRow
             Dim cell As New DataGridViewTextBoxCell
             cell.Value = i + 1
             row.Cells.Add(cell)
@@ -120,7 +118,7 @@ Public Class TopIpcCreator : Inherits ChartCreator.ClassificationCreator
                     text = text.Substring(text.IndexOf(" ", 3, StringComparison.CurrentCulture), text.Length - text.IndexOf(" ", 3, StringComparison.CurrentCulture))
                 End If
             Catch ex As Exception
-                IxsaLix.Diagnostics.ErrorReporting.ReportError(ex)
+                Common.Diagnostics.ErrorReporting.ReportError(ex)
             End Try
 
             cell.Value = text
@@ -131,7 +129,7 @@ Public Class TopIpcCreator : Inherits ChartCreator.ClassificationCreator
 
             row.Cells.Add(cell)
 
-            Dim progrerssCell As New IxsaLix.Controls.SipProgressCellSimple
+            Dim progrerssCell As New Common.Controls.SipProgressCellSimple
             ' This gives Cnt as a percentage of MaxVal. For example, Cnt 25 and MaxVal 200 give
             ' 12.5. Double division turns a MaxVal of 0 into Infinity or NaN.
             percentRate = ipcLst(i).MaxVal / 100
@@ -177,7 +175,7 @@ Public Class TopIpcCreator : Inherits ChartCreator.ClassificationCreator
         Next
         _topIpcFrm.lstTopIpc.Visible = True
         _topIpcFrm.lstTopIpc.Sort(_topIpcFrm.lstTopIpc.Columns("clmCount"), System.ComponentModel.ListSortDirection.Descending)
-        For Each row As IxsaLix.Controls.SipViewRow In _topIpcFrm.lstTopIpc.Rows
+        For Each row As Common.Controls.SipViewRow In _topIpcFrm.lstTopIpc.Rows
             percentRate = ipcLst(row.Index).MaxVal / 100
             percentRate = ipcLst(row.Index).Cnt / percentRate
 
@@ -202,6 +200,15 @@ Public Class TopIpcCreator : Inherits ChartCreator.ClassificationCreator
     End Property
 
     ''' <summary>
+    ''' The list window, which the host keeps to show, hide and translate it.
+    ''' </summary>
+    Public ReadOnly Property TopIpcFrm() As FormTopIpc
+        Get
+            Return _topIpcFrm
+        End Get
+    End Property
+
+    ''' <summary>
     ''' Forwards the form's request unchanged to whoever listens on this creator.
     ''' </summary>
     Private Sub AddToInavSearch(ByVal ipcLst() As IPCSelect.IPCItem, ByVal eclaChk As Boolean, ByVal cpcChk As Boolean, ByVal icoChk As Boolean, ByVal ipcChk As Boolean, ByVal smrtChk As Boolean) Handles _topIpcFrm.AddToSearch
@@ -215,7 +222,7 @@ Public Class TopIpcCreator : Inherits ChartCreator.ClassificationCreator
         ' A level change reloads the list with refresh set and no member ids.
         CreateTopIpcList(svrTabId, range, , True, ipcLvl)
     End Sub
-    Private Sub IpcLvlChangedMemlst(ByVal ipcLvl As Short, ByVal memLst() As Long, ByVal svrTabId As Long, ByVal range As Long) Handles _topIpcFrm.IpcLvlChangedMemLst
+    Private Sub IpcLvlChangedMemlst(ByVal ipcLvl As Short, ByVal memLst() As Integer, ByVal svrTabId As Long, ByVal range As Long) Handles _topIpcFrm.IpcLvlChangedMemLst
         ' The member-list variant keeps the same members at the new level.
         CreateTopIpcList(svrTabId, range, memLst, True, ipcLvl)
     End Sub
@@ -223,9 +230,9 @@ Public Class TopIpcCreator : Inherits ChartCreator.ClassificationCreator
 #Region "Delegates"
 
     Private Delegate Sub DelegateBuildLoading(ByVal frm As FormTopIpc)
-    Private Delegate Sub DelegateBuildTopIpc(ByVal ipcLst As List(Of IxsaLix.Types.Analyse.ClassEty))
+    Private Delegate Sub DelegateBuildTopIpc(ByVal ipcLst As List(Of VelneZa.Analyse.ClassEty))
     Private Delegate Sub DelegateHideLoading()
-    Private Delegate Sub DelegatePrepareForm(ByVal frm As FormTopIpc, ByVal memIds() As Long, ByVal svrTabId As Long, ByVal refresh As Boolean)
+    Private Delegate Sub DelegatePrepareForm(ByVal frm As FormTopIpc, ByVal memIds() As Integer, ByVal svrTabId As Long, ByVal refresh As Boolean)
 
 #End Region
 End Class

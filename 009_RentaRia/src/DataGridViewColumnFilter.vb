@@ -27,7 +27,7 @@ Public Class DataGridViewColumnFilter
     ''' <summary>attach this control to a DataGridView</summary>
     ''' <param name="lst">DataGridView</param>
     ''' <remarks>be sure the column headings are set</remarks>
-    Public Sub Init(ByVal lst As DataGridViewExt)
+    Public Sub Init(ByVal lst As DataGridView)
         ' Needs the columns to exist already. Each column gets one text box named by its
         ' index, and the filter looks the boxes up by that name.
         mList = lst
@@ -166,7 +166,7 @@ Public Class DataGridViewColumnFilter
         Try
             Dim visibleCount As Integer = 0
             ' Filter
-            For Each Row As DataGridViewRowExt In mList.Rows
+            For Each Row As DataGridViewRow In mList.Rows
                 Dim bShowRow As Boolean = True
                 For Each col As DataGridViewColumn In mList.Columns
                     Dim ctrl As Control = Controls.Item(col.Index.ToString)

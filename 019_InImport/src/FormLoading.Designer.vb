@@ -22,7 +22,7 @@ Partial Class FormLoading
     'Do not modify it using the code editor.
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
-        Me.progBar = New IxsaLix.Controls.SipProgressBar()
+        Me.progBar = New Common.Controls.SipProgressBar()
         Me.lblHead = New System.Windows.Forms.Label()
         Me.lblPath = New System.Windows.Forms.Label()
         Me.SuspendLayout()
@@ -75,7 +75,7 @@ Partial Class FormLoading
         Me.PerformLayout()
 
     End Sub
-    Friend WithEvents progBar As IxsaLix.Controls.SipProgressBar
+    Friend WithEvents progBar As Common.Controls.SipProgressBar
     Friend WithEvents lblHead As System.Windows.Forms.Label
     Friend WithEvents lblPath As System.Windows.Forms.Label
 End Class

@@ -144,7 +144,7 @@ Public Class CreateRowsAndHeader
         Catch ex As Exception
             ' The failure is reported and shown to the user, and the cell built so far is
             ' returned. If the failure came before the style step, that cell has no StyleIndex.
-            IxsaLix.Diagnostics.ErrorReporting.ReportError(ex)
+            Common.Diagnostics.ErrorReporting.ReportError(ex)
             MsgBox(ex.Message & Environment.NewLine & "Document: " & dr(columnName).ToString())
         End Try
         Return cell

@@ -28,7 +28,7 @@ Partial Class FormExcelExport
         Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(FormExcelExport))
         DataGridViewCellStyle1 = New System.Windows.Forms.DataGridViewCellStyle()
         Me.Panel1 = New System.Windows.Forms.Panel()
-        Me.progBar = New IxsaLix.Controls.SipProgressBar()
+        Me.progBar = New Common.Controls.SipProgressBar()
         Me.btnCancel = New LngSelect.LocalisedControls.SipSimpleButton()
         Me.btnChkAll = New LngSelect.LocalisedControls.SipSimpleButton()
         Me.btnOk = New LngSelect.LocalisedControls.SipSimpleButton()
@@ -65,7 +65,7 @@ Partial Class FormExcelExport
         Me.Label4 = New LngSelect.LocalisedControls.Label()
         Me.Label2 = New LngSelect.LocalisedControls.Label()
         Me.chkBxCorpAbst = New LngSelect.LocalisedControls.CheckBox()
-        Me.lstAddFlds = New IxsaLix.Controls.SipExtendedView()
+        Me.lstAddFlds = New Common.Controls.SipExtendedView()
         Me.colChk = New System.Windows.Forms.DataGridViewCheckBoxColumn()
         Me.colAddFldName = New System.Windows.Forms.DataGridViewTextBoxColumn()
         Me.btnPatFam = New LngSelect.LocalisedControls.ToolStripMenuItem()
@@ -115,17 +115,17 @@ Partial Class FormExcelExport
         Me.btnCancel.AllowDrag = False
         Me.btnCancel.BackColor = System.Drawing.SystemColors.Control
         Me.btnCancel.BackgroundGradientStyle = System.Drawing.Drawing2D.LinearGradientMode.Vertical
-        Me.btnCancel.ButtonStyle = CType(1024, IxsaLix.Controls.SipSimpleButton.SipSimpleButtonStyle)
+        Me.btnCancel.ButtonStyle = CType(1024, Common.Controls.SipSimpleButton.SipSimpleButtonStyle)
         Me.btnCancel.ButtonText = "Cancel"
         Me.btnCancel.Checked = False
-        Me.btnCancel.ColorStyle = IxsaLix.Controls.Constants.Colors.ColorStyle.Empty
+        Me.btnCancel.ColorStyle = Common.Controls.Constants.Colors.ColorStyle.blue
         Me.btnCancel.DrawEdge = True
         Me.btnCancel.FixedBackColor = System.Drawing.SystemColors.Control
-        Me.btnCancel.FixedMStat = IxsaLix.Controls.Constants.MouseState.MOUSE_MDEF
+        Me.btnCancel.FixedMStat = Common.Controls.Constants.MouseState.none
         Me.btnCancel.Font = New System.Drawing.Font("Verdana", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.btnCancel.GlowEnabled = False
         Me.btnCancel.Image = Nothing
-        Me.btnCancel.ImageAlign = IxsaLix.Controls.SipSimpleButton.SipButtonImageAlign.MiddleLeft
+        Me.btnCancel.ImageAlign = Common.Controls.SipSimpleButton.SipButtonImageAlign.left
         Me.btnCancel.LngId = CType(24, Long)
         Me.btnCancel.Location = New System.Drawing.Point(380, 0)
         Me.btnCancel.Name = "btnCancel"
@@ -134,7 +134,7 @@ Partial Class FormExcelExport
         Me.btnCancel.Size = New System.Drawing.Size(79, 23)
         Me.btnCancel.TabIndex = 13
         Me.btnCancel.Text = "Abbrechen"
-        Me.btnCancel.TextAlign = IxsaLix.Controls.SipSimpleButton.SipButtonTextAlign.MiddleLeft
+        Me.btnCancel.TextAlign = Common.Controls.SipSimpleButton.SipButtonTextAlign.left
         Me.btnCancel.ToolTip = ""
         Me.btnCancel.UseFixedBackColor = False
         '
@@ -143,17 +143,17 @@ Partial Class FormExcelExport
         Me.btnChkAll.AllowDrag = False
         Me.btnChkAll.BackColor = System.Drawing.SystemColors.Control
         Me.btnChkAll.BackgroundGradientStyle = System.Drawing.Drawing2D.LinearGradientMode.Vertical
-        Me.btnChkAll.ButtonStyle = CType(1024, IxsaLix.Controls.SipSimpleButton.SipSimpleButtonStyle)
+        Me.btnChkAll.ButtonStyle = CType(1024, Common.Controls.SipSimpleButton.SipSimpleButtonStyle)
         Me.btnChkAll.ButtonText = "2607"
         Me.btnChkAll.Checked = False
-        Me.btnChkAll.ColorStyle = IxsaLix.Controls.Constants.Colors.ColorStyle.Empty
+        Me.btnChkAll.ColorStyle = Common.Controls.Constants.Colors.ColorStyle.blue
         Me.btnChkAll.DrawEdge = True
         Me.btnChkAll.FixedBackColor = System.Drawing.SystemColors.Control
-        Me.btnChkAll.FixedMStat = IxsaLix.Controls.Constants.MouseState.MOUSE_MDEF
+        Me.btnChkAll.FixedMStat = Common.Controls.Constants.MouseState.none
         Me.btnChkAll.Font = New System.Drawing.Font("Verdana", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.btnChkAll.GlowEnabled = False
         Me.btnChkAll.Image = Nothing
-        Me.btnChkAll.ImageAlign = IxsaLix.Controls.SipSimpleButton.SipButtonImageAlign.MiddleLeft
+        Me.btnChkAll.ImageAlign = Common.Controls.SipSimpleButton.SipButtonImageAlign.left
         Me.btnChkAll.LngId = CType(2607, Long)
         Me.btnChkAll.Location = New System.Drawing.Point(0, 0)
         Me.btnChkAll.Name = "btnChkAll"
@@ -162,7 +162,7 @@ Partial Class FormExcelExport
         Me.btnChkAll.Size = New System.Drawing.Size(124, 23)
         Me.btnChkAll.TabIndex = 26
         Me.btnChkAll.Text = "Alle abwählen"
-        Me.btnChkAll.TextAlign = IxsaLix.Controls.SipSimpleButton.SipButtonTextAlign.MiddleLeft
+        Me.btnChkAll.TextAlign = Common.Controls.SipSimpleButton.SipButtonTextAlign.left
         Me.btnChkAll.ToolTip = ""
         Me.btnChkAll.UseFixedBackColor = False
         '
@@ -171,17 +171,17 @@ Partial Class FormExcelExport
         Me.btnOk.AllowDrag = False
         Me.btnOk.BackColor = System.Drawing.SystemColors.Control
         Me.btnOk.BackgroundGradientStyle = System.Drawing.Drawing2D.LinearGradientMode.Vertical
-        Me.btnOk.ButtonStyle = CType(1024, IxsaLix.Controls.SipSimpleButton.SipSimpleButtonStyle)
+        Me.btnOk.ButtonStyle = CType(1024, Common.Controls.SipSimpleButton.SipSimpleButtonStyle)
         Me.btnOk.ButtonText = "OK"
         Me.btnOk.Checked = False
-        Me.btnOk.ColorStyle = IxsaLix.Controls.Constants.Colors.ColorStyle.Empty
+        Me.btnOk.ColorStyle = Common.Controls.Constants.Colors.ColorStyle.blue
         Me.btnOk.DrawEdge = True
         Me.btnOk.FixedBackColor = System.Drawing.SystemColors.Control
-        Me.btnOk.FixedMStat = IxsaLix.Controls.Constants.MouseState.MOUSE_MDEF
+        Me.btnOk.FixedMStat = Common.Controls.Constants.MouseState.none
         Me.btnOk.Font = New System.Drawing.Font("Verdana", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.btnOk.GlowEnabled = False
         Me.btnOk.Image = Nothing
-        Me.btnOk.ImageAlign = IxsaLix.Controls.SipSimpleButton.SipButtonImageAlign.MiddleLeft
+        Me.btnOk.ImageAlign = Common.Controls.SipSimpleButton.SipButtonImageAlign.left
         Me.btnOk.LngId = CType(122, Long)
         Me.btnOk.Location = New System.Drawing.Point(295, 0)
         Me.btnOk.Name = "btnOk"
@@ -190,7 +190,7 @@ Partial Class FormExcelExport
         Me.btnOk.Size = New System.Drawing.Size(79, 23)
         Me.btnOk.TabIndex = 12
         Me.btnOk.Text = "OK"
-        Me.btnOk.TextAlign = IxsaLix.Controls.SipSimpleButton.SipButtonTextAlign.MiddleLeft
+        Me.btnOk.TextAlign = Common.Controls.SipSimpleButton.SipButtonTextAlign.left
         Me.btnOk.ToolTip = ""
         Me.btnOk.UseFixedBackColor = False
         '
@@ -218,17 +218,17 @@ Partial Class FormExcelExport
         Me.btnFamilyView.AllowDrag = False
         Me.btnFamilyView.BackColor = System.Drawing.SystemColors.Control
         Me.btnFamilyView.BackgroundGradientStyle = System.Drawing.Drawing2D.LinearGradientMode.Vertical
-        Me.btnFamilyView.ButtonStyle = CType(1024, IxsaLix.Controls.SipSimpleButton.SipSimpleButtonStyle)
+        Me.btnFamilyView.ButtonStyle = CType(1024, Common.Controls.SipSimpleButton.SipSimpleButtonStyle)
         Me.btnFamilyView.ButtonText = ""
         Me.btnFamilyView.Checked = False
-        Me.btnFamilyView.ColorStyle = IxsaLix.Controls.Constants.Colors.ColorStyle.Empty
+        Me.btnFamilyView.ColorStyle = Common.Controls.Constants.Colors.ColorStyle.blue
         Me.btnFamilyView.DrawEdge = True
         Me.btnFamilyView.FixedBackColor = System.Drawing.SystemColors.Control
-        Me.btnFamilyView.FixedMStat = IxsaLix.Controls.Constants.MouseState.MOUSE_MDEF
+        Me.btnFamilyView.FixedMStat = Common.Controls.Constants.MouseState.none
         Me.btnFamilyView.Font = New System.Drawing.Font("Verdana", 9.0!)
         Me.btnFamilyView.GlowEnabled = False
         Me.btnFamilyView.Image = Nothing
-        Me.btnFamilyView.ImageAlign = IxsaLix.Controls.SipSimpleButton.SipButtonImageAlign.MiddleLeft
+        Me.btnFamilyView.ImageAlign = Common.Controls.SipSimpleButton.SipButtonImageAlign.left
         Me.btnFamilyView.LngId = CType(2844, Long)
         Me.btnFamilyView.Location = New System.Drawing.Point(270, 587)
         Me.btnFamilyView.Name = "btnFamilyView"
@@ -237,7 +237,7 @@ Partial Class FormExcelExport
         Me.btnFamilyView.Size = New System.Drawing.Size(197, 23)
         Me.btnFamilyView.TabIndex = 15
         Me.btnFamilyView.Text = "Familienmitglieder auswählen"
-        Me.btnFamilyView.TextAlign = IxsaLix.Controls.SipSimpleButton.SipButtonTextAlign.MiddleLeft
+        Me.btnFamilyView.TextAlign = Common.Controls.SipSimpleButton.SipButtonTextAlign.left
         Me.btnFamilyView.ToolTip = ""
         Me.btnFamilyView.UseFixedBackColor = False
         '
@@ -247,18 +247,18 @@ Partial Class FormExcelExport
         Me.btnHelp.Anchor = CType((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.btnHelp.BackColor = System.Drawing.SystemColors.Control
         Me.btnHelp.BackgroundGradientStyle = System.Drawing.Drawing2D.LinearGradientMode.Vertical
-        Me.btnHelp.ButtonStyle = CType(1024, IxsaLix.Controls.SipSimpleButton.SipSimpleButtonStyle)
+        Me.btnHelp.ButtonStyle = CType(1024, Common.Controls.SipSimpleButton.SipSimpleButtonStyle)
         Me.btnHelp.ButtonText = "?"
         Me.btnHelp.Checked = False
-        Me.btnHelp.ColorStyle = IxsaLix.Controls.Constants.Colors.ColorStyle.Empty
+        Me.btnHelp.ColorStyle = Common.Controls.Constants.Colors.ColorStyle.blue
         Me.btnHelp.DrawEdge = True
         Me.btnHelp.FixedBackColor = System.Drawing.SystemColors.Control
-        Me.btnHelp.FixedMStat = IxsaLix.Controls.Constants.MouseState.MOUSE_MDEF
+        Me.btnHelp.FixedMStat = Common.Controls.Constants.MouseState.none
         Me.btnHelp.Font = New System.Drawing.Font("Verdana", 9.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.btnHelp.ForeColor = System.Drawing.Color.Blue
         Me.btnHelp.GlowEnabled = False
         Me.btnHelp.Image = Nothing
-        Me.btnHelp.ImageAlign = IxsaLix.Controls.SipSimpleButton.SipButtonImageAlign.MiddleLeft
+        Me.btnHelp.ImageAlign = Common.Controls.SipSimpleButton.SipButtonImageAlign.left
         Me.btnHelp.LngId = CType(1995, Long)
         Me.btnHelp.Location = New System.Drawing.Point(445, 12)
         Me.btnHelp.Name = "btnHelp"
@@ -267,7 +267,7 @@ Partial Class FormExcelExport
         Me.btnHelp.Size = New System.Drawing.Size(22, 20)
         Me.btnHelp.TabIndex = 39
         Me.btnHelp.Text = "?"
-        Me.btnHelp.TextAlign = IxsaLix.Controls.SipSimpleButton.SipButtonTextAlign.MiddleLeft
+        Me.btnHelp.TextAlign = Common.Controls.SipSimpleButton.SipButtonTextAlign.left
         Me.btnHelp.ToolTip = ""
         Me.btnHelp.UseFixedBackColor = False
         '
@@ -611,21 +611,21 @@ Partial Class FormExcelExport
         Me.btnStatCmt.AllowDrag = False
         Me.btnStatCmt.BackColor = System.Drawing.Color.Transparent
         Me.btnStatCmt.BackgroundGradientStyle = System.Drawing.Drawing2D.LinearGradientMode.Vertical
-        Me.btnStatCmt.BackGroundStyle = IxsaLix.Controls.SipToolStripDropDownButtonControl.SipToolButtonBGStyle.ToolTip
-        Me.btnStatCmt.ButtonStyle = CType(1024, IxsaLix.Controls.SipSimpleButton.SipSimpleButtonStyle)
+        Me.btnStatCmt.BackGroundStyle = Common.Controls.SipToolStripDropDownButtonControl.SipToolButtonBGStyle.style
+        Me.btnStatCmt.ButtonStyle = CType(1024, Common.Controls.SipSimpleButton.SipSimpleButtonStyle)
         Me.btnStatCmt.ButtonText = ""
         Me.btnStatCmt.Checked = False
-        Me.btnStatCmt.CheckStyle = IxsaLix.Controls.SipContextMenu.CheckType.Empty
-        Me.btnStatCmt.ColorStyle = IxsaLix.Controls.Constants.Colors.ColorStyle.Empty
+        Me.btnStatCmt.CheckStyle = Common.Controls.SipContextMenu.CheckType.NoCheck
+        Me.btnStatCmt.ColorStyle = Common.Controls.Constants.Colors.ColorStyle.blue
         Me.btnStatCmt.DrawEdge = True
-        Me.btnStatCmt.DropDownStyle = IxsaLix.Controls.SipDropDownButton.SipDropDownButtonStyle.comboBox
+        Me.btnStatCmt.DropDownStyle = Common.Controls.SipToolStripDropDownButton.SipDropDownButtonStyle.DropDownButton
         Me.btnStatCmt.FixedBackColor = System.Drawing.Color.Transparent
-        Me.btnStatCmt.FixedMStat = IxsaLix.Controls.Constants.MouseState.MOUSE_MDEF
+        Me.btnStatCmt.FixedMStat = Common.Controls.Constants.MouseState.none
         Me.btnStatCmt.FixedText = False
         Me.btnStatCmt.Font = New System.Drawing.Font("Verdana", 9.0!)
         Me.btnStatCmt.GlowEnabled = False
         Me.btnStatCmt.Image = Nothing
-        Me.btnStatCmt.ImageAlign = IxsaLix.Controls.SipSimpleButton.SipButtonImageAlign.MiddleLeft
+        Me.btnStatCmt.ImageAlign = Common.Controls.SipSimpleButton.SipButtonImageAlign.left
         Me.btnStatCmt.IsForToolStrip = True
         Me.btnStatCmt.ItemHeight = 20
         Me.btnStatCmt.LngId = CType(0, Long)
@@ -642,7 +642,7 @@ Partial Class FormExcelExport
         Me.btnStatCmt.Size = New System.Drawing.Size(321, 23)
         Me.btnStatCmt.TabIndex = 71
         Me.btnStatCmt.Text = "This should never appear!"
-        Me.btnStatCmt.TextAlign = IxsaLix.Controls.SipSimpleButton.SipButtonTextAlign.MiddleCenter
+        Me.btnStatCmt.TextAlign = Common.Controls.SipSimpleButton.SipButtonTextAlign.center
         Me.btnStatCmt.ToolTip = ""
         Me.btnStatCmt.UseFixedBackColor = False
         '
@@ -830,7 +830,7 @@ Partial Class FormExcelExport
     Friend WithEvents chkBxPub As LngSelect.LocalisedControls.CheckBox
     Friend WithEvents chkBxCorpAbst As LngSelect.LocalisedControls.CheckBox
     Friend WithEvents chkBxDocNoLink As LngSelect.LocalisedControls.CheckBox
-    Friend WithEvents lstAddFlds As IxsaLix.Controls.SipExtendedView
+    Friend WithEvents lstAddFlds As Common.Controls.SipExtendedView
     Friend WithEvents Label2 As LngSelect.LocalisedControls.Label
     Friend WithEvents Panel1 As System.Windows.Forms.Panel
     Friend WithEvents GroupBox1 As LngSelect.LocalisedControls.GroupBox
@@ -840,7 +840,7 @@ Partial Class FormExcelExport
     Friend WithEvents Label4 As LngSelect.LocalisedControls.Label
     Friend WithEvents chkBxSgt As LngSelect.LocalisedControls.CheckBox
     Friend WithEvents chkBxIPC As LngSelect.LocalisedControls.CheckBox
-    Friend WithEvents progBar As IxsaLix.Controls.SipProgressBar
+    Friend WithEvents progBar As Common.Controls.SipProgressBar
     Friend WithEvents chkBxFamId As LngSelect.LocalisedControls.CheckBox
     Friend WithEvents chkBxFam As LngSelect.LocalisedControls.CheckBox
     Friend WithEvents nudMaxFamCnt As System.Windows.Forms.NumericUpDown

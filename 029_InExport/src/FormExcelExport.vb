@@ -4,10 +4,10 @@ Imports IxsaLix.Dialogs
 Imports System.IO
 Imports DocumentFormat.OpenXml.Drawing
 Imports FamilyView
-Imports IxsaLix.Forms
+Imports Common.Forms
 Imports IxsaLix.Images
 Imports LngSelect
-Imports IxsaLix.Diagnostics
+Imports Common.Diagnostics
 
 Public Class FormExcelExport
 
@@ -34,7 +34,7 @@ Public Class FormExcelExport
 
 
         'Load additional fields
-        Dim addFldList As AdditionalFieldList = InAdditionalField.GetFieldList(mUsr.Id)
+        Dim addFldList As AdditionalFieldList = InAdditionalField.GetFieldList()
         ' Each row's key is the field id, which GetSelFldIds and LoadOptFromSvr rely on.
         If addFldList.Count > 0 Then
             For Each rec As AdditionalField In addFldList.Values
@@ -250,7 +250,7 @@ Public Class FormExcelExport
     Private Function GetSelAddFlds() As List(Of AdditionalField)
         Dim lst As New List(Of AdditionalField)
 
-        For Each row As IxsaLix.Controls.SipViewRow In lstAddFlds.Rows
+        For Each row As Common.Controls.SipViewRow In lstAddFlds.Rows
             If row.Cells(0).Value = True Then
                 lst.Add(resList.AddFldList(row.Key))
             End If
@@ -262,7 +262,7 @@ Public Class FormExcelExport
     Private Function GetSelFldIds() As List(Of Long)
         Dim lst As New List(Of Long)
 
-        For Each row As IxsaLix.Controls.SipViewRow In lstAddFlds.Rows
+        For Each row As Common.Controls.SipViewRow In lstAddFlds.Rows
             If row.Cells(0).Value = True Then
                 lst.Add(row.Key)
             End If
@@ -386,7 +386,7 @@ Public Class FormExcelExport
         ' Saved field ids are matched against the row keys as text, so rows must already be filled
         ' by the Load handler before this runs. Ids with no matching row are ignored.
         For Each fldStr As String In str.Split(",")
-            For Each row As IxsaLix.Controls.SipViewRow In lstAddFlds.Rows
+            For Each row As Common.Controls.SipViewRow In lstAddFlds.Rows
                 If row.Key.ToString = fldStr Then
                     CType(row, DataGridViewRow).Cells(0).Value = True
                 End If

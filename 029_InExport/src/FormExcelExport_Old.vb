@@ -30,7 +30,7 @@ Public Class FormExcelExport_Old
         InitializeComponent()
 
         ' Fügen Sie Initialisierungen nach dem InitializeComponent()-Aufruf hinzu.
-        colAddFldName.HeaderText = My.Resources.strings.fieldName
+        colAddFldName.HeaderText = LngSelect.My.Resources.strings.fieldName
 
         Translate()
 
@@ -48,45 +48,45 @@ Public Class FormExcelExport_Old
 
 
     Public Sub Translate()
-        LabelHintExcelExport.Text = My.Resources.strings.hintExcelExport
-        btnFamilyView.Text = My.Resources.strings.selectFamilyMembers
-        btnOk.Text = My.Resources.strings.ok
-        btnCancel.Text = My.Resources.strings.cancel
-        btnChkAll.Text = My.Resources.strings.selectAll
+        LabelHintExcelExport.Text = LngSelect.My.Resources.strings.hintExcelExport
+        btnFamilyView.Text = LngSelect.My.Resources.strings.selectFamilyMembers
+        btnOk.Text = LngSelect.My.Resources.strings.ok
+        btnCancel.Text = LngSelect.My.Resources.strings.cancel
+        btnChkAll.Text = LngSelect.My.Resources.strings.selectAll
         btnHelp.Text = "?"
 
-        chkCititation.Text = My.Resources.strings.citations
-        chkPriority.Text = My.Resources.strings.priority
-        chkFiledYearNumb.Text = My.Resources.strings.applicationDateNumber
-        chkPriorityDate.Text = My.Resources.strings.priorityDate
-        chkBxSgt.Text = My.Resources.strings.patentContainingFolder
-        chkGrant.Text = My.Resources.strings.granted
-        chkPdfLink.Text = My.Resources.strings.pdfDownloadLink
+        chkCititation.Text = LngSelect.My.Resources.strings.citations
+        chkPriority.Text = LngSelect.My.Resources.strings.priority
+        chkFiledYearNumb.Text = LngSelect.My.Resources.strings.applicationDateNumber
+        chkPriorityDate.Text = LngSelect.My.Resources.strings.priorityDate
+        chkBxSgt.Text = LngSelect.My.Resources.strings.patentContainingFolder
+        chkGrant.Text = LngSelect.My.Resources.strings.granted
+        chkPdfLink.Text = LngSelect.My.Resources.strings.pdfDownloadLink
         chkCpc.Text = "CPC"
         chkBxIPC.Text = "IPC"
-        chkBxOppDate.Text = My.Resources.strings.OppositionDate
-        chkBxFamLegalStat.Text = My.Resources.strings.legalStatusOfZenvaTec
-        chkBxLegalStat.Text = My.Resources.strings.simplifiedLegalStatus
-        chkBxNoDocLink.Text = My.Resources.strings.noDocLink
-        chkBxInternalFamId.Text = My.Resources.strings.internalFamID
-        chkBxApplicant.Text = My.Resources.strings.applicant
-        chkBxInventor.Text = My.Resources.strings.inventor
-        chkBxImg.Text = My.Resources.strings.image
-        chkBxTitle.Text = My.Resources.strings.title
-        chkBxAbst.Text = My.Resources.strings.abstract
-        chkBxPub.Text = My.Resources.strings.publishedDate
-        chkBxFiled.Text = My.Resources.strings.filed
-        chkBxCorpAbst.Text = My.Resources.strings.corporateAbst
-        chkBxZenvaTec.Text = My.Resources.strings.zenvaTec
+        chkBxOppDate.Text = LngSelect.My.Resources.strings.OppositionDate
+        chkBxFamLegalStat.Text = LngSelect.My.Resources.strings.legalStatusOfZenvaTec
+        chkBxLegalStat.Text = LngSelect.My.Resources.strings.simplifiedLegalStatus
+        chkBxNoDocLink.Text = LngSelect.My.Resources.strings.noDocLink
+        chkBxInternalFamId.Text = LngSelect.My.Resources.strings.internalFamID
+        chkBxApplicant.Text = LngSelect.My.Resources.strings.applicant
+        chkBxInventor.Text = LngSelect.My.Resources.strings.inventor
+        chkBxImg.Text = LngSelect.My.Resources.strings.image
+        chkBxTitle.Text = LngSelect.My.Resources.strings.title
+        chkBxAbst.Text = LngSelect.My.Resources.strings.abstract
+        chkBxPub.Text = LngSelect.My.Resources.strings.publishedDate
+        chkBxFiled.Text = LngSelect.My.Resources.strings.filed
+        chkBxCorpAbst.Text = LngSelect.My.Resources.strings.corporateAbst
+        chkBxZenvaTec.Text = LngSelect.My.Resources.strings.zenvaTec
         LabelMax.Text = "max."
-        gbExportDetails.Text = My.Resources.strings.bibliographicData
-        gbCompanyDetails.Text = My.Resources.strings.companySpecificData
-        LabelCommentStatus.Text = My.Resources.strings.commentStatus
-        LabelAdditionalFields.Text = My.Resources.strings.additionalFields
-        btnNone.Text = String.Format("<{0}>", My.Resources.strings.none)
-        btnHighestStatusCommentOfZenvaTec.Text = My.Resources.strings.highestStatusCommentOfZenvaTec
-        btnLastStatusCommentOfDocument.Text = My.Resources.strings.lastStatusCommentOfDocument
-        btnLastStatusCommentOfZenvaTec.Text = My.Resources.strings.lastStatusCommentOfZenvaTec
+        gbExportDetails.Text = LngSelect.My.Resources.strings.bibliographicData
+        gbCompanyDetails.Text = LngSelect.My.Resources.strings.companySpecificData
+        LabelCommentStatus.Text = LngSelect.My.Resources.strings.commentStatus
+        LabelAdditionalFields.Text = LngSelect.My.Resources.strings.additionalFields
+        btnNone.Text = String.Format("<{0}>", LngSelect.My.Resources.strings.none)
+        btnHighestStatusCommentOfZenvaTec.Text = LngSelect.My.Resources.strings.highestStatusCommentOfZenvaTec
+        btnLastStatusCommentOfDocument.Text = LngSelect.My.Resources.strings.lastStatusCommentOfDocument
+        btnLastStatusCommentOfZenvaTec.Text = LngSelect.My.Resources.strings.lastStatusCommentOfZenvaTec
     End Sub
 #End Region
 #Region "Form Events"
@@ -156,11 +156,11 @@ Public Class FormExcelExport_Old
         If allChk Then
             ChkAll(False) 'Es sind alle Kästchen angekreuzt, also abwählen
             allChk = False
-            btnChkAll.Text = My.Resources.strings.selectAll
+            btnChkAll.Text = LngSelect.My.Resources.strings.selectAll
         Else
             ChkAll(True) 'Alle Optionen aktivieren, falls nicht alles aktiviert ist
             allChk = True
-            btnChkAll.Text = My.Resources.strings.unselectAll
+            btnChkAll.Text = LngSelect.My.Resources.strings.unselectAll
         End If
 
     End Sub

@@ -1,5 +1,5 @@
 Imports LngSelect
-Imports DocDataDownload
+Imports VelneZa.DocDataDownload
 Imports VelneZa
 Imports SipImageDownload
 Imports IxsaLix
@@ -81,7 +81,7 @@ Public Class ResultListData
         End Set
     End Property
 
-    Public Sub Download(docIds() As Integer, usr As IxsaLix.Types.User)
+    Public Sub Download(docIds() As Integer, Optional usr As IxsaLix.Types.User = Nothing)
         Try
             'use normal watching procedure
             If docIds.Length > 0 Then
@@ -107,9 +107,21 @@ Public Class ResultListData
 
             End If
         Catch ex As Exception
+            mHasError = True
             MsgBox("GetResultListData failed: " & ex.Message)
         End Try
     End Sub
+
+    Private mHasError As Boolean = False
+
+    ''' <summary>
+    ''' True once a download failed with a message to the user.
+    ''' </summary>
+    Public ReadOnly Property HasError() As Boolean
+        Get
+            Return mHasError
+        End Get
+    End Property
 
     Private Sub ShowWindow(docCnt As Integer)
         mFormLoad = New FormLoading
@@ -130,7 +142,7 @@ Public Class ResultListData
         Next
 
         ' The last argument is True here, while batch downloads in DownloadDocInfo pass False.
-        DocDataDownload.DataDownloader.Download(Docs.ToArray, usr, "", True)
+        DocDataDownload.DataDownloader.Download(Docs.ToArray, "", True)
 
         For Each d As DocDataDownload.Document In Docs
             If d.Values.ContainsKey(DocDataDownload.DownloadParameter.Family_PatentList) Then
@@ -218,7 +230,7 @@ Public Class ResultListData
 
 
 
-        mAddFldList = InAdditionalField.GetFieldList(usr.Id)
+        mAddFldList = InAdditionalField.GetFieldList()
 
         'Datenkopf
         mRowCount = 0
@@ -289,7 +301,7 @@ Public Class ResultListData
                 Dim dt As DateTime = DateTime.Now
 
 
-                DocDataDownload.DataDownloader.Download(Docs.ToArray, usr, "", False)
+                DocDataDownload.DataDownloader.Download(Docs.ToArray, "", False)
 
                 If mFormLoad.Cancelled Then
                     Exit For
@@ -312,7 +324,7 @@ Public Class ResultListData
             mFormLoad.SetProgress((Cnt / tCnt) * 100)
 
             If Not mFormLoad.Cancelled Then
-                DocDataDownload.DataDownloader.Download(Docs.ToArray, usr, "", False)
+                DocDataDownload.DataDownloader.Download(Docs.ToArray, "", False)
             End If
             If Not mFormLoad.Cancelled Then
                 AddRows(Docs.ToArray)
@@ -388,7 +400,7 @@ Public Class ResultListData
                                 If sid.DownloadImage(figure.RealPosition, tmpImg) Then
                                     Dim thmbImg As Image
 
-                                    thmbImg = IxsaLix.Imaging.Graphics.CreateValidThumbnail(tmpImg, 250)
+                                    thmbImg = Common.Imaging.Graphics.CreateValidThumbnail(tmpImg, 250)
 
                                     If Not mImageList.ContainsKey(d.DocId) Then
                                         mImageList.Add(d.DocId, thmbImg)
@@ -547,7 +559,7 @@ Public Class ResultListData
                             ' AnyIPC type bits and the document lists it as an IPC classification.
                             ' The CPC test below is independent, so one item can appear in both
                             ' columns.
-                            If (CInt(IpcNd.Type) And IPCSelect.IPCItem.ItemType.AnyIPC) = IPCSelect.IPCItem.ItemType.AnyIPC And (CInt(iv.List.Item(Node).Type) And DocDataDownload.IPCValue.ClassificationValue.ClassificationType.IPC) = DocDataDownload.IPCValue.ClassificationValue.ClassificationType.IPC Then
+                            If (CInt(IpcNd.Type) And IPCSelect.IPCItemType.IPC) = IPCSelect.IPCItemType.IPC And (CInt(iv.List.Item(Node).Type) And DocDataDownload.IPCValue.ClassificationType.IPC) = DocDataDownload.IPCValue.ClassificationType.IPC Then
                                 If drw.Item(GetColIdx(1000)).ToString = "" Then
                                     drw.Item(GetColIdx(1000)) = ipcStr
                                 Else
@@ -555,7 +567,7 @@ Public Class ResultListData
                                 End If
                             End If
 
-                            If (CInt(IpcNd.Type) And IPCSelect.IPCItem.ItemType.CPC) = IPCSelect.IPCItem.ItemType.CPC And (CInt(iv.List.Item(Node).Type) And DocDataDownload.IPCValue.ClassificationValue.ClassificationType.CPC) = DocDataDownload.IPCValue.ClassificationValue.ClassificationType.CPC Then
+                            If (CInt(IpcNd.Type) And IPCSelect.IPCItemType.CPC) = IPCSelect.IPCItemType.CPC And (CInt(iv.List.Item(Node).Type) And DocDataDownload.IPCValue.ClassificationType.CPC) = DocDataDownload.IPCValue.ClassificationType.CPC Then
 
                                 If drw.Item(GetColIdx(2800)).ToString = "" Then
                                     drw.Item(GetColIdx(2800)) = ipcStr
@@ -619,14 +631,14 @@ Public Class ResultListData
                 Dim vd As DocDataDownload.FamilyValue = d.Values.Item(DocDataDownload.DownloadParameter.Family_PatentList)
                 ' The placeholders use DocId -1 and DateTime(0), so any real comment is newer. The
                 ' DocId > -1 tests below tell whether one was found.
-                Dim lastDocComm As VelneZa.DocumentComment = New VelneZa.DocumentComment(-1, -1, -1, -1, "", New DateTime(0), New IxsaLix.Types.User(-99, ""), New DateTime(0), New IxsaLix.Types.User(-99, ""))
+                Dim lastDocComm As VelneZa.DocumentComment = New VelneZa.DocumentComment(-1, -1, -1, -1, "", New DateTime(0), New VelneZa.User.Model(-99, ""), New DateTime(0), New VelneZa.User.Model(-99, ""))
                 Dim lastDocCommStat As String = ""
-                Dim lastFamComm As VelneZa.DocumentComment = New VelneZa.DocumentComment(-1, -1, -1, -1, "", New DateTime(0), New IxsaLix.Types.User(-99, ""), New DateTime(0), New IxsaLix.Types.User(-99, ""))
+                Dim lastFamComm As VelneZa.DocumentComment = New VelneZa.DocumentComment(-1, -1, -1, -1, "", New DateTime(0), New VelneZa.User.Model(-99, ""), New DateTime(0), New VelneZa.User.Model(-99, ""))
                 Dim lastFamCommStat As String = ""
                 Dim higVal As Long = 0
 
                 Dim DocText As String = ""
-                Dim lastVal As VelneZa.DocumentComment = New VelneZa.DocumentComment(-1, -1, -1, -1, "", New DateTime(0), New IxsaLix.Types.User(-99, ""), New DateTime(0), New IxsaLix.Types.User(-99, ""))
+                Dim lastVal As VelneZa.DocumentComment = New VelneZa.DocumentComment(-1, -1, -1, -1, "", New DateTime(0), New VelneZa.User.Model(-99, ""), New DateTime(0), New VelneZa.User.Model(-99, ""))
                 Dim lastValStat As String = ""
 
                 ' The family comment is the newest CrDate across all members, while the document

@@ -65,6 +65,9 @@ static class Server
         SavedProcesses.Register();
         FolderProcesses.Register();
         CoreProcesses.Register();
+        AnalysisProcesses.Register();
+        CsvProcesses.Register();
+        SearchProcesses.Register();
 
         var listener = new TcpListener(IPAddress.Loopback, port);
         listener.Start();

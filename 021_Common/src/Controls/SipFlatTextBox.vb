@@ -184,6 +184,8 @@ Public Class SipFlatTextBox
                 Try
                     TextBox.SelectedRtf = value
                 Catch ex As NullReferenceException
+                    ' Mono leaves its caret stale after the failed paste; selecting again mends it.
+                    TextBox.Select(TextBox.SelectionStart, TextBox.SelectionLength)
                     TextBox.SelectedText = ""
                 End Try
             End If

@@ -74,6 +74,11 @@ Public Class Field
     Public subSearchObj As [Object]
     Public subSearchId As Long
     Public parId As Long
+
+    ''' <summary>A copy of the field; a sub-search object is shared.</summary>
+    Public Function Clone() As Field
+        Return DirectCast(MemberwiseClone(), Field)
+    End Function
 End Class
 
 ''' <summary>

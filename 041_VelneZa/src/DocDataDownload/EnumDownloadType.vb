@@ -36,5 +36,11 @@ Namespace DocDataDownload
 		''' Alias of Citations, the highest single bit in this enum.
 		''' </summary>
 		MaxValue = Citations
+		Family_PatentList = Family
+		AddFields = AddFldVal
+		DocComments = DocCmtStat
+		FullText_Titel = Title
+		FullText_Abstract = Abstract
+		CorpAbstract = Comment
 	End Enum
 End Namespace

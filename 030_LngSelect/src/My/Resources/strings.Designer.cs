@@ -222,6 +222,7 @@ namespace LngSelect.My.Resources
         public static string nameAlreadyExists { get { return ResourceManager.GetString("nameAlreadyExists", resourceCulture); } }
         public static string nameAlreadyExistsWantToReplace { get { return ResourceManager.GetString("nameAlreadyExistsWantToReplace", resourceCulture); } }
         public static string nameOfAssigningUser { get { return ResourceManager.GetString("nameOfAssigningUser", resourceCulture); } }
+        public static string @new { get { return ResourceManager.GetString("new", resourceCulture); } }
         public static string newActionName { get { return ResourceManager.GetString("newActionName", resourceCulture); } }
         public static string newPassword { get { return ResourceManager.GetString("newPassword", resourceCulture); } }
         public static string noDocLink { get { return ResourceManager.GetString("noDocLink", resourceCulture); } }

@@ -51,7 +51,7 @@ Public Class ExcelExportCommon
         Dim fonts As New Fonts(
             New Font(New FontSize With {.Val = 11}, New FontName With {.Val = "Calibri"}),
             New Font(New Bold(), New FontSize With {.Val = 11}, New FontName With {.Val = "Calibri"}),
-            New Font(New Underline(), New Color With {.Rgb = "FF0000FF"}, New FontSize With {.Val = 11}, New FontName With {.Val = "Calibri"}))
+            New Font(New Underline(), New FontSize With {.Val = 11}, New Color With {.Rgb = "FF0000FF"}, New FontName With {.Val = "Calibri"}))
         Dim fills As New Fills(New Fill(New PatternFill With {.PatternType = PatternValues.None}),
                                New Fill(New PatternFill With {.PatternType = PatternValues.Gray125}))
         Dim borders As New Borders(New Border(New LeftBorder(), New RightBorder(), New TopBorder(), New BottomBorder(), New DiagonalBorder()))

@@ -1,3 +1,6 @@
+' 019's import shows this window too and sets its path label, a Friend control of the designer.
+<Assembly: System.Runtime.CompilerServices.InternalsVisibleTo("InImport")>
+
 ''' <summary>
 ''' The progress window of ResultListData's download: ShowWindow runs it on its own thread, the
 ''' download thread reports through SetText and SetProgress and ends it with CloseWindow. Closing it

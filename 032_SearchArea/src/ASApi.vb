@@ -13,7 +13,7 @@ Public Class Itf
 #Region "SipServiceObtain enents and methods"
    Public Event SearchAdvanced(ByVal sObj As IxsaLix.Types.Search.Object, _
       ByVal search As SearchBase, ByVal SearchInResult As Boolean, ByVal FullTextTerms As String)
-   Public Event SearchPatNo(ByVal patNoLst As ArrayList, ByVal patNoSearchOptions As Integer)
+   Public Event SearchPatNo(ByVal patNoLst As List(Of PatentNumberParser.TypePatNo), ByVal patNoSearchOptions As Integer)
 
    ''' <summary>
    ''' Must run before ShowDialog or Show, which otherwise throw SipNotInitializedException. Each
@@ -21,10 +21,10 @@ Public Class Itf
    ''' </summary>
    Public Sub Init(ByVal inUser As IxsaLix.Types.User, ByVal inSearchDbPath As String)
       MeGlob.Glob.User = inUser
-      IxsaLix.Diagnostics.Log.Write("SearchArea::Init start")
+      Common.Diagnostics.Log.Write("SearchArea::Init start")
       MeGlob.Glob.SearchDbPath = inSearchDbPath
       MeGlob.Glob.SearchList = New SavedSearchList
-      IxsaLix.Diagnostics.Log.Write("SearchArea::Init done")
+      Common.Diagnostics.Log.Write("SearchArea::Init done")
       Dim str As String = LngSelect.LocalisationDb.GetLng(CLng(0))
       mInitDone = True
       AddHandler SearchAreaDialog.Default.SearchPatNo, AddressOf FormMain_SearchPatNo
@@ -102,11 +102,11 @@ Public Class Itf
 #End Region
 
 #Region "SipServiceInstance properties"
-   Public Property ResultList() As IxsaLix.Types.Special.ResultSetList
+   Public Property ResultList() As VelneZa.ResultSet.ResultSetList
       Get
          Return MeGlob.Glob.ResultSet
       End Get
-      Set(ByVal Value As IxsaLix.Types.Special.ResultSetList)
+      Set(ByVal Value As VelneZa.ResultSet.ResultSetList)
          MeGlob.Glob.ResultSet = Value
       End Set
    End Property
@@ -127,8 +127,8 @@ Public Class Itf
       End Set
    End Property
 
-   Public WriteOnly Property ServerTreeList() As SIPServerTreeWPF.Itf
-      Set(ByVal Value As SIPServerTreeWPF.Itf)
+   Public WriteOnly Property ServerTreeList() As SIPServerTreeWPF.ServerTree_Itf
+      Set(ByVal Value As SIPServerTreeWPF.ServerTree_Itf)
          MeGlob.Glob.ServerTreeList = Value
       End Set
    End Property
@@ -171,7 +171,7 @@ Public Class Itf
 #Region "SipServiceInstance methods"
    Private Sub CheckInitDone()
       If Not (mInitDone) Then
-         Throw New IxsaLix.Exceptions.SipNotInitializedException()
+         Throw New Common.Exceptions.SipNotInitializedException()
       End If
    End Sub
 
@@ -208,7 +208,7 @@ Public Class Itf
       Try
          SearchAreaDialog.Default.Show(parForm, clearSearch, checkPublicSegments)
       Catch e As Exception
-         IxsaLix.Diagnostics.ErrorReporting.ReportError(e)
+         Common.Diagnostics.ErrorReporting.ReportError(e)
          Try
             SearchAreaDialog.ResetFormMain()
             AddHandler SearchAreaDialog.Default.SearchPatNo, AddressOf FormMain_SearchPatNo
@@ -216,7 +216,7 @@ Public Class Itf
             SearchAreaDialog.Default.CreateHandle()
             SearchAreaDialog.Default.Show(parForm, clearSearch, checkPublicSegments)
          Catch ex As Exception
-            IxsaLix.Diagnostics.ErrorReporting.ReportError(ex)
+            Common.Diagnostics.ErrorReporting.ReportError(ex)
             MsgBox(ex.Message)
          End Try
       End Try
@@ -229,7 +229,7 @@ Public Class Itf
    ''' <summary>
    ''' Relays dialog events to the host under this class's own events.
    ''' </summary>
-   Private Sub FormMain_SearchPatNo(ByVal patNoLst As ArrayList, ByVal patNoSearchOptions As Integer)
+   Private Sub FormMain_SearchPatNo(ByVal patNoLst As List(Of PatentNumberParser.TypePatNo), ByVal patNoSearchOptions As Integer)
       RaiseEvent SearchPatNo(patNoLst, patNoSearchOptions)
    End Sub
 

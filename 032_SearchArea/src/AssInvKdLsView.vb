@@ -1,5 +1,5 @@
 Public Class AssInvKdLsView
-    Inherits IxsaLix.Controls.SipExtendedView
+    Inherits Common.Controls.SipExtendedView
 
     ''' <summary>
     ''' Selected Visible Rows
@@ -8,7 +8,7 @@ Public Class AssInvKdLsView
     Sub SelectVisibleRows()
         ' Clearing first stops hidden rows that were already selected from staying selected.
         ClearSelection()
-        For Each row As IxsaLix.Controls.SipViewRow In Rows
+        For Each row As Common.Controls.SipViewRow In Rows
             If row.Visible Then
                 row.Selected = True
             End If

@@ -1,5 +1,5 @@
 Imports IxsaLix
-Imports IxsaLix.Controls
+Imports Common.Controls
 Imports LngSelect
 
 Public MustInherit Class BaseBlock
@@ -150,13 +150,13 @@ Public MustInherit Class BaseBlock
         btn.Dock = dock
 
         btn.Width = 5
-        btn.ButtonStyle = SipSimpleButton.SipSimpleButtonStyle.Seperator
+        btn.ButtonStyle = SipSimpleButton.SipSimpleButtonStyle.separator
         btn.Enabled = False
         Me.pnlHead.Controls.Add(btn)
     End Sub
     Protected Overridable Sub AddHelpButton()
         AddSeparatorButton()
-        AddControlButton(btnHelp, SipSimpleButton.SipSimpleButtonStyle.Help)
+        AddControlButton(btnHelp, SipSimpleButton.SipSimpleButtonStyle.normal)
 
         btnHelp.Text = "?"
         btnHelp.Font = New Font(btnHelp.Font, FontStyle.Bold)
@@ -172,7 +172,7 @@ Public MustInherit Class BaseBlock
 
         ' Created even without the licence check passing, only hidden, so btnCitation is not
         ' Nothing after this call.
-        AddControlButton(btnCitation, SipSimpleButton.SipSimpleButtonStyle.TextOnly)
+        AddControlButton(btnCitation, SipSimpleButton.SipSimpleButtonStyle.normal)
         btnCitation.Text = "C"
         btnCitation.Visible = visible
         btnCitation.ToolTip = "Citations"
@@ -187,7 +187,7 @@ Public MustInherit Class BaseBlock
 
         ' Created even when hidden, so IncludeWholeFam still reads and writes Checked for users
         ' without the licence.
-        AddControlButton(chkWholeFam, SipSimpleButton.SipSimpleButtonStyle.TextOnly)
+        AddControlButton(chkWholeFam, SipSimpleButton.SipSimpleButtonStyle.normal)
         chkWholeFam.ForeColor = Color.Gray
         chkWholeFam.Text = "F"
         chkWholeFam.Visible = visible
@@ -251,18 +251,18 @@ Public MustInherit Class BaseBlock
     ''' Adds the drag button to the header
     ''' </summary>
     Protected Sub AddDragButton()
-        AddControlButton(Me.btnDrag, SipSimpleButton.SipSimpleButtonStyle.ImageOnly)
+        AddControlButton(Me.btnDrag, SipSimpleButton.SipSimpleButtonStyle.image)
         Me.btnDrag.Image = My.Resources.hand
-        Me.btnDrag.ImageAlign = SipSimpleButton.SipButtonImageAlign.MiddleCentre
+        Me.btnDrag.ImageAlign = SipSimpleButton.SipButtonImageAlign.center
     End Sub
     ''' <summary>
     ''' Adds the clear block button to the header
     ''' </summary>
     ''' <remarks></remarks>
     Protected Sub AddClearButton()
-        AddControlButton(Me.btnClear, SipSimpleButton.SipSimpleButtonStyle.Eraser)
+        AddControlButton(Me.btnClear, SipSimpleButton.SipSimpleButtonStyle.clear)
         Me.btnClear.Image = My.Resources.eraser
-        Me.btnClear.ImageAlign = SipSimpleButton.SipButtonImageAlign.MiddleCentre
+        Me.btnClear.ImageAlign = SipSimpleButton.SipButtonImageAlign.center
     End Sub
 
     ''' <summary>
@@ -271,7 +271,7 @@ Public MustInherit Class BaseBlock
     ''' <remarks>Moved from the herarchy of panel to block</remarks>
     Protected Sub AddPlusMinusButton()
 
-        AddControlButton(Me.btnPlusMinus, SipSimpleButton.SipSimpleButtonStyle.Minimize)
+        AddControlButton(Me.btnPlusMinus, SipSimpleButton.SipSimpleButtonStyle.minus)
 
     End Sub
     ''' <summary>
@@ -280,11 +280,11 @@ Public MustInherit Class BaseBlock
     ''' <remarks></remarks>
     Protected Sub AddCloseButton()
 
-        AddControlButton(Me.btnClose, SipSimpleButton.SipSimpleButtonStyle.Help)
+        AddControlButton(Me.btnClose, SipSimpleButton.SipSimpleButtonStyle.normal)
 
         btnClose.Image = My.Resources.close_inactive
-        btnClose.ImageAlign = SipSimpleButton.SipButtonImageAlign.MiddleCentre
-        btnClose.FixedMStat = IxsaLix.Controls.Constants.MouseState.downState
+        btnClose.ImageAlign = SipSimpleButton.SipButtonImageAlign.center
+        btnClose.FixedMStat = Common.Controls.Constants.MouseState.down
 
     End Sub
 
@@ -593,12 +593,12 @@ Public MustInherit Class BaseBlock
     Protected Overridable Sub OnCollapse()
         ' The base version only swaps the button style and records the state. Hiding content is
         ' left to overrides.
-        btnPlusMinus.ButtonStyle = SipSimpleButton.SipSimpleButtonStyle.Maximize
+        btnPlusMinus.ButtonStyle = SipSimpleButton.SipSimpleButtonStyle.plus
         Me.blockState = BlockStateType.closed
 
     End Sub
     Protected Overridable Sub OnExpand()
-        btnPlusMinus.ButtonStyle = SipSimpleButton.SipSimpleButtonStyle.Minimize
+        btnPlusMinus.ButtonStyle = SipSimpleButton.SipSimpleButtonStyle.minus
         Me.blockState = BlockStateType.opened
 
 
@@ -626,7 +626,7 @@ Public MustInherit Class BaseBlock
     ''' </summary>
     ''' <param name="newCheckState"></param>
     ''' <remarks></remarks>
-    Private Sub chkWholeFam_CheckedChanged(ByVal newCheckState As Boolean) Handles chkWholeFam.CheckedChanged
+    Private Sub chkWholeFam_CheckedChanged(ByVal sender As Object, ByVal newCheckState As Boolean, ByRef cancel As Boolean) Handles chkWholeFam.CheckedChanged
         If newCheckState Then
             chkWholeFam.Font = New Font(chkWholeFam.Font, FontStyle.Bold)
             chkWholeFam.ForeColor = Color.Black
@@ -640,21 +640,21 @@ Public MustInherit Class BaseBlock
 #Region "Buttons"
     Private Sub btnClose_MouseEnter() Handles btnClose.MouseEnter
         btnClose.Image = My.Resources.close_active
-        btnClose.ImageAlign = SipSimpleButton.SipButtonImageAlign.MiddleCentre
+        btnClose.ImageAlign = SipSimpleButton.SipButtonImageAlign.center
     End Sub
     Private Sub btnClose_MouseLeave() Handles btnClose.MouseLeave
         btnClose.Image = My.Resources.close_inactive
-        btnClose.ImageAlign = SipSimpleButton.SipButtonImageAlign.MiddleCentre
+        btnClose.ImageAlign = SipSimpleButton.SipButtonImageAlign.center
     End Sub
 
     Private Sub btnDrag_MouseEnter() Handles btnDrag.MouseEnter
         btnDrag.Image = My.Resources.hand_grab
-        btnDrag.ImageAlign = SipSimpleButton.SipButtonImageAlign.MiddleCentre
+        btnDrag.ImageAlign = SipSimpleButton.SipButtonImageAlign.center
     End Sub
 
     Private Sub btnDrag_MouseLeave() Handles btnDrag.MouseLeave
         btnDrag.Image = My.Resources.hand
-        btnDrag.ImageAlign = SipSimpleButton.SipButtonImageAlign.MiddleCentre
+        btnDrag.ImageAlign = SipSimpleButton.SipButtonImageAlign.center
     End Sub
 
 #End Region
@@ -664,7 +664,7 @@ Public MustInherit Class BaseBlock
         Try
             ClearBlock()
         Catch ex As Exception
-            IxsaLix.Diagnostics.ErrorReporting.ReportError(ex)
+            Common.Diagnostics.ErrorReporting.ReportError(ex)
             MsgBox(ex.Message)
         End Try
 

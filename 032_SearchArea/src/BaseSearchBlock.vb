@@ -1,4 +1,4 @@
-Imports IxsaLix.Diagnostics.ErrorReporting
+Imports Common.Diagnostics.ErrorReporting
 
 ''' <summary>
 ''' Search block with a header and a content panel. It folds to a one-line summary and unfolds for
@@ -38,7 +38,7 @@ Public MustInherit Class BaseSearchBlock
 
   Protected MustOverride Sub CreateControls()
   Protected MustOverride Sub OpenGlobal(ByVal xDoc As Xml.XmlDocument, ByVal isSearchTest As Boolean)
-  Protected MustOverride Sub MakeGlobXML(ByVal prs As Common.Parse, ByVal pos As Integer, ByVal makeShort As Boolean)
+  Protected MustOverride Sub MakeGlobXML(ByVal prs As DownLoadCommon.Parse, ByVal pos As Integer, ByVal makeShort As Boolean)
   Protected MustOverride Sub CheckIsValid()
 
   Public MustOverride Function CheckIsEmpty() As Boolean
@@ -102,7 +102,7 @@ Public MustInherit Class BaseSearchBlock
     Return ok
 
   End Function
-  Public Overridable Function MakeXML(ByVal prs As Common.Parse, ByVal pos As Integer, _
+  Public Overridable Function MakeXML(ByVal prs As DownLoadCommon.Parse, ByVal pos As Integer, _
                           Optional ByVal noValidCheck As Boolean = False, _
                           Optional ByVal makeShort As Boolean = False, _
                           Optional ByVal ignoreEmptySB As Boolean = False) As Boolean
@@ -128,7 +128,7 @@ Public MustInherit Class BaseSearchBlock
 
 
   Protected Overridable Function GetFieldXML() As String
-    Dim fldPrs As New Common.Parse
+    Dim fldPrs As New DownLoadCommon.Parse
     Dim res As String = ""
 
     Try
@@ -194,7 +194,7 @@ Public MustInherit Class BaseSearchBlock
 
     MyBase.OnCollapse()
 
-    IxsaLix.Tools.Control.SetControlHeight(Me, meSmallHeight, 1)
+    Me.Height = meSmallHeight
 
     doPerformLayOut = True
     OnLayoutPerformed()
@@ -227,7 +227,7 @@ Public MustInherit Class BaseSearchBlock
     canMakeSmall = False
 
 
-    IxsaLix.Tools.Control.SetControlHeight(Me, meBigHeight, 1)
+    Me.Height = meBigHeight
 
     doPerformLayOut = True
     OnLayoutPerformed()

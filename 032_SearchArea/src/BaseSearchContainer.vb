@@ -24,7 +24,11 @@ Public MustInherit Class BaseSearchContainer
 
     Public isTopContainer As Boolean
 
-    Protected btnSave As Controls.SipSimpleButton
+    Public Sub New()
+        MyBase.New(True)
+    End Sub
+
+    Protected btnSave As Common.Controls.SipSimpleButton
 
     Protected childBlockMargin As Padding
     Protected meShowBorderLines As Boolean
@@ -98,7 +102,7 @@ Public MustInherit Class BaseSearchContainer
 #Region "Save -> disable/enable"
 
     Protected Sub AddSaveButton()
-        Me.AddControlButton(Me.btnSave, IxsaLix.Controls.SipSimpleButton.SipSimpleButtonStyle.cmdSearchContainerSave)
+        Me.AddControlButton(Me.btnSave, Common.Controls.SipSimpleButton.SipSimpleButtonStyle.save)
         AddHandler Me.btnSave.Click, AddressOf Me.btnSave_Click
     End Sub
 
@@ -228,7 +232,7 @@ Public MustInherit Class BaseSearchContainer
     End Sub
 
     Public Overridable Sub SetBlockSettings(ByVal recursive As Boolean)
-        Dim tmpList As IxsaLix.Collections.SortedList
+        Dim tmpList As Common.Collections.SortedObjectList
         Dim tmpBlock As BaseBlock
         ' When noSetBlockSettings is set, operators and brackets are left as they are.
         If Not Me.noSetBlockSettings Then
@@ -277,12 +281,12 @@ Public MustInherit Class BaseSearchContainer
 
 #Region "Close Bracket"
 
-    Protected Function GetCloseBracket() As Controls.SipDropDownButton
-        Return DirectCast(Me.Controls("closeBracket"), Controls.SipDropDownButton)
+    Protected Function GetCloseBracket() As Common.Controls.SipDropDownButton
+        Return DirectCast(Me.Controls("closeBracket"), Common.Controls.SipDropDownButton)
     End Function
 
-    Protected Function CreateCloseBracket() As Controls.SipDropDownButton
-        Dim tmpCLoseBrac As New Controls.SipDropDownButton
+    Protected Function CreateCloseBracket() As Common.Controls.SipDropDownButton
+        Dim tmpCLoseBrac As New Common.Controls.SipDropDownButton
         tmpCLoseBrac.Items.Add("#rbrckt#")
         tmpCLoseBrac.Text = ")"
         ' GetCloseBracket looks the button up by this name.
@@ -293,14 +297,14 @@ Public MustInherit Class BaseSearchContainer
     End Function
 
     Public Overridable Sub SetCloseBracketText(ByVal inText As String)
-        Dim tmpCloseBrak As Controls.SipDropDownButton = Me.GetCloseBracket
+        Dim tmpCloseBrak As Common.Controls.SipDropDownButton = Me.GetCloseBracket
         If tmpCloseBrak IsNot Nothing Then
             tmpCloseBrak.Text = inText
         End If
     End Sub
 
     Protected Overridable Sub SetCloseBracket()
-        Dim tmpSipDrDownBtn As Controls.SipDropDownButton = Me.GetCloseBracket
+        Dim tmpSipDrDownBtn As Common.Controls.SipDropDownButton = Me.GetCloseBracket
         If tmpSipDrDownBtn Is Nothing Then
             tmpSipDrDownBtn = Me.CreateCloseBracket
         Else
@@ -320,7 +324,7 @@ Public MustInherit Class BaseSearchContainer
 
 #Region "EventHAndling"
 
-    Private Sub Me_ActiveStateChanged(ByVal isActive As Boolean)
+    Private Sub Me_ActiveStateChanged(ByVal isActive As Boolean) Handles Me.ActiveStateChanged
         If isActive Then
             RaiseEvent WasSetActive(Me)
         End If
@@ -403,8 +407,8 @@ Public MustInherit Class BaseSearchContainer
 
 #End Region
 
-    Protected Function GetBlockList(ByVal startPos As Integer) As IxsaLix.Collections.SortedList
-        Return New IxsaLix.Collections.SortedList(Me.GetBlockListCol(startPos).Values, "StaticZIndex", IxsaLix.Collections.SortedList.AttributeType.Int)
+    Protected Function GetBlockList(ByVal startPos As Integer) As Common.Collections.SortedObjectList
+        Return New Common.Collections.SortedObjectList(Me.GetBlockListCol(startPos).Values, "StaticZIndex", Common.Collections.SortedObjectList.AttributeType.prop)
     End Function
 
     Public Function GetBlockListCol(ByVal startPos As Integer) As Dictionary(Of Integer, Control)
@@ -452,7 +456,7 @@ Public MustInherit Class BaseSearchContainer
 #Region "Insert"
 
     Public Overridable Sub InsertBlock(ByVal inBlock As BaseBlock, ByVal yPos As Integer)
-        Dim tmpList As IxsaLix.Collections.SortedList = Me.GetBlockList(yPos)
+        Dim tmpList As Common.Collections.SortedObjectList = Me.GetBlockList(yPos)
         ' Blocks at or below yPos are collected before the new block is added, then each is sent
         ' to the end in sort order, so the new block ends up in front of them. With yPos 0 every
         ' block is collected and the new block comes first.
@@ -472,7 +476,7 @@ Public MustInherit Class BaseSearchContainer
     Protected Overridable Sub OpenBracketSelected(ByVal sender As BaseBlock)
         ' Sender.Top + 1 leaves the sender out, so only the blocks below it move into the new
         ' group.
-        Dim tmpList As IxsaLix.Collections.SortedList = Me.GetBlockList(sender.Top + 1)
+        Dim tmpList As Common.Collections.SortedObjectList = Me.GetBlockList(sender.Top + 1)
         Dim tmpNewCont As New ContFinal
         Dim tmpBlock As BaseBlock = tmpList.First
 
@@ -505,10 +509,10 @@ Public MustInherit Class BaseSearchContainer
     Protected Overridable Sub CloseBracketSelected(ByVal sender As BaseBlock)
         ' The parent must be a BaseSearchContainer, or DirectCast throws InvalidCastException.
         Dim tmpCont As BaseSearchContainer = DirectCast(Me.Parent, BaseSearchContainer)
-        Dim tmpList As IxsaLix.Collections.SortedList = Me.GetBlockList(sender.Top + 1)
+        Dim tmpList As Common.Collections.SortedObjectList = Me.GetBlockList(sender.Top + 1)
         ' Read before any block moves, so it holds only the parent's blocks that were below this
         ' container.
-        Dim tmpMyList As IxsaLix.Collections.SortedList = tmpCont.GetBlockList(Me.Top + 1)
+        Dim tmpMyList As Common.Collections.SortedObjectList = tmpCont.GetBlockList(Me.Top + 1)
         Dim tmpBlock As BaseBlock = tmpMyList.First
         tmpBlock = tmpList.First
         ' Everything below the sender leaves this group and is appended to the parent.
@@ -608,7 +612,7 @@ Public MustInherit Class BaseSearchContainer
     ''' bracket text goes back to ")".
     ''' </summary>
     Protected Overridable Sub RemoveBracketSelected(ByVal sender As BaseSearchContainer)
-        Dim tmpList As IxsaLix.Collections.SortedList = Me.GetBlockList(sender.Top + 1)
+        Dim tmpList As Common.Collections.SortedObjectList = Me.GetBlockList(sender.Top + 1)
         Dim tmpBlock As BaseBlock = tmpList.First
         While tmpBlock IsNot Nothing
             Me.RemoveChildBlock(tmpBlock, True)
@@ -654,7 +658,7 @@ Public MustInherit Class BaseSearchContainer
 
     Public Sub DoDisable(ByVal withChild As Boolean)
         If withChild Then
-            If Me.btnSave IsNot Nothing Then Me.btnSave.ButtonStyle = IxsaLix.Controls.SipSimpleButton.SipSimpleButtonStyle.cmdSearchContainerDisabled
+            If Me.btnSave IsNot Nothing Then Me.btnSave.ButtonStyle = Common.Controls.SipSimpleButton.SipSimpleButtonStyle.normal
             ' Direct search blocks are disabled; nested containers get DoDisable(False), which
             ' leaves their own children untouched.
             For Each lChild In Me.Controls
@@ -666,7 +670,7 @@ Public MustInherit Class BaseSearchContainer
                         DirectCast(lChild, BaseSearchContainer).DoDisable(False)
                     End If
                 Catch ex As Exception
-                    IxsaLix.Diagnostics.ErrorReporting.ReportError(ex)
+                    Common.Diagnostics.ErrorReporting.ReportError(ex)
                 End Try
             Next
         End If
@@ -696,7 +700,7 @@ Public MustInherit Class BaseSearchContainer
 
     Public Sub DoEnable(ByVal withChild As Boolean)
         If withChild Then
-            If Me.btnSave IsNot Nothing Then Me.btnSave.ButtonStyle = IxsaLix.Controls.SipSimpleButton.SipSimpleButtonStyle.cmdSearchContainerSave
+            If Me.btnSave IsNot Nothing Then Me.btnSave.ButtonStyle = Common.Controls.SipSimpleButton.SipSimpleButtonStyle.save
             For Each lChild In Me.Controls
                 If TypeOf lChild Is BaseSearchBlock Then
                     DirectCast(lChild, BaseBlock).Enable()
@@ -736,7 +740,7 @@ Public MustInherit Class BaseSearchContainer
     End Sub
 
     Protected Sub SetCloseBracketEnabled(ByVal inVal As Boolean)
-        Dim tmpCloseBrak As Controls.SipDropDownButton = Me.GetCloseBracket
+        Dim tmpCloseBrak As Common.Controls.SipDropDownButton = Me.GetCloseBracket
         If tmpCloseBrak IsNot Nothing Then
             tmpCloseBrak.Enabled = inVal
         End If
@@ -748,7 +752,7 @@ Public MustInherit Class BaseSearchContainer
         MyBase.OnCollapse()
         ' AutoSize is turned off so the fixed collapsed height holds; OnExpand turns it back on.
         Me.AutoSize = False
-        Tools.Control.SetControlHeight(Me, 22, 5)
+        Me.Height = 22
     End Sub
 
     Protected Overrides Sub OnExpand()

@@ -41,7 +41,7 @@ Partial Public MustInherit Class BaseSimpleSearchBlock
     End Sub
 
     Private Sub InitBtnHelp()
-        btnHelp = CType(MakeCtrl(New LngSelect.LocalisedControls.SipSimpleButton, "btnHelp", New Size(20, 20), New Point(0, 0), 0), IxsaLix.Controls.SipSimpleButton)
+        btnHelp = CType(MakeCtrl(New LngSelect.LocalisedControls.SipSimpleButton, "btnHelp", New Size(20, 20), New Point(0, 0), 0), Common.Controls.SipSimpleButton)
         btnHelp.Text = "?"
         btnHelp.Font = New Drawing.Font(btnHelp.Font, FontStyle.Bold)
         btnHelp.ForeColor = Color.Blue
@@ -55,7 +55,7 @@ Partial Public MustInherit Class BaseSimpleSearchBlock
         btnClear = CType(MakeCtrl(New LngSelect.LocalisedControls.SipSimpleButton, "btnClear", New Size(20, 20), New Point(0, 0), 0), LngSelect.LocalisedControls.SipSimpleButton)
         btnClear.ToolTip = LngSelect.LocalisationDb.GetLng(270)
         btnClear.Image = My.Resources.Resources.eraser
-        btnClear.ImageAlign = IxsaLix.Controls.SipSimpleButton.SipButtonImageAlign.Center
+        btnClear.ImageAlign = Common.Controls.SipSimpleButton.SipButtonImageAlign.Center
 
         btnClear.Dock = DockStyle.Left
         pnlTop.Controls.Add(btnClear)

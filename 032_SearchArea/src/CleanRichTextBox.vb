@@ -1,13 +1,13 @@
 Imports System.Windows.Forms
-Imports IxsaLix.Forms
-Imports IxsaLix.Diagnostics
+Imports Common.Forms
+Imports Common.Diagnostics
 
 ''' <summary>
 ''' A modified Richtextbox which strips (all) formatting of a pasted text.
 ''' </summary>
 Public Class CleanRichTextBox
 
-    Inherits IxsaLix.Controls.SipFlatTextBox
+    Inherits Common.Controls.SipFlatTextBox
 
     Private WithEvents keyInput As SipFormKeyInput
 
@@ -34,7 +34,7 @@ Public Class CleanRichTextBox
     End Sub
 
 
-    Private Sub keyInput_KeyCombinataionPressed(k As Keys) Handles keyInput.KeyCombinataionPressed
+    Private Sub keyInput_KeyCombinataionPressed(k As Keys) Handles keyInput.KeyCombinationPressed
 
         If (k And Keys.Control) = Keys.Control Then
             ' If none of V, C or X matched, sc stays 0 and ShortCutPressed does nothing.

@@ -3,8 +3,8 @@ Imports IxsaLix.Types
 Imports IxsaLix.Types.Search.Object
 Imports SearchObject = IxsaLix.Types.Search.Object
 Imports SearchArea.Common
-Imports IxsaLix.Forms
-Imports IxsaLix.Diagnostics
+Imports Common.Forms
+Imports Common.Diagnostics
 Imports SearchArea.Dlg2Search
 Imports LngSelect
 
@@ -102,7 +102,7 @@ Public Class ContFinal
         Dim oldName As String = ""
         Dim filePath As String = ""
         Dim searchObj As SearchObject = Nothing
-        Dim dlg As New IxsaLix.Forms.DialogBox()
+        Dim dlg As New Common.Forms.DialogBox()
 
         If Me.meOpenedSearchObject IsNot Nothing Then
             ' Permissions are looked up per user id. Below 2, the user may not overwrite the
@@ -284,12 +284,12 @@ Public Class ContFinal
     End Sub
 
     Public Sub ShowCannotReplaceMessage()
-        Dim d As New IxsaLix.Forms.DialogBox()
+        Dim d As New Common.Forms.DialogBox()
         d.ShowOk(LocalisationDb.GetLng(2331), "SIP", d.Images.Warning) ' "Cannot replace item"
     End Sub
 
     Public Sub ShowRecursivSearchMessage()
-        Dim d As New IxsaLix.Forms.DialogBox()
+        Dim d As New Common.Forms.DialogBox()
         d.ShowOk(LocalisationDb.GetLng(2332), "SIP", d.Images.Warning) ' "Rekursive Suche"
     End Sub
 
@@ -442,7 +442,7 @@ Public Class ContFinal
     End Sub
 
     Public Overrides Function GetSearch() As SearchBase
-        Dim sList As IxsaLix.Collections.SortedList = GetBlockList(0)
+        Dim sList As Common.Collections.SortedObjectList = GetBlockList(0)
         Dim blChld As [BaseBlock] = TryCast(sList.First(), BaseBlock)
 
         If blChld IsNot Nothing Then
@@ -505,7 +505,7 @@ Public Class ContFinal
 
     Public Function CreateSearchObject(Optional ByVal noValidCheck As Boolean = False) As SearchObject
         Dim pos As Long = 0
-        Dim sList As IxsaLix.Collections.SortedList
+        Dim sList As Common.Collections.SortedObjectList
         sList = GetBlockList(0)
 
         Dim retObj As SearchObject
@@ -598,7 +598,7 @@ Public Class ContFinal
 
     Private Function GetBlockXML(ByVal inBlock As BaseSearchBlock, Optional ByVal noValidCheck As Boolean = False, Optional ByRef success As Boolean = False, Optional ByVal ignoreEmptySB As Boolean = False) As String
         Dim retXML As String = ""
-        Dim mParse As New Common.Parse()
+        Dim mParse As New DownLoadCommon.Parse()
         mParse.CreateXmlEty("Cnd")
         success = inBlock.MakeXML(mParse, 0, noValidCheck, False, ignoreEmptySB)
         retXML = mParse.GetFirstFieldXml()
@@ -620,7 +620,7 @@ Public Class ContFinal
     ''' </summary>
     Private Function GetSearchObjFromXML(ByVal inObj As Search.Object, ByVal inXML As String)
         Dim cnd As Search.Field
-        Dim XmlCnd As New IxsaLix.Data.XML.Manager
+        Dim XmlCnd As New Common.Data.XML.Manager
         Dim strCNDXml As String = ""
         Dim strOp As String = "and"
         If inObj Is Nothing Then
@@ -672,7 +672,7 @@ Public Class ContFinal
         End If
         ' Fields are rebuilt in ascending pos order, so operators attach to the blocks in
         ' their saved sequence.
-        Dim sl As New IxsaLix.Collections.SortedList(DirectCast(inSrchObj.fields, System.Collections.Hashtable).Values, "pos")
+        Dim sl As New Common.Collections.SortedObjectList(DirectCast(inSrchObj.fields, System.Collections.Hashtable).Values, "pos", Common.Collections.SortedObjectList.AttributeType.field)
         Dim cnd As Search.Field = DirectCast(sl.First(), Search.Field)
 
         Dim retVal As Boolean = False
@@ -720,7 +720,7 @@ Public Class ContFinal
                 cnd = DirectCast(sl.Next(), Search.Field)
             End While
         Catch ex As Exception
-            IxsaLix.Diagnostics.ErrorReporting.reportError(ex)
+            Common.Diagnostics.ErrorReporting.reportError(ex)
             MsgBox("Could not open Search. " + vbNewLine + vbNewLine + " Details: " + vbNewLine + ex.Message)
             retVal = False
         End Try
@@ -761,6 +761,15 @@ Public Class ContFinal
             inBlock.SetOperatorEnabled(True)
         End If
     End Sub
+
+    ''' <summary>
+    ''' The task block holds a WPF host, which Mono cannot load; made apart, so only a task
+    ''' criterion needs it.
+    ''' </summary>
+    <System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)>
+    Private Shared Function NewTaskBlock() As BaseBlock
+        Return New SBTask
+    End Function
 
     Private Function GetBlockFromSearchType(ByVal inField As Search.Field) As BaseBlock
         Dim bl As BaseBlock = Nothing
@@ -819,6 +828,16 @@ Public Class ContFinal
                 bl = New SBIPC
             Case "ipc7"
                 bl = New SBIPC
+            Case "cmt"
+                bl = New SBComment
+            Case "ev"
+                bl = New SBEvaluation
+            Case "addfld"
+                bl = New SBAdditionalField
+            Case "patentunit"
+                bl = New SBpatentunit
+            Case "tasksearch"
+                bl = NewTaskBlock()
         End Select
 
         ' Unknown types throw. This includes the empty string that GetTypeFromXML returns for
@@ -862,7 +881,7 @@ Public Class ContFinal
         Return s
     End Function
     Private Sub AddSearchText(ByVal sObj As SearchObject, ByRef txt As String, ByVal lvl As Integer, Optional ByVal inOp As String = "")
-        Dim sl As New IxsaLix.Collections.SortedList(DirectCast(sObj.fields, System.Collections.Hashtable).Values, "pos")
+        Dim sl As New Common.Collections.SortedObjectList(DirectCast(sObj.fields, System.Collections.Hashtable).Values, "pos", Common.Collections.SortedObjectList.AttributeType.field)
         Dim f As Search.Field = sl.First
         Dim op As String = ""
 
@@ -913,7 +932,7 @@ Public Class ContFinal
     ''' </summary>
     Private Sub MinimizeAllblocks(ByVal cont As ContFinal)
         ' Walks nested containers recursively, so blocks at every depth are minimised.
-        Dim sl As IxsaLix.Collections.SortedList = cont.GetBlockList(0)
+        Dim sl As Common.Collections.SortedObjectList = cont.GetBlockList(0)
         Dim b As BaseBlock = sl.First
         While b IsNot Nothing
             If TypeOf b Is BaseSearchBlock Then

@@ -1,10 +1,10 @@
 Imports IxsaLix
 Imports IxsaLix.Types
 Imports IxsaLix.Types.Search
-Imports IxsaLix.Data
-Imports IxsaLix.Data.Database
+Imports Common.Data
+Imports Common.Data.Database
 Imports MeGlob
-Imports IxsaLix.Diagnostics
+Imports Common.Diagnostics
 Imports IxsaLix.Types.KeyNameType
 Public Class DBSearchNEW
 
@@ -133,7 +133,7 @@ Public Class DBSearchNEW
                 subFld.op = rs.ValStr("op")
                 subFld.pos = rs.ValNum("pos")
                 subFld.isSubSearch = True
-                subFld.subSrchValType = SubSearchValueType.cSubSearchResult
+                subFld.subSrchValType = SubSearchValueType.searchObjectX
                 subFld.subSearchObj = GetSObjFromRs(db, rs.ValNum("id"))
                 AddFieldToList(inFieldList, subFld)
 
@@ -150,11 +150,11 @@ Public Class DBSearchNEW
     ''' </summary>
     Private Shared Sub AddXMLFields(ByRef inFieldList As FieldList, ByVal inXMLCond As String)
         Dim cond As Field
-        Dim xmlCond As New Xml.XmlDocument
+        Dim xmlCond As New System.Xml.XmlDocument
 
         Try
             xmlCond.LoadXml(inXMLCond)
-            For Each fld As Xml.XmlNode In xmlCond.FirstChild
+            For Each fld As System.Xml.XmlNode In xmlCond.FirstChild
                 cond = New Field
                 cond.op = fld.Attributes("op").Value
                 cond.pos = Convert.ToInt64(fld.Attributes("pos").Value)
@@ -204,7 +204,7 @@ Public Class DBSearchNEW
             db.BeginTransaction()
             ' These two connection types use NOT IN subqueries. All others use the
             ' delete-with-join syntax.
-            If db.DatabaseType = SipConnection.ConnectionType.cAccessNew Or db.DatabaseType = SipConnection.ConnectionType.cAzureSql Then
+            If db.DatabaseType = SipConnection.ConnectionType.access Or db.DatabaseType = SipConnection.ConnectionType.sqlServer Or db.DatabaseType = SipConnection.ConnectionType.sqLite Then
                 If Not db.Execute("delete from SearchRel where (parId) not in (select Id from SearchIndex)") Then
                     db.RollbackTransaction()
                     Return False

@@ -1,11 +1,11 @@
 Imports IxsaLix
 Imports IxsaLix.Types
 Imports IxsaLix.Types.KeyNameType
-Imports IxsaLix.Data
-Imports IxsaLix.Data.Database
+Imports Common.Data
+Imports Common.Data.Database
 Imports MeGlob
 Imports IxsaLix.Definitions
-Imports IxsaLix.Diagnostics
+Imports Common.Diagnostics
 Public Class DBSearchOLD
 
     ''' <summary>

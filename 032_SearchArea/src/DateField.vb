@@ -2,7 +2,7 @@ Option Explicit On
 
 Imports System.Windows.Forms
 Imports System.Drawing
-Imports IxsaLix.Controls
+Imports Common.Controls
 
 Public Class DateField
     Inherits Panel

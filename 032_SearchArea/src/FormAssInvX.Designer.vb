@@ -1,6 +1,6 @@
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class FormAssInvX
-    Inherits IxsaLix.Forms.SipSimpleForm
+    Inherits Common.Forms.SipSimpleForm
 
     'Das Formular überschreibt den Löschvorgang, um die Komponentenliste zu bereinigen.
     <System.Diagnostics.DebuggerNonUserCode()> _
@@ -28,10 +28,10 @@ Partial Class FormAssInvX
         Me.btnRight = New LngSelect.LocalisedControls.SipSimpleButton()
         Me.btnOk = New LngSelect.LocalisedControls.SipSimpleButton()
         Me.btnCancel = New LngSelect.LocalisedControls.SipSimpleButton()
-        Me.fltSel = New IxsaLix.Controls.DataGridViewColumnFilter()
+        Me.fltSel = New RentaRia.DataGridViewColumnFilter()
         Me.Panel9 = New System.Windows.Forms.Panel()
         Me.Label2 = New LngSelect.LocalisedControls.Label()
-        Me.fltFound = New IxsaLix.Controls.DataGridViewColumnFilter()
+        Me.fltFound = New RentaRia.DataGridViewColumnFilter()
         Me.Label1 = New LngSelect.LocalisedControls.Label()
         Me.lblTopList = New LngSelect.LocalisedControls.Label()
         Me.lblFoundCount = New LngSelect.LocalisedControls.Label()
@@ -133,18 +133,18 @@ Partial Class FormAssInvX
         Me.btnRight.AllowDrag = False
         Me.btnRight.BackColor = System.Drawing.Color.Transparent
         Me.btnRight.BackgroundGradientStyle = System.Drawing.Drawing2D.LinearGradientMode.Vertical
-        Me.btnRight.ButtonStyle = CType(1024, IxsaLix.Controls.SipSimpleButton.SipSimpleButtonStyle)
+        Me.btnRight.ButtonStyle = CType(1024, Common.Controls.SipSimpleButton.SipSimpleButtonStyle)
         Me.btnRight.ButtonText = "209"
         Me.btnRight.Checked = False
-        Me.btnRight.ColorStyle = IxsaLix.Controls.Constants.Colors.ColorStyle.bgr_blue
+        Me.btnRight.ColorStyle = Common.Controls.Constants.Colors.ColorStyle.blue
         Me.btnRight.Dock = System.Windows.Forms.DockStyle.Top
         Me.btnRight.DrawEdge = True
         Me.btnRight.FixedBackColor = System.Drawing.Color.Transparent
-        Me.btnRight.FixedMStat = IxsaLix.Controls.Constants.MouseState.noFixed
+        Me.btnRight.FixedMStat = Common.Controls.Constants.MouseState.none
         Me.btnRight.Font = New System.Drawing.Font("Verdana", 9.0!)
         Me.btnRight.GlowEnabled = False
         Me.btnRight.Image = My.Resources.Resources.down
-        Me.btnRight.ImageAlign = IxsaLix.Controls.SipSimpleButton.SipButtonImageAlign.sbia_middle_left
+        Me.btnRight.ImageAlign = Common.Controls.SipSimpleButton.SipButtonImageAlign.left
         Me.btnRight.LngId = CType(209, Long)
         Me.btnRight.Location = New System.Drawing.Point(12, 84)
         Me.btnRight.MinimumSize = New System.Drawing.Size(27, 20)
@@ -154,7 +154,7 @@ Partial Class FormAssInvX
         Me.btnRight.Size = New System.Drawing.Size(106, 20)
         Me.btnRight.TabIndex = 50
         Me.btnRight.Text = "Hinzufügen"
-        Me.btnRight.TextAlign = IxsaLix.Controls.SipSimpleButton.SipButtonTextAlign.sbta_translate
+        Me.btnRight.TextAlign = Common.Controls.SipSimpleButton.SipButtonTextAlign.left
         Me.btnRight.ToolTip = ""
         Me.btnRight.UseFixedBackColor = False
         '
@@ -163,18 +163,18 @@ Partial Class FormAssInvX
         Me.btnOk.AllowDrag = False
         Me.btnOk.BackColor = System.Drawing.Color.Transparent
         Me.btnOk.BackgroundGradientStyle = System.Drawing.Drawing2D.LinearGradientMode.Vertical
-        Me.btnOk.ButtonStyle = CType(1024, IxsaLix.Controls.SipSimpleButton.SipSimpleButtonStyle)
+        Me.btnOk.ButtonStyle = CType(1024, Common.Controls.SipSimpleButton.SipSimpleButtonStyle)
         Me.btnOk.ButtonText = "OK"
         Me.btnOk.Checked = False
-        Me.btnOk.ColorStyle = IxsaLix.Controls.Constants.Colors.ColorStyle.bgr_blue
+        Me.btnOk.ColorStyle = Common.Controls.Constants.Colors.ColorStyle.blue
         Me.btnOk.Dock = System.Windows.Forms.DockStyle.Right
         Me.btnOk.DrawEdge = True
         Me.btnOk.FixedBackColor = System.Drawing.Color.Transparent
-        Me.btnOk.FixedMStat = IxsaLix.Controls.Constants.MouseState.noFixed
+        Me.btnOk.FixedMStat = Common.Controls.Constants.MouseState.none
         Me.btnOk.Font = New System.Drawing.Font("Verdana", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.btnOk.GlowEnabled = False
         Me.btnOk.Image = Nothing
-        Me.btnOk.ImageAlign = IxsaLix.Controls.SipSimpleButton.SipButtonImageAlign.sbia_middle_left
+        Me.btnOk.ImageAlign = Common.Controls.SipSimpleButton.SipButtonImageAlign.left
         Me.btnOk.LngId = CType(2631, Long)
         Me.btnOk.Location = New System.Drawing.Point(340, 0)
         Me.btnOk.MinimumSize = New System.Drawing.Size(27, 20)
@@ -184,7 +184,7 @@ Partial Class FormAssInvX
         Me.btnOk.Size = New System.Drawing.Size(163, 22)
         Me.btnOk.TabIndex = 49
         Me.btnOk.Text = "Zur Suche hinzufügen"
-        Me.btnOk.TextAlign = IxsaLix.Controls.SipSimpleButton.SipButtonTextAlign.sbta_translate
+        Me.btnOk.TextAlign = Common.Controls.SipSimpleButton.SipButtonTextAlign.left
         Me.btnOk.ToolTip = ""
         Me.btnOk.UseFixedBackColor = False
         '
@@ -193,18 +193,18 @@ Partial Class FormAssInvX
         Me.btnCancel.AllowDrag = False
         Me.btnCancel.BackColor = System.Drawing.Color.Transparent
         Me.btnCancel.BackgroundGradientStyle = System.Drawing.Drawing2D.LinearGradientMode.Vertical
-        Me.btnCancel.ButtonStyle = CType(1024, IxsaLix.Controls.SipSimpleButton.SipSimpleButtonStyle)
+        Me.btnCancel.ButtonStyle = CType(1024, Common.Controls.SipSimpleButton.SipSimpleButtonStyle)
         Me.btnCancel.ButtonText = "24"
         Me.btnCancel.Checked = False
-        Me.btnCancel.ColorStyle = IxsaLix.Controls.Constants.Colors.ColorStyle.bgr_blue
+        Me.btnCancel.ColorStyle = Common.Controls.Constants.Colors.ColorStyle.blue
         Me.btnCancel.Dock = System.Windows.Forms.DockStyle.Right
         Me.btnCancel.DrawEdge = True
         Me.btnCancel.FixedBackColor = System.Drawing.Color.Transparent
-        Me.btnCancel.FixedMStat = IxsaLix.Controls.Constants.MouseState.noFixed
+        Me.btnCancel.FixedMStat = Common.Controls.Constants.MouseState.none
         Me.btnCancel.Font = New System.Drawing.Font("Verdana", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.btnCancel.GlowEnabled = False
         Me.btnCancel.Image = Nothing
-        Me.btnCancel.ImageAlign = IxsaLix.Controls.SipSimpleButton.SipButtonImageAlign.sbia_middle_left
+        Me.btnCancel.ImageAlign = Common.Controls.SipSimpleButton.SipButtonImageAlign.left
         Me.btnCancel.LngId = CType(24, Long)
         Me.btnCancel.Location = New System.Drawing.Point(515, 0)
         Me.btnCancel.MinimumSize = New System.Drawing.Size(27, 20)
@@ -214,7 +214,7 @@ Partial Class FormAssInvX
         Me.btnCancel.Size = New System.Drawing.Size(106, 22)
         Me.btnCancel.TabIndex = 51
         Me.btnCancel.Text = "Abbrechen"
-        Me.btnCancel.TextAlign = IxsaLix.Controls.SipSimpleButton.SipButtonTextAlign.sbta_translate
+        Me.btnCancel.TextAlign = Common.Controls.SipSimpleButton.SipButtonTextAlign.left
         Me.btnCancel.ToolTip = ""
         Me.btnCancel.UseFixedBackColor = False
         '
@@ -297,18 +297,18 @@ Partial Class FormAssInvX
         Me.btnSelPhrase1.AllowDrag = False
         Me.btnSelPhrase1.BackColor = System.Drawing.Color.Transparent
         Me.btnSelPhrase1.BackgroundGradientStyle = System.Drawing.Drawing2D.LinearGradientMode.Vertical
-        Me.btnSelPhrase1.ButtonStyle = CType(1024, IxsaLix.Controls.SipSimpleButton.SipSimpleButtonStyle)
+        Me.btnSelPhrase1.ButtonStyle = CType(1024, Common.Controls.SipSimpleButton.SipSimpleButtonStyle)
         Me.btnSelPhrase1.ButtonText = "2713"
         Me.btnSelPhrase1.Checked = False
-        Me.btnSelPhrase1.ColorStyle = IxsaLix.Controls.Constants.Colors.ColorStyle.bgr_blue
+        Me.btnSelPhrase1.ColorStyle = Common.Controls.Constants.Colors.ColorStyle.blue
         Me.btnSelPhrase1.Dock = System.Windows.Forms.DockStyle.Top
         Me.btnSelPhrase1.DrawEdge = True
         Me.btnSelPhrase1.FixedBackColor = System.Drawing.Color.Transparent
-        Me.btnSelPhrase1.FixedMStat = IxsaLix.Controls.Constants.MouseState.noFixed
+        Me.btnSelPhrase1.FixedMStat = Common.Controls.Constants.MouseState.none
         Me.btnSelPhrase1.Font = New System.Drawing.Font("Verdana", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.btnSelPhrase1.GlowEnabled = False
         Me.btnSelPhrase1.Image = Nothing
-        Me.btnSelPhrase1.ImageAlign = IxsaLix.Controls.SipSimpleButton.SipButtonImageAlign.sbia_middle_left
+        Me.btnSelPhrase1.ImageAlign = Common.Controls.SipSimpleButton.SipButtonImageAlign.left
         Me.btnSelPhrase1.LngId = CType(2713, Long)
         Me.btnSelPhrase1.Location = New System.Drawing.Point(12, 44)
         Me.btnSelPhrase1.MinimumSize = New System.Drawing.Size(27, 20)
@@ -318,7 +318,7 @@ Partial Class FormAssInvX
         Me.btnSelPhrase1.Size = New System.Drawing.Size(106, 20)
         Me.btnSelPhrase1.TabIndex = 24
         Me.btnSelPhrase1.Text = "Begriff"
-        Me.btnSelPhrase1.TextAlign = IxsaLix.Controls.SipSimpleButton.SipButtonTextAlign.sbta_middle_center
+        Me.btnSelPhrase1.TextAlign = Common.Controls.SipSimpleButton.SipButtonTextAlign.center
         Me.btnSelPhrase1.ToolTip = ""
         Me.btnSelPhrase1.UseFixedBackColor = False
         '
@@ -327,18 +327,18 @@ Partial Class FormAssInvX
         Me.btnSelAll1.AllowDrag = False
         Me.btnSelAll1.BackColor = System.Drawing.Color.Transparent
         Me.btnSelAll1.BackgroundGradientStyle = System.Drawing.Drawing2D.LinearGradientMode.Vertical
-        Me.btnSelAll1.ButtonStyle = CType(1024, IxsaLix.Controls.SipSimpleButton.SipSimpleButtonStyle)
+        Me.btnSelAll1.ButtonStyle = CType(1024, Common.Controls.SipSimpleButton.SipSimpleButtonStyle)
         Me.btnSelAll1.ButtonText = "42"
         Me.btnSelAll1.Checked = False
-        Me.btnSelAll1.ColorStyle = IxsaLix.Controls.Constants.Colors.ColorStyle.bgr_blue
+        Me.btnSelAll1.ColorStyle = Common.Controls.Constants.Colors.ColorStyle.blue
         Me.btnSelAll1.Dock = System.Windows.Forms.DockStyle.Top
         Me.btnSelAll1.DrawEdge = True
         Me.btnSelAll1.FixedBackColor = System.Drawing.Color.Transparent
-        Me.btnSelAll1.FixedMStat = IxsaLix.Controls.Constants.MouseState.noFixed
+        Me.btnSelAll1.FixedMStat = Common.Controls.Constants.MouseState.none
         Me.btnSelAll1.Font = New System.Drawing.Font("Verdana", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.btnSelAll1.GlowEnabled = False
         Me.btnSelAll1.Image = Nothing
-        Me.btnSelAll1.ImageAlign = IxsaLix.Controls.SipSimpleButton.SipButtonImageAlign.sbia_middle_left
+        Me.btnSelAll1.ImageAlign = Common.Controls.SipSimpleButton.SipButtonImageAlign.left
         Me.btnSelAll1.LngId = CType(42, Long)
         Me.btnSelAll1.Location = New System.Drawing.Point(12, 24)
         Me.btnSelAll1.MinimumSize = New System.Drawing.Size(27, 20)
@@ -348,7 +348,7 @@ Partial Class FormAssInvX
         Me.btnSelAll1.Size = New System.Drawing.Size(106, 20)
         Me.btnSelAll1.TabIndex = 22
         Me.btnSelAll1.Text = "Alle"
-        Me.btnSelAll1.TextAlign = IxsaLix.Controls.SipSimpleButton.SipButtonTextAlign.sbta_middle_center
+        Me.btnSelAll1.TextAlign = Common.Controls.SipSimpleButton.SipButtonTextAlign.center
         Me.btnSelAll1.ToolTip = ""
         Me.btnSelAll1.UseFixedBackColor = False
         '
@@ -369,18 +369,18 @@ Partial Class FormAssInvX
         Me.btnRemSel2.AllowDrag = False
         Me.btnRemSel2.BackColor = System.Drawing.Color.Transparent
         Me.btnRemSel2.BackgroundGradientStyle = System.Drawing.Drawing2D.LinearGradientMode.Vertical
-        Me.btnRemSel2.ButtonStyle = CType(1024, IxsaLix.Controls.SipSimpleButton.SipSimpleButtonStyle)
+        Me.btnRemSel2.ButtonStyle = CType(1024, Common.Controls.SipSimpleButton.SipSimpleButtonStyle)
         Me.btnRemSel2.ButtonText = "1054"
         Me.btnRemSel2.Checked = False
-        Me.btnRemSel2.ColorStyle = IxsaLix.Controls.Constants.Colors.ColorStyle.bgr_blue
+        Me.btnRemSel2.ColorStyle = Common.Controls.Constants.Colors.ColorStyle.blue
         Me.btnRemSel2.Dock = System.Windows.Forms.DockStyle.Top
         Me.btnRemSel2.DrawEdge = True
         Me.btnRemSel2.FixedBackColor = System.Drawing.Color.Transparent
-        Me.btnRemSel2.FixedMStat = IxsaLix.Controls.Constants.MouseState.noFixed
+        Me.btnRemSel2.FixedMStat = Common.Controls.Constants.MouseState.none
         Me.btnRemSel2.Font = New System.Drawing.Font("Verdana", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.btnRemSel2.GlowEnabled = False
         Me.btnRemSel2.Image = My.Resources.Resources.up
-        Me.btnRemSel2.ImageAlign = IxsaLix.Controls.SipSimpleButton.SipButtonImageAlign.sbia_middle_left
+        Me.btnRemSel2.ImageAlign = Common.Controls.SipSimpleButton.SipButtonImageAlign.left
         Me.btnRemSel2.LngId = CType(1054, Long)
         Me.btnRemSel2.Location = New System.Drawing.Point(12, 22)
         Me.btnRemSel2.MinimumSize = New System.Drawing.Size(27, 20)
@@ -390,7 +390,7 @@ Partial Class FormAssInvX
         Me.btnRemSel2.Size = New System.Drawing.Size(106, 20)
         Me.btnRemSel2.TabIndex = 30
         Me.btnRemSel2.Text = "Entfernen"
-        Me.btnRemSel2.TextAlign = IxsaLix.Controls.SipSimpleButton.SipButtonTextAlign.sbta_translate
+        Me.btnRemSel2.TextAlign = Common.Controls.SipSimpleButton.SipButtonTextAlign.left
         Me.btnRemSel2.ToolTip = ""
         Me.btnRemSel2.UseFixedBackColor = False
         '
@@ -399,18 +399,18 @@ Partial Class FormAssInvX
         Me.btnSelPhrase2.AllowDrag = False
         Me.btnSelPhrase2.BackColor = System.Drawing.Color.Transparent
         Me.btnSelPhrase2.BackgroundGradientStyle = System.Drawing.Drawing2D.LinearGradientMode.Vertical
-        Me.btnSelPhrase2.ButtonStyle = CType(1024, IxsaLix.Controls.SipSimpleButton.SipSimpleButtonStyle)
+        Me.btnSelPhrase2.ButtonStyle = CType(1024, Common.Controls.SipSimpleButton.SipSimpleButtonStyle)
         Me.btnSelPhrase2.ButtonText = "2713"
         Me.btnSelPhrase2.Checked = False
-        Me.btnSelPhrase2.ColorStyle = IxsaLix.Controls.Constants.Colors.ColorStyle.bgr_blue
+        Me.btnSelPhrase2.ColorStyle = Common.Controls.Constants.Colors.ColorStyle.blue
         Me.btnSelPhrase2.Dock = System.Windows.Forms.DockStyle.Top
         Me.btnSelPhrase2.DrawEdge = True
         Me.btnSelPhrase2.FixedBackColor = System.Drawing.Color.Transparent
-        Me.btnSelPhrase2.FixedMStat = IxsaLix.Controls.Constants.MouseState.noFixed
+        Me.btnSelPhrase2.FixedMStat = Common.Controls.Constants.MouseState.none
         Me.btnSelPhrase2.Font = New System.Drawing.Font("Verdana", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.btnSelPhrase2.GlowEnabled = False
         Me.btnSelPhrase2.Image = Nothing
-        Me.btnSelPhrase2.ImageAlign = IxsaLix.Controls.SipSimpleButton.SipButtonImageAlign.sbia_middle_left
+        Me.btnSelPhrase2.ImageAlign = Common.Controls.SipSimpleButton.SipButtonImageAlign.left
         Me.btnSelPhrase2.LngId = CType(2713, Long)
         Me.btnSelPhrase2.Location = New System.Drawing.Point(12, 84)
         Me.btnSelPhrase2.MinimumSize = New System.Drawing.Size(27, 20)
@@ -420,7 +420,7 @@ Partial Class FormAssInvX
         Me.btnSelPhrase2.Size = New System.Drawing.Size(106, 20)
         Me.btnSelPhrase2.TabIndex = 31
         Me.btnSelPhrase2.Text = "Begriff"
-        Me.btnSelPhrase2.TextAlign = IxsaLix.Controls.SipSimpleButton.SipButtonTextAlign.sbta_middle_center
+        Me.btnSelPhrase2.TextAlign = Common.Controls.SipSimpleButton.SipButtonTextAlign.center
         Me.btnSelPhrase2.ToolTip = ""
         Me.btnSelPhrase2.UseFixedBackColor = False
         '
@@ -441,18 +441,18 @@ Partial Class FormAssInvX
         Me.btnSelAll2.AllowDrag = False
         Me.btnSelAll2.BackColor = System.Drawing.Color.Transparent
         Me.btnSelAll2.BackgroundGradientStyle = System.Drawing.Drawing2D.LinearGradientMode.Vertical
-        Me.btnSelAll2.ButtonStyle = CType(1024, IxsaLix.Controls.SipSimpleButton.SipSimpleButtonStyle)
+        Me.btnSelAll2.ButtonStyle = CType(1024, Common.Controls.SipSimpleButton.SipSimpleButtonStyle)
         Me.btnSelAll2.ButtonText = "42"
         Me.btnSelAll2.Checked = False
-        Me.btnSelAll2.ColorStyle = IxsaLix.Controls.Constants.Colors.ColorStyle.bgr_blue
+        Me.btnSelAll2.ColorStyle = Common.Controls.Constants.Colors.ColorStyle.blue
         Me.btnSelAll2.Dock = System.Windows.Forms.DockStyle.Top
         Me.btnSelAll2.DrawEdge = True
         Me.btnSelAll2.FixedBackColor = System.Drawing.Color.Transparent
-        Me.btnSelAll2.FixedMStat = IxsaLix.Controls.Constants.MouseState.noFixed
+        Me.btnSelAll2.FixedMStat = Common.Controls.Constants.MouseState.none
         Me.btnSelAll2.Font = New System.Drawing.Font("Verdana", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.btnSelAll2.GlowEnabled = False
         Me.btnSelAll2.Image = Nothing
-        Me.btnSelAll2.ImageAlign = IxsaLix.Controls.SipSimpleButton.SipButtonImageAlign.sbia_middle_left
+        Me.btnSelAll2.ImageAlign = Common.Controls.SipSimpleButton.SipButtonImageAlign.left
         Me.btnSelAll2.LngId = CType(42, Long)
         Me.btnSelAll2.Location = New System.Drawing.Point(12, 64)
         Me.btnSelAll2.MinimumSize = New System.Drawing.Size(27, 20)
@@ -462,7 +462,7 @@ Partial Class FormAssInvX
         Me.btnSelAll2.Size = New System.Drawing.Size(106, 20)
         Me.btnSelAll2.TabIndex = 29
         Me.btnSelAll2.Text = "Alle"
-        Me.btnSelAll2.TextAlign = IxsaLix.Controls.SipSimpleButton.SipButtonTextAlign.sbta_middle_center
+        Me.btnSelAll2.TextAlign = Common.Controls.SipSimpleButton.SipButtonTextAlign.center
         Me.btnSelAll2.ToolTip = ""
         Me.btnSelAll2.UseFixedBackColor = False
         '
@@ -471,18 +471,18 @@ Partial Class FormAssInvX
         Me.btnSearch.AllowDrag = False
         Me.btnSearch.BackColor = System.Drawing.Color.Transparent
         Me.btnSearch.BackgroundGradientStyle = System.Drawing.Drawing2D.LinearGradientMode.Vertical
-        Me.btnSearch.ButtonStyle = CType(1024, IxsaLix.Controls.SipSimpleButton.SipSimpleButtonStyle)
+        Me.btnSearch.ButtonStyle = CType(1024, Common.Controls.SipSimpleButton.SipSimpleButtonStyle)
         Me.btnSearch.ButtonText = "305"
         Me.btnSearch.Checked = False
-        Me.btnSearch.ColorStyle = IxsaLix.Controls.Constants.Colors.ColorStyle.bgr_blue
+        Me.btnSearch.ColorStyle = Common.Controls.Constants.Colors.ColorStyle.blue
         Me.btnSearch.Dock = System.Windows.Forms.DockStyle.Right
         Me.btnSearch.DrawEdge = True
         Me.btnSearch.FixedBackColor = System.Drawing.Color.Transparent
-        Me.btnSearch.FixedMStat = IxsaLix.Controls.Constants.MouseState.noFixed
+        Me.btnSearch.FixedMStat = Common.Controls.Constants.MouseState.none
         Me.btnSearch.Font = New System.Drawing.Font("Verdana", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.btnSearch.GlowEnabled = False
         Me.btnSearch.Image = Nothing
-        Me.btnSearch.ImageAlign = IxsaLix.Controls.SipSimpleButton.SipButtonImageAlign.sbia_middle_left
+        Me.btnSearch.ImageAlign = Common.Controls.SipSimpleButton.SipButtonImageAlign.left
         Me.btnSearch.LngId = CType(305, Long)
         Me.btnSearch.Location = New System.Drawing.Point(515, 0)
         Me.btnSearch.MinimumSize = New System.Drawing.Size(27, 20)
@@ -492,7 +492,7 @@ Partial Class FormAssInvX
         Me.btnSearch.Size = New System.Drawing.Size(106, 20)
         Me.btnSearch.TabIndex = 26
         Me.btnSearch.Text = "Suchen"
-        Me.btnSearch.TextAlign = IxsaLix.Controls.SipSimpleButton.SipButtonTextAlign.sbta_middle_center
+        Me.btnSearch.TextAlign = Common.Controls.SipSimpleButton.SipButtonTextAlign.center
         Me.btnSearch.ToolTip = ""
         Me.btnSearch.UseFixedBackColor = False
         '
@@ -1136,12 +1136,12 @@ Partial Class FormAssInvX
     Friend WithEvents btnOk As LngSelect.LocalisedControls.SipSimpleButton
     Friend WithEvents btnCancel As LngSelect.LocalisedControls.SipSimpleButton
     Friend WithEvents ctrlSelList As AssInvKdLsView
-    Friend WithEvents fltSel As IxsaLix.Controls.DataGridViewColumnFilter
+    Friend WithEvents fltSel As RentaRia.DataGridViewColumnFilter
     Friend WithEvents ctrlFoundList As AssInvKdLsView
     Friend WithEvents colCountry As System.Windows.Forms.DataGridViewTextBoxColumn
     Friend WithEvents Panel9 As System.Windows.Forms.Panel
     Friend WithEvents Label2 As LngSelect.LocalisedControls.Label
-    Friend WithEvents fltFound As IxsaLix.Controls.DataGridViewColumnFilter
+    Friend WithEvents fltFound As RentaRia.DataGridViewColumnFilter
     Friend WithEvents Label1 As LngSelect.LocalisedControls.Label
     Friend WithEvents lblTopList As LngSelect.LocalisedControls.Label
     Friend WithEvents lblFoundCount As LngSelect.LocalisedControls.Label

@@ -1,5 +1,5 @@
-Imports IxsaLix.Data
-Imports IxsaLix.Diagnostics
+Imports Common.Data
+Imports Common.Diagnostics
 Imports IxsaLix.Types
 Imports VelneZa
 Imports LngSelect
@@ -7,7 +7,7 @@ Imports LngSelect
 
 Public Class FormAssInvX
 
-    Inherits IxsaLix.Forms.SipSimpleForm
+    Inherits Common.Forms.SipSimpleForm
     Enum WindowType
         app = 1
         inv = 2
@@ -17,7 +17,7 @@ Public Class FormAssInvX
     Private wType As WindowType
 
     Private dlgTxtCtrl As TextBox
-    Private dlgBtnCtrl As IxsaLix.Forms.DialogBox.Button
+    Private dlgBtnCtrl As Common.Forms.DialogBox.Button
 
     Private noClick As Boolean = False
 
@@ -161,9 +161,9 @@ Public Class FormAssInvX
         Dim ks As KeyNameType
         Dim resList As New List(Of KeyNameType)
         Dim rs As Database.RecordSet = Nothing
-        Dim xm As New IxsaLix.Data.XML.Manager
+        Dim xm As New Common.Data.XML.Manager
         Dim db As New Database.Connector
-        Dim dlg As New IxsaLix.Forms.DialogBox
+        Dim dlg As New Common.Forms.DialogBox
 
         ' Blank or whitespace-only input returns an empty list without contacting the server, so
         ' Search then clears the found list.
@@ -217,14 +217,14 @@ Public Class FormAssInvX
                 ' Entities in the reply are converted back. Line breaks and semicolons become
                 ' spaces, so each name fits on one grid line.
                 ks.Name = xm.Value("ass").Trim()
-                ks.Name = IxsaLix.Data.XML.EntityConverter.Convert(ks.Name, True)
+                ks.Name = Common.Data.XML.EntityConverter.Convert(ks.Name, True)
                 ks.Name = Replace(ks.Name, "<BR>", " ")
                 ks.Name = Replace(ks.Name, ";", " ")
                 ' Applicant ids are read with ValNum, inventor ids with Value.
                 ks.Id = xm.ValNum("auid")
             Else
                 ks.Name = xm.Value("inv").Trim()
-                ks.Name = IxsaLix.Data.XML.EntityConverter.Convert(ks.Name, True)
+                ks.Name = Common.Data.XML.EntityConverter.Convert(ks.Name, True)
                 ks.Name = Replace(ks.Name, ";", " ")
                 ks.Id = xm.Value("iuid")
             End If
@@ -239,8 +239,8 @@ Public Class FormAssInvX
         Return GetList(ctrlSelList, False)
     End Function
 
-    Public Function GetList(ctrlList As IxsaLix.Controls.SipExtendedView, onlySel As Boolean) As List(Of KeyNameType)
-        Dim rw As IxsaLix.Controls.SipViewRow
+    Public Function GetList(ctrlList As Common.Controls.SipExtendedView, onlySel As Boolean) As List(Of KeyNameType)
+        Dim rw As Common.Controls.SipViewRow
         Dim ks As KeyNameType
         Dim lst As New List(Of KeyNameType)
         For Each rw In ctrlList.Rows
@@ -259,8 +259,8 @@ Public Class FormAssInvX
         Return lst
     End Function
 
-    Public Function GetListKd(ctrlList As IxsaLix.Controls.SipExtendedView, onlySel As Boolean) As List(Of TypeKD)
-        Dim rw As IxsaLix.Controls.SipViewRow
+    Public Function GetListKd(ctrlList As Common.Controls.SipExtendedView, onlySel As Boolean) As List(Of TypeKD)
+        Dim rw As Common.Controls.SipViewRow
         Dim ks As TypeKD
         Dim lst As New List(Of TypeKD)
         For Each rw In ctrlList.Rows
@@ -277,7 +277,7 @@ Public Class FormAssInvX
         Return lst
     End Function
 
-    Private Sub FillList(ctrlList As IxsaLix.Controls.SipExtendedView, resList As List(Of KeyNameType), clearList As Boolean)
+    Private Sub FillList(ctrlList As Common.Controls.SipExtendedView, resList As List(Of KeyNameType), clearList As Boolean)
         If resList Is Nothing Then Return
         ' SetList and Search replace the list contents. Double-click, button and drop pass False
         ' and append instead.
@@ -437,7 +437,7 @@ Public Class FormAssInvX
     End Sub
 
 
-    Private Sub RemoveSelected(ctrlList As IxsaLix.Controls.SipExtendedView)
+    Private Sub RemoveSelected(ctrlList As Common.Controls.SipExtendedView)
 
         Dim selRows As New List(Of Long)
         Dim selRow As Long
@@ -456,11 +456,11 @@ Public Class FormAssInvX
     End Sub
 
 
-    Private Sub SelectPhrase(ctrlList As IxsaLix.Controls.SipExtendedView)
+    Private Sub SelectPhrase(ctrlList As Common.Controls.SipExtendedView)
 
         Dim srchPhrase As String = ""
         Dim cName As String = "nme"
-        Dim ru As IxsaLix.Controls.SipViewRow
+        Dim ru As Common.Controls.SipViewRow
 
         If Not GetPhrase(srchPhrase) Then Return
 
@@ -483,7 +483,7 @@ Public Class FormAssInvX
 
     Private Function GetPhrase(ByRef outPhrase As String) As Boolean
 
-        Dim dlg As New IxsaLix.Forms.DialogBox
+        Dim dlg As New Common.Forms.DialogBox
         Dim retVal As Boolean = False
 
         dlgTxtCtrl = New TextBox
@@ -495,7 +495,7 @@ Public Class FormAssInvX
         RemoveHandler dlg.VisibleChanged, AddressOf Dlg_Load
         AddHandler dlg.VisibleChanged, AddressOf Dlg_Load
 
-        dlg.ShowDialog("Please enter phrase to search.", "SIP", dlgTxtCtrl, dlg.Buttons.OK, dlg.Buttons.Cancel)
+        dlg.ShowDialog("Please enter phrase to search.", "SIP", New Control() {dlgTxtCtrl, dlg.Buttons.OK, dlg.Buttons.Cancel})
         ' Cancel or a blank phrase returns False, and the caller leaves the selection untouched.
         If dlg.ClickedButton Is dlg.Buttons.OK AndAlso dlgTxtCtrl.Text.Trim.Length > 0 Then
             outPhrase = dlgTxtCtrl.Text.Trim
@@ -552,7 +552,7 @@ Public Class FormAssInvX
     End Sub
 
     Private Sub SetFoundListColor()
-        Dim ru As IxsaLix.Controls.SipViewRow
+        Dim ru As Common.Controls.SipViewRow
         Dim clStyle As DataGridViewCellStyle
         For Each ru In ctrlFoundList.Rows
             clStyle = ru.Cells(0).Style
@@ -579,7 +579,7 @@ Public Class FormAssInvX
             ' Keys are gathered first and removed afterwards, so SelectedRows is not changed while
             ' it is being enumerated.
             Dim selRows(-1) As Long
-            For Each ru As IxsaLix.Controls.SipViewRow In ctrlSelList.SelectedRows
+            For Each ru As Common.Controls.SipViewRow In ctrlSelList.SelectedRows
                 ReDim Preserve selRows(selRows.Length)
                 selRows(selRows.Length - 1) = ru.Key
             Next ru

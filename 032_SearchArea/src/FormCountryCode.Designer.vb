@@ -24,7 +24,7 @@ Partial Class FormCountryCode
     Private Sub InitializeComponent()
         Dim DataGridViewCellStyle1 As System.Windows.Forms.DataGridViewCellStyle = New System.Windows.Forms.DataGridViewCellStyle()
         Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(FormCountryCode))
-        Me.lstCC = New IxsaLix.Controls.SipExtendedView()
+        Me.lstCC = New Common.Controls.SipExtendedView()
         Me.cc = New System.Windows.Forms.DataGridViewTextBoxColumn()
         Me.cty = New System.Windows.Forms.DataGridViewTextBoxColumn()
         CType(Me.lstCC, System.ComponentModel.ISupportInitialize).BeginInit()
@@ -98,7 +98,7 @@ Partial Class FormCountryCode
         Me.ResumeLayout(False)
 
     End Sub
-    Friend WithEvents lstCC As IxsaLix.Controls.SipExtendedView
+    Friend WithEvents lstCC As Common.Controls.SipExtendedView
     Friend WithEvents cc As System.Windows.Forms.DataGridViewTextBoxColumn
     Friend WithEvents cty As System.Windows.Forms.DataGridViewTextBoxColumn
 End Class

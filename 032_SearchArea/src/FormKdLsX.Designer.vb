@@ -1,6 +1,6 @@
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class FormKdLsX
-    Inherits IxsaLix.Forms.SipSimpleForm
+    Inherits Common.Forms.SipSimpleForm
 
     'Form overrides dispose to clean up the component list.
     <System.Diagnostics.DebuggerNonUserCode()> _
@@ -29,10 +29,10 @@ Partial Class FormKdLsX
         Me.btnRight = New LngSelect.LocalisedControls.SipSimpleButton()
         Me.btnOk = New LngSelect.LocalisedControls.SipSimpleButton()
         Me.btnCancel = New LngSelect.LocalisedControls.SipSimpleButton()
-        Me.fltSel = New IxsaLix.Controls.DataGridViewColumnFilter()
+        Me.fltSel = New RentaRia.DataGridViewColumnFilter()
         Me.Panel9 = New System.Windows.Forms.Panel()
         Me.Label2 = New LngSelect.LocalisedControls.Label()
-        Me.fltFound = New IxsaLix.Controls.DataGridViewColumnFilter()
+        Me.fltFound = New RentaRia.DataGridViewColumnFilter()
         Me.Label1 = New LngSelect.LocalisedControls.Label()
         Me.lblTopList = New LngSelect.LocalisedControls.Label()
         Me.lblFoundCount = New LngSelect.LocalisedControls.Label()
@@ -134,18 +134,18 @@ Partial Class FormKdLsX
         Me.btnRight.AllowDrag = False
         Me.btnRight.BackColor = System.Drawing.Color.Transparent
         Me.btnRight.BackgroundGradientStyle = System.Drawing.Drawing2D.LinearGradientMode.Vertical
-        Me.btnRight.ButtonStyle = IxsaLix.Controls.SipSimpleButton.SipSimpleButtonStyle.ImageAndText
+        Me.btnRight.ButtonStyle = Common.Controls.SipSimpleButton.SipSimpleButtonStyle.normal
         Me.btnRight.ButtonText = "209"
         Me.btnRight.Checked = False
-        Me.btnRight.ColorStyle = IxsaLix.Controls.Constants.Colors.ColorStyle.System
+        Me.btnRight.ColorStyle = Common.Controls.Constants.Colors.ColorStyle.blue
         Me.btnRight.Dock = System.Windows.Forms.DockStyle.Top
         Me.btnRight.DrawEdge = True
         Me.btnRight.FixedBackColor = System.Drawing.Color.Transparent
-        Me.btnRight.FixedMStat = IxsaLix.Controls.Constants.MouseState.DEFAULT
+        Me.btnRight.FixedMStat = Common.Controls.Constants.MouseState.none
         Me.btnRight.Font = New System.Drawing.Font("Verdana", 9.0!)
         Me.btnRight.GlowEnabled = False
         Me.btnRight.Image = My.Resources.Resources.down
-        Me.btnRight.ImageAlign = IxsaLix.Controls.SipSimpleButton.SipButtonImageAlign.MiddleRight
+        Me.btnRight.ImageAlign = Common.Controls.SipSimpleButton.SipButtonImageAlign.right
         Me.btnRight.LngId = 209
         Me.btnRight.Location = New System.Drawing.Point(12, 84)
         Me.btnRight.MinimumSize = New System.Drawing.Size(27, 20)
@@ -155,7 +155,7 @@ Partial Class FormKdLsX
         Me.btnRight.Size = New System.Drawing.Size(106, 20)
         Me.btnRight.TabIndex = 50
         Me.btnRight.Text = "Hinzufügen"
-        Me.btnRight.TextAlign = IxsaLix.Controls.SipSimpleButton.SipButtonTextAlign.MiddleCenter
+        Me.btnRight.TextAlign = Common.Controls.SipSimpleButton.SipButtonTextAlign.center
         Me.btnRight.ToolTip = ""
         Me.btnRight.UseFixedBackColor = False
         '
@@ -164,18 +164,18 @@ Partial Class FormKdLsX
         Me.btnOk.AllowDrag = False
         Me.btnOk.BackColor = System.Drawing.Color.Transparent
         Me.btnOk.BackgroundGradientStyle = System.Drawing.Drawing2D.LinearGradientMode.Vertical
-        Me.btnOk.ButtonStyle = IxsaLix.Controls.SipSimpleButton.SipSimpleButtonStyle.ImageAndText
+        Me.btnOk.ButtonStyle = Common.Controls.SipSimpleButton.SipSimpleButtonStyle.normal
         Me.btnOk.ButtonText = "OK"
         Me.btnOk.Checked = False
-        Me.btnOk.ColorStyle = IxsaLix.Controls.Constants.Colors.ColorStyle.System
+        Me.btnOk.ColorStyle = Common.Controls.Constants.Colors.ColorStyle.blue
         Me.btnOk.Dock = System.Windows.Forms.DockStyle.Right
         Me.btnOk.DrawEdge = True
         Me.btnOk.FixedBackColor = System.Drawing.Color.Transparent
-        Me.btnOk.FixedMStat = IxsaLix.Controls.Constants.MouseState.DEFAULT
+        Me.btnOk.FixedMStat = Common.Controls.Constants.MouseState.none
         Me.btnOk.Font = New System.Drawing.Font("Verdana", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.btnOk.GlowEnabled = False
         Me.btnOk.Image = Nothing
-        Me.btnOk.ImageAlign = IxsaLix.Controls.SipSimpleButton.SipButtonImageAlign.MiddleRight
+        Me.btnOk.ImageAlign = Common.Controls.SipSimpleButton.SipButtonImageAlign.right
         Me.btnOk.LngId = 2631
         Me.btnOk.Location = New System.Drawing.Point(340, 0)
         Me.btnOk.MinimumSize = New System.Drawing.Size(27, 20)
@@ -185,7 +185,7 @@ Partial Class FormKdLsX
         Me.btnOk.Size = New System.Drawing.Size(163, 22)
         Me.btnOk.TabIndex = 49
         Me.btnOk.Text = "Zur Suche hinzufügen"
-        Me.btnOk.TextAlign = IxsaLix.Controls.SipSimpleButton.SipButtonTextAlign.MiddleCenter
+        Me.btnOk.TextAlign = Common.Controls.SipSimpleButton.SipButtonTextAlign.center
         Me.btnOk.ToolTip = ""
         Me.btnOk.UseFixedBackColor = False
         '
@@ -194,18 +194,18 @@ Partial Class FormKdLsX
         Me.btnCancel.AllowDrag = False
         Me.btnCancel.BackColor = System.Drawing.Color.Transparent
         Me.btnCancel.BackgroundGradientStyle = System.Drawing.Drawing2D.LinearGradientMode.Vertical
-        Me.btnCancel.ButtonStyle = IxsaLix.Controls.SipSimpleButton.SipSimpleButtonStyle.ImageAndText
+        Me.btnCancel.ButtonStyle = Common.Controls.SipSimpleButton.SipSimpleButtonStyle.normal
         Me.btnCancel.ButtonText = "24"
         Me.btnCancel.Checked = False
-        Me.btnCancel.ColorStyle = IxsaLix.Controls.Constants.Colors.ColorStyle.System
+        Me.btnCancel.ColorStyle = Common.Controls.Constants.Colors.ColorStyle.blue
         Me.btnCancel.Dock = System.Windows.Forms.DockStyle.Right
         Me.btnCancel.DrawEdge = True
         Me.btnCancel.FixedBackColor = System.Drawing.Color.Transparent
-        Me.btnCancel.FixedMStat = IxsaLix.Controls.Constants.MouseState.DEFAULT
+        Me.btnCancel.FixedMStat = Common.Controls.Constants.MouseState.none
         Me.btnCancel.Font = New System.Drawing.Font("Verdana", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.btnCancel.GlowEnabled = False
         Me.btnCancel.Image = Nothing
-        Me.btnCancel.ImageAlign = IxsaLix.Controls.SipSimpleButton.SipButtonImageAlign.MiddleRight
+        Me.btnCancel.ImageAlign = Common.Controls.SipSimpleButton.SipButtonImageAlign.right
         Me.btnCancel.LngId = 24
         Me.btnCancel.Location = New System.Drawing.Point(515, 0)
         Me.btnCancel.MinimumSize = New System.Drawing.Size(27, 20)
@@ -215,7 +215,7 @@ Partial Class FormKdLsX
         Me.btnCancel.Size = New System.Drawing.Size(106, 22)
         Me.btnCancel.TabIndex = 51
         Me.btnCancel.Text = "Abbrechen"
-        Me.btnCancel.TextAlign = IxsaLix.Controls.SipSimpleButton.SipButtonTextAlign.MiddleCenter
+        Me.btnCancel.TextAlign = Common.Controls.SipSimpleButton.SipButtonTextAlign.center
         Me.btnCancel.ToolTip = ""
         Me.btnCancel.UseFixedBackColor = False
         '
@@ -298,18 +298,18 @@ Partial Class FormKdLsX
         Me.btnSelPhrase1.AllowDrag = False
         Me.btnSelPhrase1.BackColor = System.Drawing.Color.Transparent
         Me.btnSelPhrase1.BackgroundGradientStyle = System.Drawing.Drawing2D.LinearGradientMode.Vertical
-        Me.btnSelPhrase1.ButtonStyle = IxsaLix.Controls.SipSimpleButton.SipSimpleButtonStyle.ImageAndText
+        Me.btnSelPhrase1.ButtonStyle = Common.Controls.SipSimpleButton.SipSimpleButtonStyle.normal
         Me.btnSelPhrase1.ButtonText = "2713"
         Me.btnSelPhrase1.Checked = False
-        Me.btnSelPhrase1.ColorStyle = IxsaLix.Controls.Constants.Colors.ColorStyle.System
+        Me.btnSelPhrase1.ColorStyle = Common.Controls.Constants.Colors.ColorStyle.blue
         Me.btnSelPhrase1.Dock = System.Windows.Forms.DockStyle.Top
         Me.btnSelPhrase1.DrawEdge = True
         Me.btnSelPhrase1.FixedBackColor = System.Drawing.Color.Transparent
-        Me.btnSelPhrase1.FixedMStat = IxsaLix.Controls.Constants.MouseState.DEFAULT
+        Me.btnSelPhrase1.FixedMStat = Common.Controls.Constants.MouseState.none
         Me.btnSelPhrase1.Font = New System.Drawing.Font("Verdana", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.btnSelPhrase1.GlowEnabled = False
         Me.btnSelPhrase1.Image = Nothing
-        Me.btnSelPhrase1.ImageAlign = IxsaLix.Controls.SipSimpleButton.SipButtonImageAlign.MiddleRight
+        Me.btnSelPhrase1.ImageAlign = Common.Controls.SipSimpleButton.SipButtonImageAlign.right
         Me.btnSelPhrase1.LngId = 2713
         Me.btnSelPhrase1.Location = New System.Drawing.Point(12, 44)
         Me.btnSelPhrase1.MinimumSize = New System.Drawing.Size(27, 20)
@@ -319,7 +319,7 @@ Partial Class FormKdLsX
         Me.btnSelPhrase1.Size = New System.Drawing.Size(106, 20)
         Me.btnSelPhrase1.TabIndex = 24
         Me.btnSelPhrase1.Text = "Begriff"
-        Me.btnSelPhrase1.TextAlign = IxsaLix.Controls.SipSimpleButton.SipButtonTextAlign.MiddleLeft
+        Me.btnSelPhrase1.TextAlign = Common.Controls.SipSimpleButton.SipButtonTextAlign.left
         Me.btnSelPhrase1.ToolTip = ""
         Me.btnSelPhrase1.UseFixedBackColor = False
         '
@@ -328,18 +328,18 @@ Partial Class FormKdLsX
         Me.btnSelAll1.AllowDrag = False
         Me.btnSelAll1.BackColor = System.Drawing.Color.Transparent
         Me.btnSelAll1.BackgroundGradientStyle = System.Drawing.Drawing2D.LinearGradientMode.Vertical
-        Me.btnSelAll1.ButtonStyle = IxsaLix.Controls.SipSimpleButton.SipSimpleButtonStyle.ImageAndText
+        Me.btnSelAll1.ButtonStyle = Common.Controls.SipSimpleButton.SipSimpleButtonStyle.normal
         Me.btnSelAll1.ButtonText = "42"
         Me.btnSelAll1.Checked = False
-        Me.btnSelAll1.ColorStyle = IxsaLix.Controls.Constants.Colors.ColorStyle.System
+        Me.btnSelAll1.ColorStyle = Common.Controls.Constants.Colors.ColorStyle.blue
         Me.btnSelAll1.Dock = System.Windows.Forms.DockStyle.Top
         Me.btnSelAll1.DrawEdge = True
         Me.btnSelAll1.FixedBackColor = System.Drawing.Color.Transparent
-        Me.btnSelAll1.FixedMStat = IxsaLix.Controls.Constants.MouseState.DEFAULT
+        Me.btnSelAll1.FixedMStat = Common.Controls.Constants.MouseState.none
         Me.btnSelAll1.Font = New System.Drawing.Font("Verdana", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.btnSelAll1.GlowEnabled = False
         Me.btnSelAll1.Image = Nothing
-        Me.btnSelAll1.ImageAlign = IxsaLix.Controls.SipSimpleButton.SipButtonImageAlign.MiddleRight
+        Me.btnSelAll1.ImageAlign = Common.Controls.SipSimpleButton.SipButtonImageAlign.right
         Me.btnSelAll1.LngId = 42
         Me.btnSelAll1.Location = New System.Drawing.Point(12, 24)
         Me.btnSelAll1.MinimumSize = New System.Drawing.Size(27, 20)
@@ -349,7 +349,7 @@ Partial Class FormKdLsX
         Me.btnSelAll1.Size = New System.Drawing.Size(106, 20)
         Me.btnSelAll1.TabIndex = 22
         Me.btnSelAll1.Text = "Alle"
-        Me.btnSelAll1.TextAlign = IxsaLix.Controls.SipSimpleButton.SipButtonTextAlign.MiddleLeft
+        Me.btnSelAll1.TextAlign = Common.Controls.SipSimpleButton.SipButtonTextAlign.left
         Me.btnSelAll1.ToolTip = ""
         Me.btnSelAll1.UseFixedBackColor = False
         '
@@ -370,18 +370,18 @@ Partial Class FormKdLsX
         Me.btnRemSel2.AllowDrag = False
         Me.btnRemSel2.BackColor = System.Drawing.Color.Transparent
         Me.btnRemSel2.BackgroundGradientStyle = System.Drawing.Drawing2D.LinearGradientMode.Vertical
-        Me.btnRemSel2.ButtonStyle = IxsaLix.Controls.SipSimpleButton.SipSimpleButtonStyle.ImageAndText
+        Me.btnRemSel2.ButtonStyle = Common.Controls.SipSimpleButton.SipSimpleButtonStyle.normal
         Me.btnRemSel2.ButtonText = "1054"
         Me.btnRemSel2.Checked = False
-        Me.btnRemSel2.ColorStyle = IxsaLix.Controls.Constants.Colors.ColorStyle.System
+        Me.btnRemSel2.ColorStyle = Common.Controls.Constants.Colors.ColorStyle.blue
         Me.btnRemSel2.Dock = System.Windows.Forms.DockStyle.Top
         Me.btnRemSel2.DrawEdge = True
         Me.btnRemSel2.FixedBackColor = System.Drawing.Color.Transparent
-        Me.btnRemSel2.FixedMStat = IxsaLix.Controls.Constants.MouseState.DEFAULT
+        Me.btnRemSel2.FixedMStat = Common.Controls.Constants.MouseState.none
         Me.btnRemSel2.Font = New System.Drawing.Font("Verdana", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.btnRemSel2.GlowEnabled = False
         Me.btnRemSel2.Image = My.Resources.Resources.up
-        Me.btnRemSel2.ImageAlign = IxsaLix.Controls.SipSimpleButton.SipButtonImageAlign.MiddleRight
+        Me.btnRemSel2.ImageAlign = Common.Controls.SipSimpleButton.SipButtonImageAlign.right
         Me.btnRemSel2.LngId = 1054
         Me.btnRemSel2.Location = New System.Drawing.Point(12, 22)
         Me.btnRemSel2.MinimumSize = New System.Drawing.Size(27, 20)
@@ -391,7 +391,7 @@ Partial Class FormKdLsX
         Me.btnRemSel2.Size = New System.Drawing.Size(106, 20)
         Me.btnRemSel2.TabIndex = 30
         Me.btnRemSel2.Text = "Entfernen"
-        Me.btnRemSel2.TextAlign = IxsaLix.Controls.SipSimpleButton.SipButtonTextAlign.MiddleCenter
+        Me.btnRemSel2.TextAlign = Common.Controls.SipSimpleButton.SipButtonTextAlign.center
         Me.btnRemSel2.ToolTip = ""
         Me.btnRemSel2.UseFixedBackColor = False
         '
@@ -400,18 +400,18 @@ Partial Class FormKdLsX
         Me.btnSelPhrase2.AllowDrag = False
         Me.btnSelPhrase2.BackColor = System.Drawing.Color.Transparent
         Me.btnSelPhrase2.BackgroundGradientStyle = System.Drawing.Drawing2D.LinearGradientMode.Vertical
-        Me.btnSelPhrase2.ButtonStyle = IxsaLix.Controls.SipSimpleButton.SipSimpleButtonStyle.ImageAndText
+        Me.btnSelPhrase2.ButtonStyle = Common.Controls.SipSimpleButton.SipSimpleButtonStyle.normal
         Me.btnSelPhrase2.ButtonText = "2713"
         Me.btnSelPhrase2.Checked = False
-        Me.btnSelPhrase2.ColorStyle = IxsaLix.Controls.Constants.Colors.ColorStyle.System
+        Me.btnSelPhrase2.ColorStyle = Common.Controls.Constants.Colors.ColorStyle.blue
         Me.btnSelPhrase2.Dock = System.Windows.Forms.DockStyle.Top
         Me.btnSelPhrase2.DrawEdge = True
         Me.btnSelPhrase2.FixedBackColor = System.Drawing.Color.Transparent
-        Me.btnSelPhrase2.FixedMStat = IxsaLix.Controls.Constants.MouseState.DEFAULT
+        Me.btnSelPhrase2.FixedMStat = Common.Controls.Constants.MouseState.none
         Me.btnSelPhrase2.Font = New System.Drawing.Font("Verdana", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.btnSelPhrase2.GlowEnabled = False
         Me.btnSelPhrase2.Image = Nothing
-        Me.btnSelPhrase2.ImageAlign = IxsaLix.Controls.SipSimpleButton.SipButtonImageAlign.MiddleRight
+        Me.btnSelPhrase2.ImageAlign = Common.Controls.SipSimpleButton.SipButtonImageAlign.right
         Me.btnSelPhrase2.LngId = 2713
         Me.btnSelPhrase2.Location = New System.Drawing.Point(12, 84)
         Me.btnSelPhrase2.MinimumSize = New System.Drawing.Size(27, 20)
@@ -421,7 +421,7 @@ Partial Class FormKdLsX
         Me.btnSelPhrase2.Size = New System.Drawing.Size(106, 20)
         Me.btnSelPhrase2.TabIndex = 31
         Me.btnSelPhrase2.Text = "Begriff"
-        Me.btnSelPhrase2.TextAlign = IxsaLix.Controls.SipSimpleButton.SipButtonTextAlign.MiddleLeft
+        Me.btnSelPhrase2.TextAlign = Common.Controls.SipSimpleButton.SipButtonTextAlign.left
         Me.btnSelPhrase2.ToolTip = ""
         Me.btnSelPhrase2.UseFixedBackColor = False
         '
@@ -442,18 +442,18 @@ Partial Class FormKdLsX
         Me.btnSelAll2.AllowDrag = False
         Me.btnSelAll2.BackColor = System.Drawing.Color.Transparent
         Me.btnSelAll2.BackgroundGradientStyle = System.Drawing.Drawing2D.LinearGradientMode.Vertical
-        Me.btnSelAll2.ButtonStyle = IxsaLix.Controls.SipSimpleButton.SipSimpleButtonStyle.ImageAndText
+        Me.btnSelAll2.ButtonStyle = Common.Controls.SipSimpleButton.SipSimpleButtonStyle.normal
         Me.btnSelAll2.ButtonText = "42"
         Me.btnSelAll2.Checked = False
-        Me.btnSelAll2.ColorStyle = IxsaLix.Controls.Constants.Colors.ColorStyle.System
+        Me.btnSelAll2.ColorStyle = Common.Controls.Constants.Colors.ColorStyle.blue
         Me.btnSelAll2.Dock = System.Windows.Forms.DockStyle.Top
         Me.btnSelAll2.DrawEdge = True
         Me.btnSelAll2.FixedBackColor = System.Drawing.Color.Transparent
-        Me.btnSelAll2.FixedMStat = IxsaLix.Controls.Constants.MouseState.DEFAULT
+        Me.btnSelAll2.FixedMStat = Common.Controls.Constants.MouseState.none
         Me.btnSelAll2.Font = New System.Drawing.Font("Verdana", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.btnSelAll2.GlowEnabled = False
         Me.btnSelAll2.Image = Nothing
-        Me.btnSelAll2.ImageAlign = IxsaLix.Controls.SipSimpleButton.SipButtonImageAlign.MiddleRight
+        Me.btnSelAll2.ImageAlign = Common.Controls.SipSimpleButton.SipButtonImageAlign.right
         Me.btnSelAll2.LngId = 42
         Me.btnSelAll2.Location = New System.Drawing.Point(12, 64)
         Me.btnSelAll2.MinimumSize = New System.Drawing.Size(27, 20)
@@ -463,7 +463,7 @@ Partial Class FormKdLsX
         Me.btnSelAll2.Size = New System.Drawing.Size(106, 20)
         Me.btnSelAll2.TabIndex = 29
         Me.btnSelAll2.Text = "Alle"
-        Me.btnSelAll2.TextAlign = IxsaLix.Controls.SipSimpleButton.SipButtonTextAlign.MiddleLeft
+        Me.btnSelAll2.TextAlign = Common.Controls.SipSimpleButton.SipButtonTextAlign.left
         Me.btnSelAll2.ToolTip = ""
         Me.btnSelAll2.UseFixedBackColor = False
         '
@@ -472,18 +472,18 @@ Partial Class FormKdLsX
         Me.btnSearch.AllowDrag = False
         Me.btnSearch.BackColor = System.Drawing.Color.Transparent
         Me.btnSearch.BackgroundGradientStyle = System.Drawing.Drawing2D.LinearGradientMode.Vertical
-        Me.btnSearch.ButtonStyle = IxsaLix.Controls.SipSimpleButton.SipSimpleButtonStyle.ImageAndText
+        Me.btnSearch.ButtonStyle = Common.Controls.SipSimpleButton.SipSimpleButtonStyle.normal
         Me.btnSearch.ButtonText = "305"
         Me.btnSearch.Checked = False
-        Me.btnSearch.ColorStyle = IxsaLix.Controls.Constants.Colors.ColorStyle.System
+        Me.btnSearch.ColorStyle = Common.Controls.Constants.Colors.ColorStyle.blue
         Me.btnSearch.Dock = System.Windows.Forms.DockStyle.Right
         Me.btnSearch.DrawEdge = True
         Me.btnSearch.FixedBackColor = System.Drawing.Color.Transparent
-        Me.btnSearch.FixedMStat = IxsaLix.Controls.Constants.MouseState.DEFAULT
+        Me.btnSearch.FixedMStat = Common.Controls.Constants.MouseState.none
         Me.btnSearch.Font = New System.Drawing.Font("Verdana", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.btnSearch.GlowEnabled = False
         Me.btnSearch.Image = Nothing
-        Me.btnSearch.ImageAlign = IxsaLix.Controls.SipSimpleButton.SipButtonImageAlign.MiddleRight
+        Me.btnSearch.ImageAlign = Common.Controls.SipSimpleButton.SipButtonImageAlign.right
         Me.btnSearch.LngId = 305
         Me.btnSearch.Location = New System.Drawing.Point(515, 0)
         Me.btnSearch.MinimumSize = New System.Drawing.Size(27, 20)
@@ -493,7 +493,7 @@ Partial Class FormKdLsX
         Me.btnSearch.Size = New System.Drawing.Size(106, 20)
         Me.btnSearch.TabIndex = 26
         Me.btnSearch.Text = "Suchen"
-        Me.btnSearch.TextAlign = IxsaLix.Controls.SipSimpleButton.SipButtonTextAlign.MiddleLeft
+        Me.btnSearch.TextAlign = Common.Controls.SipSimpleButton.SipButtonTextAlign.left
         Me.btnSearch.ToolTip = ""
         Me.btnSearch.UseFixedBackColor = False
         '
@@ -1137,12 +1137,12 @@ Partial Class FormKdLsX
     Friend WithEvents btnOk As LngSelect.LocalisedControls.SipSimpleButton
     Friend WithEvents btnCancel As LngSelect.LocalisedControls.SipSimpleButton
     Friend WithEvents ctrlSelList As SearchArea.AssInvKdLsView
-    Friend WithEvents fltSel As IxsaLix.Controls.DataGridViewColumnFilter
+    Friend WithEvents fltSel As RentaRia.DataGridViewColumnFilter
     Friend WithEvents ctrlFoundList As SearchArea.AssInvKdLsView
     Friend WithEvents colCountry As System.Windows.Forms.DataGridViewTextBoxColumn
     Friend WithEvents Panel9 As System.Windows.Forms.Panel
     Friend WithEvents Label2 As LngSelect.LocalisedControls.Label
-    Friend WithEvents fltFound As IxsaLix.Controls.DataGridViewColumnFilter
+    Friend WithEvents fltFound As RentaRia.DataGridViewColumnFilter
     Friend WithEvents Label1 As LngSelect.LocalisedControls.Label
     Friend WithEvents lblTopList As LngSelect.LocalisedControls.Label
     Friend WithEvents lblFoundCount As LngSelect.LocalisedControls.Label

@@ -4,7 +4,7 @@ Imports System.ComponentModel
 Imports System.Threading
 
 Public Class FormKdLsX
-    Inherits IxsaLix.Forms.SipSimpleForm
+    Inherits Common.Forms.SipSimpleForm
 
     ''' <summary>
     ''' Only kd and ls are handled. Any other value sets up no columns and loads no rows.
@@ -16,7 +16,7 @@ Public Class FormKdLsX
 
     Private wType As WindowType
     Private dlgTxtCtrl As TextBox
-    Private dlgBtnCtrl As IxsaLix.Forms.DialogBox.Button
+    Private dlgBtnCtrl As Common.Forms.DialogBox.Button
     ''' <summary>
     ''' Set when Enter confirms the phrase dialog. The next click on either phrase button then only
     ''' clears the flag and does not open the dialog again.
@@ -197,10 +197,10 @@ Public Class FormKdLsX
     ''' With onlySel, only rows that are both selected and visible are returned, so rows hidden by
     ''' the filter are left out. Without it, every row is returned whatever the filter shows.
     ''' </summary>
-    Public Function GetListKd(ByVal ctrlList As IxsaLix.Controls.SipExtendedView, ByVal onlySel As Boolean) As List(Of TypeKD)
+    Public Function GetListKd(ByVal ctrlList As Common.Controls.SipExtendedView, ByVal onlySel As Boolean) As List(Of TypeKD)
         Dim res As New List(Of TypeKD)
         Dim resTd As TypeKD
-        Dim row As IxsaLix.Controls.SipViewRow
+        Dim row As Common.Controls.SipViewRow
         For Each row In ctrlList.Rows
             If Not onlySel Or (row.Selected = True And row.Visible = True And onlySel = True) Then
                 resTd = New TypeKD
@@ -218,7 +218,7 @@ Public Class FormKdLsX
     ''' Rows whose Id is already a key in the target list are skipped, so adding the same entry
     ''' twice by button, double-click or drop keeps one row. A Nothing list does nothing.
     ''' </summary>
-    Private Sub FillList(ByVal ctrlList As IxsaLix.Controls.SipExtendedView, ByVal resList As List(Of TypeKD), ByVal clearList As Boolean)
+    Private Sub FillList(ByVal ctrlList As Common.Controls.SipExtendedView, ByVal resList As List(Of TypeKD), ByVal clearList As Boolean)
         If resList Is Nothing Then Exit Sub
         If clearList Then ctrlList.Rows.Clear()
         Dim item As Object()
@@ -237,10 +237,10 @@ Public Class FormKdLsX
         SetFoundListColor()
     End Sub
 
-    Public Function GetList(ByVal ctrlList As IxsaLix.Controls.SipExtendedView, ByVal onlySel As Boolean) As List(Of TypeKD)
+    Public Function GetList(ByVal ctrlList As Common.Controls.SipExtendedView, ByVal onlySel As Boolean) As List(Of TypeKD)
         Dim res As New List(Of TypeKD)
         Dim resTd As TypeKD
-        Dim row As IxsaLix.Controls.SipViewRow
+        Dim row As Common.Controls.SipViewRow
         For Each row In ctrlList.Rows
             If Not onlySel Or (row.Selected = True And row.Visible = True And onlySel = True) Then
                 If wType = WindowType.ls Or wType = WindowType.kd Then
@@ -335,7 +335,7 @@ Public Class FormKdLsX
         Try
             Search(txtSearch.Text)
         Catch ex As Exception
-            IxsaLix.Diagnostics.ErrorReporting.ReportError(ex)
+            Common.Diagnostics.ErrorReporting.ReportError(ex)
             MsgBox(ex.Message, MsgBoxStyle.Critical)
         End Try
     End Sub
@@ -344,7 +344,7 @@ Public Class FormKdLsX
         Try
             If e.KeyData = Keys.Enter Then Search(txtSearch.Text)
         Catch ex As Exception
-            IxsaLix.Diagnostics.ErrorReporting.ReportError(ex)
+            Common.Diagnostics.ErrorReporting.ReportError(ex)
             MsgBox(ex.Message)
         End Try
     End Sub
@@ -406,7 +406,7 @@ Public Class FormKdLsX
         End If
     End Sub
 
-    Private Sub RemoveSelected(ByVal ctrlList As IxsaLix.Controls.SipExtendedView)
+    Private Sub RemoveSelected(ByVal ctrlList As Common.Controls.SipExtendedView)
         Dim delLst As New List(Of Long)
         Dim i As Integer
         ' Indexes are collected from last to first, so each removal leaves the indexes still
@@ -423,14 +423,14 @@ Public Class FormKdLsX
         SetFoundListColor()
     End Sub
 
-    Private Sub SelectPhrase(ByVal ctrlList As IxsaLix.Controls.SipExtendedView)
+    Private Sub SelectPhrase(ByVal ctrlList As Common.Controls.SipExtendedView)
         Dim res As String = ""
         Dim col As String = "nme"
         If GetPhrase(res) Then
             If WindowType.kd Or wType = WindowType.ls Then
                 col = "txt"
             End If
-            For Each row As IxsaLix.Controls.SipViewRow In ctrlList.Rows
+            For Each row As Common.Controls.SipViewRow In ctrlList.Rows
                 ' Case-insensitive match on the trimmed cell text. Rows that do not match are
                 ' deselected, so the phrase replaces the current selection.
                 If row.Cells(col).Value.ToString.Trim.ToLower.Contains(res.ToLower) Then
@@ -443,7 +443,7 @@ Public Class FormKdLsX
     End Sub
 
     Private Function GetPhrase(ByRef outPhrase As String) As Boolean
-        Dim dlg As New IxsaLix.Forms.DialogBox
+        Dim dlg As New Common.Forms.DialogBox
         Dim res As Boolean = False
         dlgTxtCtrl = New TextBox
         dlgBtnCtrl = dlg.Buttons.OK
@@ -451,7 +451,7 @@ Public Class FormKdLsX
         AddHandler dlgTxtCtrl.KeyDown, AddressOf DlgTxt_KeyDown
         RemoveHandler dlg.VisibleChanged, AddressOf Dlg_Load
         AddHandler dlg.VisibleChanged, AddressOf Dlg_Load
-        dlg.ShowDialog("Please enter phrase to search.", "SIP", dlgTxtCtrl, dlg.Buttons.OK, dlg.Buttons.Cancel)
+        dlg.ShowDialog("Please enter phrase to search.", "SIP", New Control() {dlgTxtCtrl, dlg.Buttons.OK, dlg.Buttons.Cancel})
         ' Cancel or a blank entry returns False and leaves outPhrase unchanged.
         If dlg.ClickedButton Is dlg.Buttons.OK AndAlso dlgTxtCtrl.Text.Trim.Length > 0 Then
             outPhrase = dlgTxtCtrl.Text.Trim
@@ -503,7 +503,7 @@ Public Class FormKdLsX
     ''' first cell is changed and then set on every cell of the row.
     ''' </summary>
     Private Sub SetFoundListColor()
-        For Each row As IxsaLix.Controls.SipViewRow In ctrlFoundList.Rows
+        For Each row As Common.Controls.SipViewRow In ctrlFoundList.Rows
             Dim style As DataGridViewCellStyle = row.Cells(0).Style
             If ctrlSelList.Rows.ContainsKey(row.Key) Then
                 style.ForeColor = Color.Blue
@@ -523,7 +523,7 @@ Public Class FormKdLsX
             ' Keys are copied out before any removal, so the loop never walks SelectedRows while
             ' rows are being removed from it.
             Dim delRows(-1) As Long
-            For Each row As IxsaLix.Controls.SipViewRow In ctrlSelList.SelectedRows
+            For Each row As Common.Controls.SipViewRow In ctrlSelList.SelectedRows
                 ReDim Preserve delRows(delRows.Length)
                 delRows(delRows.Length - 1) = row.Key
             Next

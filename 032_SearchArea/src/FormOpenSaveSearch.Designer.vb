@@ -1,6 +1,6 @@
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class FormOpenSaveSearch
-    Inherits IxsaLix.Forms.SipSimpleForm
+    Inherits Common.Forms.SipSimpleForm
 
     'Das Formular überschreibt den Löschvorgang, um die Komponentenliste zu bereinigen.
     <System.Diagnostics.DebuggerNonUserCode()> _
@@ -26,7 +26,7 @@ Partial Class FormOpenSaveSearch
         Dim dataGridViewCellStyle1 As System.Windows.Forms.DataGridViewCellStyle = New System.Windows.Forms.DataGridViewCellStyle()
         Dim dataGridViewCellStyle2 As System.Windows.Forms.DataGridViewCellStyle = New System.Windows.Forms.DataGridViewCellStyle()
         Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(FormOpenSaveSearch))
-        Me.ctrlLocBox = New IxsaLix.Controls.SipDropDownButton()
+        Me.ctrlLocBox = New Common.Controls.SipDropDownButton()
         Me.btnRename = New LngSelect.LocalisedControls.SipSimpleButton()
         Me.btnRemove = New LngSelect.LocalisedControls.SipSimpleButton()
         Me.img = New System.Windows.Forms.ImageList(Me.components)
@@ -40,9 +40,9 @@ Partial Class FormOpenSaveSearch
         Me.txtName = New System.Windows.Forms.TextBox()
         Me.lModUsr = New System.Windows.Forms.DataGridViewTextBoxColumn()
         Me.colPms = New System.Windows.Forms.DataGridViewTextBoxColumn()
-        Me.ctrlSearchList = New IxsaLix.Controls.SipExtendedView()
+        Me.ctrlSearchList = New Common.Controls.SipExtendedView()
         Me.colOwner = New System.Windows.Forms.DataGridViewTextBoxColumn()
-        Me.ctrlFileList = New IxsaLix.Controls.SipFolderView()
+        Me.ctrlFileList = New Common.Controls.SipFolderView()
         Me.btnPublish = New LngSelect.LocalisedControls.SipSimpleButton()
         Me.btnExecute = New LngSelect.LocalisedControls.SipSimpleButton()
         Me.Panel1 = New System.Windows.Forms.Panel()
@@ -66,21 +66,21 @@ Partial Class FormOpenSaveSearch
         Me.ctrlLocBox.AllowDrag = False
         Me.ctrlLocBox.BackColor = System.Drawing.Color.Transparent
         Me.ctrlLocBox.BackgroundGradientStyle = System.Drawing.Drawing2D.LinearGradientMode.Vertical
-        Me.ctrlLocBox.ButtonStyle = IxsaLix.Controls.SipSimpleButton.SipSimpleButtonStyle.ComboBox
+        Me.ctrlLocBox.ButtonStyle = Common.Controls.SipSimpleButton.SipSimpleButtonStyle.normal
         Me.ctrlLocBox.ButtonText = ""
         Me.ctrlLocBox.Checked = False
-        Me.ctrlLocBox.CheckStyle = IxsaLix.Controls.SipContextMenu.CheckType.Radio
-        Me.ctrlLocBox.ColorStyle = IxsaLix.Controls.Constants.Colors.ColorStyle.Blue
+        Me.ctrlLocBox.CheckStyle = Common.Controls.SipContextMenu.CheckType.Radio
+        Me.ctrlLocBox.ColorStyle = Common.Controls.Constants.Colors.ColorStyle.Blue
         Me.ctrlLocBox.Dock = System.Windows.Forms.DockStyle.Fill
         Me.ctrlLocBox.DrawEdge = True
-        Me.ctrlLocBox.DropDownStyle = IxsaLix.Controls.SipDropDownButton.SipDropDownButtonStyle.None
+        Me.ctrlLocBox.DropDownStyle = Common.Controls.SipDropDownButton.SipDropDownButtonStyle.DropDownButton
         Me.ctrlLocBox.FixedBackColor = System.Drawing.Color.Transparent
-        Me.ctrlLocBox.FixedMStat = IxsaLix.Controls.Constants.MouseState.None_Renamed
+        Me.ctrlLocBox.FixedMStat = Common.Controls.Constants.MouseState.none
         Me.ctrlLocBox.FixedText = False
         Me.ctrlLocBox.Font = New System.Drawing.Font("Verdana", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.ctrlLocBox.GlowEnabled = False
         Me.ctrlLocBox.Image = Nothing
-        Me.ctrlLocBox.ImageAlign = IxsaLix.Controls.SipSimpleButton.SipButtonImageAlign.Left
+        Me.ctrlLocBox.ImageAlign = Common.Controls.SipSimpleButton.SipButtonImageAlign.Left
         Me.ctrlLocBox.ItemHeight = 20
         Me.ctrlLocBox.Location = New System.Drawing.Point(81, 0)
         Me.ctrlLocBox.MinimumSize = New System.Drawing.Size(23, 20)
@@ -94,7 +94,7 @@ Partial Class FormOpenSaveSearch
         Me.ctrlLocBox.ShowImage = True
         Me.ctrlLocBox.Size = New System.Drawing.Size(631, 22)
         Me.ctrlLocBox.TabIndex = 16
-        Me.ctrlLocBox.TextAlign = IxsaLix.Controls.SipSimpleButton.SipButtonTextAlign.Left
+        Me.ctrlLocBox.TextAlign = Common.Controls.SipSimpleButton.SipButtonTextAlign.Left
         Me.ctrlLocBox.ToolTip = ""
         Me.ctrlLocBox.UseFixedBackColor = False
         '
@@ -104,17 +104,17 @@ Partial Class FormOpenSaveSearch
         Me.btnRename.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left), System.Windows.Forms.AnchorStyles)
         Me.btnRename.BackColor = System.Drawing.Color.Transparent
         Me.btnRename.BackgroundGradientStyle = System.Drawing.Drawing2D.LinearGradientMode.Vertical
-        Me.btnRename.ButtonStyle = IxsaLix.Controls.SipSimpleButton.SipSimpleButtonStyle.ComboBox
+        Me.btnRename.ButtonStyle = Common.Controls.SipSimpleButton.SipSimpleButtonStyle.normal
         Me.btnRename.ButtonText = "1164"
         Me.btnRename.Checked = False
-        Me.btnRename.ColorStyle = IxsaLix.Controls.Constants.Colors.ColorStyle.Blue
+        Me.btnRename.ColorStyle = Common.Controls.Constants.Colors.ColorStyle.Blue
         Me.btnRename.DrawEdge = True
         Me.btnRename.FixedBackColor = System.Drawing.Color.Transparent
-        Me.btnRename.FixedMStat = IxsaLix.Controls.Constants.MouseState.None_Renamed
+        Me.btnRename.FixedMStat = Common.Controls.Constants.MouseState.none
         Me.btnRename.Font = New System.Drawing.Font("Verdana", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.btnRename.GlowEnabled = False
         Me.btnRename.Image = Nothing
-        Me.btnRename.ImageAlign = IxsaLix.Controls.SipSimpleButton.SipButtonImageAlign.Left
+        Me.btnRename.ImageAlign = Common.Controls.SipSimpleButton.SipButtonImageAlign.Left
         Me.btnRename.Location = New System.Drawing.Point(112, 378)
         Me.btnRename.Name = "btnRename"
         Me.btnRename.PaintBorder = True
@@ -122,7 +122,7 @@ Partial Class FormOpenSaveSearch
         Me.btnRename.Size = New System.Drawing.Size(113, 23)
         Me.btnRename.TabIndex = 15
         Me.btnRename.LngId = 1164
-        Me.btnRename.TextAlign = IxsaLix.Controls.SipSimpleButton.SipButtonTextAlign.Left
+        Me.btnRename.TextAlign = Common.Controls.SipSimpleButton.SipButtonTextAlign.Left
         Me.btnRename.ToolTip = ""
         Me.btnRename.UseFixedBackColor = False
         '
@@ -132,17 +132,17 @@ Partial Class FormOpenSaveSearch
         Me.btnRemove.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left), System.Windows.Forms.AnchorStyles)
         Me.btnRemove.BackColor = System.Drawing.Color.Transparent
         Me.btnRemove.BackgroundGradientStyle = System.Drawing.Drawing2D.LinearGradientMode.Vertical
-        Me.btnRemove.ButtonStyle = IxsaLix.Controls.SipSimpleButton.SipSimpleButtonStyle.ComboBox
+        Me.btnRemove.ButtonStyle = Common.Controls.SipSimpleButton.SipSimpleButtonStyle.normal
         Me.btnRemove.ButtonText = "2141"
         Me.btnRemove.Checked = False
-        Me.btnRemove.ColorStyle = IxsaLix.Controls.Constants.Colors.ColorStyle.Blue
+        Me.btnRemove.ColorStyle = Common.Controls.Constants.Colors.ColorStyle.Blue
         Me.btnRemove.DrawEdge = True
         Me.btnRemove.FixedBackColor = System.Drawing.Color.Transparent
-        Me.btnRemove.FixedMStat = IxsaLix.Controls.Constants.MouseState.None_Renamed
+        Me.btnRemove.FixedMStat = Common.Controls.Constants.MouseState.none
         Me.btnRemove.Font = New System.Drawing.Font("Verdana", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.btnRemove.GlowEnabled = False
         Me.btnRemove.Image = Nothing
-        Me.btnRemove.ImageAlign = IxsaLix.Controls.SipSimpleButton.SipButtonImageAlign.Left
+        Me.btnRemove.ImageAlign = Common.Controls.SipSimpleButton.SipButtonImageAlign.Left
         Me.btnRemove.Location = New System.Drawing.Point(17, 378)
         Me.btnRemove.Name = "btnRemove"
         Me.btnRemove.PaintBorder = True
@@ -150,7 +150,7 @@ Partial Class FormOpenSaveSearch
         Me.btnRemove.Size = New System.Drawing.Size(87, 23)
         Me.btnRemove.TabIndex = 14
         Me.btnRemove.LngId = 2141
-        Me.btnRemove.TextAlign = IxsaLix.Controls.SipSimpleButton.SipButtonTextAlign.Left
+        Me.btnRemove.TextAlign = Common.Controls.SipSimpleButton.SipButtonTextAlign.Left
         Me.btnRemove.ToolTip = ""
         Me.btnRemove.UseFixedBackColor = False
         '
@@ -180,17 +180,17 @@ Partial Class FormOpenSaveSearch
         Me.btnCancel.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.btnCancel.BackColor = System.Drawing.Color.Transparent
         Me.btnCancel.BackgroundGradientStyle = System.Drawing.Drawing2D.LinearGradientMode.Vertical
-        Me.btnCancel.ButtonStyle = IxsaLix.Controls.SipSimpleButton.SipSimpleButtonStyle.ComboBox
+        Me.btnCancel.ButtonStyle = Common.Controls.SipSimpleButton.SipSimpleButtonStyle.normal
         Me.btnCancel.ButtonText = "1999"
         Me.btnCancel.Checked = False
-        Me.btnCancel.ColorStyle = IxsaLix.Controls.Constants.Colors.ColorStyle.Blue
+        Me.btnCancel.ColorStyle = Common.Controls.Constants.Colors.ColorStyle.Blue
         Me.btnCancel.DrawEdge = True
         Me.btnCancel.FixedBackColor = System.Drawing.Color.Transparent
-        Me.btnCancel.FixedMStat = IxsaLix.Controls.Constants.MouseState.None_Renamed
+        Me.btnCancel.FixedMStat = Common.Controls.Constants.MouseState.none
         Me.btnCancel.Font = New System.Drawing.Font("Verdana", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.btnCancel.GlowEnabled = False
         Me.btnCancel.Image = Nothing
-        Me.btnCancel.ImageAlign = IxsaLix.Controls.SipSimpleButton.SipButtonImageAlign.Left
+        Me.btnCancel.ImageAlign = Common.Controls.SipSimpleButton.SipButtonImageAlign.Left
         Me.btnCancel.Location = New System.Drawing.Point(642, 378)
         Me.btnCancel.Name = "btnCancel"
         Me.btnCancel.PaintBorder = True
@@ -198,7 +198,7 @@ Partial Class FormOpenSaveSearch
         Me.btnCancel.Size = New System.Drawing.Size(87, 23)
         Me.btnCancel.TabIndex = 12
         Me.btnCancel.LngId = 1999
-        Me.btnCancel.TextAlign = IxsaLix.Controls.SipSimpleButton.SipButtonTextAlign.Left
+        Me.btnCancel.TextAlign = Common.Controls.SipSimpleButton.SipButtonTextAlign.Left
         Me.btnCancel.ToolTip = ""
         Me.btnCancel.UseFixedBackColor = False
         '
@@ -213,17 +213,17 @@ Partial Class FormOpenSaveSearch
         Me.btnOk.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.btnOk.BackColor = System.Drawing.Color.Transparent
         Me.btnOk.BackgroundGradientStyle = System.Drawing.Drawing2D.LinearGradientMode.Vertical
-        Me.btnOk.ButtonStyle = IxsaLix.Controls.SipSimpleButton.SipSimpleButtonStyle.ComboBox
+        Me.btnOk.ButtonStyle = Common.Controls.SipSimpleButton.SipSimpleButtonStyle.normal
         Me.btnOk.ButtonText = "13"
         Me.btnOk.Checked = False
-        Me.btnOk.ColorStyle = IxsaLix.Controls.Constants.Colors.ColorStyle.Blue
+        Me.btnOk.ColorStyle = Common.Controls.Constants.Colors.ColorStyle.Blue
         Me.btnOk.DrawEdge = True
         Me.btnOk.FixedBackColor = System.Drawing.Color.Transparent
-        Me.btnOk.FixedMStat = IxsaLix.Controls.Constants.MouseState.None_Renamed
+        Me.btnOk.FixedMStat = Common.Controls.Constants.MouseState.none
         Me.btnOk.Font = New System.Drawing.Font("Verdana", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.btnOk.GlowEnabled = False
         Me.btnOk.Image = Nothing
-        Me.btnOk.ImageAlign = IxsaLix.Controls.SipSimpleButton.SipButtonImageAlign.Left
+        Me.btnOk.ImageAlign = Common.Controls.SipSimpleButton.SipButtonImageAlign.Left
         Me.btnOk.Location = New System.Drawing.Point(533, 378)
         Me.btnOk.Name = "btnOk"
         Me.btnOk.PaintBorder = True
@@ -231,7 +231,7 @@ Partial Class FormOpenSaveSearch
         Me.btnOk.Size = New System.Drawing.Size(87, 23)
         Me.btnOk.TabIndex = 11
         Me.btnOk.LngId = 13
-        Me.btnOk.TextAlign = IxsaLix.Controls.SipSimpleButton.SipButtonTextAlign.Left
+        Me.btnOk.TextAlign = Common.Controls.SipSimpleButton.SipButtonTextAlign.Left
         Me.btnOk.ToolTip = ""
         Me.btnOk.UseFixedBackColor = False
         '
@@ -372,17 +372,17 @@ Partial Class FormOpenSaveSearch
         Me.btnPublish.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left), System.Windows.Forms.AnchorStyles)
         Me.btnPublish.BackColor = System.Drawing.Color.Transparent
         Me.btnPublish.BackgroundGradientStyle = System.Drawing.Drawing2D.LinearGradientMode.Vertical
-        Me.btnPublish.ButtonStyle = IxsaLix.Controls.SipSimpleButton.SipSimpleButtonStyle.ComboBox
+        Me.btnPublish.ButtonStyle = Common.Controls.SipSimpleButton.SipSimpleButtonStyle.normal
         Me.btnPublish.ButtonText = "Publish"
         Me.btnPublish.Checked = False
-        Me.btnPublish.ColorStyle = IxsaLix.Controls.Constants.Colors.ColorStyle.Blue
+        Me.btnPublish.ColorStyle = Common.Controls.Constants.Colors.ColorStyle.Blue
         Me.btnPublish.DrawEdge = True
         Me.btnPublish.FixedBackColor = System.Drawing.Color.Transparent
-        Me.btnPublish.FixedMStat = IxsaLix.Controls.Constants.MouseState.None_Renamed
+        Me.btnPublish.FixedMStat = Common.Controls.Constants.MouseState.none
         Me.btnPublish.Font = New System.Drawing.Font("Verdana", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.btnPublish.GlowEnabled = False
         Me.btnPublish.Image = Nothing
-        Me.btnPublish.ImageAlign = IxsaLix.Controls.SipSimpleButton.SipButtonImageAlign.Left
+        Me.btnPublish.ImageAlign = Common.Controls.SipSimpleButton.SipButtonImageAlign.Left
         Me.btnPublish.Location = New System.Drawing.Point(232, 377)
         Me.btnPublish.Name = "btnPublish"
         Me.btnPublish.PaintBorder = True
@@ -390,7 +390,7 @@ Partial Class FormOpenSaveSearch
         Me.btnPublish.Size = New System.Drawing.Size(87, 23)
         Me.btnPublish.TabIndex = 18
         Me.btnPublish.Text = "Publish"
-        Me.btnPublish.TextAlign = IxsaLix.Controls.SipSimpleButton.SipButtonTextAlign.Left
+        Me.btnPublish.TextAlign = Common.Controls.SipSimpleButton.SipButtonTextAlign.Left
         Me.btnPublish.ToolTip = ""
         Me.btnPublish.UseFixedBackColor = False
         '
@@ -400,17 +400,17 @@ Partial Class FormOpenSaveSearch
         Me.btnExecute.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.btnExecute.BackColor = System.Drawing.Color.Transparent
         Me.btnExecute.BackgroundGradientStyle = System.Drawing.Drawing2D.LinearGradientMode.Vertical
-        Me.btnExecute.ButtonStyle = IxsaLix.Controls.SipSimpleButton.SipSimpleButtonStyle.ComboBox
+        Me.btnExecute.ButtonStyle = Common.Controls.SipSimpleButton.SipSimpleButtonStyle.normal
         Me.btnExecute.ButtonText = "2295"
         Me.btnExecute.Checked = False
-        Me.btnExecute.ColorStyle = IxsaLix.Controls.Constants.Colors.ColorStyle.Blue
+        Me.btnExecute.ColorStyle = Common.Controls.Constants.Colors.ColorStyle.Blue
         Me.btnExecute.DrawEdge = True
         Me.btnExecute.FixedBackColor = System.Drawing.Color.Transparent
-        Me.btnExecute.FixedMStat = IxsaLix.Controls.Constants.MouseState.None_Renamed
+        Me.btnExecute.FixedMStat = Common.Controls.Constants.MouseState.none
         Me.btnExecute.Font = New System.Drawing.Font("Verdana", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.btnExecute.GlowEnabled = False
         Me.btnExecute.Image = Nothing
-        Me.btnExecute.ImageAlign = IxsaLix.Controls.SipSimpleButton.SipButtonImageAlign.Left
+        Me.btnExecute.ImageAlign = Common.Controls.SipSimpleButton.SipButtonImageAlign.Left
         Me.btnExecute.Location = New System.Drawing.Point(425, 378)
         Me.btnExecute.Name = "btnExecute"
         Me.btnExecute.PaintBorder = True
@@ -418,7 +418,7 @@ Partial Class FormOpenSaveSearch
         Me.btnExecute.Size = New System.Drawing.Size(87, 23)
         Me.btnExecute.TabIndex = 19
         Me.btnExecute.LngId = 2295
-        Me.btnExecute.TextAlign = IxsaLix.Controls.SipSimpleButton.SipButtonTextAlign.Left
+        Me.btnExecute.TextAlign = Common.Controls.SipSimpleButton.SipButtonTextAlign.Left
         Me.btnExecute.ToolTip = ""
         Me.btnExecute.UseFixedBackColor = False
         Me.btnExecute.Visible = False
@@ -493,7 +493,7 @@ Partial Class FormOpenSaveSearch
         Me.PerformLayout()
 
     End Sub
-    Friend WithEvents ctrlLocBox As IxsaLix.Controls.SipDropDownButton
+    Friend WithEvents ctrlLocBox As Common.Controls.SipDropDownButton
     Friend WithEvents btnRename As LngSelect.LocalisedControls.SipSimpleButton
     Friend WithEvents btnRemove As LngSelect.LocalisedControls.SipSimpleButton
     Friend WithEvents img As System.Windows.Forms.ImageList
@@ -507,9 +507,9 @@ Partial Class FormOpenSaveSearch
     Friend WithEvents txtName As System.Windows.Forms.TextBox
     Friend WithEvents lModUsr As System.Windows.Forms.DataGridViewTextBoxColumn
     Friend WithEvents colPms As System.Windows.Forms.DataGridViewTextBoxColumn
-    Friend WithEvents ctrlSearchList As IxsaLix.Controls.SipExtendedView
+    Friend WithEvents ctrlSearchList As Common.Controls.SipExtendedView
     Friend WithEvents colOwner As System.Windows.Forms.DataGridViewTextBoxColumn
-    Friend WithEvents ctrlFileList As IxsaLix.Controls.SipFolderView
+    Friend WithEvents ctrlFileList As Common.Controls.SipFolderView
     Friend WithEvents btnPublish As LngSelect.LocalisedControls.SipSimpleButton
     Friend WithEvents btnExecute As LngSelect.LocalisedControls.SipSimpleButton
     Friend WithEvents Panel1 As System.Windows.Forms.Panel

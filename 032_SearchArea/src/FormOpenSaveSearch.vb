@@ -1,12 +1,12 @@
 Imports System.IO
 Imports IxsaLix
-Imports IxsaLix.Forms
-Imports IxsaLix.Controls
+Imports Common.Forms
+Imports Common.Controls
 Imports IxsaLix.Types
-Imports IxsaLix.FileSystem
+Imports Common.FileSystem
 Imports ApplicantClass2.[Class]
 Imports System.Text
-Imports IxsaLix.Diagnostics
+Imports Common.Diagnostics
 Imports INavOptions
 
 Public Class FormOpenSaveSearch
@@ -79,7 +79,7 @@ Public Class FormOpenSaveSearch
         End Set
     End Property
 
-    Private Sub FormOpenSaveSearch_KeyCombinataionPressed(ByVal k As System.Windows.Forms.Keys) Handles Me.KeyCombinataionPressed
+    Private Sub FormOpenSaveSearch_KeyCombinataionPressed(ByVal k As System.Windows.Forms.Keys) Handles Me.KeyCombinationPressed
         If k = Keys.Escape Then
             CloseMe()
         End If
@@ -608,7 +608,7 @@ Public Class FormOpenSaveSearch
         SearchIO.AddDataToDataObject(CType(data, DataObject), CType(searchObj, Types.Search.Object))
     End Sub
 
-    Private Sub ctrlFileList_ItemAdded(ByVal row As IxsaLix.Controls.SipViewRow, ByVal fileSystemItem As IxsaLix.FileSystem.SipFileSystemItem) Handles ctrlFileList.ItemAdded
+    Private Sub ctrlFileList_ItemAdded(ByVal row As Common.Controls.SipViewRow, ByVal fileSystemItem As Common.FileSystem.SipFileSystemItem) Handles ctrlFileList.ItemAdded
 
         Dim isDrive As Boolean = False
         If TypeOf (fileSystemItem) Is SipFolder Then
@@ -645,7 +645,7 @@ Public Class FormOpenSaveSearch
     ''' Focusing a file that is not .isf clears both the file and the search selection, so Remove
     ''' and Rename in file mode do nothing.
     ''' </summary>
-    Private Sub ctrlFileList_FileFocused(ByVal file As IxsaLix.FileSystem.SipFile) Handles ctrlFileList.FileFocused
+    Private Sub ctrlFileList_FileFocused(ByVal file As Common.FileSystem.SipFile) Handles ctrlFileList.FileFocused
         meSelFile = file
         If file.File.Extension.ToLower.Equals(".isf") Then
             SearchSelect(SearchIO.SearchObjectFromFile(file.FullPath))
@@ -658,7 +658,7 @@ Public Class FormOpenSaveSearch
     ''' <summary>
     ''' Activating an .isf file selects it and confirms with Open straight away.
     ''' </summary>
-    Private Sub ctrlFileList_FileSelected(ByVal file As IxsaLix.FileSystem.SipFile) Handles ctrlFileList.FileSelected
+    Private Sub ctrlFileList_FileSelected(ByVal file As Common.FileSystem.SipFile) Handles ctrlFileList.FileSelected
         If file.File.Extension.ToLower.Equals(".isf") Then
             SearchSelect(SearchIO.SearchObjectFromFile(file.FullPath))
             OK_Click(SearchSelectType.Open)

@@ -1,6 +1,6 @@
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class FormPublicSegments
-    Inherits IxsaLix.Forms.SipSimpleForm
+    Inherits Common.Forms.SipSimpleForm
 
     'Das Formular überschreibt den Löschvorgang, um die Komponentenliste zu bereinigen.
     <System.Diagnostics.DebuggerNonUserCode()> _
@@ -38,17 +38,17 @@ Partial Class FormPublicSegments
         Me.btnCancel.Anchor = CType((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.btnCancel.BackColor = System.Drawing.Color.Transparent
         Me.btnCancel.BackgroundGradientStyle = System.Drawing.Drawing2D.LinearGradientMode.Vertical
-        Me.btnCancel.ButtonStyle = IxsaLix.Controls.SipSimpleButton.SipSimpleButtonStyle.AdvTool
+        Me.btnCancel.ButtonStyle = Common.Controls.SipSimpleButton.SipSimpleButtonStyle.normal
         Me.btnCancel.ButtonText = "24"
         Me.btnCancel.Checked = False
-        Me.btnCancel.ColorStyle = IxsaLix.Controls.Constants.Colors.ColorStyle.Standard
+        Me.btnCancel.ColorStyle = Common.Controls.Constants.Colors.ColorStyle.blue
         Me.btnCancel.DrawEdge = True
         Me.btnCancel.FixedBackColor = System.Drawing.Color.Transparent
-        Me.btnCancel.FixedMStat = IxsaLix.Controls.Constants.MouseState.None
+        Me.btnCancel.FixedMStat = Common.Controls.Constants.MouseState.None
         Me.btnCancel.Font = New System.Drawing.Font("Verdana", 9.0!)
         Me.btnCancel.GlowEnabled = False
         Me.btnCancel.Image = Nothing
-        Me.btnCancel.ImageAlign = IxsaLix.Controls.SipSimpleButton.SipButtonImageAlign.Center
+        Me.btnCancel.ImageAlign = Common.Controls.SipSimpleButton.SipButtonImageAlign.Center
         Me.btnCancel.Location = New System.Drawing.Point(658, 66)
         Me.btnCancel.Name = "btnCancel"
         Me.btnCancel.PaintBorder = True
@@ -56,7 +56,7 @@ Partial Class FormPublicSegments
         Me.btnCancel.Size = New System.Drawing.Size(93, 23)
         Me.btnCancel.TabIndex = 7
         Me.btnCancel.LngId = 24
-        Me.btnCancel.TextAlign = IxsaLix.Controls.SipSimpleButton.SipButtonTextAlign.Center
+        Me.btnCancel.TextAlign = Common.Controls.SipSimpleButton.SipButtonTextAlign.Center
         Me.btnCancel.ToolTip = ""
         Me.btnCancel.UseFixedBackColor = False
         '
@@ -66,17 +66,17 @@ Partial Class FormPublicSegments
         Me.btnOk.Anchor = CType((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.btnOk.BackColor = System.Drawing.Color.Transparent
         Me.btnOk.BackgroundGradientStyle = System.Drawing.Drawing2D.LinearGradientMode.Vertical
-        Me.btnOk.ButtonStyle = IxsaLix.Controls.SipSimpleButton.SipSimpleButtonStyle.AdvTool
+        Me.btnOk.ButtonStyle = Common.Controls.SipSimpleButton.SipSimpleButtonStyle.normal
         Me.btnOk.ButtonText = "OK"
         Me.btnOk.Checked = False
-        Me.btnOk.ColorStyle = IxsaLix.Controls.Constants.Colors.ColorStyle.Standard
+        Me.btnOk.ColorStyle = Common.Controls.Constants.Colors.ColorStyle.blue
         Me.btnOk.DrawEdge = True
         Me.btnOk.FixedBackColor = System.Drawing.Color.Transparent
-        Me.btnOk.FixedMStat = IxsaLix.Controls.Constants.MouseState.None
+        Me.btnOk.FixedMStat = Common.Controls.Constants.MouseState.None
         Me.btnOk.Font = New System.Drawing.Font("Verdana", 9.0!)
         Me.btnOk.GlowEnabled = False
         Me.btnOk.Image = Nothing
-        Me.btnOk.ImageAlign = IxsaLix.Controls.SipSimpleButton.SipButtonImageAlign.Center
+        Me.btnOk.ImageAlign = Common.Controls.SipSimpleButton.SipButtonImageAlign.Center
         Me.btnOk.Location = New System.Drawing.Point(658, 37)
         Me.btnOk.Name = "btnOk"
         Me.btnOk.PaintBorder = True
@@ -84,7 +84,7 @@ Partial Class FormPublicSegments
         Me.btnOk.Size = New System.Drawing.Size(93, 23)
         Me.btnOk.TabIndex = 6
         Me.btnOk.Text = "OK"
-        Me.btnOk.TextAlign = IxsaLix.Controls.SipSimpleButton.SipButtonTextAlign.Center
+        Me.btnOk.TextAlign = Common.Controls.SipSimpleButton.SipButtonTextAlign.Center
         Me.btnOk.ToolTip = ""
         Me.btnOk.UseFixedBackColor = False
         '
@@ -115,17 +115,17 @@ Partial Class FormPublicSegments
         Me.btnRef.AllowDrag = False
         Me.btnRef.BackColor = System.Drawing.Color.Transparent
         Me.btnRef.BackgroundGradientStyle = System.Drawing.Drawing2D.LinearGradientMode.Vertical
-        Me.btnRef.ButtonStyle = IxsaLix.Controls.SipSimpleButton.SipSimpleButtonStyle.AdvTool
+        Me.btnRef.ButtonStyle = Common.Controls.SipSimpleButton.SipSimpleButtonStyle.normal
         Me.btnRef.ButtonText = "1457"
         Me.btnRef.Checked = False
-        Me.btnRef.ColorStyle = IxsaLix.Controls.Constants.Colors.ColorStyle.Standard
+        Me.btnRef.ColorStyle = Common.Controls.Constants.Colors.ColorStyle.blue
         Me.btnRef.DrawEdge = True
         Me.btnRef.FixedBackColor = System.Drawing.Color.Transparent
-        Me.btnRef.FixedMStat = IxsaLix.Controls.Constants.MouseState.None
+        Me.btnRef.FixedMStat = Common.Controls.Constants.MouseState.None
         Me.btnRef.Font = New System.Drawing.Font("Verdana", 9.0!)
         Me.btnRef.GlowEnabled = False
         Me.btnRef.Image = Nothing
-        Me.btnRef.ImageAlign = IxsaLix.Controls.SipSimpleButton.SipButtonImageAlign.Center
+        Me.btnRef.ImageAlign = Common.Controls.SipSimpleButton.SipButtonImageAlign.Center
         Me.btnRef.Location = New System.Drawing.Point(10, 8)
         Me.btnRef.Name = "btnRef"
         Me.btnRef.PaintBorder = True
@@ -133,7 +133,7 @@ Partial Class FormPublicSegments
         Me.btnRef.Size = New System.Drawing.Size(110, 23)
         Me.btnRef.TabIndex = 8
         Me.btnRef.LngId = 1457
-        Me.btnRef.TextAlign = IxsaLix.Controls.SipSimpleButton.SipButtonTextAlign.Center
+        Me.btnRef.TextAlign = Common.Controls.SipSimpleButton.SipButtonTextAlign.Center
         Me.btnRef.ToolTip = ""
         Me.btnRef.UseFixedBackColor = False
         '

@@ -1,10 +1,10 @@
 Imports VelneZa
 Imports VelneZa.ServerObject
-Imports IxsaLix.Controls
+Imports Common.Controls
 Imports LngSelect
 
 Public Class FormPublicSegments
-    Inherits IxsaLix.Forms.SipSimpleForm
+    Inherits Common.Forms.SipSimpleForm
 
 
     Public checkedNodes As ArrayList
@@ -160,7 +160,7 @@ Public Class FormPublicSegments
 
     Private Sub CreateSgtList()
         Dim xmlList As String = GetXMLTreeFromSvr()
-        Dim xInf As New IxsaLix.Data.XML.Manager()
+        Dim xInf As New Common.Data.XML.Manager()
         Dim sgt As TypeSgt
         Dim tmp As ArrayList
 
@@ -198,7 +198,7 @@ Public Class FormPublicSegments
 
     Public Function GetXMLTreeFromSvr(Optional usrid As Long = -1, Optional ByVal pw As String = "") As String
         Dim result As String = ""
-        Dim inf As New IxsaLix.Data.XML.Manager
+        Dim inf As New Common.Data.XML.Manager
         Dim data As String = ""
 
         inf.AddTable("info")

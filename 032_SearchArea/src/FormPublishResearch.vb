@@ -53,16 +53,16 @@ Public Class FormPublishResearch
     End Sub
 
     Private Sub Translate()
-        Text = My.Resources.strings.publishResearch
-        btnShowUsr.Text = My.Resources.strings.selectUser
-        btnOk.Text = My.Resources.strings.ok
+        Text = LngSelect.My.Resources.strings.publishResearch
+        btnShowUsr.Text = LngSelect.My.Resources.strings.selectUser
+        btnOk.Text = LngSelect.My.Resources.strings.ok
 
-        colUsrNme.HeaderText = My.Resources.strings.username
-        colName.HeaderText = My.Resources.strings.name
-        colPreNme.HeaderText = My.Resources.strings.firstName
-        colCmp.HeaderText = My.Resources.strings.company
-        colPms.HeaderText = My.Resources.strings.permissions
-        colOwner.HeaderText = My.Resources.strings.owner
+        colUsrNme.HeaderText = LngSelect.My.Resources.strings.username
+        colName.HeaderText = LngSelect.My.Resources.strings.name
+        colPreNme.HeaderText = LngSelect.My.Resources.strings.firstName
+        colCmp.HeaderText = LngSelect.My.Resources.strings.company
+        colPms.HeaderText = LngSelect.My.Resources.strings.permissions
+        colOwner.HeaderText = LngSelect.My.Resources.strings.owner
     End Sub
 
     Protected Sub OnLayoutPerformed()
@@ -134,7 +134,7 @@ Public Class FormPublishResearch
                 End If
 
                 If (orgUsrPms.Length > 0) Then
-                    uLst = ServerUserChecker.GetExistingUsers(orgUsrPms)
+                    uLst = Array.ConvertAll(ServerUserChecker.GetExistingUsers(orgUsrPms), AddressOf ServerUserChecker.ToModel).ToList()
                     For Each tUsr As VelneZa.User.Model In uLst
                         ' OrElse skips the lookup for the active user. Entries with permission 0
                         ' or less are not listed.

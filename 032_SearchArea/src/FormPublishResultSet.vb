@@ -46,11 +46,11 @@ Public Class FormPublishResultSet
 
     Public Sub Translate()
 
-        colUsrNme.HeaderText = My.Resources.strings.username
-        colName.HeaderText = My.Resources.strings.name
-        colPreNme.HeaderText = My.Resources.strings.firstName
-        colCmp.HeaderText = My.Resources.strings.company
-        colPms.HeaderText = My.Resources.strings.permissions
+        colUsrNme.HeaderText = LngSelect.My.Resources.strings.username
+        colName.HeaderText = LngSelect.My.Resources.strings.name
+        colPreNme.HeaderText = LngSelect.My.Resources.strings.firstName
+        colCmp.HeaderText = LngSelect.My.Resources.strings.company
+        colPms.HeaderText = LngSelect.My.Resources.strings.permissions
 
     End Sub
 
@@ -197,7 +197,7 @@ Public Class FormPublishResultSet
 
         Dim iR As Int32 = 0
         Dim strErr As String = ""
-        VelneZa.SimpleInterface.ExecuteProcess(VelneZa.ServerObject.[Type].Cmd_SetPubRstPermissions, xmlm.Source, strErr, iR, False, False)
+        VelneZa.SimpleInterface.ExecuteProcess(VelneZa.ServerObject.[Type].SBORstPublish, xmlm.Source, strErr, iR, False, False)
         ' A non-zero iR means the server call failed. strErr carries the server's message.
         If iR <> 0 Then
             Throw New Exception(strErr)
@@ -214,7 +214,7 @@ Public Class FormPublishResultSet
 
         Dim iR As Int32 = 0
         Dim strErr As String = ""
-        VelneZa.SimpleInterface.ExecuteProcess(VelneZa.ServerObject.[Type].Cmd_AddPublishUser, xmlm.Source, strErr, iR, False, False)
+        VelneZa.SimpleInterface.ExecuteProcess(VelneZa.ServerObject.[Type].SBORstPublishAddUsr, xmlm.Source, strErr, iR, False, False)
         If iR <> 0 Then
             Throw New Exception(strErr)
         End If

@@ -24,12 +24,12 @@ Partial Class FormPublishSearch
     Private Sub InitializeComponent()
         Dim DataGridViewCellStyle1 As System.Windows.Forms.DataGridViewCellStyle = New System.Windows.Forms.DataGridViewCellStyle
         Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(FormPublishSearch))
-        Me.lstOrgUsrLst = New IxsaLix.Controls.SipExtendedView
+        Me.lstOrgUsrLst = New Common.Controls.SipExtendedView
         Me.colUsrNme = New System.Windows.Forms.DataGridViewTextBoxColumn
         Me.colName = New System.Windows.Forms.DataGridViewTextBoxColumn
         Me.colPreNme = New System.Windows.Forms.DataGridViewTextBoxColumn
         Me.colCmp = New System.Windows.Forms.DataGridViewTextBoxColumn
-        Me.colPms = New IxsaLix.Controls.SipDropDownColumn
+        Me.colPms = New Common.Controls.SipDropDownColumn
         Me.btnShowUsr = New LngSelect.LocalisedControls.SipSimpleButton
         CType(Me.lstOrgUsrLst, System.ComponentModel.ISupportInitialize).BeginInit()
         CType(Me.btnShowUsr, System.ComponentModel.ISupportInitialize).BeginInit()
@@ -112,17 +112,17 @@ Partial Class FormPublishSearch
         Me.btnShowUsr.AllowDrag = False
         Me.btnShowUsr.BackColor = System.Drawing.SystemColors.Control
         Me.btnShowUsr.BackgroundGradientStyle = System.Drawing.Drawing2D.LinearGradientMode.Vertical
-        Me.btnShowUsr.ButtonStyle = CType(1024, IxsaLix.Controls.SipSimpleButton.SipSimpleButtonStyle)
+        Me.btnShowUsr.ButtonStyle = CType(1024, Common.Controls.SipSimpleButton.SipSimpleButtonStyle)
         Me.btnShowUsr.ButtonText = "2675"
         Me.btnShowUsr.Checked = False
-        Me.btnShowUsr.ColorStyle = IxsaLix.Controls.Constants.Colors.ColorStyle.Gray
+        Me.btnShowUsr.ColorStyle = Common.Controls.Constants.Colors.ColorStyle.blue
         Me.btnShowUsr.DrawEdge = True
         Me.btnShowUsr.FixedBackColor = System.Drawing.SystemColors.Control
-        Me.btnShowUsr.FixedMStat = IxsaLix.Controls.Constants.MouseState.Normal
+        Me.btnShowUsr.FixedMStat = Common.Controls.Constants.MouseState.Normal
         Me.btnShowUsr.Font = New System.Drawing.Font("Verdana", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.btnShowUsr.GlowEnabled = False
         Me.btnShowUsr.Image = Nothing
-        Me.btnShowUsr.ImageAlign = IxsaLix.Controls.SipSimpleButton.SipButtonImageAlign.Left
+        Me.btnShowUsr.ImageAlign = Common.Controls.SipSimpleButton.SipButtonImageAlign.Left
         Me.btnShowUsr.LngId = CType(2675, Long)
         Me.btnShowUsr.Location = New System.Drawing.Point(14, 12)
         Me.btnShowUsr.Margin = New System.Windows.Forms.Padding(5, 3, 5, 3)
@@ -132,7 +132,7 @@ Partial Class FormPublishSearch
         Me.btnShowUsr.Size = New System.Drawing.Size(130, 23)
         Me.btnShowUsr.TabIndex = 3
         Me.btnShowUsr.Text = ""
-        Me.btnShowUsr.TextAlign = IxsaLix.Controls.SipSimpleButton.SipButtonTextAlign.Left
+        Me.btnShowUsr.TextAlign = Common.Controls.SipSimpleButton.SipButtonTextAlign.Left
         Me.btnShowUsr.ToolTip = ""
         Me.btnShowUsr.UseFixedBackColor = False
         '
@@ -151,11 +151,11 @@ Partial Class FormPublishSearch
         Me.ResumeLayout(False)
 
     End Sub
-    Friend WithEvents lstOrgUsrLst As IxsaLix.Controls.SipExtendedView
+    Friend WithEvents lstOrgUsrLst As Common.Controls.SipExtendedView
     Friend WithEvents colUsrNme As System.Windows.Forms.DataGridViewTextBoxColumn
     Friend WithEvents colName As System.Windows.Forms.DataGridViewTextBoxColumn
     Friend WithEvents colPreNme As System.Windows.Forms.DataGridViewTextBoxColumn
     Friend WithEvents colCmp As System.Windows.Forms.DataGridViewTextBoxColumn
-    Friend WithEvents colPms As IxsaLix.Controls.SipDropDownColumn
+    Friend WithEvents colPms As Common.Controls.SipDropDownColumn
     Friend WithEvents btnShowUsr As LngSelect.LocalisedControls.SipSimpleButton
 End Class

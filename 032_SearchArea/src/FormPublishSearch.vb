@@ -1,13 +1,13 @@
 Imports LngSelect.LocalisationDb
-Imports IxsaLix.Diagnostics.ErrorReporting
-Imports IxsaLix.Controls
+Imports Common.Diagnostics.ErrorReporting
+Imports Common.Controls
 Imports IxsaLix.Types
-Imports IxsaLix.Data
+Imports Common.Data
 
 
 Imports VelneZa.SimpleInterface
 Imports Usr = IxsaLix.Types.User
-Imports IxsaLix.Controls.Constants
+Imports Common.Controls.Constants
 
 Public Class FormPublishSearch
 

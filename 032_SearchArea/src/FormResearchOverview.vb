@@ -1,4 +1,4 @@
-Imports Common.Types.Search
+Imports IxsaLix.Types.Search
 Imports System.Threading
 Imports Common
 Imports ActionItems
@@ -16,7 +16,7 @@ Public Class FormResearchOverview
     ''' Raised only in open mode and only when a search was picked. In save mode the caller reads
     ''' SelectedSearch and replaceSelection after ShowDialog returns.
     ''' </summary>
-    Public Event OpenOrExecuteSelectedSearch(ByVal sObj As Common.Types.Search.Object, eSelectMode As SearchSelectType)
+    Public Event OpenOrExecuteSelectedSearch(ByVal sObj As IxsaLix.Types.Search.Object, eSelectMode As SearchSelectType)
     Public isOK As Boolean = False
     ''' <summary>
     ''' Only set to True when the user agrees to overwrite. Nothing in this class sets it back to
@@ -40,9 +40,9 @@ Public Class FormResearchOverview
     End Enum
 
     'Das Ergebnis der Operationen
-    Private meSelSearch As Common.Types.Search.Object = Nothing
+    Private meSelSearch As IxsaLix.Types.Search.Object = Nothing
     Private m_eShowType As EShowType
-    Private _actSelLocation As Common.Types.Search.Location
+    Private _actSelLocation As IxsaLix.Types.Search.Location
     Private m_bShowLocation As Boolean
     Private m_eContextType As EContextType
 
@@ -86,18 +86,18 @@ Public Class FormResearchOverview
         End If
     End Sub
     Public Sub Translate()
-        btnRemove.Text = My.Resources.strings.remove
-        btnRename.Text = My.Resources.strings.rename
-        btnPublish.Text = My.Resources.strings.publish
-        btnExecute.Text = My.Resources.strings.execute
-        btnOk.Text = My.Resources.strings.ok
-        btnCancel.Text = My.Resources.strings.cancel
-        colCrTme.HeaderText = My.Resources.strings.creationTime
-        colLMod.HeaderText = My.Resources.strings.lastModified
-        lModUsr.HeaderText = My.Resources.strings.lastModifiedUser
-        colOwner.HeaderText = My.Resources.strings.owner
-        colPms.HeaderText = My.Resources.strings.permissions
-        lblLoc.Text = My.Resources.strings.location & ":"
+        btnRemove.Text = LngSelect.My.Resources.strings.remove
+        btnRename.Text = LngSelect.My.Resources.strings.rename
+        btnPublish.Text = LngSelect.My.Resources.strings.publish
+        btnExecute.Text = LngSelect.My.Resources.strings.execute
+        btnOk.Text = LngSelect.My.Resources.strings.ok
+        btnCancel.Text = LngSelect.My.Resources.strings.cancel
+        colCrTme.HeaderText = LngSelect.My.Resources.strings.creationTime
+        colLMod.HeaderText = LngSelect.My.Resources.strings.lastModified
+        lModUsr.HeaderText = LngSelect.My.Resources.strings.lastModifiedUser
+        colOwner.HeaderText = LngSelect.My.Resources.strings.owner
+        colPms.HeaderText = LngSelect.My.Resources.strings.permissions
+        lblLoc.Text = LngSelect.My.Resources.strings.location & ":"
     End Sub
     Public ReadOnly Property ShowType As EShowType
         Get
@@ -150,7 +150,7 @@ Public Class FormResearchOverview
         MiddlePanel.Height = Me.ClientSize.Height - TopPanel.Height - BottomPanel.Height
         ctrlSearchList.Height = MiddlePanel.Height - txtName.Height
     End Sub
-    Public Sub Init(ByVal iType As EShowType, selLocation As Common.Types.Search.Location, contextType As EContextType)
+    Public Sub Init(ByVal iType As EShowType, selLocation As IxsaLix.Types.Search.Location, contextType As EContextType)
 
         Me.Translate()
         m_eShowType = iType
@@ -161,12 +161,12 @@ Public Class FormResearchOverview
 
         ' Uses m_bShowLocation as it stands before the context check below sets it.
         OnLayoutPerformed()
-        MeGlob.Glob3.SearchList.Refresh()
+        MeGlob.Glob.SearchList.Refresh()
 
         ' Only one location is offered. AddLocBoxItem also sets the label image, so the label
         ' shows the image of the last item added.
         If img.Images.Count > 0 Then
-            AddLocBoxItem("Global", Common.Types.Search.Location.global, img.Images.Item(1))
+            AddLocBoxItem("Global", IxsaLix.Types.Search.Location.global, img.Images.Item(1))
         End If
 
         ' Once set for the download area, these stay on for later Init calls on the same instance,
@@ -178,7 +178,7 @@ Public Class FormResearchOverview
         ' A default only; FillList overwrites _actSelLocation whenever the location box fills the
         ' grid.
         If m_eShowType = EShowType.open Then
-            _actSelLocation = Common.Types.Search.Location.server
+            _actSelLocation = IxsaLix.Types.Search.Location.server
         End If
 
         ' Init never calls FillList itself. The grid is refilled only from
@@ -187,11 +187,11 @@ Public Class FormResearchOverview
 
         If m_eShowType = EShowType.open Then
             txtName.ReadOnly = True
-            Me.Text = My.Resources.strings.openSearch
+            Me.Text = LngSelect.My.Resources.strings.openSearch
             Me.Icon = System.Drawing.Icon.FromHandle(My.Resources.folder_horizontal_open.GetHicon())
         ElseIf m_eShowType = EShowType.save Then
             txtName.ReadOnly = False
-            Me.Text = My.Resources.strings.saveSearch
+            Me.Text = LngSelect.My.Resources.strings.saveSearch
             Me.Icon = System.Drawing.Icon.FromHandle(My.Resources.disk.GetHicon())
         End If
 
@@ -229,20 +229,20 @@ Public Class FormResearchOverview
         ctrlSearchList.Rows.Clear()
 
         ' Any other location throws, after the grid rows have already been cleared.
-        If type = Common.Types.Search.Location.pc Or type = Common.Types.Search.Location.server Or type = Common.Types.Search.Location.global Or type = Common.Types.Search.Location.quickSearches Then
+        If type = IxsaLix.Types.Search.Location.pc Or type = IxsaLix.Types.Search.Location.server Or type = IxsaLix.Types.Search.Location.global Or type = IxsaLix.Types.Search.Location.quickSearches Then
             _actSelLocation = type
         Else
             Throw New Exception("Error in function FillList: Invalid search.location")
         End If
 
         ' For quick searches the grid stays empty, and open, remove and rename skip the list.
-        If type <> Common.Types.Search.Location.quickSearches Then
+        If type <> IxsaLix.Types.Search.Location.quickSearches Then
             ctrlSearchList.Visible = True
-            For Each searchObj As Common.Types.Search.Object In MeGlob.Glob3.SearchList.Values
+            For Each searchObj As IxsaLix.Types.Search.Object In MeGlob.Glob.SearchList.Values
 
-                If searchObj.type = Common.Types.Search.Location.pc Or searchObj.type = Common.Types.Search.Location.server Then
+                If searchObj.type = IxsaLix.Types.Search.Location.pc Or searchObj.type = IxsaLix.Types.Search.Location.server Then
                     itemArr(0) = img.Images.Item(0)
-                ElseIf searchObj.type = Common.Types.Search.Location.global Then
+                ElseIf searchObj.type = IxsaLix.Types.Search.Location.global Then
                     itemArr(0) = img.Images.Item(1)
                 End If
 
@@ -253,13 +253,13 @@ Public Class FormResearchOverview
                 itemArr(4) = searchObj.lModUsrName
                 itemArr(5) = searchObj.ownerName
                 itemArr(6) = searchObj.StrPms(VelneZa.User.Login.ActiveUser.Id)
-                If type = Common.Types.Search.Location.pc Or type = Common.Types.Search.Location.server Or type = Common.Types.Search.Location.global Then
+                If type = IxsaLix.Types.Search.Location.pc Or type = IxsaLix.Types.Search.Location.server Or type = IxsaLix.Types.Search.Location.global Then
                     If searchObj.type = type Then
                         ctrlSearchList.AddRow(searchObj.id, itemArr)
                     End If
                 Else
-                    If (type = Common.Types.Search.Location.all) Then
-                        If (searchObj.type = Common.Types.Search.Location.server Or searchObj.type = Common.Types.Search.Location.global) Then
+                    If (type = IxsaLix.Types.Search.Location.all) Then
+                        If (searchObj.type = IxsaLix.Types.Search.Location.server Or searchObj.type = IxsaLix.Types.Search.Location.global) Then
                             Me.ctrlSearchList.AddRow(searchObj.id, itemArr)
                         End If
                     End If
@@ -280,7 +280,7 @@ Public Class FormResearchOverview
     ''' case applies.
     ''' </summary>
     Private Sub OpenOrExecuteSearch(eSelectMode As SearchSelectType)
-        If _actSelLocation <> Common.Types.Search.Location.quickSearches Then
+        If _actSelLocation <> IxsaLix.Types.Search.Location.quickSearches Then
             FromSearchList()
         End If
         If isOK = True Then
@@ -313,9 +313,9 @@ Public Class FormResearchOverview
             ' You cant change an existing global search, because other users could use it.
             If meSelSearch IsNot Nothing AndAlso
                 meSelSearch.Pms < 2 AndAlso
-                meSelSearch.type = Common.Types.Search.Location.global AndAlso
+                meSelSearch.type = IxsaLix.Types.Search.Location.global AndAlso
                 txtName.Text = meSelSearch.name Then
-                MessageBox.Show(My.Resources.strings.noPermission, My.Application.Info.AssemblyName,
+                MessageBox.Show(LngSelect.My.Resources.strings.noPermission, My.Application.Info.AssemblyName,
                                 MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                 isOK = False
                 Return
@@ -323,20 +323,20 @@ Public Class FormResearchOverview
 
             ' A fresh object is used unless the name already exists at the current location and
             ' the user agrees to overwrite it.
-            meSelSearch = New Common.Types.Search.Object()
+            meSelSearch = New IxsaLix.Types.Search.Object()
             meSelSearch.name = txtName.Text.Trim
-            If MeGlob.Glob3.SearchList.IsNameInList(meSelSearch.name, _actSelLocation, index) Then
+            If MeGlob.Glob.SearchList.IsNameInList(meSelSearch.name, _actSelLocation, index) Then
                 '     // Selektierter Serversearch oder Namensgleicher eigener Server Search 
                 '	//   -> der wird überschrieben?
-                If MessageBox.Show(My.Resources.strings.nameAlreadyExistsWantToReplace,
-                            (My.Resources.strings.nameAlreadyExists),
+                If MessageBox.Show(LngSelect.My.Resources.strings.nameAlreadyExistsWantToReplace,
+                            (LngSelect.My.Resources.strings.nameAlreadyExists),
                             MessageBoxButtons.YesNo, MessageBoxIcon.Question,
                             MessageBoxDefaultButton.Button1) = DialogResult.Yes Then
                     ' user wants to overwrite selected search
                     isOK = True
                     replaceSelection = True
                     ' index is used as the key into SearchList for the existing entry.
-                    Me.meSelSearch = MeGlob.Glob3.SearchList(index)
+                    Me.meSelSearch = MeGlob.Glob.SearchList(index)
                 Else
                     isOK = False
                 End If
@@ -346,7 +346,7 @@ Public Class FormResearchOverview
             meSelSearch.type = _actSelLocation
         End If
     End Sub
-    ReadOnly Property SelectedSearch As Common.Types.Search.Object
+    ReadOnly Property SelectedSearch As IxsaLix.Types.Search.Object
         Get
             Return Me.meSelSearch
         End Get
@@ -369,17 +369,17 @@ Public Class FormResearchOverview
     End Sub
 
     Private Sub btnRemove_Click(sender As Object, e As EventArgs) Handles btnRemove.Click
-        If (_actSelLocation <> Common.Types.Search.Location.quickSearches) Then
+        If (_actSelLocation <> IxsaLix.Types.Search.Location.quickSearches) Then
             If (ctrlSearchList.SelectedRows.Count > 0) Then
                 Dim iKey As Integer = CType(Me.ctrlSearchList.SelectedRows(0), DataGridViewRowExt).Key
-                Dim sObj As Common.Types.Search.Object = MeGlob.Glob3.SearchList(iKey)
+                Dim sObj As IxsaLix.Types.Search.Object = MeGlob.Glob.SearchList(iKey)
 
                 ' When other profiles or searches use this search, they are listed and the user
                 ' confirms with OK or Cancel. Otherwise a plain Yes or No question is asked.
                 Dim lProfles As List(Of String) = SearchIO.GetSearchInfo(iKey)
                 If lProfles.Count > 0 Then
                     Dim msg As New Text.StringBuilder
-                    msg.Append(My.Resources.strings.searchIsUsedForMonitoringOrInOtherSearches)
+                    msg.Append(LngSelect.My.Resources.strings.searchIsUsedForMonitoringOrInOtherSearches)
                     msg.AppendLine("")
                     msg.AppendLine("")
                     For Each profid As String In lProfles
@@ -387,7 +387,7 @@ Public Class FormResearchOverview
                     Next
                     msg.AppendLine("")
                     msg.AppendLine("")
-                    msg.Append(My.Resources.strings.deletingThisSearchMayCauseErrorsInMonitoringOrModifyOtherSavedSearches)
+                    msg.Append(LngSelect.My.Resources.strings.deletingThisSearchMayCauseErrorsInMonitoringOrModifyOtherSavedSearches)
                     If MsgBox(msg.ToString, MsgBoxStyle.OkCancel, "Delete search") = MsgBoxResult.Cancel Then Return
                 Else
                     If MessageBox.Show("Do you really want to remove '" & sObj.name & "'",
@@ -398,7 +398,7 @@ Public Class FormResearchOverview
                 If (sObj IsNot Nothing) Then
                     ' The search is taken out of all segments before SearchIO.Remove runs. The
                     ' grid row is removed only if Remove reports success.
-                    MeGlob.Glob3.ServerTreeList.RemoveSearchFromAllSegments(iKey)
+                    MeGlob.Glob.ServerTreeList.RemoveSearchFromAllSegments(iKey)
                     If SearchIO.Remove(sObj) Then ctrlSearchList.Rows.Remove(ctrlSearchList.ItemByKey(iKey))
                 End If
 
@@ -445,7 +445,7 @@ Public Class FormResearchOverview
     End Sub
 
     Private Sub SelectActRow()
-        If _actSelLocation <> Common.Types.Search.Location.quickSearches Then
+        If _actSelLocation <> IxsaLix.Types.Search.Location.quickSearches Then
             If (ctrlSearchList.SelectedRows.Count > 0) Then
                 If (ctrlSearchList.SelectedRows.Count = 1) Then
                     Dim iRow As DataGridViewRowExt = TryCast(ctrlSearchList.SelectedRows(0), DataGridViewRowExt)
@@ -462,18 +462,18 @@ Public Class FormResearchOverview
     End Sub
     Private Sub RowSelect(row As DataGridViewRowExt)
         If row IsNot Nothing Then
-            If MeGlob.Glob3.SearchList.ContainsKey(row.Key) Then
-                SearchSelect(MeGlob.Glob3.SearchList(row.Key))
+            If MeGlob.Glob.SearchList.ContainsKey(row.Key) Then
+                SearchSelect(MeGlob.Glob.SearchList(row.Key))
             End If
         End If
     End Sub
 
-    Private Sub SearchSelect(sObj As Common.Types.Search.Object)
+    Private Sub SearchSelect(sObj As IxsaLix.Types.Search.Object)
         Try
             If sObj IsNot Nothing Then
                 meSelSearch = sObj
                 Me.txtName.Text = meSelSearch.name
-                If meSelSearch.type = Common.Types.Search.Location.global Then
+                If meSelSearch.type = IxsaLix.Types.Search.Location.global Then
                     ' A global search can be published, removed or renamed only with a permission
                     ' value above 1. Other searches can never be published but can always be
                     ' removed or renamed.
@@ -537,13 +537,13 @@ Public Class FormResearchOverview
     End Sub
 
     Private Sub btnRename_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnRename.Click
-        If (_actSelLocation <> Common.Types.Search.Location.quickSearches) Then
+        If (_actSelLocation <> IxsaLix.Types.Search.Location.quickSearches) Then
             If (ctrlSearchList.SelectedRows.Count > 0) Then
                 Dim iKey As Integer = CType(Me.ctrlSearchList.SelectedRows(0), DataGridViewRowExt).Key
-                Dim sObj As Common.Types.Search.Object = MeGlob.Glob3.SearchList(iKey)
+                Dim sObj As IxsaLix.Types.Search.Object = MeGlob.Glob.SearchList(iKey)
 
                 If (sObj IsNot Nothing) Then
-                    Dim sNewName As String = InputBox(My.Resources.strings.pleaseEnterANewName, "", sObj.name)
+                    Dim sNewName As String = InputBox(LngSelect.My.Resources.strings.pleaseEnterANewName, "", sObj.name)
                     ' An empty name from a cancelled InputBox is still passed to Rename. The grid
                     ' cell and the object change only when Rename succeeds.
                     If SearchIO.Rename(sObj, sNewName) Then
@@ -560,7 +560,7 @@ Public Class FormResearchOverview
         Dim hFrm As New FormPublishResearch
         If SelectedSearch IsNot Nothing Then
             ' Only global searches can be published.
-            If SelectedSearch.type = Common.Types.Search.Location.global Then
+            If SelectedSearch.type = IxsaLix.Types.Search.Location.global Then
                 hFrm.Show(Me, SelectedSearch.id, SelectedSearch.Pms(VelneZa.User.Login.ActiveUser.Id))
             End If
         End If

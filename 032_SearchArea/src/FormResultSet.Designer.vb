@@ -1,6 +1,6 @@
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class FormResultSet
-    Inherits IxsaLix.Forms.SipSimpleForm
+    Inherits Common.Forms.SipSimpleForm
 
     'Das Formular überschreibt den Löschvorgang, um die Komponentenliste zu bereinigen.
     <System.Diagnostics.DebuggerNonUserCode()> _
@@ -25,7 +25,7 @@ Partial Class FormResultSet
         Dim DataGridViewCellStyle1 As System.Windows.Forms.DataGridViewCellStyle = New System.Windows.Forms.DataGridViewCellStyle()
         Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType (FormResultSet))
         Me.btnCancel = New LngSelect.LocalisedControls.SipSimpleButton()
-        Me.lstResLst = New IxsaLix.Controls.SipExtendedView()
+        Me.lstResLst = New Common.Controls.SipExtendedView()
         Me.DataGridViewTextBoxColumn1 = New System.Windows.Forms.DataGridViewTextBoxColumn()
         Me.DataGridViewTextBoxColumn2 = New System.Windows.Forms.DataGridViewTextBoxColumn()
         Me.DataGridViewTextBoxColumn3 = New System.Windows.Forms.DataGridViewTextBoxColumn()
@@ -47,17 +47,17 @@ Partial Class FormResultSet
         Me.btnCancel.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right),System.Windows.Forms.AnchorStyles)
         Me.btnCancel.BackColor = System.Drawing.Color.Transparent
         Me.btnCancel.BackgroundGradientStyle = System.Drawing.Drawing2D.LinearGradientMode.Vertical
-        Me.btnCancel.ButtonStyle = IxsaLix.Controls.SipSimpleButton.SipSimpleButtonStyle.SIPFormButton
+        Me.btnCancel.ButtonStyle = Common.Controls.SipSimpleButton.SipSimpleButtonStyle.normal
         Me.btnCancel.ButtonText = "24"
         Me.btnCancel.Checked = false
-        Me.btnCancel.ColorStyle = IxsaLix.Controls.Constants.Colors.ColorStyle.garsanor_black_yellow
+        Me.btnCancel.ColorStyle = Common.Controls.Constants.Colors.ColorStyle.blue
         Me.btnCancel.DrawEdge = true
         Me.btnCancel.FixedBackColor = System.Drawing.Color.Transparent
-        Me.btnCancel.FixedMStat = IxsaLix.Controls.Constants.MouseState.None
+        Me.btnCancel.FixedMStat = Common.Controls.Constants.MouseState.None
         Me.btnCancel.Font = New System.Drawing.Font("Verdana", 9!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0,Byte))
         Me.btnCancel.GlowEnabled = false
         Me.btnCancel.Image = Nothing
-        Me.btnCancel.ImageAlign = IxsaLix.Controls.SipSimpleButton.SipButtonImageAlign.Left
+        Me.btnCancel.ImageAlign = Common.Controls.SipSimpleButton.SipButtonImageAlign.Left
         Me.btnCancel.LngId = 24
         Me.btnCancel.Location = New System.Drawing.Point(607, 220)
         Me.btnCancel.Name = "btnCancel"
@@ -66,7 +66,7 @@ Partial Class FormResultSet
         Me.btnCancel.Size = New System.Drawing.Size(87, 23)
         Me.btnCancel.TabIndex = 6
         Me.btnCancel.Text = "Abbrechen"
-        Me.btnCancel.TextAlign = IxsaLix.Controls.SipSimpleButton.SipButtonTextAlign.Center
+        Me.btnCancel.TextAlign = Common.Controls.SipSimpleButton.SipButtonTextAlign.Center
         Me.btnCancel.ToolTip = ""
         Me.btnCancel.UseFixedBackColor = false
         '
@@ -138,17 +138,17 @@ Partial Class FormResultSet
         Me.btnOK.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right),System.Windows.Forms.AnchorStyles)
         Me.btnOK.BackColor = System.Drawing.Color.Transparent
         Me.btnOK.BackgroundGradientStyle = System.Drawing.Drawing2D.LinearGradientMode.Vertical
-        Me.btnOK.ButtonStyle = IxsaLix.Controls.SipSimpleButton.SipSimpleButtonStyle.SIPFormButton
+        Me.btnOK.ButtonStyle = Common.Controls.SipSimpleButton.SipSimpleButtonStyle.normal
         Me.btnOK.ButtonText = "OK"
         Me.btnOK.Checked = false
-        Me.btnOK.ColorStyle = IxsaLix.Controls.Constants.Colors.ColorStyle.garsanor_black_yellow
+        Me.btnOK.ColorStyle = Common.Controls.Constants.Colors.ColorStyle.blue
         Me.btnOK.DrawEdge = true
         Me.btnOK.FixedBackColor = System.Drawing.Color.Transparent
-        Me.btnOK.FixedMStat = IxsaLix.Controls.Constants.MouseState.None
+        Me.btnOK.FixedMStat = Common.Controls.Constants.MouseState.None
         Me.btnOK.Font = New System.Drawing.Font("Verdana", 9!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0,Byte))
         Me.btnOK.GlowEnabled = false
         Me.btnOK.Image = Nothing
-        Me.btnOK.ImageAlign = IxsaLix.Controls.SipSimpleButton.SipButtonImageAlign.Left
+        Me.btnOK.ImageAlign = Common.Controls.SipSimpleButton.SipButtonImageAlign.Left
         Me.btnOK.LngId = 2631
         Me.btnOK.Location = New System.Drawing.Point(432, 220)
         Me.btnOK.Name = "btnOK"
@@ -157,7 +157,7 @@ Partial Class FormResultSet
         Me.btnOK.Size = New System.Drawing.Size(169, 23)
         Me.btnOK.TabIndex = 5
         Me.btnOK.Text = "Zur Suche hinzufügen"
-        Me.btnOK.TextAlign = IxsaLix.Controls.SipSimpleButton.SipButtonTextAlign.Center
+        Me.btnOK.TextAlign = Common.Controls.SipSimpleButton.SipButtonTextAlign.Center
         Me.btnOK.ToolTip = ""
         Me.btnOK.UseFixedBackColor = false
         '
@@ -214,7 +214,7 @@ Partial Class FormResultSet
 
 End Sub
     Friend WithEvents btnCancel As LngSelect.LocalisedControls.SipSimpleButton
-    Friend WithEvents lstResLst As IxsaLix.Controls.SipExtendedView
+    Friend WithEvents lstResLst As Common.Controls.SipExtendedView
     Friend WithEvents DataGridViewTextBoxColumn1 As System.Windows.Forms.DataGridViewTextBoxColumn
     Friend WithEvents DataGridViewTextBoxColumn2 As System.Windows.Forms.DataGridViewTextBoxColumn
     Friend WithEvents DataGridViewTextBoxColumn3 As System.Windows.Forms.DataGridViewTextBoxColumn

@@ -1,10 +1,10 @@
-Imports IxsaLix.Controls.Constants
+Imports Common.Controls.Constants
 Imports LngSelect
 Imports ApplicantClass2
 Imports IxsaLix
 
 Public Class FormResultSet
-    Inherits IxsaLix.Forms.SipSimpleForm
+    Inherits Common.Forms.SipSimpleForm
   
   Public isOk As Boolean
   Public outSelectedList As ArrayList
@@ -40,7 +40,7 @@ Public Class FormResultSet
     SetCheckBox(inSelectedList)
   End Sub
   Private Sub SetCheckBox(ByVal keyList As ArrayList)
-    Dim row As IxsaLix.Controls.SipViewRow
+    Dim row As Common.Controls.SipViewRow
     If Not Me.inSelectedList Is Nothing Then
       For Each key As Long In keyList
         row = lstResLst.Rows(key)
@@ -86,7 +86,7 @@ Public Class FormResultSet
     Me.isOk = True
     Me.outSelectedList = New ArrayList
 
-    For Each tRows As IxsaLix.Controls.SipViewRow In Me.lstResLst.Rows
+    For Each tRows As Common.Controls.SipViewRow In Me.lstResLst.Rows
       If tRows.Cells("colChk").Value = True Then
         Me.outSelectedList.Add(tRows.Key)
       End If

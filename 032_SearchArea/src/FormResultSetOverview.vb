@@ -2,7 +2,7 @@ Imports System.Xml
 Imports System.ComponentModel
 Imports VelneZa
 Imports VelneZa.ResultSet.ResulSet
-Imports Common.Types
+Imports IxsaLix.Types
 Imports Common.Diagnostics
 Imports RentaRia
 
@@ -11,6 +11,7 @@ Imports RentaRia
 ''' sets from the download area, or picking a set from the search area.
 ''' </summary>
 Public Class FormResultSetOverview
+    Implements IDownloadAreaFormResultSet
     Public Event ResultSelected(ByVal result As TypeResult)
     Public Event ResultRemoved()
     Private m_GlobSearch_ServerTabId As Integer
@@ -112,23 +113,23 @@ Public Class FormResultSetOverview
 #Region "GUI"
     Public Sub Translate()
         'Form Titel
-        Text = My.Resources.strings.ResultSet
+        Text = LngSelect.My.Resources.strings.ResultSet
 
         'Liste
-        colName.HeaderText = My.Resources.strings.result
-        colCrTme.HeaderText = My.Resources.strings.creationTime
-        colCnt.HeaderText = My.Resources.strings.count
-        colPms.HeaderText = My.Resources.strings.permissions
+        colName.HeaderText = LngSelect.My.Resources.strings.result
+        colCrTme.HeaderText = LngSelect.My.Resources.strings.creationTime
+        colCnt.HeaderText = LngSelect.My.Resources.strings.count
+        colPms.HeaderText = LngSelect.My.Resources.strings.permissions
 
-        btnOpen.Text = My.Resources.strings.open
-        btnNew.Text = My.Resources.strings.[new]
-        btnAppend.Text = My.Resources.strings.append
-        btnReplace.Text = My.Resources.strings.replace
-        btnRename.Text = My.Resources.strings.rename
-        btnClear.Text = My.Resources.strings.clear
-        btnRemove.Text = My.Resources.strings.remove
-        btnPublish.Text = My.Resources.strings.publish
-        btnCancel.Text = My.Resources.strings.cancel
+        btnOpen.Text = LngSelect.My.Resources.strings.open
+        btnNew.Text = LngSelect.My.Resources.strings.[new]
+        btnAppend.Text = LngSelect.My.Resources.strings.append
+        btnReplace.Text = LngSelect.My.Resources.strings.replace
+        btnRename.Text = LngSelect.My.Resources.strings.rename
+        btnClear.Text = LngSelect.My.Resources.strings.clear
+        btnRemove.Text = LngSelect.My.Resources.strings.remove
+        btnPublish.Text = LngSelect.My.Resources.strings.publish
+        btnCancel.Text = LngSelect.My.Resources.strings.cancel
     End Sub
 
     ''' <summary>
@@ -206,7 +207,7 @@ Public Class FormResultSetOverview
         End If
     End Sub
 
-    Public Property IsOk() As Boolean
+    Public Property IsOk() As Boolean Implements IDownloadAreaFormResultSet.IsOk
         Get
             Return m_bOK
         End Get
@@ -227,14 +228,14 @@ Public Class FormResultSetOverview
         item(2) = Common.Tools.Text.FormatNum(tRes.count)
 
         If tRes.pms = 0 Then
-            item(3) = My.Resources.strings.owner
+            item(3) = LngSelect.My.Resources.strings.owner
         ElseIf tRes.pms = 1 Then
             ' Replace drops every "(" from the localised word plus the added " (", then appends
             ' "(owner)". For example, "Read" becomes "Read " & "(" & owner & ")". Any other pms
             ' leaves the cell empty.
-            item(3) = Replace(My.Resources.strings.read & " (", "(", "") & "(" & tRes.owner & ")"
+            item(3) = Replace(LngSelect.My.Resources.strings.read & " (", "(", "") & "(" & tRes.owner & ")"
         ElseIf tRes.pms = 2 Then
-            item(3) = Replace(My.Resources.strings.write & " (", "(", "") & "(" & tRes.owner & ")"
+            item(3) = Replace(LngSelect.My.Resources.strings.write & " (", "(", "") & "(" & tRes.owner & ")"
         End If
         ' The row key is the set key, and HasKey, ItemByKey and all the buttons look sets up by
         ' it.
@@ -359,7 +360,7 @@ Public Class FormResultSetOverview
         Dim newId As Integer = 0
         Dim bAsync As Boolean
         If Not String.IsNullOrEmpty(newName) Then
-            If Instance.AddNew(newName, svrTabId, resCount, newId, bAsync, User.Login.ActiveUser) Then
+            If Instance.AddNew(newName, svrTabId, resCount, newId, bAsync, VelneZa.User.Login.ActiveUser) Then
                 ' When the set is made from the current search, the current search id moves to the
                 ' new set. Replace then treats that set as itself.
                 If m_GlobSearch_ServerTabId = svrTabId Then m_GlobSearch_ServerTabId = CInt(newId)
@@ -416,13 +417,13 @@ Public Class FormResultSetOverview
 
             ' A set cannot be replaced by the search it currently comes from.
             If result.Key = m_GlobSearch_ServerTabId Then
-                MsgBox(My.Resources.strings.resultCannotBeReplacedByItself & ".", MsgBoxStyle.Information)
+                MsgBox(LngSelect.My.Resources.strings.resultCannotBeReplacedByItself & ".", MsgBoxStyle.Information)
                 Exit Sub
             End If
 
             ' Time and count are re-read from the store after saving; the name cell is left as it
             ' is.
-            If Instance.Save(result.Name, m_GlobSearch_ServerTabId, result.Key, m_GlobSearch_ResultMaxCount, User.Login.ActiveUser) Then
+            If Instance.Save(result.Name, m_GlobSearch_ServerTabId, result.Key, m_GlobSearch_ResultMaxCount, VelneZa.User.Login.ActiveUser) Then
                 result = Instance.ResultSets(result.Key)
 
                 If result IsNot Nothing Then
@@ -457,7 +458,7 @@ Public Class FormResultSetOverview
 
             Dim result As TypeResult = Instance.ResultSets(resID)
 
-            If Instance.Append(result.Key, m_GlobSearch_ServerTabId, m_GlobSearch_ResultMaxCount, User.Login.ActiveUser.Id) Then
+            If Instance.Append(result.Key, m_GlobSearch_ServerTabId, m_GlobSearch_ResultMaxCount, VelneZa.User.Login.ActiveUser.Id) Then
                 result = Instance.ResultSets(result.Key)
 
                 orgResLst.SelectedRows(0).Cells(1).Value = result.lModSvr.ToString("s").Replace("T", " ")
@@ -487,7 +488,7 @@ Public Class FormResultSetOverview
 
             ' A cancelled InputBox passes "" and Rename decides whether that counts. The sort
             ' below also runs when nothing was renamed.
-            If Instance.Rename(InputBox(My.Resources.strings.pleaseEnterANewName & ".", "New Name", result.Name), result.Key) Then
+            If Instance.Rename(InputBox(LngSelect.My.Resources.strings.pleaseEnterANewName & ".", "New Name", result.Name), result.Key) Then
                 result = Instance.ResultSets(result.Key)
 
                 orgResLst.SelectedRows(0).Cells(0).Value = result.Name
@@ -509,12 +510,12 @@ Public Class FormResultSetOverview
 
             Dim resID As Long = (CType(orgResLst.SelectedRows(0), DataGridViewRowExt)).Key
 
-            If MsgBox(My.Resources.strings.areYouSure & "?", MsgBoxStyle.Question Or MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
+            If MsgBox(LngSelect.My.Resources.strings.areYouSure & "?", MsgBoxStyle.Question Or MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
                 'Das Resultset finden
                 Dim result As TypeResult = Instance.ResultSets(resID)
 
                 ' Saving with source -1 empties the set, so the count cell is set to 0 directly.
-                If Instance.Save(result.Name, -1, result.Key, m_GlobSearch_ResultMaxCount, User.Login.ActiveUser) Then
+                If Instance.Save(result.Name, -1, result.Key, m_GlobSearch_ResultMaxCount, VelneZa.User.Login.ActiveUser) Then
                     result = Instance.ResultSets(result.Key)
 
                     orgResLst.SelectedRows(0).Cells(1).Value = result.lModSvr.ToString("s").Replace("T", " ")
@@ -553,7 +554,7 @@ Public Class FormResultSetOverview
         ' active user, ignoring case and outer spaces. They are never enabled in select context.
         If Instance.ResultSets.ContainsKey(row.Key) AndAlso _
             (Instance.ResultSets(row.Key).pms > -1 _
-            Or Instance.ResultSets(row.Key).owner.Trim.ToLower.Equals(User.Login.ActiveUser.Name.Trim.ToLower)) AndAlso _
+            Or Instance.ResultSets(row.Key).owner.Trim.ToLower.Equals(VelneZa.User.Login.ActiveUser.Name.Trim.ToLower)) AndAlso _
             Not m_Context = EContext.eContext_SelectAndAppend Then
             InitButtons(True)
         Else
@@ -667,6 +668,14 @@ Public Class FormResultSetOverview
     ''' ShowDialog blocks until OpenOrSelect or OnClose hides the form. The management buttons are
     ''' disabled, and selId is preselected and scrolled to.
     ''' </summary>
+    ''' <summary>
+    ''' The search window's "..." buttons (IDownloadAreaFormResultSet): pick the result list to
+    ''' append to or save as.
+    ''' </summary>
+    Public Sub OpenForSelect(ByVal selId As Long, ByVal enableNewButton As Boolean) Implements IDownloadAreaFormResultSet.OpenForSelect
+        Open_FromSearchAreaForSelect(CInt(selId))
+    End Sub
+
     Public Sub Open_FromSearchAreaForSelect(ByVal selId As Integer)
         Try
             m_Context = EContext.eContext_SelectAndAppend
@@ -682,7 +691,7 @@ Public Class FormResultSetOverview
         End Try
     End Sub
 
-    Public ReadOnly Property IsResultSelected() As Boolean
+    Public ReadOnly Property IsResultSelected() As Boolean Implements IDownloadAreaFormResultSet.ResultSelected
         Get
             Return m_SelectedResult Is Nothing
         End Get
@@ -691,7 +700,7 @@ Public Class FormResultSetOverview
     ''' <summary>
     ''' Both accessors need m_SelectedResult set; otherwise they throw a NullReferenceException.
     ''' </summary>
-    Public Property SelectedResultName() As String
+    Public Property SelectedResultName() As String Implements IDownloadAreaFormResultSet.SelectedResultName
         Get
             Return m_SelectedResult.Name
         End Get
@@ -700,7 +709,7 @@ Public Class FormResultSetOverview
         End Set
     End Property
 
-    Public Property SelectedResultId() As Integer
+    Public Property SelectedResultId() As Integer Implements IDownloadAreaFormResultSet.SelectedResultId
         Get
             Return m_SelectedResult.Id
         End Get

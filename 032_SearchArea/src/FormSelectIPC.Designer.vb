@@ -1,6 +1,6 @@
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class FormSelectIPC
-    Inherits IxsaLix.Forms.SipSimpleForm
+    Inherits Common.Forms.SipSimpleForm
 
     'Das Formular überschreibt den Löschvorgang, um die Komponentenliste zu bereinigen.
     <System.Diagnostics.DebuggerNonUserCode()> _
@@ -46,17 +46,17 @@ Partial Class FormSelectIPC
         Me.btnCancel.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.btnCancel.BackColor = System.Drawing.Color.Transparent
         Me.btnCancel.BackgroundGradientStyle = System.Drawing.Drawing2D.LinearGradientMode.Vertical
-        Me.btnCancel.ButtonStyle = CType(1024, IxsaLix.Controls.SipSimpleButton.SipSimpleButtonStyle)
+        Me.btnCancel.ButtonStyle = CType(1024, Common.Controls.SipSimpleButton.SipSimpleButtonStyle)
         Me.btnCancel.ButtonText = "24"
         Me.btnCancel.Checked = False
-        Me.btnCancel.ColorStyle = IxsaLix.Controls.Constants.Colors.ColorStyle.Windows7
+        Me.btnCancel.ColorStyle = Common.Controls.Constants.Colors.ColorStyle.blue
         Me.btnCancel.DrawEdge = True
         Me.btnCancel.FixedBackColor = System.Drawing.Color.Transparent
-        Me.btnCancel.FixedMStat = IxsaLix.Controls.Constants.MouseState.None
+        Me.btnCancel.FixedMStat = Common.Controls.Constants.MouseState.None
         Me.btnCancel.Font = New System.Drawing.Font("Verdana", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.btnCancel.GlowEnabled = False
         Me.btnCancel.Image = Nothing
-        Me.btnCancel.ImageAlign = IxsaLix.Controls.SipSimpleButton.SipButtonImageAlign.Right
+        Me.btnCancel.ImageAlign = Common.Controls.SipSimpleButton.SipButtonImageAlign.Right
         Me.btnCancel.LngId = CType(24, Long)
         Me.btnCancel.Location = New System.Drawing.Point(690, 611)
         Me.btnCancel.Name = "btnCancel"
@@ -65,7 +65,7 @@ Partial Class FormSelectIPC
         Me.btnCancel.Size = New System.Drawing.Size(106, 23)
         Me.btnCancel.TabIndex = 15
         Me.btnCancel.Text = "Abbrechen"
-        Me.btnCancel.TextAlign = IxsaLix.Controls.SipSimpleButton.SipButtonTextAlign.Center
+        Me.btnCancel.TextAlign = Common.Controls.SipSimpleButton.SipButtonTextAlign.Center
         Me.btnCancel.ToolTip = ""
         Me.btnCancel.UseFixedBackColor = False
         '
@@ -86,17 +86,17 @@ Partial Class FormSelectIPC
         Me.btnOk.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.btnOk.BackColor = System.Drawing.Color.Transparent
         Me.btnOk.BackgroundGradientStyle = System.Drawing.Drawing2D.LinearGradientMode.Vertical
-        Me.btnOk.ButtonStyle = CType(1024, IxsaLix.Controls.SipSimpleButton.SipSimpleButtonStyle)
+        Me.btnOk.ButtonStyle = CType(1024, Common.Controls.SipSimpleButton.SipSimpleButtonStyle)
         Me.btnOk.ButtonText = "OK"
         Me.btnOk.Checked = False
-        Me.btnOk.ColorStyle = IxsaLix.Controls.Constants.Colors.ColorStyle.Windows7
+        Me.btnOk.ColorStyle = Common.Controls.Constants.Colors.ColorStyle.blue
         Me.btnOk.DrawEdge = True
         Me.btnOk.FixedBackColor = System.Drawing.Color.Transparent
-        Me.btnOk.FixedMStat = IxsaLix.Controls.Constants.MouseState.None
+        Me.btnOk.FixedMStat = Common.Controls.Constants.MouseState.None
         Me.btnOk.Font = New System.Drawing.Font("Verdana", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.btnOk.GlowEnabled = False
         Me.btnOk.Image = Nothing
-        Me.btnOk.ImageAlign = IxsaLix.Controls.SipSimpleButton.SipButtonImageAlign.Right
+        Me.btnOk.ImageAlign = Common.Controls.SipSimpleButton.SipButtonImageAlign.Right
         Me.btnOk.LngId = CType(2631, Long)
         Me.btnOk.Location = New System.Drawing.Point(514, 611)
         Me.btnOk.Name = "btnOk"
@@ -105,7 +105,7 @@ Partial Class FormSelectIPC
         Me.btnOk.Size = New System.Drawing.Size(169, 23)
         Me.btnOk.TabIndex = 13
         Me.btnOk.Text = "Zur Suche hinzufügen"
-        Me.btnOk.TextAlign = IxsaLix.Controls.SipSimpleButton.SipButtonTextAlign.Center
+        Me.btnOk.TextAlign = Common.Controls.SipSimpleButton.SipButtonTextAlign.Center
         Me.btnOk.ToolTip = ""
         Me.btnOk.UseFixedBackColor = False
         '
@@ -128,17 +128,17 @@ Partial Class FormSelectIPC
         Me.btnClear.Anchor = CType((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.btnClear.BackColor = System.Drawing.Color.Transparent
         Me.btnClear.BackgroundGradientStyle = System.Drawing.Drawing2D.LinearGradientMode.Vertical
-        Me.btnClear.ButtonStyle = CType(1024, IxsaLix.Controls.SipSimpleButton.SipSimpleButtonStyle)
+        Me.btnClear.ButtonStyle = CType(1024, Common.Controls.SipSimpleButton.SipSimpleButtonStyle)
         Me.btnClear.ButtonText = "270"
         Me.btnClear.Checked = False
-        Me.btnClear.ColorStyle = IxsaLix.Controls.Constants.Colors.ColorStyle.Windows7
+        Me.btnClear.ColorStyle = Common.Controls.Constants.Colors.ColorStyle.blue
         Me.btnClear.DrawEdge = True
         Me.btnClear.FixedBackColor = System.Drawing.Color.Transparent
-        Me.btnClear.FixedMStat = IxsaLix.Controls.Constants.MouseState.None
+        Me.btnClear.FixedMStat = Common.Controls.Constants.MouseState.None
         Me.btnClear.Font = New System.Drawing.Font("Verdana", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.btnClear.GlowEnabled = False
         Me.btnClear.Image = Nothing
-        Me.btnClear.ImageAlign = IxsaLix.Controls.SipSimpleButton.SipButtonImageAlign.Right
+        Me.btnClear.ImageAlign = Common.Controls.SipSimpleButton.SipButtonImageAlign.Right
         Me.btnClear.LngId = CType(270, Long)
         Me.btnClear.Location = New System.Drawing.Point(708, 26)
         Me.btnClear.Name = "btnClear"
@@ -147,7 +147,7 @@ Partial Class FormSelectIPC
         Me.btnClear.Size = New System.Drawing.Size(87, 23)
         Me.btnClear.TabIndex = 11
         Me.btnClear.Text = "Leeren"
-        Me.btnClear.TextAlign = IxsaLix.Controls.SipSimpleButton.SipButtonTextAlign.Center
+        Me.btnClear.TextAlign = Common.Controls.SipSimpleButton.SipButtonTextAlign.Center
         Me.btnClear.ToolTip = ""
         Me.btnClear.UseFixedBackColor = False
         '
@@ -157,17 +157,17 @@ Partial Class FormSelectIPC
         Me.btnFind.Anchor = CType((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.btnFind.BackColor = System.Drawing.Color.Transparent
         Me.btnFind.BackgroundGradientStyle = System.Drawing.Drawing2D.LinearGradientMode.Vertical
-        Me.btnFind.ButtonStyle = CType(1024, IxsaLix.Controls.SipSimpleButton.SipSimpleButtonStyle)
+        Me.btnFind.ButtonStyle = CType(1024, Common.Controls.SipSimpleButton.SipSimpleButtonStyle)
         Me.btnFind.ButtonText = "985"
         Me.btnFind.Checked = False
-        Me.btnFind.ColorStyle = IxsaLix.Controls.Constants.Colors.ColorStyle.Windows7
+        Me.btnFind.ColorStyle = Common.Controls.Constants.Colors.ColorStyle.blue
         Me.btnFind.DrawEdge = True
         Me.btnFind.FixedBackColor = System.Drawing.Color.Transparent
-        Me.btnFind.FixedMStat = IxsaLix.Controls.Constants.MouseState.None
+        Me.btnFind.FixedMStat = Common.Controls.Constants.MouseState.None
         Me.btnFind.Font = New System.Drawing.Font("Verdana", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.btnFind.GlowEnabled = False
         Me.btnFind.Image = Nothing
-        Me.btnFind.ImageAlign = IxsaLix.Controls.SipSimpleButton.SipButtonImageAlign.Right
+        Me.btnFind.ImageAlign = Common.Controls.SipSimpleButton.SipButtonImageAlign.Right
         Me.btnFind.LngId = CType(985, Long)
         Me.btnFind.Location = New System.Drawing.Point(614, 26)
         Me.btnFind.Name = "btnFind"
@@ -176,7 +176,7 @@ Partial Class FormSelectIPC
         Me.btnFind.Size = New System.Drawing.Size(87, 23)
         Me.btnFind.TabIndex = 10
         Me.btnFind.Text = "Suchen"
-        Me.btnFind.TextAlign = IxsaLix.Controls.SipSimpleButton.SipButtonTextAlign.Center
+        Me.btnFind.TextAlign = Common.Controls.SipSimpleButton.SipButtonTextAlign.Center
         Me.btnFind.ToolTip = ""
         Me.btnFind.UseFixedBackColor = False
         '

@@ -1,8 +1,8 @@
 Imports IPCSelect
-Imports IxsaLix.Diagnostics.ErrorReporting
+Imports Common.Diagnostics.ErrorReporting
 
 Public Class FormSelectIPC
-    Inherits IxsaLix.Forms.SipSimpleForm
+    Inherits Common.Forms.SipSimpleForm
 
 #Region "DeklarationenNEU"
     ''' <summary>

@@ -1,6 +1,6 @@
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class FormUserList
-    Inherits IxsaLix.Forms.SipSimpleForm
+    Inherits Common.Forms.SipSimpleForm
 
     'Das Formular überschreibt den Löschvorgang, um die Komponentenliste zu bereinigen.
     <System.Diagnostics.DebuggerNonUserCode()> _
@@ -24,14 +24,14 @@ Partial Class FormUserList
     Private Sub InitializeComponent()
         Dim DataGridViewCellStyle1 As System.Windows.Forms.DataGridViewCellStyle = New System.Windows.Forms.DataGridViewCellStyle()
         Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(FormUserList))
-        Me.lstUsr = New IxsaLix.Controls.SipExtendedView()
+        Me.lstUsr = New Common.Controls.SipExtendedView()
         Me.colChk = New System.Windows.Forms.DataGridViewCheckBoxColumn()
         Me.colUsrNme = New System.Windows.Forms.DataGridViewTextBoxColumn()
         Me.colPreNme = New System.Windows.Forms.DataGridViewTextBoxColumn()
         Me.colNme = New System.Windows.Forms.DataGridViewTextBoxColumn()
         Me.colEmail = New System.Windows.Forms.DataGridViewTextBoxColumn()
         Me.lblFilter = New LngSelect.LocalisedControls.Label()
-        Me.txtFilter = New IxsaLix.Controls.SipFlatTextBox()
+        Me.txtFilter = New Common.Controls.SipFlatTextBox()
         Me.btnCancel = New LngSelect.LocalisedControls.SipSimpleButton()
         Me.btnOk = New LngSelect.LocalisedControls.SipSimpleButton()
         CType(Me.lstUsr, System.ComponentModel.ISupportInitialize).BeginInit()
@@ -139,7 +139,7 @@ Partial Class FormUserList
         Me.txtFilter.Name = "txtFilter"
         Me.txtFilter.ReadOnly = False
         Me.txtFilter.Rtf = "{\rtf1\ansi\ansicpg1252\deff0\deflang1031{\fonttbl{\f0\fnil\fcharset0 Verdana;}}" & Global.Microsoft.VisualBasic.ChrW(13) & Global.Microsoft.VisualBasic.ChrW(10) & "\viewkind4\uc1\pard\f0\fs17\par" & Global.Microsoft.VisualBasic.ChrW(13) & Global.Microsoft.VisualBasic.ChrW(10) & "}" & Global.Microsoft.VisualBasic.ChrW(13) & Global.Microsoft.VisualBasic.ChrW(10)
-        Me.txtFilter.ScrollBars = IxsaLix.Controls.SipFlatTextBox.SipScrollBars.None
+        Me.txtFilter.ScrollBars = Common.Controls.SipFlatTextBox.SipScrollBars.None
         Me.txtFilter.ScrollPosition = 0
         Me.txtFilter.SelectedRtf = "{\rtf1\ansi\ansicpg1252\deff0\deflang1031\uc1 }" & Global.Microsoft.VisualBasic.ChrW(13) & Global.Microsoft.VisualBasic.ChrW(10)
         Me.txtFilter.SelectedText = ""
@@ -159,17 +159,17 @@ Partial Class FormUserList
         Me.btnCancel.Anchor = System.Windows.Forms.AnchorStyles.Bottom
         Me.btnCancel.BackColor = System.Drawing.Color.Transparent
         Me.btnCancel.BackgroundGradientStyle = System.Drawing.Drawing2D.LinearGradientMode.Vertical
-        Me.btnCancel.ButtonStyle = CType(1024, IxsaLix.Controls.SipSimpleButton.SipSimpleButtonStyle)
+        Me.btnCancel.ButtonStyle = CType(1024, Common.Controls.SipSimpleButton.SipSimpleButtonStyle)
         Me.btnCancel.ButtonText = "Cancel"
         Me.btnCancel.Checked = False
-        Me.btnCancel.ColorStyle = IxsaLix.Controls.Constants.Colors.ColorStyle.Windosify
+        Me.btnCancel.ColorStyle = Common.Controls.Constants.Colors.ColorStyle.blue
         Me.btnCancel.DrawEdge = True
         Me.btnCancel.FixedBackColor = System.Drawing.Color.Transparent
-        Me.btnCancel.FixedMStat = IxsaLix.Controls.Constants.MouseState.MouseClick
+        Me.btnCancel.FixedMStat = Common.Controls.Constants.MouseState.down
         Me.btnCancel.Font = New System.Drawing.Font("Verdana", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.btnCancel.GlowEnabled = False
         Me.btnCancel.Image = Nothing
-        Me.btnCancel.ImageAlign = IxsaLix.Controls.SipSimpleButton.SipButtonImageAlign.ImageLeft
+        Me.btnCancel.ImageAlign = Common.Controls.SipSimpleButton.SipButtonImageAlign.left
         Me.btnCancel.LngId = 0
         Me.btnCancel.Location = New System.Drawing.Point(310, 404)
         Me.btnCancel.Name = "btnCancel"
@@ -178,7 +178,7 @@ Partial Class FormUserList
         Me.btnCancel.Size = New System.Drawing.Size(119, 23)
         Me.btnCancel.TabIndex = 3
         Me.btnCancel.Text = "Cancel"
-        Me.btnCancel.TextAlign = IxsaLix.Controls.SipSimpleButton.SipButtonTextAlign.Centered
+        Me.btnCancel.TextAlign = Common.Controls.SipSimpleButton.SipButtonTextAlign.center
         Me.btnCancel.ToolTip = ""
         Me.btnCancel.UseFixedBackColor = False
         '
@@ -188,17 +188,17 @@ Partial Class FormUserList
         Me.btnOk.Anchor = System.Windows.Forms.AnchorStyles.Bottom
         Me.btnOk.BackColor = System.Drawing.Color.Transparent
         Me.btnOk.BackgroundGradientStyle = System.Drawing.Drawing2D.LinearGradientMode.Vertical
-        Me.btnOk.ButtonStyle = CType(1024, IxsaLix.Controls.SipSimpleButton.SipSimpleButtonStyle)
+        Me.btnOk.ButtonStyle = CType(1024, Common.Controls.SipSimpleButton.SipSimpleButtonStyle)
         Me.btnOk.ButtonText = "OK"
         Me.btnOk.Checked = False
-        Me.btnOk.ColorStyle = IxsaLix.Controls.Constants.Colors.ColorStyle.Windosify
+        Me.btnOk.ColorStyle = Common.Controls.Constants.Colors.ColorStyle.blue
         Me.btnOk.DrawEdge = True
         Me.btnOk.FixedBackColor = System.Drawing.Color.Transparent
-        Me.btnOk.FixedMStat = IxsaLix.Controls.Constants.MouseState.MouseClick
+        Me.btnOk.FixedMStat = Common.Controls.Constants.MouseState.down
         Me.btnOk.Font = New System.Drawing.Font("Verdana", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.btnOk.GlowEnabled = False
         Me.btnOk.Image = Nothing
-        Me.btnOk.ImageAlign = IxsaLix.Controls.SipSimpleButton.SipButtonImageAlign.ImageLeft
+        Me.btnOk.ImageAlign = Common.Controls.SipSimpleButton.SipButtonImageAlign.left
         Me.btnOk.LngId = 122
         Me.btnOk.Location = New System.Drawing.Point(166, 404)
         Me.btnOk.Name = "btnOk"
@@ -207,7 +207,7 @@ Partial Class FormUserList
         Me.btnOk.Size = New System.Drawing.Size(119, 23)
         Me.btnOk.TabIndex = 4
         Me.btnOk.Text = "OK"
-        Me.btnOk.TextAlign = IxsaLix.Controls.SipSimpleButton.SipButtonTextAlign.Centered
+        Me.btnOk.TextAlign = Common.Controls.SipSimpleButton.SipButtonTextAlign.center
         Me.btnOk.ToolTip = ""
         Me.btnOk.UseFixedBackColor = False
         '
@@ -231,9 +231,9 @@ Partial Class FormUserList
         Me.PerformLayout()
 
     End Sub
-    Friend WithEvents lstUsr As IxsaLix.Controls.SipExtendedView
+    Friend WithEvents lstUsr As Common.Controls.SipExtendedView
     Friend WithEvents lblFilter As LngSelect.LocalisedControls.Label
-    Friend WithEvents txtFilter As IxsaLix.Controls.SipFlatTextBox
+    Friend WithEvents txtFilter As Common.Controls.SipFlatTextBox
     Friend WithEvents btnCancel As LngSelect.LocalisedControls.SipSimpleButton
     Friend WithEvents btnOk As LngSelect.LocalisedControls.SipSimpleButton
     Friend WithEvents colChk As System.Windows.Forms.DataGridViewCheckBoxColumn

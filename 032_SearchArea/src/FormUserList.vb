@@ -3,7 +3,7 @@ Option Strict On
 Imports IxsaLix.Types
 
 Public Class FormUserList
-    Inherits IxsaLix.Forms.SipSimpleForm
+    Inherits Common.Forms.SipSimpleForm
 
     Dim meUsrLst() As User = {}
     Dim meChkLst As New List(Of Long)
@@ -15,7 +15,7 @@ Public Class FormUserList
         meUsrLst = usr
         meChkLst = chkLst
         Me.ShowDialog()
-        outChkLst = Me.lstUsr.CheckedKeys
+        outChkLst = Me.lstUsr.CheckedKeys(0)
         Return meIsOK
     End Function
 
@@ -30,11 +30,11 @@ Public Class FormUserList
         Try
             ' Sized to the checked count, so with nothing checked the array is empty. A checked
             ' key with no matching user leaves its slot Nothing.
-            Dim meOutUsrLst(lstUsr.CheckedKeys.Count - 1) As User
+            Dim meOutUsrLst(lstUsr.CheckedKeys(0).Count - 1) As User
 
-            For z As Integer = 0 To lstUsr.CheckedKeys.Count - 1
+            For z As Integer = 0 To lstUsr.CheckedKeys(0).Count - 1
                 For n As Integer = 0 To meUsrLst.Length - 1
-                    If meUsrLst(n).Id = lstUsr.CheckedKeys()(z) Then
+                    If meUsrLst(n).Id = lstUsr.CheckedKeys(0)(z) Then
                         meOutUsrLst(z) = meUsrLst(n)
                         Exit For
                     End If
@@ -42,7 +42,7 @@ Public Class FormUserList
             Next
             outUsrLst = meOutUsrLst
         Catch ex As Exception
-            IxsaLix.Diagnostics.ErrorReporting.ReportError(ex)
+            Common.Diagnostics.ErrorReporting.ReportError(ex)
             ' On any error the caller gets False and outUsrLst keeps its previous value.
             Return False
         End Try
@@ -62,7 +62,7 @@ Public Class FormUserList
     Private Sub btnOk_Click(sender As Object, e As EventArgs) Handles btnOk.Click
         meIsOK = True
         ' Hide ends ShowDialog without disposing the form, so the callers can still read
-        ' lstUsr.CheckedKeys after it returns.
+        ' lstUsr.CheckedKeys(0) after it returns.
         Me.Hide()
     End Sub
 
@@ -93,7 +93,7 @@ Public Class FormUserList
         Dim meStringLst() As String
         Dim meIsVisible As Boolean
 
-        For Each jr As IxsaLix.Controls.SipViewRow In lstUsr.Rows
+        For Each jr As Common.Controls.SipViewRow In lstUsr.Rows
             meStringLst = New String() {CStr(jr.Cells(1).Value), CStr(jr.Cells(2).Value), CStr(jr.Cells(3).Value), CStr(jr.Cells(4).Value)}
             meIsVisible = False
             For Each s In meStringLst
@@ -109,10 +109,29 @@ Public Class FormUserList
     End Sub
 
     Private Sub List_KeyDown(sender As Object, e As KeyEventArgs) Handles lstUsr.KeyDown
-        SBDocComment.CheckRows(e.KeyCode, DirectCast(sender, IxsaLix.Controls.SipExtendedView))
+        SBDocComment.CheckRows(e.KeyCode, DirectCast(sender, Common.Controls.SipExtendedView))
     End Sub
 
     Private Sub List_CellMouseClick(sender As Object, e As DataGridViewCellMouseEventArgs) Handles lstUsr.CellMouseClick
-        SBDocComment.CheckRowsOnClick(DirectCast(sender, IxsaLix.Controls.SipExtendedView), e.RowIndex, e.ColumnIndex)
+        SBDocComment.CheckRowsOnClick(DirectCast(sender, Common.Controls.SipExtendedView), e.RowIndex, e.ColumnIndex)
     End Sub
+
+    ''' <summary>
+    ''' The form the publishing windows use: the users to offer, and the users shown as checked,
+    ''' which holds the checked users after OK.
+    ''' </summary>
+    Public Function ShowUserForm(ByVal usr As List(Of VelneZa.User.Model), ByRef visible As List(Of VelneZa.User.Model)) As Boolean
+        Dim chkLst As New List(Of Long)
+        For Each m As VelneZa.User.Model In visible
+            chkLst.Add(m.Id)
+        Next
+        Dim users As New List(Of User)
+        For Each m As VelneZa.User.Model In usr
+            users.Add(New User(m.Id, m.Name) With {.PreName = m.PreName, .SurName = m.SurName, .Email = m.Email})
+        Next
+        Dim outChkLst As New List(Of Long)
+        If Not ShowUserForm(users.ToArray, chkLst, outChkLst) Then Return False
+        visible = usr.FindAll(Function(m) outChkLst.Contains(m.Id))
+        Return True
+    End Function
 End Class

@@ -41,7 +41,7 @@ Partial Public Class FormWordList
             ' The search runs on a separate thread so the dialog stays responsive;
             ' THREAD_Search catches everything because an unhandled exception on that thread
             ' would end the process.
-            Dim t As Threading.Thread = New Threading.Thread(Sub() THREAD_Search(vm))
+            Dim t As System.Threading.Thread = New System.Threading.Thread(Sub() THREAD_Search(vm))
             t.Start()
         End If
     End Sub
@@ -50,7 +50,7 @@ Partial Public Class FormWordList
         Try
             vm.Search()
         Catch ex As Exception
-            IxsaLix.Diagnostics.ErrorReporting.ReportError(ex)
+            Common.Diagnostics.ErrorReporting.ReportError(ex)
         End Try
     End Sub
 

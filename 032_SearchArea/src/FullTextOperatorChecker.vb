@@ -1,5 +1,5 @@
 Imports IxsaLix.Tools
-Imports IxsaLix.Diagnostics
+Imports Common.Diagnostics
 
 ''' <summary>
 ''' Finds two search terms next to each other with no and/or/not between them in a full-text
@@ -38,9 +38,9 @@ Public Class FullTextOperatorChecker
             ' Text with no bracket and no spaced and/not/or passes unchecked, e.g. "cat dog".
             If TextMustContainOp(tempText) Then
                 Do
-                    newPos = IxsaLix.Tools.Text.GetNextPos(tempText, specialChars, actualPos, False, IxsaLix.Tools.Text.SearchDirection.Forward)
+                    newPos = Common.Tools.Text.GetNextPos(tempText, specialChars, actualPos, False, Common.Tools.Text.SearchDirection.Forward)
                     If newPos = -1 Then Exit Do
-                    actualPos = IxsaLix.Tools.Text.GetNextPos(tempText, specialChars, newPos, True, IxsaLix.Tools.Text.SearchDirection.Forward)
+                    actualPos = Common.Tools.Text.GetNextPos(tempText, specialChars, newPos, True, Common.Tools.Text.SearchDirection.Forward)
 
                     If actualPos = -1 Then
                         actualPos = tempText.Length

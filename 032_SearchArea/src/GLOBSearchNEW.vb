@@ -65,7 +65,7 @@ Public Class GLOBSearchNEW
   ''' Invalid XML or a missing NewIndexList gives an empty map.
   ''' </summary>
   Private Shared Function GetNewIdList(ByVal xmlStr As String) As Dictionary(Of Long, Long)
-    Dim xml As New IxsaLix.Data.XML.Manager(xmlStr)
+    Dim xml As New Common.Data.XML.Manager(xmlStr)
     Dim outDict As New Dictionary(Of Long, Long)
 
     If xml.IsValid Then
@@ -124,8 +124,8 @@ Public Class GLOBSearchNEW
   End Function
 
   Private Shared Sub ShowParentMessage(ByVal xmlStr As String)
-    Dim xml As New IxsaLix.Data.XML.Manager
-    Dim dialog As New IxsaLix.Forms.DialogBox
+    Dim xml As New Common.Data.XML.Manager
+    Dim dialog As New Common.Forms.DialogBox
     Dim allNames As String = ""
     Dim chr As Char = Convert.ToChar(34)
 
@@ -149,7 +149,7 @@ Public Class GLOBSearchNEW
   ''' </summary>
   Private Shared Function CheckIfHasParent(ByVal xmlStr As String) As Boolean
     Dim hasParent As Boolean = False
-    Dim temp As New IxsaLix.Data.XML.Manager
+    Dim temp As New Common.Data.XML.Manager
     temp.Source = xmlStr
     If temp.IsValid Then
       If temp.SetTable("info") Then
@@ -173,7 +173,7 @@ Public Class GLOBSearchNEW
       outGlobSearchObject.Init(MeGlob.Glob.SearchDbPath, MeGlob.Glob.User.Id)
       success = True
     Catch ex As Exception
-      IxsaLix.Diagnostics.ErrorReporting.ReportError(ex)
+      Common.Diagnostics.ErrorReporting.ReportError(ex)
       success = False
     End Try
 

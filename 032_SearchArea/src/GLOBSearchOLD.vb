@@ -11,7 +11,7 @@ Public Class GLOBSearchOLD
       outGlobSearchObject.Init(_searchDB, MeGlob.Glob.User.Id)
       success = True
     Catch ex As Exception
-      IxsaLix.Diagnostics.ErrorReporting.ReportError(ex)
+      Common.Diagnostics.ErrorReporting.ReportError(ex)
       success = False
     End Try
 
@@ -29,7 +29,7 @@ Public Class GLOBSearchOLD
       hasBeenRemoved = searchObj.DeleteSearch(-inSearchId, xmlString)
 
       If Not hasBeenRemoved Then
-        Dim db As New IxsaLix.Forms.DialogBox
+        Dim db As New Common.Forms.DialogBox
         db.ShowOk(xmlString)
       End If
     End If

@@ -1,4 +1,4 @@
-Imports IxsaLix.Data.FileIO
+Imports Common.Data.FileIO
 
 Public Class GlobalDeclarations
 
@@ -43,22 +43,25 @@ Public Class GlobalDeclarations
    ''' One instance, reached through MeGlob.Glob, holds the state shared by every part of the
    ''' component.
    ''' </summary>
-   Public ResultSet As IxsaLix.Types.Special.ResultSetList
+   Public ResultSet As VelneZa.ResultSet.ResultSetList
    Public User As IxsaLix.Types.User
    Public SearchHistory
    Public SearchList As SavedSearchList
    Public SearchConverter As cSearchConverter.Itf = Nothing
-   Public ServerTreeList As SIPServerTreeWPF.Itf
+   Public ServerTreeList As SIPServerTreeWPF.ServerTree_Itf
    Public FullTextTerms As String = ""
    Public SearchObject As IxsaLix.Types.Search.Object
    Public XMLCondition As String
    Public SearchDbPath As String = ""
+   ''' <summary>The local INav database of the old evaluation and field blocks.</summary>
+   Public INavOpenPath As String = ""
 
    Public SvrDocCmt As New ServerDocComment
    Public SvrAddFld As New ServerAdditionalField
    Public KindOfDoc As New KindOfDocumentList
    Public AddFldAutoCompl As New AddFldAutoComplete
-   Public FrmWrdLst As FormWordList
+   ' The word list window (WPF); untyped, so this class also loads where WPF does not run.
+   Public FrmWrdLst As Object
 
    ''' <summary>
    ''' Lets Glob(id) return the localised text for id.
@@ -77,12 +80,12 @@ Public Class GlobalMethods
    ''' Returns True only when the query yields rows; otherwise outRecordset keeps whatever the
    ''' caller passed in. Query errors are reported and give False instead of throwing.
    ''' </summary>
-   Public Function GetRecordset(ByVal inConnector As IxsaLix.Data.Database.Connector, _
+   Public Function GetRecordset(ByVal inConnector As Common.Data.Database.Connector, _
             ByVal inSQLQuery As String, _
-            ByRef outRecordset As IxsaLix.Data.Database.RecordSet) As Boolean
+            ByRef outRecordset As Common.Data.Database.RecordSet) As Boolean
       Dim success As Boolean = False
       Try
-         Dim lclRecordSet As IxsaLix.Data.Database.RecordSet = inConnector.GetRecordSet(inSQLQuery)
+         Dim lclRecordSet As Common.Data.Database.RecordSet = inConnector.GetRecordSet(inSQLQuery)
          If lclRecordSet IsNot Nothing Then
             If lclRecordSet.HasRows Then
                success = True
@@ -91,7 +94,7 @@ Public Class GlobalMethods
          End If
 
       Catch ex As Exception
-         IxsaLix.Diagnostics.ErrorReporting.ReportError(ex)
+         Common.Diagnostics.ErrorReporting.ReportError(ex)
          success = False
       End Try
 

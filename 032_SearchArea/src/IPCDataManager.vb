@@ -102,8 +102,8 @@ Public Class IPCDataManager
                 ' Runs of spaces shrink step by step, e.g. 9 spaces become 5, then 2, then 1.
                 ' Space left where tags are removed afterwards is not collapsed.
                 itm.Text = itm.Text.Replace(StrDup(5, " "), " ").Replace(StrDup(4, " "), " ").Replace(StrDup(3, " "), " ").Replace(StrDup(2, " "), " ")
-                itm.Text = IxsaLix.Data.XML.EntityConverter.RemoveXMLTags(itm.Text)
-                itm.Text = IxsaLix.Data.XML.EntityConverter.Convert(itm.Text, True)
+                itm.Text = Common.Data.XML.EntityConverter.RemoveXMLTags(itm.Text)
+                itm.Text = Common.Data.XML.EntityConverter.Convert(itm.Text, True)
             End If
         Next
     End Sub

@@ -1,4 +1,4 @@
-Imports Common.Types.Search
+Imports IxsaLix.Types.Search
 
 ''' <summary>
 ''' The search history the host provides through SearchArea_Itf.SearchHistory. The Add methods
@@ -22,7 +22,7 @@ Public Interface ISearchHistory
     ''' Looks up a history entry by its result set id, rstId.
     ''' </summary>
     Function GetEntryNameFromResultSet(ByVal rstId As Long) As String
-    Function GetSearchObject(ByVal shId As Long) As Common.Types.Search.Object
+    Function GetSearchObject(ByVal shId As Long) As IxsaLix.Types.Search.Object
     Function GetEntryFromShId(ByVal shId As Long) As VelneZa.History.Entry.Base
     Function GetEntryFromName(ByVal name As String) As VelneZa.History.Entry.Base
 End Interface

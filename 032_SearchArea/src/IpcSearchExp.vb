@@ -33,4 +33,12 @@ Public Class IpcSearchExp
             Return False
         End Get
     End Property
+    ''' <summary>
+    ''' False: an IPC expression is not a term of the user's search query.
+    ''' </summary>
+    Public ReadOnly Property IsFromSearch As Boolean Implements ISearchExpr.IsFromSearch
+        Get
+            Return False
+        End Get
+    End Property
 End Class

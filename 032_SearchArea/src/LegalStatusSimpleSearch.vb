@@ -4,6 +4,18 @@ Public Class LegalStatusSimpleSearch
     Public List As New List(Of Integer)
 
     ''' <summary>
+    ''' The legal states of the rslst list (bits as in VelneZa.LSType); pending (no state yet) is 0.
+    ''' </summary>
+    Public Enum LegalStatusType
+        statusPending = 0
+        statusNotSpecified = 1
+        statusPublic = 2
+        statusGranted = 4
+        statusDead = 8
+        statusUtilityModel = 16
+    End Enum
+
+    ''' <summary>
     ''' Same "ls" bracket as LegalStatusSearch, but the "rs" column holds only the id list, with no
     ''' text.
     ''' </summary>

@@ -157,6 +157,8 @@ Public Class MainSearchManager
                 rtnBlock = New SBDocComment
             Case SearchBlockType.AddFldPub
                 rtnBlock = New SbAddFieldPub
+            Case SearchBlockType.Patentunit
+                rtnBlock = New SBpatentunit
             Case SearchBlockType.SavedSearch
                 rtnBlock = New ContFinal
                 DirectCast(rtnBlock, ContFinal).OpenSearch(CType(3, IxsaLix.Types.Search.Location), False)
@@ -237,7 +239,7 @@ Public Class MainSearchManager
     Public Function SaveXMLSearch(ByVal inXML As String, ByVal newName As String) As Boolean
         Dim sObj As IxsaLix.Types.Search.Object = SearchIO.XmlToSearchObject(inXML)
 
-        Dim dlg As New IxsaLix.Forms.DialogBox
+        Dim dlg As New Common.Forms.DialogBox
         Dim isOk As Boolean = False
         Dim searchId As Integer = 0
 
@@ -279,9 +281,9 @@ Public Class MainSearchManager
     Public Sub UpdateResultSetBlocks()
         If meTopContainer.InvokeRequired Then
             ' Invoke runs the refresh synchronously on the thread that owns the container.
-            meTopContainer.Invoke(New MethodInvoker(Sub() UpdateResultSetBlocks(meTopContainer.GetBlockListCol(vColType.Standard))))
+            meTopContainer.Invoke(New MethodInvoker(Sub() UpdateResultSetBlocks(meTopContainer.GetBlockListCol(0))))
         Else
-            UpdateResultSetBlocks(meTopContainer.GetBlockListCol(vColType.Standard))
+            UpdateResultSetBlocks(meTopContainer.GetBlockListCol(0))
         End If
     End Sub
 
@@ -295,7 +297,7 @@ Public Class MainSearchManager
             If TypeOf (tmpBlock) Is SBResultSet Then
                 DirectCast(tmpBlock, SBResultSet).SetDropDownItems()
             ElseIf TypeOf (tmpBlock) Is BaseSearchContainer Then
-                UpdateResultSetBlocks(DirectCast(tmpBlock, BaseSearchContainer).GetBlockListCol(vColType.Standard))
+                UpdateResultSetBlocks(DirectCast(tmpBlock, BaseSearchContainer).GetBlockListCol(0))
             End If
         Next
     End Sub
@@ -397,7 +399,7 @@ Public Class MainSearchManager
         Dim sgtId As Long = 0
         Dim newId As Long = 0
 
-        Dim inParse As New SearchArea.Common.Parse
+        Dim inParse As New SearchArea.DownLoadCommon.Parse
         Dim searchField As New IxsaLix.Types.Search.Field
         Dim mySb As New System.Text.StringBuilder
 

@@ -11,7 +11,7 @@ Public Class SBAdditionalField
     Private optLike As RadioButton
     Private optExact As RadioButton
 
-    Private WithEvents ctrlFldList As IxsaLix.Controls.SipExtendedView
+    Private WithEvents ctrlFldList As Common.Controls.SipExtendedView
 
     Public Sub New()
         MyBase.New(False)
@@ -34,7 +34,7 @@ Public Class SBAdditionalField
         optLike = MakeCtrl(New RadioButton, "optLike", New Size(95, 20), New Point(7, 3), 1814)
         optExact = MakeCtrl(New RadioButton, "optExact", New Size(95, 20), New Point(7, 26), 1815)
 
-        ctrlFldList = MakeCtrl(New IxsaLix.Controls.SipExtendedView, "fldList", New Size(500, 110), New Point(105, 4), 0)
+        ctrlFldList = MakeCtrl(New Common.Controls.SipExtendedView, "fldList", New Size(500, 110), New Point(105, 4), 0)
         ctrlFldList.Columns.Add("colName", "Addition Field")
         Dim cn As Integer = ctrlFldList.Columns.Add("colVal", "Value")
         ctrlFldList.Columns(cn).Width = 200
@@ -52,8 +52,8 @@ Public Class SBAdditionalField
 
     Private Sub InitList()
         Dim S As String
-        Dim cn As New IxsaLix.Data.Database.Connector
-        Dim rs As IxsaLix.Data.Database.RecordSet = Nothing
+        Dim cn As New Common.Data.Database.Connector
+        Dim rs As Common.Data.Database.RecordSet = Nothing
 
         ' If the connection fails the list stays empty, and CheckIsValid then rejects the block.
         If cn.Connect(MeGlob.Glob.INavOpenPath) Then
@@ -81,7 +81,7 @@ Public Class SBAdditionalField
 
 
 #Region "Xml import/export"
-    Protected Overrides Sub MakeGlobXML(ByVal prs As SearchArea.Common.Parse, ByVal pos As Integer, ByVal makeShort As Boolean)
+    Protected Overrides Sub MakeGlobXML(ByVal prs As SearchArea.DownLoadCommon.Parse, ByVal pos As Integer, ByVal makeShort As Boolean)
         MakeCondXML(prs, pos)
     End Sub
     Protected Overrides Sub OpenGlobal(xDoc As System.Xml.XmlDocument, isSearchTest As Boolean)
@@ -100,7 +100,7 @@ Public Class SBAdditionalField
     End Sub
 
     Private Sub SetCtrlFromFldList(ByVal inFldLst As ArrayList)
-        Dim row As IxsaLix.Controls.SipViewRow
+        Dim row As Common.Controls.SipViewRow
 
         ' The match option is one setting for the whole block, so the last field read decides it.
         ' Fields with no matching row are skipped.
@@ -164,7 +164,7 @@ Public Class SBAdditionalField
     ''' With two filled rows, keys 3 and 5, this writes (("v1" and fldNo 3) or ("v2" and fldNo 5)).
     ''' The AddFldNo value is read back as Id and looked up with Rows.Item.
     ''' </summary>
-    Private Sub MakeCondXML(ByVal prs As SearchArea.Common.Parse, ByVal pos As Integer)
+    Private Sub MakeCondXML(ByVal prs As SearchArea.DownLoadCommon.Parse, ByVal pos As Integer)
         Dim n As Long
         Dim sVal As String
         Dim cmp As xmlSearch.compareType
@@ -176,7 +176,7 @@ Public Class SBAdditionalField
         End If
 
         prs.xmlSrch.AddBrk(pos, "addFld")
-        For Each row As IxsaLix.Controls.SipViewRow In ctrlFldList.Rows
+        For Each row As Common.Controls.SipViewRow In ctrlFldList.Rows
             sVal = row.Cells("colVal").Value
 
             ' Rows with no value are left out, so if none are filled the outer bracket stays
@@ -184,13 +184,13 @@ Public Class SBAdditionalField
             If sVal IsNot Nothing AndAlso sVal.Length > 0 Then
                 n += 1
                 ' n counts only filled rows, so "or" goes only between field brackets.
-                If n > 1 Then prs.xmlSrch.AddOp("or")
+                If n > 1 Then prs.xmlSrch.AddOp("or", 0)
 
-                prs.xmlSrch.AddBrk()
+                prs.xmlSrch.AddBrk(0)
                 prs.xmlSrch.AddCol("AddFld", 0, cmp)
                 prs.xmlSrch.AddVal(sVal.Trim, 0, cmp)
                 prs.xmlSrch.CloseCol()
-                prs.xmlSrch.AddOp("and")
+                prs.xmlSrch.AddOp("and", 0)
                 prs.xmlSrch.AddCol("AddFldNo", 0, cmp)
                 ' The field number is always matched exactly, whichever option is checked.
                 prs.xmlSrch.AddVal(row.Key.ToString, 0, xmlSearch.compareType.xsEqual)
@@ -227,4 +227,32 @@ Public Class SBAdditionalField
     Public Overrides Sub ClearBlock()
 
     End Sub
+
+    ''' <summary>
+    ''' Like the saved condition: each filled row is its own field search, joined with "or".
+    ''' </summary>
+    Public Overrides Function GetSearch() As SearchBase
+        CheckIsValid()
+        Dim result As SearchBase = Nothing
+        For Each row As Common.Controls.SipViewRow In ctrlFldList.Rows
+            Dim sVal As String = row.Cells("colVal").Value
+            If sVal IsNot Nothing AndAlso sVal.Trim.Length > 0 Then
+                Dim fld As New AddFieldSearch()
+                fld.selectedFieldLst.Add(CInt(row.Key))
+                fld.Text = sVal.Trim
+                fld.FullFamily = IncludeWholeFam
+                If result Is Nothing Then
+                    result = fld
+                Else
+                    Dim op As New SearchOperator()
+                    op.Type = SearchOperator.SearchOperatorType.oroperator
+                    op.Search1 = result
+                    op.Search2 = fld
+                    result = op
+                End If
+            End If
+        Next
+        If result Is Nothing Then Throw New Exception(LngSelect.LocalisationDb.GetLng(2328))
+        Return result
+    End Function
 End Class

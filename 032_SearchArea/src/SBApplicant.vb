@@ -1,6 +1,6 @@
 Imports ApplicantClass2
 Imports VelneZa
-Imports IxsaLix.Controls
+Imports Common.Controls
 Imports IxsaLix.Types
 Imports System.Text
 Imports SearchArea.Common
@@ -312,7 +312,7 @@ Public Class SBApplicant
         Try
             HandleOptClick(2)
         Catch ex As Exception
-            IxsaLix.Diagnostics.ErrorReporting.ReportError(ex)
+            Common.Diagnostics.ErrorReporting.ReportError(ex)
             MsgBox(ex.Message, MsgBoxStyle.Critical)
         End Try
     End Sub
@@ -320,7 +320,7 @@ Public Class SBApplicant
         Try
             HandleOptClick(3)
         Catch ex As Exception
-            IxsaLix.Diagnostics.ErrorReporting.ReportError(ex)
+            Common.Diagnostics.ErrorReporting.ReportError(ex)
             MsgBox(ex.Message, MsgBoxStyle.Critical)
         End Try
     End Sub
@@ -328,7 +328,7 @@ Public Class SBApplicant
         Try
             HandleOptClick(4)
         Catch ex As Exception
-            IxsaLix.Diagnostics.ErrorReporting.ReportError(ex)
+            Common.Diagnostics.ErrorReporting.ReportError(ex)
             MsgBox(ex.Message, MsgBoxStyle.Critical)
         End Try
     End Sub
@@ -336,7 +336,7 @@ Public Class SBApplicant
         Try
             HandleOptClick(5)
         Catch ex As Exception
-            IxsaLix.Diagnostics.ErrorReporting.ReportError(ex)
+            Common.Diagnostics.ErrorReporting.ReportError(ex)
             MsgBox(ex.Message, MsgBoxStyle.Critical)
         End Try
     End Sub
@@ -345,7 +345,7 @@ Public Class SBApplicant
         Try
             HandleOptClick(6)
         Catch ex As Exception
-            IxsaLix.Diagnostics.ErrorReporting.ReportError(ex)
+            Common.Diagnostics.ErrorReporting.ReportError(ex)
             MsgBox(ex.Message, MsgBoxStyle.Critical)
         End Try
     End Sub
@@ -509,11 +509,11 @@ Public Class SBApplicant
         Dim endpos As Integer = 0
         Dim retText As String
         Try
-            startPos = IxsaLix.Tools.Text.GetNextPos(inText, SearchCharsArr, 0, False, IxsaLix.Tools.Text.SearchDirection.Forward)
+            startPos = Common.Tools.Text.GetNextPos(inText, SearchCharsArr, 0, False, Common.Tools.Text.SearchDirection.Forward)
             If startPos = -1 Then
                 retText = ""
             Else
-                endpos = IxsaLix.Tools.Text.GetNextPos(inText, SearchCharsArr, startPos, True, IxsaLix.Tools.Text.SearchDirection.Forward)
+                endpos = Common.Tools.Text.GetNextPos(inText, SearchCharsArr, startPos, True, Common.Tools.Text.SearchDirection.Forward)
                 If endpos = -1 Then
                     endpos = inText.Length
                 End If
@@ -522,7 +522,7 @@ Public Class SBApplicant
             End If
 
         Catch ex As Exception
-            IxsaLix.Diagnostics.ErrorReporting.ReportError(ex)
+            Common.Diagnostics.ErrorReporting.ReportError(ex)
             retText = ""
         End Try
         Return retText
@@ -548,7 +548,7 @@ Public Class SBApplicant
             If inWithName Then
                 ' Uses the same "id#name##" format and '#' escape as GetIdListFromList, so
                 ' GetAppListFromString can read either output.
-                sb.Append(kvp.Key.ToString & "#" & IxsaLix.Data.XML.EntityConverter.Convert(kvp.Value.ToString).Replace("#", "&$35;") & "##")
+                sb.Append(kvp.Key.ToString & "#" & Common.Data.XML.EntityConverter.Convert(kvp.Value.ToString).Replace("#", "&$35;") & "##")
             Else
                 sb.Append("," & kvp.Key.ToString)
             End If
@@ -570,7 +570,7 @@ Public Class SBApplicant
                 ' Each entry is written as id, '#', escaped name, "##". For example, ids 12 and 34
                 ' named Acme and Beta give "12#Acme##34#Beta##". A '#' inside a name is replaced
                 ' by "&$35;" so the parser cannot mistake it for a separator.
-                sb.Append(tmpKey.Key.ToString & "#" & IxsaLix.Data.XML.EntityConverter.Convert(tmpKey.Cells("appCol").Value.ToString).Replace("#", "&$35;") & "##")
+                sb.Append(tmpKey.Key.ToString & "#" & Common.Data.XML.EntityConverter.Convert(tmpKey.Cells("appCol").Value.ToString).Replace("#", "&$35;") & "##")
             Else
                 ' Without names, the output is ",12,34", and the trim below reduces it to "12,34".
                 sb.Append("," & tmpKey.Key.ToString)
@@ -808,7 +808,7 @@ Public Class SBApplicant
                     If makeShort Then Exit While
 
                 Catch ex As Exception
-                    IxsaLix.Diagnostics.ErrorReporting.ReportError(ex)
+                    Common.Diagnostics.ErrorReporting.ReportError(ex)
                 End Try
             End While
         Else

@@ -9,7 +9,7 @@ Public Class SBComment
 
     Private optLcl As RadioButton
     Private optNet As RadioButton
-    Private txtCmt As IxsaLix.Controls.SipFlatTextBox
+    Private txtCmt As Common.Controls.SipFlatTextBox
     Private lblTip As Label
 
     Public Sub New()
@@ -32,7 +32,7 @@ Public Class SBComment
         optLcl = MakeCtrl(New RadioButton, "optLcl", New Size(70, 20), New Point(12, 3), 3)
         optNet = MakeCtrl(New RadioButton, "optNet", New Size(50, 20), New Point(82, 3), 1841)
 
-        txtCmt = MakeCtrl(New IxsaLix.Controls.SipFlatTextBox, "txtCmt", New Size(500, 90), New Point(7, 23), 0)
+        txtCmt = MakeCtrl(New Common.Controls.SipFlatTextBox, "txtCmt", New Size(500, 90), New Point(7, 23), 0)
 
         lblTip = MakeCtrl(New Label, "lblTip", New Size(200, 20), New Point(180, 3), 1842)
 
@@ -54,7 +54,7 @@ Public Class SBComment
     End Sub
 
 #Region "Xml Export/import"
-    Protected Overrides Sub MakeGlobXML(ByVal prs As SearchArea.Common.Parse, ByVal pos As Integer, ByVal makeShort As Boolean)
+    Protected Overrides Sub MakeGlobXML(ByVal prs As SearchArea.DownLoadCommon.Parse, ByVal pos As Integer, ByVal makeShort As Boolean)
         MakeCondXML(prs, pos)
     End Sub
     Protected Overrides Sub OpenGlobal(xDoc As System.Xml.XmlDocument, isSearchTest As Boolean)
@@ -90,7 +90,7 @@ Public Class SBComment
         txtCmt.Text = cmnt
 
     End Sub
-    Private Sub MakeCondXML(ByVal prs As SearchArea.Common.Parse, ByVal pos As Integer)
+    Private Sub MakeCondXML(ByVal prs As SearchArea.DownLoadCommon.Parse, ByVal pos As Integer)
         Dim colNam As String = ""
 
         If optLcl.Checked = True Then
@@ -100,7 +100,7 @@ Public Class SBComment
         End If
 
         prs.xmlSrch.AddBrk(pos, "cmt")
-        prs.CreateSrchXml(txtCmt.Text, colNam, SearchArea.Common.Parse.SearchType.srchEasy, xmlSearch.compareType.xsLike, True)
+        prs.CreateSrchXml(txtCmt.Text, colNam, SearchArea.DownLoadCommon.Parse.SearchType.srchEasy, xmlSearch.compareType.xsLike, True)
         prs.xmlSrch.CloseBrk()
 
     End Sub
@@ -127,4 +127,12 @@ Public Class SBComment
     Public Overrides Sub ClearBlock()
 
     End Sub
+
+    Public Overrides Function GetSearch() As SearchBase
+        CheckIsValid()
+        Dim srch As New CommentSearch()
+        srch.Text = txtCmt.Text
+        srch.FullFamily = IncludeWholeFam
+        Return srch
+    End Function
 End Class

@@ -1,6 +1,6 @@
 Imports LngSelect
 Imports System.Windows.Forms
-Imports IxsaLix.Controls
+Imports Common.Controls
 Imports System.Xml
 Imports INavOptions
 Imports cSearchConverter
@@ -198,7 +198,7 @@ Public Class SBCountry
 
 
             newLst = New Dictionary(Of String, Long)
-            For Each cc As SIPConst.CountryCode In ExtendedInterface.Default.ConstXml.CountryCodeList
+            For Each cc As SIPConst.CountryCode In INavOptions.ExtendedInterface.Default.ConstXml.CountryCodeList
                 st = cc.Cc.ToLower().Trim()
                 id = cc.CcId
                 newLst.Add(st, id)
@@ -329,7 +329,7 @@ Public Class SBCountry
     End Sub
 
 
-    Protected Overrides Sub MakeGlobXML(ByVal prs As Common.Parse, ByVal pos As Integer, ByVal makeShort As Boolean)
+    Protected Overrides Sub MakeGlobXML(ByVal prs As DownLoadCommon.Parse, ByVal pos As Integer, ByVal makeShort As Boolean)
         Dim s As String = ""
         Dim id As Long
 
@@ -363,7 +363,7 @@ Public Class SBCountry
     End Sub
 
     Public Shared Function CreateXml(ByVal rstId As Long, ByVal strCnd As String, ByVal withFam As Long) As String
-        Dim p As New Common.Parse
+        Dim p As New DownLoadCommon.Parse
 
         p.CreateXmlEty("Cnd")
 
@@ -383,7 +383,7 @@ Public Class SBCountry
         Return s
     End Function
 
-    Private Shared Sub CreateXml(ByVal prs As Common.Parse, ByVal strCnd As String, ByVal withFam As Long)
+    Private Shared Sub CreateXml(ByVal prs As DownLoadCommon.Parse, ByVal strCnd As String, ByVal withFam As Long)
         prs.xmlSrch.AddBrk(0, "cc")
         prs.xmlSrch.AddCol("cc", 0, xmlSearch.compareType.xsIn)
 

@@ -3,13 +3,13 @@ Imports VelneZa
 Public Class SBDocComment
 	Inherits BaseSearchBlock
 
-	Private WithEvents btnDateSelect As IxsaLix.Controls.SipDropDownButton
+	Private WithEvents btnDateSelect As Common.Controls.SipDropDownButton
 	Private WithEvents chkDate As CheckBox
 	Private WithEvents chkCmt As CheckBox
 	Private WithEvents chkStat As CheckBox
 	Private WithEvents chkUser As CheckBox
-	Private WithEvents lstStat As IxsaLix.Controls.SipExtendedView
-	Private WithEvents lstUser As IxsaLix.Controls.SipExtendedView
+	Private WithEvents lstStat As Common.Controls.SipExtendedView
+	Private WithEvents lstUser As Common.Controls.SipExtendedView
 	Private WithEvents btnShowUsr As LngSelect.LocalisedControls.SipSimpleButton
 	Private pnlChkUsr, pnlDate, pnlDateContent, pnlDateSep, pnlDateSep2 As Panel
 	Private txtDocCmt As CleanRichTextBox
@@ -54,18 +54,18 @@ Public Class SBDocComment
 		' Runs while createDone is still False, so the handlers only set visibility and enabled
 		' state. The status and user lists are not filled yet.
 		PerformCheckClicks()
-		Me.MeGlob.Glob.SvrDocCmt.UpdateAll(True)
+		MeGlob.Glob.SvrDocCmt.UpdateAll(True)
 		Me.createDone = True
 
 		' With TreeId 0 the status filter is forced on, every status is checked, and both controls
 		' are locked. The handler is called explicitly because setting Checked raises no event if
 		' chkStat was already checked.
-		If Me.MeGlob.Glob.User.TreeId = 0 Then
+		If MeGlob.Glob.User.TreeId = 0 Then
 			Me.chkStat.Checked = True
 			CheckBox_CheckedChanged(Me.chkStat, Nothing)
 			Me.chkStat.Enabled = False
 
-			For Each v As IxsaLix.Controls.SipViewRow In Me.lstStat.Rows
+			For Each v As Common.Controls.SipViewRow In Me.lstStat.Rows
 				v.Cells(0).Value = True
 				v.Selected = False
 			Next
@@ -150,7 +150,7 @@ Public Class SBDocComment
 	End Sub
 
 	Private Sub InitBtnDateSelect()
-		Me.btnDateSelect = Me.MakeCtrl(New IxsaLix.Controls.SipDropDownButton, "btnDateSelect", New Size(1, 12), New Point(1, 1), 0)
+		Me.btnDateSelect = Me.MakeCtrl(New Common.Controls.SipDropDownButton, "btnDateSelect", New Size(1, 12), New Point(1, 1), 0)
 
 		' The item names "1" to "4" are the date condition codes used by ParseDate, MakeDateXML
 		' and GetSearch.
@@ -163,7 +163,7 @@ Public Class SBDocComment
 		Me.btnDateSelect.Dock = DockStyle.Top
 		Me.btnDateSelect.ShowArrow = True
 
-		Me.btnDateSelect.DropDownStyle = IxsaLix.Controls.SipDropDownButton.SipDropDownButtonStyle.SelectList
+		Me.btnDateSelect.DropDownStyle = Common.Controls.SipDropDownButton.SipDropDownButtonStyle.DropDownButton
 	End Sub
 
 	Private Sub InitLists()
@@ -171,8 +171,8 @@ Public Class SBDocComment
 		Dim colChk2 As New DataGridViewCheckBoxColumn
 		Dim colClr As New DataGridViewImageColumn
 
-		Me.lstStat = Me.MakeCtrl(New IxsaLix.Controls.SipExtendedView, "lstStat", New Size(1, 1), New Point(1, 1), 0)
-		Me.lstUser = Me.MakeCtrl(New IxsaLix.Controls.SipExtendedView, "lstUser", New Size(1, 1), New Point(1, 1), 0)
+		Me.lstStat = Me.MakeCtrl(New Common.Controls.SipExtendedView, "lstStat", New Size(1, 1), New Point(1, 1), 0)
+		Me.lstUser = Me.MakeCtrl(New Common.Controls.SipExtendedView, "lstUser", New Size(1, 1), New Point(1, 1), 0)
 		Me.pnlStat = Me.MakeCtrl(New Panel, "pnlStat", New Size(1, 1), New Point(1, 1), 0)
 		Me.pnlUser = Me.MakeCtrl(New Panel, "pnlUser", New Size(1, 1), New Point(1, 1), 0)
 
@@ -245,7 +245,7 @@ Public Class SBDocComment
 
 		' The user checks are replaced only when the dialog returns True. Otherwise the current
 		' selection is kept.
-		If fUsr.ShowUserForm(Me.MeGlob.Glob.SvrDocCmt.UserList, Me.lstUser.CheckedKeys(0), retList) Then
+		If fUsr.ShowUserForm(MeGlob.Glob.SvrDocCmt.UserList, Me.lstUser.CheckedKeys(0), retList) Then
 			Me.lstUser.ClearCheck(0)
 			Me.lstUser.CheckedKeys(0) = retList
 		End If
@@ -307,7 +307,7 @@ Public Class SBDocComment
 		Dim isChk As Boolean
 		Me.lstUser.Rows.Clear()
 
-		For Each ut As IxsaLix.Types.User In Me.MeGlob.Glob.SvrDocCmt.UserList
+		For Each ut As IxsaLix.Types.User In MeGlob.Glob.SvrDocCmt.UserList
 			isChk = CBool(lstToCheck.Contains(ut.Id))
 			Me.lstUser.Rows.Add(ut.Id, isChk, ut.Name & "   (" & ut.Email & ")")
 			Me.lstUser.Rows(ut.Id).Cells(0).Value = isChk
@@ -328,7 +328,7 @@ Public Class SBDocComment
 		Dim isChk As Boolean
 		Me.lstStat.Rows.Clear()
 		' Statuses are listed in order of their Value property.
-		Dim so As New IxsaLix.Collections.SortedList(Me.MeGlob.Glob.SvrDocCmt.StatusList.Values, "Value", IxsaLix.Collections.SortedList.AttributeType.e_Sort)
+		Dim so As New Common.Collections.SortedObjectList(MeGlob.Glob.SvrDocCmt.StatusList.Values, "Value", Common.Collections.SortedObjectList.AttributeType.prop)
 		Dim ds As DocCmtStatus = so.First
 
 		Do Until ds Is Nothing
@@ -428,7 +428,7 @@ Public Class SBDocComment
 		End If
 	End Sub
 
-	Private Sub MakeDateXML(ByVal prs As Common.Parse)
+	Private Sub MakeDateXML(ByVal prs As DownLoadCommon.Parse)
 		' dte="38993"			1: equal date
 		' dte=">38993"			2: after date
 		' dte="<38993"			3: before date
@@ -521,7 +521,7 @@ Public Class SBDocComment
 		Next
 	End Function
 
-	Protected Overrides Sub MakeGlobXML(ByVal prs As Common.Parse, ByVal pos As Integer, ByVal makeShort As Boolean)
+	Protected Overrides Sub MakeGlobXML(ByVal prs As DownLoadCommon.Parse, ByVal pos As Integer, ByVal makeShort As Boolean)
 		' The date, txt, stat and usr attributes attach to the doccmt column. They must be added
 		' before CloseCol.
 		prs.xmlSrch.AddBrk(pos, "doccmt")
@@ -579,17 +579,17 @@ Public Class SBDocComment
 		Return ss
 	End Function
 
-	Private Sub MakeUserXML(ByVal prs As Common.Parse)
+	Private Sub MakeUserXML(ByVal prs As DownLoadCommon.Parse)
 		Dim tmpStr As String = Me.GetCheckedKeys(Me.lstUser)
 		prs.xmlSrch.AddMoreAttribute("usr", tmpStr)
 	End Sub
 
-	Private Sub MakeStatXML(ByVal prs As Common.Parse)
+	Private Sub MakeStatXML(ByVal prs As DownLoadCommon.Parse)
 		Dim tmpStr As String = Me.GetCheckedKeys(Me.lstStat)
 		prs.xmlSrch.AddMoreAttribute("stat", tmpStr)
 	End Sub
 
-	Private Sub MakeCmtXML(ByVal prs As Common.Parse)
+	Private Sub MakeCmtXML(ByVal prs As DownLoadCommon.Parse)
 		Dim tmpStr As String = Me.txtDocCmt.Text.Trim
 		' The ampersand is escaped first, so the entity references produced for < and > are not
 		' escaped again.
@@ -599,7 +599,7 @@ Public Class SBDocComment
 		prs.xmlSrch.AddMoreAttribute("txt", tmpStr)
 	End Sub
 
-	Private Function GetCheckedKeys(ByVal lst As IxsaLix.Controls.SipExtendedView) As String
+	Private Function GetCheckedKeys(ByVal lst As Common.Controls.SipExtendedView) As String
 		Dim ret As String = ""
 
 		' Keys are joined with commas: checked keys 3 and 7 give "3,7". No checked rows give "".
@@ -612,7 +612,7 @@ Public Class SBDocComment
 		Return ret
 	End Function
 
-	Private Sub GetCheckedKeys(ByVal lst As List(Of Integer), ByVal lstControl As IxsaLix.Controls.SipExtendedView)
+	Private Sub GetCheckedKeys(ByVal lst As List(Of Integer), ByVal lstControl As Common.Controls.SipExtendedView)
 		lst.Clear()
 
 		For Each l As Long In lstControl.CheckedKeys(0)
@@ -653,20 +653,20 @@ Public Class SBDocComment
 		CheckRows(e.KeyCode, sender)
 	End Sub
 
-	Public Shared Sub CheckRows(ByVal k As Keys, ByVal lst As IxsaLix.Controls.SipExtendedView)
+	Public Shared Sub CheckRows(ByVal k As Keys, ByVal lst As Common.Controls.SipExtendedView)
 		' Space toggles all selected rows together. If any selected row is unchecked, all are
 		' checked. Otherwise all are unchecked.
 		If k = Keys.Space Then
 			Dim chk As Boolean = False
 
-			For Each v As IxsaLix.Controls.SipViewRow In lst.SelectedRows
+			For Each v As Common.Controls.SipViewRow In lst.SelectedRows
 				If Not v.Cells(0).Value Then
 					chk = True
 					Exit For
 				End If
 			Next
 
-			For Each v As IxsaLix.Controls.SipViewRow In lst.SelectedRows
+			For Each v As Common.Controls.SipViewRow In lst.SelectedRows
 				If chk Then
 					v.Cells(0).Value = True
 				Else
@@ -680,7 +680,7 @@ Public Class SBDocComment
 		CheckRowsOnClick(sender, e.RowIndex, e.ColumnIndex)
 	End Sub
 
-	Public Shared Sub CheckRowsOnClick(ByVal lst As IxsaLix.Controls.SipExtendedView, ByVal rowIdx As Integer, ByVal colIdx As Integer)
+	Public Shared Sub CheckRowsOnClick(ByVal lst As Common.Controls.SipExtendedView, ByVal rowIdx As Integer, ByVal colIdx As Integer)
 		' Header clicks arrive with row index -1 and are ignored.
 		If rowIdx < 0 Then
 			Exit Sub

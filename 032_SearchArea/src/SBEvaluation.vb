@@ -1,7 +1,7 @@
 Imports LngSelect
 Imports SearchArea.Common
-Imports IxsaLix.Data.Database
-Imports IxsaLix.Controls
+Imports Common.Data.Database
+Imports Common.Controls
 Imports System.Xml
 
 Public Class SBEvaluation
@@ -156,21 +156,21 @@ Public Class SBEvaluation
 
     Private Sub SetEvVal(prs As Parse)
         if (chkNotRel.Checked)
-            prs.xmlSrch.AddCol("notrel")
-            prs.xmlSrch.AddVal("1")
+            prs.xmlSrch.AddCol("notrel", 0)
+            prs.xmlSrch.AddVal("1", 0)
             prs.xmlSrch.CloseCol
         End If
         If (GetEvVal.Length > 0) Then
             if (chkNotRel.Checked)
-                prs.xmlSrch.AddOp("or")
+                prs.xmlSrch.AddOp("or", 0)
             End If
-            prs.xmlSrch.AddCol("evstat")
+            prs.xmlSrch.AddCol("evstat", 0)
             ' The in/is comparison is used only when "to evaluate" (0) is among the values; "16"
             ' alone uses a plain is.
             if (GetEvVal.IndexOf("0")>-1)
-                prs.xmlSrch.AddVal(GetEvVal, , xmlSearch.compareType.xsInIs)
+                prs.xmlSrch.AddVal(GetEvVal, 0, xmlSearch.compareType.xsInIs)
             Else
-                prs.xmlSrch.AddVal(GetEvVal, , xmlSearch.compareType.xsIs)
+                prs.xmlSrch.AddVal(GetEvVal, 0, xmlSearch.compareType.xsIs)
             End If
             prs.xmlSrch.CloseCol
         End If
@@ -183,7 +183,7 @@ Public Class SBEvaluation
         ' follow.
         if (chkNotRel.Checked or GetEvVal.Length>0)
             if (xList.Count > 0)
-                prs.xmlSrch.AddOp("and")
+                prs.xmlSrch.AddOp("and", 0)
             End If
         End If
 
@@ -195,28 +195,28 @@ Public Class SBEvaluation
                 if (Len(xEval.val)>0 or Len(xEval.cmt)>0)
                     prs.xmlSrch.AddBrk(0)
                     prs.xmlSrch.AddBrk(0)
-                    prs.xmlSrch.AddCol("evid",,xmlSearch.compareType.xsMultiTab)
-                    prs.xmlSrch.AddVal(CStr(xEval.id))
+                    prs.xmlSrch.AddCol("evid", 0,xmlSearch.compareType.xsMultiTab)
+                    prs.xmlSrch.AddVal(CStr(xEval.id), 0)
                     prs.xmlSrch.CloseCol
                     if (xEval.val.Length>0)
-                        prs.xmlSrch.AddOp("and")
-                        prs.xmlSrch.AddCol("evval",,xmlSearch.compareType.xsNoTab)
-                        prs.xmlSrch.AddVal(xEval.val, , xmlSearch.compareType.xsIn)
+                        prs.xmlSrch.AddOp("and", 0)
+                        prs.xmlSrch.AddCol("evval", 0,xmlSearch.compareType.xsNoTab)
+                        prs.xmlSrch.AddVal(xEval.val, 0, xmlSearch.compareType.xsIn)
                         prs.xmlSrch.CloseCol
                     End If
                     if (xEval.cmt.Length>0)
-                        prs.xmlSrch.AddOp("and")
-                        prs.xmlSrch.AddCol("evcmt",,xmlSearch.compareType.xsNoTab)
-                        prs.xmlSrch.AddVal(xEval.cmt, , xmlSearch.compareType.xsLike)
+                        prs.xmlSrch.AddOp("and", 0)
+                        prs.xmlSrch.AddCol("evcmt", 0,xmlSearch.compareType.xsNoTab)
+                        prs.xmlSrch.AddVal(xEval.cmt, 0, xmlSearch.compareType.xsLike)
                         prs.xmlSrch.CloseCol
                     End If
                     prs.xmlSrch.CloseBrk()
                     ' A 0 rating also matches documents with no evaluation row for this attribute,
                     ' so the bracket becomes (evid and ratings and comment) or evid null.
                     if (xEval.val.IndexOf("0")>-1)
-                        prs.xmlSrch.AddOp("or")
-                        prs.xmlSrch.AddCol("evid",,xmlSearch.compareType.xsMultiTab)
-                        prs.xmlSrch.AddVal("null", , xmlSearch.compareType.xsIs) ' id that is not in eval table
+                        prs.xmlSrch.AddOp("or", 0)
+                        prs.xmlSrch.AddCol("evid", 0,xmlSearch.compareType.xsMultiTab)
+                        prs.xmlSrch.AddVal("null", 0, xmlSearch.compareType.xsIs) ' id that is not in eval table
                         prs.xmlSrch.CloseCol
                     End If
                     prs.xmlSrch.CloseBrk()
@@ -384,4 +384,15 @@ Public Class SBEvaluation
     Public Overrides Sub ClearBlock()
     End Sub
 
+
+    Public Overrides Function GetSearch() As SearchBase
+        Dim srch As New EvaluationSearch()
+        srch.NotRelevant = chkNotRel.Checked
+        srch.Status = GetEvVal()
+        For Each ev As TypeEval In GetEvList()
+            If ev.Val.Length > 0 Or ev.Cmt.Length > 0 Then srch.Items.Add(ev)
+        Next
+        srch.FullFamily = IncludeWholeFam
+        Return srch
+    End Function
 End Class

@@ -112,7 +112,7 @@ Public Class SBFamComment
     ''' The "netcmt" column is compared with 0. The text and the whole-family flag travel as extra
     ''' attributes.
     ''' </summary>
-    Protected Overrides Sub MakeGlobXML(ByVal prs As Common.Parse, ByVal pos As Integer, ByVal makeShort As Boolean)
+    Protected Overrides Sub MakeGlobXML(ByVal prs As DownLoadCommon.Parse, ByVal pos As Integer, ByVal makeShort As Boolean)
         prs.xmlSrch.AddBrk(pos, "netcmt")
         prs.xmlSrch.AddCol("netcmt", 0, xmlSearch.compareType.xsEqual)
         prs.xmlSrch.AddMoreAttribute("wholefam", Me.IncludeWholeFamNum.ToString)
@@ -139,7 +139,7 @@ Public Class SBFamComment
             Me.ctrlFamCmt.Text = xNde.Attributes("txt").Value.ToString
 
         Catch ex As System.Exception
-            IxsaLix.Diagnostics.ErrorReporting.ReportError(ex)
+            Common.Diagnostics.ErrorReporting.ReportError(ex)
         End Try
 
     End Sub

@@ -1,8 +1,8 @@
 Imports SearchArea.Common
 Imports System.Xml
 Imports IxsaLix
-Imports IxsaLix.Controls
-Imports IxsaLix.Diagnostics
+Imports Common.Controls
+Imports Common.Diagnostics
 Imports LngSelect
 
 Public Class SBIPC
@@ -41,8 +41,8 @@ Public Class SBIPC
     Private IPC7_ENABLED As Boolean = True
 
     Protected Overrides Sub CreateControls()
-        Me.btnSelectTree = DirectCast(Me.MakeCtrl(New SipSimpleButton(), "btnSelect", New System.Drawing.Size(145, 20), New System.Drawing.Point(7, 4), 47), IxsaLix.Controls.SipSimpleButton)
-        Me.ipcList = DirectCast(Me.MakeCtrl(New SipExtendedView(), "lstRes", New System.Drawing.Size(450, 125), New System.Drawing.Point(155, 4), 0), IxsaLix.Controls.SipExtendedView)
+        Me.btnSelectTree = DirectCast(Me.MakeCtrl(New SipSimpleButton(), "btnSelect", New System.Drawing.Size(145, 20), New System.Drawing.Point(7, 4), 47), Common.Controls.SipSimpleButton)
+        Me.ipcList = DirectCast(Me.MakeCtrl(New SipExtendedView(), "lstRes", New System.Drawing.Size(450, 125), New System.Drawing.Point(155, 4), 0), Common.Controls.SipExtendedView)
         Me.ipcText = DirectCast(Me.MakeCtrl(New SmartIpcBox(), "txtIpc", New System.Drawing.Size(450, 125), New System.Drawing.Point(155, 4), 0), SmartIpcBox)
         Me.tabMain = DirectCast(Me.MakeCtrl(New System.Windows.Forms.TabControl(), "tabMain", New System.Drawing.Size(450, 155), New System.Drawing.Point(7, 4), 0), System.Windows.Forms.TabControl)
         Me.ipcTab = DirectCast(Me.MakeCtrl(New System.Windows.Forms.TabControl(), "tabIpc", New System.Drawing.Size(450, 125), New System.Drawing.Point(155, 4), 0), System.Windows.Forms.TabControl)
@@ -212,7 +212,7 @@ Public Class SBIPC
         AddControl(Me.tabMain)
     End Sub
 
-    Private WithEvents btnSelectTree As IxsaLix.Controls.SipSimpleButton
+    Private WithEvents btnSelectTree As Common.Controls.SipSimpleButton
     Private WithEvents tabMain As System.Windows.Forms.TabControl
     Private WithEvents ipcTab As System.Windows.Forms.TabControl
     Private WithEvents ipcText As SmartIpcBox
@@ -312,7 +312,7 @@ Public Class SBIPC
         End If
     End Sub
 
-    Public Sub AddIpcItems(ipcItems As SearchArea.IPCSelect.IPCItem())
+    Public Sub AddIpcItems(ipcItems As IPCSelect.IPCItem())
         For Each ipcItm In ipcItems
             AddSelectedItem(ipcItm)
         Next
@@ -641,7 +641,7 @@ Public Class SBIPC
             Next
 
         Catch ex As Exception
-            IxsaLix.Diagnostics.ErrorReporting.ReportError(ex)
+            Common.Diagnostics.ErrorReporting.ReportError(ex)
         End Try
     End Sub
 
@@ -656,7 +656,7 @@ Public Class SBIPC
             Next
 
         Catch ex As Exception
-            IxsaLix.Diagnostics.ErrorReporting.ReportError(ex)
+            Common.Diagnostics.ErrorReporting.ReportError(ex)
         End Try
 
     End Sub
@@ -725,29 +725,29 @@ Public Class SBIPC
 
             ' isSearchTest is passed as makeShort, so a search test loads only the first id of
             ' each list.
-            Dim allLst As List(Of SearchArea.IPCSelect.IPCItem) = SBIPC.GetDistinctIpcLst(ipcStr, eclaStr, icoStr, cpcStr, isSearchTest)
+            Dim allLst As List(Of IPCSelect.IPCItem) = SBIPC.GetDistinctIpcLst(ipcStr, eclaStr, icoStr, cpcStr, isSearchTest)
             InitIPCList(allLst.ToArray, isSearchTest)
             ipcTab.SelectTab(ipcTab.TabPages("tabList"))
 
         Catch ex As Exception
-            IxsaLix.Diagnostics.ErrorReporting.ReportError(ex)
+            Common.Diagnostics.ErrorReporting.ReportError(ex)
         End Try
     End Sub
 
-    Public Sub InitIPCList(ByVal ipcLst As SearchArea.IPCSelect.IPCItem())
+    Public Sub InitIPCList(ByVal ipcLst As IPCSelect.IPCItem())
         Me.InitIPCList(ipcLst, False)
     End Sub
 
-    Public Sub InitIPCList(ByVal ipcLst As SearchArea.IPCSelect.IPCItem(), ByVal eclaChk As Boolean, ByVal cpcChk As Boolean, ByVal icoChk As Boolean, ByVal ipcChk As Boolean, ByVal smrtChk As Boolean)
+    Public Sub InitIPCList(ByVal ipcLst As IPCSelect.IPCItem(), ByVal eclaChk As Boolean, ByVal cpcChk As Boolean, ByVal icoChk As Boolean, ByVal ipcChk As Boolean, ByVal smrtChk As Boolean)
         Me.InitIPCList(ipcLst, False, eclaChk, cpcChk, icoChk, ipcChk, smrtChk)
     End Sub
 
     ''' <summary>
     ''' ipcLst must not repeat an Id; Dictionary.Add throws on a duplicate.
     ''' </summary>
-    Private Sub InitIPCList(ByVal ipcLst() As SearchArea.IPCSelect.IPCItem, ByVal isSearchTest As String)
-        Me.selectedItems = New Dictionary(Of Integer, SearchArea.IPCSelect.IPCItem)
-        For Each i As SearchArea.IPCSelect.IPCItem In ipcLst
+    Private Sub InitIPCList(ByVal ipcLst() As IPCSelect.IPCItem, ByVal isSearchTest As String)
+        Me.selectedItems = New Dictionary(Of Integer, IPCSelect.IPCItem)
+        For Each i As IPCSelect.IPCItem In ipcLst
             Me.selectedItems.Add(i.Id, i)
         Next
         Me.ReloadList()
@@ -759,14 +759,14 @@ Public Class SBIPC
     ''' The boxes are set while the old selection is still loaded, so chkIPC_CheckedChanged may
     ''' first offer to remove old items.
     ''' </summary>
-    Private Sub InitIPCList(ByVal ipcLst() As SearchArea.IPCSelect.IPCItem, ByVal isSearchTest As String, ByVal eclaChk As Boolean, ByVal cpcChk As Boolean, ByVal icoChk As Boolean, ByVal ipcChk As Boolean, ByVal smrtChk As Boolean)
+    Private Sub InitIPCList(ByVal ipcLst() As IPCSelect.IPCItem, ByVal isSearchTest As String, ByVal eclaChk As Boolean, ByVal cpcChk As Boolean, ByVal icoChk As Boolean, ByVal ipcChk As Boolean, ByVal smrtChk As Boolean)
         chkCPC.Checked = cpcChk
         chkECLA.Checked = eclaChk
         chkICO.Checked = icoChk
         chkIPC.Checked = ipcChk
         chkSmart.Checked = smrtChk
-        Me.selectedItems = New Dictionary(Of Integer, SearchArea.IPCSelect.IPCItem)
-        For Each i As SearchArea.IPCSelect.IPCItem In ipcLst
+        Me.selectedItems = New Dictionary(Of Integer, IPCSelect.IPCItem)
+        For Each i As IPCSelect.IPCItem In ipcLst
             Me.selectedItems.Add(i.Id, i)
         Next
         Me.ReloadList()
@@ -786,7 +786,7 @@ Public Class SBIPC
         AddIdsFromString(ipcIds, strIco, makeShort)
         AddIdsFromString(ipcIds, strCpc, makeShort)
 
-        Dim ipcDic As Dictionary(Of Integer, SearchArea.IPCSelect.IPCItem) = SearchArea.IPCSelect.IPCList.GetItemsById(ipcIds.ToArray)
+        Dim ipcDic As Dictionary(Of Integer, IPCSelect.IPCItem) = IPCSelect.IPCList.GetItemsById(ipcIds.ToArray)
 
         Dim ipc As New List(Of IPCSelect.IPCItem)
         Dim itm As IPCSelect.IPCItem = Nothing
@@ -1001,7 +1001,7 @@ Public Class SBIPC
     ''' <summary>
     ''' Runs on the UI thread through Invoke and appends one row instead of reloading the list.
     ''' </summary>
-    Private Sub AfterClassResolved(ByVal ipcItem As SearchArea.IPCSelect.IPCItem)
+    Private Sub AfterClassResolved(ByVal ipcItem As IPCSelect.IPCItem)
         Me.ipcList.Rows.Add(ipcItem.Id, New Object() {ipcItem.Text}, ipcItem)
         SetCheckBox(ipcItem)
         Me.lblCount.Visible = True

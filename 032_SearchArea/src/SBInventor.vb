@@ -1,4 +1,4 @@
-Imports IxsaLix.Controls
+Imports Common.Controls
 
 ''' <summary>
 ''' Inventor criteria block with two modes. optInvNorm searches by inventor ids picked in
@@ -13,10 +13,10 @@ Public Class SBInventor
 
 #Region " Controls "
 
-    Private WithEvents btnSelect As IxsaLix.Controls.SipSimpleButton
+    Private WithEvents btnSelect As Common.Controls.SipSimpleButton
 
-    Private txtInvOrg As IxsaLix.Controls.SipFlatTextBox
-    Private invList As IxsaLix.Controls.SipExtendedView
+    Private txtInvOrg As Common.Controls.SipFlatTextBox
+    Private invList As Common.Controls.SipExtendedView
     Private lblTip As System.Windows.Forms.Label
     Private lblCount As System.Windows.Forms.Label
 
@@ -53,11 +53,11 @@ Public Class SBInventor
         Me.optInvOrg = Me.MakeCtrl(New System.Windows.Forms.RadioButton, "optInvOrg", New System.Drawing.Size(105, 22), New System.Drawing.Point(9, 32), 1823)
         Me.lblTip = Me.MakeCtrl(New System.Windows.Forms.Label, "lblTib", New System.Drawing.Size(105, 85), New System.Drawing.Point(7, 56), 1856)
 
-        Me.btnSelect = Me.MakeCtrl(New IxsaLix.Controls.SipSimpleButton, "btnSelect", New System.Drawing.Size(125, 20), New System.Drawing.Point(25, 4), 47)
+        Me.btnSelect = Me.MakeCtrl(New Common.Controls.SipSimpleButton, "btnSelect", New System.Drawing.Size(125, 20), New System.Drawing.Point(25, 4), 47)
 
         ' The list and the text box share position and size. The option click handlers keep
         ' exactly one of them visible.
-        Me.invList = Me.MakeCtrl(New IxsaLix.Controls.SipExtendedView, "lstRes", New System.Drawing.Size(450, 110), New System.Drawing.Point(155, 4), 0)
+        Me.invList = Me.MakeCtrl(New Common.Controls.SipExtendedView, "lstRes", New System.Drawing.Size(450, 110), New System.Drawing.Point(155, 4), 0)
         Me.lblCount = Me.MakeCtrl(New System.Windows.Forms.Label, "lstCount", New System.Drawing.Size(50, 12), New System.Drawing.Point(75, 100), 0)
 
         Me.lblCount.Text = "0"
@@ -75,7 +75,7 @@ Public Class SBInventor
         Me.invList.RowHeight = 15
         Me.invList.ResizeColumn = 0
 
-        Me.txtInvOrg = Me.MakeCtrl(New IxsaLix.Controls.SipFlatTextBox, "txtInvOrg", New System.Drawing.Size(450, 110), New System.Drawing.Point(155, 4), 0)
+        Me.txtInvOrg = Me.MakeCtrl(New Common.Controls.SipFlatTextBox, "txtInvOrg", New System.Drawing.Size(450, 110), New System.Drawing.Point(155, 4), 0)
 
         Me.invList.Visible = False
         Me.txtInvOrg.Visible = True
@@ -184,7 +184,7 @@ Public Class SBInventor
         End If
 
     End Function
-    Protected Overrides Sub MakeGlobXML(ByVal prs As Common.Parse, ByVal pos As Integer, ByVal makeShort As Boolean)
+    Protected Overrides Sub MakeGlobXML(ByVal prs As DownLoadCommon.Parse, ByVal pos As Integer, ByVal makeShort As Boolean)
         ' The "type" attribute is 1 for list mode and 2 for text mode. OpenSearch reads it back.
         prs.xmlSrch.AddBrk(pos, "inv")
         'make attribs
@@ -208,9 +208,9 @@ Public Class SBInventor
             attri.Value = "2"
             'make entry for bool
             If makeShort And txtInvOrg.Text.Trim.Length > 100 Then
-                prs.CreateSrchXml(SBApplicant.GetShortText(txtInvOrg.Text), "inv", Common.Parse.SearchType.srchBool, CType(-1, xmlSearch.compareType), False)
+                prs.CreateSrchXml(SBApplicant.GetShortText(txtInvOrg.Text), "inv", DownLoadCommon.Parse.SearchType.srchBool, CType(-1, xmlSearch.compareType), False)
             Else
-                prs.CreateSrchXml(txtInvOrg.Text, "inv", Common.Parse.SearchType.srchBool, CType(-1, xmlSearch.compareType), False)
+                prs.CreateSrchXml(txtInvOrg.Text, "inv", DownLoadCommon.Parse.SearchType.srchBool, CType(-1, xmlSearch.compareType), False)
             End If
 
             attr2 = prs.xmlSrch.xDoc.CreateAttribute("wholefam")
@@ -415,9 +415,9 @@ Public Class SBInventor
             End If
 
             'check bool
-            Dim lPrs As Common.Parse = New Common.Parse()
+            Dim lPrs As DownLoadCommon.Parse = New DownLoadCommon.Parse()
             lPrs.CreateXmlEty("Cnd")
-            lPrs.CreateSrchXml(Me.txtInvOrg.Text, "ass", Common.Parse.SearchType.srchBool, xmlSearch.compareType.xsDefault, True)
+            lPrs.CreateSrchXml(Me.txtInvOrg.Text, "ass", DownLoadCommon.Parse.SearchType.srchBool, xmlSearch.compareType.xsDefault, True)
 
         End If
 

@@ -7,9 +7,9 @@ Imports INavOptions
 Public Class SBKindOfDoc
 	Inherits BaseSearchBlock
 
-	Dim WithEvents btnSelect As IxsaLix.Controls.SipSimpleButton
-	Dim txtOrg As IxsaLix.Controls.SipFlatTextBox
-	Dim kdList As IxsaLix.Controls.SipExtendedView
+	Dim WithEvents btnSelect As Common.Controls.SipSimpleButton
+	Dim txtOrg As Common.Controls.SipFlatTextBox
+	Dim kdList As Common.Controls.SipExtendedView
 	Dim lblTip As System.Windows.Forms.Label
 	Dim lblCount As System.Windows.Forms.Label
 	Dim WithEvents optNorm As System.Windows.Forms.RadioButton
@@ -38,8 +38,8 @@ Public Class SBKindOfDoc
 		optNorm = CType(MakeCtrl(New System.Windows.Forms.RadioButton, "optNorm", New Size(15, 20), New Point(9, 6), 0), System.Windows.Forms.RadioButton)
 		optOrg = CType(MakeCtrl(New System.Windows.Forms.RadioButton, "optOrg", New Size(95, 22), New Point(9, 32), 1479), System.Windows.Forms.RadioButton)
 		lblTip = CType(MakeCtrl(New Label, "lblTib", New Size(130, 75), New Point(7, 55), 1860), System.Windows.Forms.Label)
-		btnSelect = CType(MakeCtrl(New IxsaLix.Controls.SipSimpleButton, "btnSelect", New Size(125, 20), New Point(25, 4), 47), IxsaLix.Controls.SipSimpleButton)
-		kdList = CType(MakeCtrl(New IxsaLix.Controls.SipExtendedView, "lstRes", New Size(350, 130), New Point(155, 4), 0), IxsaLix.Controls.SipExtendedView)
+		btnSelect = CType(MakeCtrl(New Common.Controls.SipSimpleButton, "btnSelect", New Size(125, 20), New Point(25, 4), 47), Common.Controls.SipSimpleButton)
+		kdList = CType(MakeCtrl(New Common.Controls.SipExtendedView, "lstRes", New Size(350, 130), New Point(155, 4), 0), Common.Controls.SipExtendedView)
 		lblCount = CType(MakeCtrl(New Label, "lstCount", New Size(50, 12), New Point(75, 100), 0), System.Windows.Forms.Label)
 
 		lblCount.Text = "0"
@@ -47,7 +47,7 @@ Public Class SBKindOfDoc
 		lblCount.AutoSize = True
 		lblCount.Visible = False
 
-		btnSelect.TextAlign = IxsaLix.Controls.SipSimpleButton.SipButtonTextAlign.AlignLeft3D
+		btnSelect.TextAlign = Common.Controls.SipSimpleButton.SipButtonTextAlign.left
 		kdList.Columns(kdList.Columns.Add("cc", "CC")).Width = 30
 		kdList.Columns(kdList.Columns.Add("code", "Code")).Width = 50
 		kdList.Columns(kdList.Columns.Add("txt", "Text")).Width = kdList.Width
@@ -58,7 +58,7 @@ Public Class SBKindOfDoc
 
 		' The text box sits where the list sits; the option handlers keep exactly one of them
 		' visible.
-		txtOrg = CType(MakeCtrl(New IxsaLix.Controls.SipFlatTextBox, "txtOrg", New Size(450, 130), New Point(155, 4), 0), IxsaLix.Controls.SipFlatTextBox)
+		txtOrg = CType(MakeCtrl(New Common.Controls.SipFlatTextBox, "txtOrg", New Size(450, 130), New Point(155, 4), 0), Common.Controls.SipFlatTextBox)
 		kdList.Visible = False
 		txtOrg.Visible = True
 
@@ -140,7 +140,7 @@ Public Class SBKindOfDoc
 	''' </summary>
 	Private Function GetIdListFromList(ByVal makeShort As Boolean) As String
 		Dim s As String = ""
-		For Each srow As IxsaLix.Controls.SipViewRow In Me.kdList.Rows
+		For Each srow As Common.Controls.SipViewRow In Me.kdList.Rows
 			s &= "," & srow.Key.ToString
 			If makeShort Then
 				Exit For
@@ -183,7 +183,7 @@ Public Class SBKindOfDoc
 
 	Private Sub GetList(ByVal lst As List(Of Integer))
 		lst.Clear()
-		Dim srow As IxsaLix.Controls.SipViewRow
+		Dim srow As Common.Controls.SipViewRow
 		For Each srow In Me.kdList.Rows
 			lst.Add(CInt(srow.Key))
 		Next
@@ -209,7 +209,7 @@ Public Class SBKindOfDoc
 
 #Region "GlobXml"
 
-	Protected Overrides Sub MakeGlobXML(ByVal prs As Common.Parse, ByVal pos As Integer, ByVal makeShort As Boolean)
+	Protected Overrides Sub MakeGlobXML(ByVal prs As DownLoadCommon.Parse, ByVal pos As Integer, ByVal makeShort As Boolean)
 		prs.xmlSrch.AddBrk(pos, "kd")
 		Dim att As Xml.XmlAttribute
 		Dim node As Xml.XmlNode
@@ -335,7 +335,7 @@ Public Class SBKindOfDoc
 				End If
 			Next
 		Catch ex As Exception
-			IxsaLix.Diagnostics.ErrorReporting.ReportError(ex)
+			Common.Diagnostics.ErrorReporting.ReportError(ex)
 		End Try
 	End Sub
 

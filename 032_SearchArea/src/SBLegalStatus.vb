@@ -1,5 +1,5 @@
-Imports IxsaLix.Controls
-Imports IxsaLix.Diagnostics
+Imports Common.Controls
+Imports Common.Diagnostics
 Imports VelneZa
 Imports ApplicantClass
 Imports INavOptions
@@ -223,11 +223,11 @@ Public Class SBLegalStatus
   ''' </summary>
   Private Function GetSimpleIdList() As String
     Dim ls As String = ""
-    If chkNotSpecified.Checked = True Then AddLs(LSType.lsNotSpecified, ls)
-    If chkPublic.Checked = True Then AddLs(LSType.lsPublic, ls)
-    If chkGranted.Checked = True Then AddLs(LSType.lsGranted, ls)
-    If chkDead.Checked = True Then AddLs(LSType.lsDead, ls)
-    If chkUtilityModel.Checked = True Then AddLs(LSType.lsUtilityModel, ls)
+    If chkNotSpecified.Checked = True Then AddLs(LSType.NotSpecified, ls)
+    If chkPublic.Checked = True Then AddLs(LSType.Published, ls)
+    If chkGranted.Checked = True Then AddLs(LSType.Granted, ls)
+    If chkDead.Checked = True Then AddLs(LSType.Dead, ls)
+    If chkUtilityModel.Checked = True Then AddLs(LSType.Utility, ls)
 
     Return ls.Trim(","c)
   End Function
@@ -263,7 +263,7 @@ Public Class SBLegalStatus
   ''' OpenGlobal restores by matching these same names and attributes, so renaming one side breaks
   ''' saved searches.
   ''' </summary>
-  Protected Overrides Sub MakeGlobXML(ByVal prs As Common.Parse, ByVal pos As Integer, ByVal makeShort As Boolean)
+  Protected Overrides Sub MakeGlobXML(ByVal prs As DownLoadCommon.Parse, ByVal pos As Integer, ByVal makeShort As Boolean)
     prs.xmlSrch.AddBrk(pos, "ls")
 
     prs.xmlSrch.AddCol(IIf(optLsSimple.Checked, "rs", "prs"), 0, xmlSearch.compareType.xsIn)
@@ -335,15 +335,15 @@ Public Class SBLegalStatus
     For Each lst As String In lsListStr
       If IsNumeric(lst) Then
         Select Case Convert.ToInt32(lst)
-          Case LSType.lsNotSpecified
+          Case LSType.NotSpecified
             chkNotSpecified.Checked = True
-          Case LSType.lsPublic
+          Case LSType.Published
             chkPublic.Checked = True
-          Case LSType.lsGranted
+          Case LSType.Granted
             chkGranted.Checked = True
-          Case LSType.lsDead
+          Case LSType.Dead
             chkDead.Checked = True
-          Case LSType.lsUtilityModel
+          Case LSType.Utility
             chkUtilityModel.Checked = True
         End Select
       End If
@@ -364,7 +364,7 @@ Public Class SBLegalStatus
     Try
       If (Not inLsListStr Is Nothing) AndAlso (inLsListStr.Trim.Length > 0) Then
 
-        For Each prsMat As FprsMat In ExtendedInterface.Default.ConstXml.FprsMatList
+        For Each prsMat As FprsMat In INavOptions.ExtendedInterface.Default.ConstXml.FprsMatList
           For Each str As String In lsListStr
             If str.ToLower = prsMat.PrsId Then
               lst(0) = prsMat.Cc

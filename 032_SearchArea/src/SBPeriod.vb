@@ -1,8 +1,8 @@
 Imports System.Drawing
 Imports System.Windows.Forms
-Imports IxsaLix.Diagnostics
+Imports Common.Diagnostics
 Imports Gui=IxsaLix
-Imports IxsaLix.Controls
+Imports Common.Controls
 
 Public Class SBPeriod
     Inherits BaseSearchBlock
@@ -210,7 +210,7 @@ Public Class SBPeriod
 
 #Region " Parse "
 
-    Protected Overrides Sub MakeGlobXML(ByVal prs As Common.Parse, ByVal pos As Integer, ByVal makeShort As Boolean)
+    Protected Overrides Sub MakeGlobXML(ByVal prs As DownLoadCommon.Parse, ByVal pos As Integer, ByVal makeShort As Boolean)
         Dim colName As String = ""
         If optPub.Checked Then
             colName = "pubdat"
@@ -228,17 +228,17 @@ Public Class SBPeriod
     End Sub
 
     Public Overrides Function GetSearch() As SearchBase
-        Dim srch As New InGlobSearch.DateRangeSearch()
+        Dim srch As New DateRangeSearch()
         If optPub.Checked Then
-            srch.Type = InGlobSearch.DateRangeSearch.DateRangeSearchType.pubdat
+            srch.Type = DateRangeSearch.DateRangeSearchType.pubdat
         ElseIf optFiled.Checked Then
-            srch.Type = InGlobSearch.DateRangeSearch.DateRangeSearchType.filed
+            srch.Type = DateRangeSearch.DateRangeSearchType.filed
         ElseIf optFirst.Checked Then
-            srch.Type = InGlobSearch.DateRangeSearch.DateRangeSearchType.first
+            srch.Type = DateRangeSearch.DateRangeSearchType.first
         ElseIf optGrant.Checked Then
-            srch.Type = InGlobSearch.DateRangeSearch.DateRangeSearchType.fstgrantdat
+            srch.Type = DateRangeSearch.DateRangeSearchType.fstgrantdat
         ElseIf optPrio.Checked Then
-            srch.Type = InGlobSearch.DateRangeSearch.DateRangeSearchType.priodat
+            srch.Type = DateRangeSearch.DateRangeSearchType.priodat
         End If
 
 
@@ -247,16 +247,16 @@ Public Class SBPeriod
         srch.Date1 = ParseDate(txtDay.Text, txtMonth.Text, txtYear.Text)
 
         If optBetween.Checked Then
-            srch.RangeType = InGlobSearch.DateRangeSearch.DateRangeSearchRangeType.between
+            srch.RangeType = DateRangeSearch.DateRangeSearchRangeType.between
 
             srch.Date2 = ParseDate(txtDay1.Text, txtMonth1.Text, txtYear1.Text)
         Else
             If optEarlier.Checked Then
-                srch.RangeType = InGlobSearch.DateRangeSearch.DateRangeSearchRangeType.beforeDate1
+                srch.RangeType = DateRangeSearch.DateRangeSearchRangeType.beforeDate1
             ElseIf optLater.Checked Then
-                srch.RangeType = InGlobSearch.DateRangeSearch.DateRangeSearchRangeType.afterDate1
+                srch.RangeType = DateRangeSearch.DateRangeSearchRangeType.afterDate1
             ElseIf optEq.Checked Then
-                srch.RangeType = InGlobSearch.DateRangeSearch.DateRangeSearchRangeType.equalDate1
+                srch.RangeType = DateRangeSearch.DateRangeSearchRangeType.equalDate1
             End If
         End If
 
@@ -269,13 +269,13 @@ Public Class SBPeriod
     ''' A row that fails to parse is reported and replaced by OA date 0, which CreateXml treats as
     ''' no date. For non-"between" options date2 is always 0.
     ''' </summary>
-    Private Sub MakeCondXML(ByVal prs As Common.Parse, ByVal pos As Integer, ByVal colName As String)
+    Private Sub MakeCondXML(ByVal prs As DownLoadCommon.Parse, ByVal pos As Integer, ByVal colName As String)
         Dim cmp As xmlSearch.compareType = GetCompareType()
         Dim date1, date2 As Date
         Try
             date1 = ParseDate(txtDay.Text, txtMonth.Text, txtYear.Text)
         Catch ex As Exception
-            IxsaLix.Diagnostics.ErrorReporting.ReportError(ex)
+            Common.Diagnostics.ErrorReporting.ReportError(ex)
             date1 = Date.FromOADate(0)
         End Try
 
@@ -283,7 +283,7 @@ Public Class SBPeriod
             Try
                 date2 = ParseDate(txtDay1.Text, txtMonth1.Text, txtYear1.Text)
             Catch ex As Exception
-                IxsaLix.Diagnostics.ErrorReporting.ReportError(ex)
+                Common.Diagnostics.ErrorReporting.ReportError(ex)
                 date2 = Date.FromOADate(0)
             End Try
         Else
@@ -308,14 +308,14 @@ Public Class SBPeriod
     End Function
 
     Public Shared Function CreateXml(ByVal colName As String, ByVal cmp As xmlSearch.compareType, ByVal dte1 As Date, ByVal dte2 As Date, ByVal withFam As Long) As String
-        Dim prs As New Common.Parse
+        Dim prs As New DownLoadCommon.Parse
         prs.CreateXmlEty("Cnd")
 
         CreateXml(prs, colName, cmp, dte1, dte2, withFam)
         Return prs.GetSource
     End Function
 
-    Private Shared Sub CreateXml(ByVal prs As Common.Parse, ByVal colName As String, ByVal cmp As xmlSearch.compareType, ByVal dte1 As Date, ByVal dte2 As Date, ByVal withFam As Long)
+    Private Shared Sub CreateXml(ByVal prs As DownLoadCommon.Parse, ByVal colName As String, ByVal cmp As xmlSearch.compareType, ByVal dte1 As Date, ByVal dte2 As Date, ByVal withFam As Long)
 
         prs.xmlSrch.AddBrk(0, colName)
         prs.xmlSrch.AddCol(colName, 0, cmp)

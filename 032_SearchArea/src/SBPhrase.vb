@@ -18,8 +18,8 @@ Public Class SBPhrase
         SearchFamily
     End Enum
 
-    Private WithEvents btnWordIndex As IxsaLix.Controls.SipSimpleButton
-    Private WithEvents btnExplainPlan As IxsaLix.Controls.SipSimpleButton
+    Private WithEvents btnWordIndex As Common.Controls.SipSimpleButton
+    Private WithEvents btnExplainPlan As Common.Controls.SipSimpleButton
 
     Private WithEvents ctrlPhrase As ScintillaNET.Scintilla
     Private WithEvents ctrlPhrasePnl As Panel
@@ -100,10 +100,10 @@ Public Class SBPhrase
         ' The Explain button appears only for TreeId 4. The word index button is narrowed to make
         ' room for it.
         If MeGlob.Glob.User.TreeId = 4 Then
-            btnWordIndex = MakeCtrl(New IxsaLix.Controls.SipSimpleButton, "btnWordIndex", New Size(80, 20), New Point(9, 78), 2292)
-            btnExplainPlan = MakeCtrl(New IxsaLix.Controls.SipSimpleButton, "btnExplainPlan", New Size(60, 20), New Point(92, 78), "Explain")
+            btnWordIndex = MakeCtrl(New Common.Controls.SipSimpleButton, "btnWordIndex", New Size(80, 20), New Point(9, 78), 2292)
+            btnExplainPlan = MakeCtrl(New Common.Controls.SipSimpleButton, "btnExplainPlan", New Size(60, 20), New Point(92, 78), "Explain")
         Else
-            btnWordIndex = MakeCtrl(New IxsaLix.Controls.SipSimpleButton, "btnWordIndex", New Size(143, 20), New Point(9, 78), 2292)
+            btnWordIndex = MakeCtrl(New Common.Controls.SipSimpleButton, "btnWordIndex", New Size(143, 20), New Point(9, 78), 2292)
         End If
 
         If MeGlob.Glob.User.IsPlusServiceActive Then
@@ -227,7 +227,7 @@ Public Class SBPhrase
             Me.ShowWordIndex()
         Catch ex As Exception
             ' Errors are reported and shown to the user instead of escaping the click handler.
-            IxsaLix.Diagnostics.ErrorReporting.ReportError(ex)
+            Common.Diagnostics.ErrorReporting.ReportError(ex)
             MsgBox(ex.Message)
 
         End Try
@@ -238,20 +238,23 @@ Public Class SBPhrase
         Try
             Me.ExplainPlan()
         Catch ex As Exception
-            IxsaLix.Diagnostics.ErrorReporting.ReportError(ex)
+            Common.Diagnostics.ErrorReporting.ReportError(ex)
             MsgBox(ex.Message)
 
         End Try
     End Sub
 
     Protected Sub ShowWordIndex()
-        ' The shared Default form is used, and assigning it to the WithEvents field is what
-        ' connects its AddWordsToSearch event to this block.
-        Me._formWordList = FormWordList.Default
-        Me._formWordList.Show()
+        ' The shared Default form is used; its AddWordsToSearch event is connected to this block.
+        Dim frm As FormWordList = FormWordList.Default
+        RemoveHandler frm.AddWordsToSearch, AddressOf AddWordsToSearch
+        AddHandler frm.AddWordsToSearch, AddressOf AddWordsToSearch
+        Me._formWordList = frm
+        frm.Show()
     End Sub
-    Private WithEvents _formWordList As FormWordList
-    Protected Sub AddWordsToSearch(ByVal wrdLst As System.Collections.Generic.List(Of String)) Handles _formWordList.AddWordsToSearch
+    ' The word list window (WPF); untyped, so the block also loads where WPF does not run.
+    Private _formWordList As Object
+    Protected Sub AddWordsToSearch(ByVal wrdLst As System.Collections.Generic.List(Of String))
         Dim sb As New System.Text.StringBuilder
 
         ' An empty list leaves the query untouched. Otherwise the words are ORed onto the end of
@@ -466,14 +469,14 @@ Public Class SBPhrase
             Next
             Return retVal
         Catch Ex As Exception
-            IxsaLix.Diagnostics.ErrorReporting.ReportError(Ex)
+            Common.Diagnostics.ErrorReporting.ReportError(Ex)
             Return ""
 
         End Try
 
     End Function
 
-    Protected Overrides Sub MakeGlobXML(ByVal prs As Common.Parse, ByVal pos As Integer, ByVal makeShort As Boolean)
+    Protected Overrides Sub MakeGlobXML(ByVal prs As DownLoadCommon.Parse, ByVal pos As Integer, ByVal makeShort As Boolean)
         prs.xmlSrch.AddBrk(pos, "ftfp")
         Dim searchType As String = ""
         If chkTitle.Checked Then searchType = searchType & "T"
@@ -548,7 +551,7 @@ Public Class SBPhrase
         Return retVal
     End Function
 
-    Private Sub AddSrchAttribute(ByVal prs As Common.Parse, ByVal colName As String, ByVal textString As String, ByVal queryIn As String, ByVal addTrans As String)
+    Private Sub AddSrchAttribute(ByVal prs As DownLoadCommon.Parse, ByVal colName As String, ByVal textString As String, ByVal queryIn As String, ByVal addTrans As String)
         prs.xmlSrch.AddCol(colName, 1, xmlSearch.compareType.xsDefault)
         prs.xmlSrch.AddMoreAttribute("d1", queryIn)
         prs.xmlSrch.AddMoreAttribute("d2", textString)
@@ -671,7 +674,7 @@ Public Class SBPhrase
     End Sub
 
     Private Sub ExplainPlan()
-        Dim XmlMgr As New IxsaLix.Data.XML.Manager
+        Dim XmlMgr As New Common.Data.XML.Manager
         XmlMgr.AddTable("info")
         XmlMgr.AddField("query")
         XmlMgr.AddField("searchSeperated")

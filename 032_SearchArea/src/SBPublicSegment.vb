@@ -4,14 +4,14 @@ Imports VelneZa.SipClient
 Imports System.Xml
 Imports IxsaLix.Types.Search
 Imports System.Windows.Forms
-Imports IxsaLix.Diagnostics
+Imports Common.Diagnostics
 
 Public Class SBPublicSegment
     Inherits SearchArea.BaseSearchBlock
 
     ' member variables
-    Private WithEvents btnSelect As IxsaLix.Controls.SipSimpleButton
-    Private lstSgtList As IxsaLix.Controls.SipExtendedView
+    Private WithEvents btnSelect As Common.Controls.SipSimpleButton
+    Private lstSgtList As Common.Controls.SipExtendedView
     Private lblCount As Label
     Private isSelWndOpen As Boolean = False
     Dim countTextDeEn As String = ""
@@ -44,8 +44,8 @@ Public Class SBPublicSegment
     End Sub
 
     Protected Overrides Sub CreateControls()
-        Me.btnSelect = Me.MakeCtrl(New IxsaLix.Controls.SipSimpleButton, "btnSelect", New Size(145, 20), New Point(7, 4), 47)
-        Me.lstSgtList = Me.MakeCtrl(New IxsaLix.Controls.SipExtendedView, "lstRes", New Size(450, 110), New Point(155, 4), 0)
+        Me.btnSelect = Me.MakeCtrl(New Common.Controls.SipSimpleButton, "btnSelect", New Size(145, 20), New Point(7, 4), 47)
+        Me.lstSgtList = Me.MakeCtrl(New Common.Controls.SipExtendedView, "lstRes", New Size(450, 110), New Point(155, 4), 0)
         Me.lblCount = Me.MakeCtrl(New Label, "lstCount", New Size(50, 12), New Point(75, 100), 0)
 
         lblCount.Text = "0"
@@ -53,7 +53,7 @@ Public Class SBPublicSegment
         lblCount.AutoSize = True
         lblCount.Visible = False
 
-        btnSelect.TextAlign = IxsaLix.Controls.SipSimpleButton.SipButtonTextAlign.CenterCenter
+        btnSelect.TextAlign = Common.Controls.SipSimpleButton.SipButtonTextAlign.center
         btnSelect.Font = New Font(btnSelect.Font.Name, 8.5F)
 
         Me.lstSgtList.Columns(Me.lstSgtList.Columns.Add("sgt", "Segment")).Width = 480
@@ -97,7 +97,7 @@ Public Class SBPublicSegment
 
         Dim selList As List(Of Long)
         selList = New List(Of Long)
-        For Each rw As IxsaLix.Controls.SipViewRow In Me.lstSgtList.Rows
+        For Each rw As Common.Controls.SipViewRow In Me.lstSgtList.Rows
             selList.Add(rw.Key)
         Next
 
@@ -116,7 +116,7 @@ Public Class SBPublicSegment
                     isSelWndOpen = True
                 End If
             Catch ex As Exception
-                IxsaLix.Diagnostics.ErrorReporting.ReportError(ex)
+                Common.Diagnostics.ErrorReporting.ReportError(ex)
             End Try
         End If
     End Sub
@@ -240,7 +240,7 @@ Public Class SBPublicSegment
 #Region "xml expand/condense"
 
     ' create condense xml
-    Protected Overrides Sub MakeGlobXML(ByVal prs As SearchArea.Common.Parse, ByVal pos As Integer, ByVal makeShort As Boolean)
+    Protected Overrides Sub MakeGlobXML(ByVal prs As SearchArea.DownLoadCommon.Parse, ByVal pos As Integer, ByVal makeShort As Boolean)
         Me.MakeCondXML(prs, pos)
     End Sub
 
@@ -254,7 +254,7 @@ Public Class SBPublicSegment
     End Function
 
     ' create condense xml
-    Private Sub MakeCondXML(ByVal prs As SearchArea.Common.Parse, ByVal pos As Integer)
+    Private Sub MakeCondXML(ByVal prs As SearchArea.DownLoadCommon.Parse, ByVal pos As Integer)
         Dim sgtLst As String = ""
         Dim sgtNameLst As String = ""
 
@@ -263,7 +263,7 @@ Public Class SBPublicSegment
     End Sub
 
     Public Shared Function CreateXml(ByVal sgtLst As String, ByVal sgtNameLst As String, ByVal withFam As Long) As String
-        Dim prs As SearchArea.Common.Parse = New SearchArea.Common.Parse
+        Dim prs As SearchArea.DownLoadCommon.Parse = New SearchArea.DownLoadCommon.Parse
         ' Wraps the condition in its own "Cnd" root at position 0 so it can be built without a
         ' block instance.
         prs.CreateXmlEty("Cnd")
@@ -272,7 +272,7 @@ Public Class SBPublicSegment
     End Function
 
     ' create xml
-    Public Shared Sub CreateSearchXML(ByVal prs As SearchArea.Common.Parse, ByVal pos As Long, ByVal sgtLst As String, ByVal sgtNameLst As String, ByVal ifam As Integer)
+    Public Shared Sub CreateSearchXML(ByVal prs As SearchArea.DownLoadCommon.Parse, ByVal pos As Long, ByVal sgtLst As String, ByVal sgtNameLst As String, ByVal ifam As Integer)
 
         ' The "sgt" break name is the type that GetSgtFields looks for when a search object is
         ' dropped.
@@ -290,7 +290,7 @@ Public Class SBPublicSegment
     Private Sub MakeIdLists(ByRef outIdLst As String, ByRef outNameLst As String)
         outIdLst = ""
         outNameLst = ""
-        For Each rw As IxsaLix.Controls.SipViewRow In Me.lstSgtList.Rows
+        For Each rw As Common.Controls.SipViewRow In Me.lstSgtList.Rows
             ' Rows with a key of 0 or less are left out of the saved lists.
             If rw.Key > 0 Then
                 ' Ids are appended with no separator, so the stored list can only be read back if
@@ -308,7 +308,7 @@ Public Class SBPublicSegment
         ' The caller's list is emptied first, so it holds only the current rows.
         SgtLst.Clear()
 
-        For Each rw As IxsaLix.Controls.SipViewRow In Me.lstSgtList.Rows
+        For Each rw As Common.Controls.SipViewRow In Me.lstSgtList.Rows
             ' Keys of 0 or less are skipped, as in MakeIdLists.
             If rw.Key > 0 Then
                 SgtLst.Add(CInt(rw.Key))
@@ -352,11 +352,11 @@ Public Class SBPublicSegment
             End If
         End If
 
-        If xNodeRet.Attributes.Item("sgtnamelist") IsNot Nothing Then
-            sgtNameList = xNodeRet.Attributes.Item("sgtnamelist").Value
+        If xNodeRet.Attributes("sgtnamelist") IsNot Nothing Then
+            sgtNameList = xNodeRet.Attributes("sgtnamelist").Value
         End If
-        If xNodeRet.Attributes.Item("sgtlst") IsNot Nothing Then
-            sgtIdList = xNodeRet.Attributes.Item("sgtlst").Value
+        If xNodeRet.Attributes("sgtlst") IsNot Nothing Then
+            sgtIdList = xNodeRet.Attributes("sgtlst").Value
         End If
         Dim sLst As Dictionary(Of Int64, TypeSgt)
 

@@ -1,12 +1,12 @@
 Imports System.ComponentModel
-Imports IxsaLix.Controls
+Imports Common.Controls
 Imports LngSelect
 Imports IxsaLix.Types
 Imports IxsaLix.Types.Search
 Imports IxsaLix.Tools
-Imports IxsaLix.Tools.Text
+Imports Common.Tools.Text
 Imports IxsaLix
-Imports IxsaLix.Diagnostics
+Imports Common.Diagnostics
 Imports SearchArea.Common
 
 Public Class SBResultSet
@@ -91,7 +91,7 @@ Public Class SBResultSet
     End If
 
     ' The set list is used for names and drop-down items, so the data must be ready first.
-    MeGlob.Glob.ResultSet.WaitTillDataReady()
+    Do While MeGlob.Glob.ResultSet.IsLoading : Threading.Thread.Sleep(50) : Loop
   End Sub
 
   Protected Overrides Sub AddControls()
@@ -114,7 +114,7 @@ Public Class SBResultSet
     ' if delete was pressed, remove the selected rows
     If e.KeyData = Keys.Delete Then
       Dim rowList As New ArrayList
-      For Each row As IxsaLix.Controls.SipViewRow In lstResList.Rows
+      For Each row As Common.Controls.SipViewRow In lstResList.Rows
         ' Only rows with a set are removed, so the empty row stays for new input.
         If row.Selected AndAlso row.Key > 0 Then
           rowList.Add(row.Key)
@@ -262,7 +262,7 @@ Public Class SBResultSet
 
 
   Public Sub SetDropDownItems()
-    For Each row As IxsaLix.Controls.SipViewRow In lstResList.Rows
+    For Each row As Common.Controls.SipViewRow In lstResList.Rows
       ' get cell
       Dim cell As SipDropDownCell = row.Cells.Item("resSet")
 
@@ -317,7 +317,7 @@ Public Class SBResultSet
   End Sub
 
   Private Sub DropDownCell_ItemSelected(sender As Object, key As Long)
-    Dim row As IxsaLix.Controls.SipViewRow = lstResList.Rows.ItemByIndex(sender.OwningRow.Index)
+    Dim row As Common.Controls.SipViewRow = lstResList.Rows.ItemByIndex(sender.OwningRow.Index)
     Dim oldKey As Long = 0
 
     ' Remove the row if the remove entery wass selected
@@ -348,7 +348,7 @@ Public Class SBResultSet
     Dim resSet As Object
 
     ' ids in use
-    For Each row As IxsaLix.Controls.SipViewRow In lstResList.Rows
+    For Each row As Common.Controls.SipViewRow In lstResList.Rows
       ' The empty row's negative key is left out of the ids passed to the dialog.
       If row.Key > -1 Then
         idsInUse.Add(row.Key)
@@ -399,7 +399,7 @@ Public Class SBResultSet
     Dim res As New ResultSetMultiSearch
 
     ' create search id list
-    For Each row As IxsaLix.Controls.SipViewRow In lstResList.Rows
+    For Each row As Common.Controls.SipViewRow In lstResList.Rows
       If row.Key > 0 Then
         Dim res2Search As New ResultSetMultiSearch.ResultSetFam
         res2Search.ResultSetId = row.Key
@@ -444,7 +444,7 @@ Public Class SBResultSet
     ' Only keyed rows are written, never the empty row. With rows 12 (whole family) and 7 this
     ' gives "12,7", "1,0" and "12#Name A##7#Name B##". The name list keeps its trailing "##",
     ' which GetResListFromString relies on.
-    For Each row As IxsaLix.Controls.SipViewRow In lstResList.Rows
+    For Each row As Common.Controls.SipViewRow In lstResList.Rows
       If row.Key > 0 Then
         ' id list ----
         outResLst &= "," & row.Key.ToString

@@ -76,15 +76,15 @@ Public Class SBTMPResultSet
     Protected Overrides Sub MakeGlobXML(ByVal prs As Parse, ByVal pos As Integer, ByVal makeShort As Boolean)
         CreateXml(prs, svrTabId, resultName, Me.IncludeWholeFamNum)
     End Sub
-    Public Overrides Function GetSearch() As SipTextSearch.SearchBase
-        Dim xSearch As New SipTextSearch.ResultSearch
+    Public Overrides Function GetSearch() As SearchBase
+        Dim xSearch As New ResultSearch
         xSearch.ServerTabId = Me.svrTabId
         xSearch.FullFamily = Me.IncludeWholeFam
         Return xSearch
     End Function
     Public Overloads Shared Function CreateXml(ByVal rstId As Long, ByVal rstName As String, ByVal withFam As Long) As String
         Dim rXml As String
-        Dim prs As New Common.Parse
+        Dim prs As New DownLoadCommon.Parse
         prs.CreateXmlEty("Cnd")
         CreateXml(prs, rstId, rstName, withFam)
         rXml = prs.GetSource
@@ -94,9 +94,9 @@ Public Class SBTMPResultSet
     ''' Appends the condition into an existing parse; the Function overload wraps it in its own Cnd
     ''' root.
     ''' </summary>
-    Public Overloads Shared Sub CreateXml(ByVal prs As Common.Parse, ByVal rstId As Long, ByVal rstName As String, ByVal withFam As Long)
+    Public Overloads Shared Sub CreateXml(ByVal prs As DownLoadCommon.Parse, ByVal rstId As Long, ByVal rstName As String, ByVal withFam As Long)
         prs.xmlSrch.AddBrk(0, "resSetComp")
-        prs.xmlSrch.AddCol("resultcomp", 0, Common.xmlSearch.compareType.xsIn)
+        prs.xmlSrch.AddCol("resultcomp", 0, xmlSearch.compareType.xsIn)
         prs.xmlSrch.AddMoreAttribute("rstset", rstId)
         prs.xmlSrch.AddMoreAttribute("rstnme", rstName)
         prs.xmlSrch.AddMoreAttribute("wholefam", withFam.ToString)
@@ -109,7 +109,7 @@ Public Class SBTMPResultSet
     ''' </summary>
     Public Shared Function CreateResultXml(ByVal rstId As Long, ByVal rstName As String) As String
         Dim rXml As String
-        Dim prs As New Common.Parse
+        Dim prs As New DownLoadCommon.Parse
         prs.CreateXmlEty("Cnd")
         CreateXml(prs, rstId, rstName, 0)
         rXml = prs.GetSource

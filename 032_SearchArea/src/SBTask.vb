@@ -25,17 +25,17 @@ Public Class SBTask
 
     Public Overrides Sub InitBlock()
         MyBase.InitBlock()
-        meTitleExpand = My.Resources.strings.task
+        meTitleExpand = LngSelect.My.Resources.strings.task
         meTitleCollapsed = meTitleExpand
         Title = meTitleExpand
     End Sub
 
-    Protected Overrides Sub SetSmallAndBigHeight(inSmallHeight As Integer, inBigHeight As Integer)
-        MyBase.SetSmallAndBigHeight(inSmallHeight, inBigHeight)
+    Protected Overrides Sub SetSize(inSmallHeight As Integer, inBigHeight As Integer)
+        MyBase.SetSize(inSmallHeight, inBigHeight)
     End Sub
 
     Protected Overrides Sub CreateControls()
-        _wpfHost = MakeCtrl(Of ElementHost)(New ElementHost(), "wpfHost", New System.Drawing.Size(450, 150), New System.Drawing.Point(155, 4), 0)
+        _wpfHost = MakeCtrl(New ElementHost(), "wpfHost", New System.Drawing.Size(450, 150), New System.Drawing.Point(155, 4), 0)
         _wpfHost.Dock = DockStyle.Fill
         _TaskCtrl = New CtrlBlocks.Task(_vm)
         _wpfHost.Child = _TaskCtrl

@@ -1,4 +1,4 @@
-Imports IxsaLix.Diagnostics
+Imports Common.Diagnostics
 
 Public Class SBpatentunit
   Inherits BaseSearchBlock
@@ -333,7 +333,7 @@ Public Class SBpatentunit
   ''' Writes the range as one patentunit column with attributes d1 (unit name), d2 (minimum) and
   ''' d3 (maximum).
   ''' </summary>
-  Protected Overrides Sub MakeGlobXML(prs As Common.Parse, pos As Integer, makeShort As Boolean)
+  Protected Overrides Sub MakeGlobXML(prs As DownLoadCommon.Parse, pos As Integer, makeShort As Boolean)
     'get area
     Dim areaMin = m_minvalue
     ' A missing minimum is written as 0. A missing maximum takes the minimum, so the query is
@@ -515,4 +515,19 @@ Public Class SBpatentunit
   Friend WithEvents txtMinimum As System.Windows.Forms.TextBox
   Friend WithEvents txtMaximum As System.Windows.Forms.TextBox
 
+
+  ''' <summary>
+  ''' The range in the base unit, completed as MakeGlobXML does (no minimum is 0, no maximum is the
+  ''' minimum).
+  ''' </summary>
+  Public Overrides Function GetSearch() As SearchBase
+    CheckIsValid()
+    Dim srch As New PatentUnitSearch()
+    Dim f As Decimal = CDec(Math.Pow(10, m_selectedSubUnit.f10)) * m_selectedSubUnit.f
+    srch.UnitName = m_selectedUnit.Name
+    srch.MinValue = m_minvalue.Value * f
+    srch.MaxValue = m_maxvalue.Value * f
+    srch.FullFamily = IncludeWholeFam
+    Return srch
+  End Function
 End Class

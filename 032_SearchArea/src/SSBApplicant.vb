@@ -47,8 +47,8 @@ Partial Public Class SSBApplicant
     End Sub
 
     Protected Overrides Sub CreateControls()
-        Me.btnAssStd = CType(Me.MakeCtrl(New IxsaLix.Controls.SipSimpleButton, "btnAssStd", _
-            New Size(125, 20), New Point(25, 28), LngSelect.LocalisationDb.GetLng(47%)), IxsaLix.Controls.SipSimpleButton)
+        Me.btnAssStd = CType(Me.MakeCtrl(New Common.Controls.SipSimpleButton, "btnAssStd", _
+            New Size(125, 20), New Point(25, 28), LngSelect.LocalisationDb.GetLng(47%)), Common.Controls.SipSimpleButton)
         Me.optAssStd = CType(Me.MakeCtrl(New System.Windows.Forms.RadioButton, "optAssStd", _
             New Size(25, 15), New Point(9, 30), 0), System.Windows.Forms.RadioButton)
 
@@ -62,8 +62,8 @@ Partial Public Class SSBApplicant
         Me.lblCount.AutoSize = True
         Me.lblCount.Visible = False
 
-        Me.txtAssOrg = CType(Me.MakeCtrl(New IxsaLix.Controls.SipFlatTextBox, "txtAssOrg", New Size(450, 50), New Point(155, 28), 0), IxsaLix.Controls.SipFlatTextBox)
-        Me.appList = CType(Me.MakeCtrl(New IxsaLix.Controls.SipExtendedView, "lstRes", New Size(450, 50), New Point(155, 28), 0), IxsaLix.Controls.SipExtendedView)
+        Me.txtAssOrg = CType(Me.MakeCtrl(New Common.Controls.SipFlatTextBox, "txtAssOrg", New Size(450, 50), New Point(155, 28), 0), Common.Controls.SipFlatTextBox)
+        Me.appList = CType(Me.MakeCtrl(New Common.Controls.SipExtendedView, "lstRes", New Size(450, 50), New Point(155, 28), 0), Common.Controls.SipExtendedView)
 
         Me.appList.Columns(Me.appList.Columns.Add("appCol", "Applicant")).Width = Me.appList.Width
 
@@ -182,7 +182,7 @@ Partial Public Class SSBApplicant
     ''' <param name="prs">Parse object</param>
     ''' <param name="pos">Obsolete, the position of the query</param>
     ''' <remarks>The XML is created in the parse object</remarks>
-    Protected Overrides Sub MakeGlobXML(ByVal prs As SearchArea.Common.Parse, ByVal pos As Integer, ByVal makeShort As Boolean)
+    Protected Overrides Sub MakeGlobXML(ByVal prs As SearchArea.DownLoadCommon.Parse, ByVal pos As Integer, ByVal makeShort As Boolean)
         'define type for DB
         Dim type As Long = 0
         Dim withFam As Integer = 0
@@ -205,17 +205,17 @@ Partial Public Class SSBApplicant
 
     End Sub
 
-    Public Overrides Overloads Function GetSearch() As cSearchConverter.SearchBase
+    Public Overrides Overloads Function GetSearch() As SearchBase
         If Me.optAssOrg.Checked Then
-            Dim txt As New cSearchConverter.ApplicantTextSearch()
-            txt.Type = cSearchConverter.ApplicantTextSearch.ApplicantTextSearchType.epo
+            Dim txt As New ApplicantTextSearch()
+            txt.Type = ApplicantTextSearch.ApplicantTextSearchType.epo
             txt.Text = Me.txtAssOrg.Text
             txt.FullFamily = Me.IncludeWholeFam
 
             Return txt
         Else
-            Dim app As New cSearchConverter.ApplicantSearch()
-            app.Type = cSearchConverter.ApplicantSearch.ApplicantSearchType.epo
+            Dim app As New ApplicantSearch()
+            app.Type = ApplicantSearch.ApplicantSearchType.epo
             GetList(app.lst)
             app.FullFamily = Me.IncludeWholeFam
 
@@ -224,13 +224,13 @@ Partial Public Class SSBApplicant
     End Function
 
     Public Overloads Shared Function CreateXml(ByVal type As Integer, ByVal asslst As String, ByVal assnamelst As String, ByVal asstxt As String, ByVal txtSrchType As Long, ByVal withfam As Long) As String
-        Dim Prs As New Common.Parse
+        Dim Prs As New DownLoadCommon.Parse
         Prs.CreateXmlEty("Cnd")
         CreateXml(Prs, type, asslst, assnamelst, asstxt, txtSrchType, withfam, False)
         Return Prs.GetSource
     End Function
 
-    Protected Shared Overloads Sub CreateXml(ByVal prs As SearchArea.Common.Parse, ByVal type As Integer, ByVal asslst As String, ByVal assnamelst As String, ByVal asstxt As String, ByVal txtSrchType As Long, ByVal withfam As Long, ByVal makeShort As Boolean)
+    Protected Shared Overloads Sub CreateXml(ByVal prs As SearchArea.DownLoadCommon.Parse, ByVal type As Integer, ByVal asslst As String, ByVal assnamelst As String, ByVal asstxt As String, ByVal txtSrchType As Long, ByVal withfam As Long, ByVal makeShort As Boolean)
         Dim addWholeFam As Boolean = False
         Dim xNde As Xml.XmlNode
         Dim xAtt As Xml.XmlAttribute
@@ -246,16 +246,16 @@ Partial Public Class SSBApplicant
             addWholeFam = True
 
             If makeShort And asstxt.Length > 100 Then
-                prs.CreateSrchXml(GetShortText(asstxt), "ass", Common.Parse.SearchType.srchBool, xmlSearch.compareType.notSet, False)
+                prs.CreateSrchXml(GetShortText(asstxt), "ass", DownLoadCommon.Parse.SearchType.srchBool, xmlSearch.compareType.xsDefault, False)
             Else
                 If (txtSrchType And 1) = 1 Then
-                    prs.CreateSrchXml(asstxt, "ass", Common.Parse.SearchType.srchBool, xmlSearch.compareType.notSet, False)
+                    prs.CreateSrchXml(asstxt, "ass", DownLoadCommon.Parse.SearchType.srchBool, xmlSearch.compareType.xsDefault, False)
                 End If
                 If (txtSrchType And 2) = 2 Then
-                    prs.CreateSrchXml(asstxt, "assorg", Common.Parse.SearchType.srchBool, xmlSearch.compareType.notSet, False)
+                    prs.CreateSrchXml(asstxt, "assorg", DownLoadCommon.Parse.SearchType.srchBool, xmlSearch.compareType.xsDefault, False)
                 End If
                 If (txtSrchType And 4) = 4 Then
-                    prs.CreateSrchXml(asstxt, "assinp", Common.Parse.SearchType.srchBool, xmlSearch.compareType.notSet, False)
+                    prs.CreateSrchXml(asstxt, "assinp", DownLoadCommon.Parse.SearchType.srchBool, xmlSearch.compareType.xsDefault, False)
                 End If
             End If
             If addWholeFam Then
@@ -285,18 +285,18 @@ Partial Public Class SSBApplicant
             Dim firstPos As Integer = 0
             Dim lastPos As Integer = 0
 
-            firstPos = IxsaLix.Tools.Text.GetNextPos(inText, delimiter, lastPos, False, IxsaLix.Tools.Text.SearchDirection.forward)
+            firstPos = Common.Tools.Text.GetNextPos(inText, delimiter, lastPos, False, Common.Tools.Text.SearchDirection.forward)
             If firstPos = -1 Then
                 Return ""
             End If
-            lastPos = IxsaLix.Tools.Text.GetNextPos(inText, delimiter, firstPos, True, IxsaLix.Tools.Text.SearchDirection.forward)
+            lastPos = Common.Tools.Text.GetNextPos(inText, delimiter, firstPos, True, Common.Tools.Text.SearchDirection.forward)
             If lastPos = -1 Then
                 lastPos = inText.Length
             End If
 
             Return inText.Substring(firstPos, lastPos - firstPos)
         Catch ex As Exception
-            IxsaLix.Diagnostics.ErrorReporting.ReportError(ex)
+            Common.Diagnostics.ErrorReporting.ReportError(ex)
             Return ""
         End Try
     End Function
@@ -314,14 +314,14 @@ Partial Public Class SSBApplicant
     End Function
 
     Private Function GetIdListFromList(ByVal inWithName As Boolean, ByVal makeShort As Boolean) As String
-        Dim row As IxsaLix.Controls.SipViewRow
+        Dim row As Common.Controls.SipViewRow
         Dim result As String = ""
         Dim sb As New System.Text.StringBuilder()
 
         For Each row In Me.appList.Rows
             If inWithName Then
                 'eg 123#The Name of my app##
-                sb.Append(row.Key.ToString & "#" & IxsaLix.Data.XML.EntityConverter.Convert(row.Cells("appCol").Value.ToString).Replace("#", "&$35;") & "##")
+                sb.Append(row.Key.ToString & "#" & Common.Data.XML.EntityConverter.Convert(row.Cells("appCol").Value.ToString).Replace("#", "&$35;") & "##")
             Else
                 sb.Append("," & row.Key.ToString)
             End If
@@ -472,8 +472,8 @@ Partial Public Class SSBApplicant
         Dim result As Collections.Hashtable = New Collections.Hashtable()
         Dim assnams As String = ""
         Dim assInv As String = ""
-        Dim db As IxsaLix.Data.Database.Connector = New IxsaLix.Data.Database.Connector()
-        Dim oRs As IxsaLix.Data.Database.RecordSet = Nothing
+        Dim db As Common.Data.Database.Connector = New Common.Data.Database.Connector()
+        Dim oRs As Common.Data.Database.RecordSet = Nothing
         Dim xDoc As Xml.XmlDocument = New Xml.XmlDocument()
         Dim xNde As Xml.XmlNode
 
@@ -489,13 +489,13 @@ Partial Public Class SSBApplicant
 
     Private Function GetAppTermIdList(ByVal inStr As String) As String
         Dim result As String = ""
-        Dim vals() As String = IxsaLix.Tools.Text.Split("##", inStr)
+        Dim vals() As String = Common.Tools.Text.Split("##", inStr)
         Dim pairs() As String
         Dim appList As Generic.List(Of Long) = New Generic.List(Of Long)
         Dim val As String
 
         For Each val In vals
-            pairs = IxsaLix.Tools.Text.Split("#", val)
+            pairs = Common.Tools.Text.Split("#", val)
             If appList.Contains(Convert.ToInt64(pairs(0))) = False Then
                 appList.Add(Convert.ToInt64(pairs(0)))
                 result &= "," & pairs(0)
@@ -551,7 +551,7 @@ Partial Public Class SSBApplicant
 
                         If makeShort Then Exit While
                     Catch ex As Exception
-                        IxsaLix.Diagnostics.ErrorReporting.ReportError(ex)
+                        Common.Diagnostics.ErrorReporting.ReportError(ex)
                     End Try
                 End While
             End If
@@ -564,7 +564,7 @@ Partial Public Class SSBApplicant
 
 #Region "Check"
     Protected Overrides Sub CheckIsValid()
-        Dim prs As Common.Parse
+        Dim prs As DownLoadCommon.Parse
 
         If Me.optAssOrg.Checked Then
             If Me.txtAssOrg.Text.Trim().Length = 0 Then
@@ -572,9 +572,9 @@ Partial Public Class SSBApplicant
             End If
 
             'check if the test condition can be resolved
-            prs = New Common.Parse
+            prs = New DownLoadCommon.Parse
             prs.CreateXmlEty("Cnd")
-            prs.CreateSrchXml(Me.txtAssOrg.Text, "ass", Common.Parse.SearchType.srchBool, xmlSearch.compareType.notSet, False)
+            prs.CreateSrchXml(Me.txtAssOrg.Text, "ass", DownLoadCommon.Parse.SearchType.srchBool, xmlSearch.compareType.xsDefault, False)
         Else
             If Me.appList.Rows.Count = 0 Then
                 Throw New Exception(LngSelect.LocalisationDb.GetLng(2339%))
@@ -624,7 +624,7 @@ Partial Public Class SSBApplicant
     End Sub
 
     Private Sub GetList(ByVal lst As Generic.List(Of Integer))
-        Dim row As IxsaLix.Controls.SipViewRow
+        Dim row As Common.Controls.SipViewRow
         lst.Clear()
 
         For Each row In Me.appList.Rows

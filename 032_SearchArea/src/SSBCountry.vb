@@ -1,5 +1,5 @@
 Imports System.Windows.Forms
-Imports IxsaLix.Controls
+Imports Common.Controls
 Imports System.Linq
 Imports LngSelect.LocalisationDb
 Imports SearchArea.Common

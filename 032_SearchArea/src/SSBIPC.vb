@@ -1,7 +1,7 @@
 Imports System.Xml
 Imports System.Collections
 Imports INavOptions
-Imports IxsaLix.Controls
+Imports Common.Controls
 Imports IPCSelect
 Imports LngSelect
 
@@ -348,11 +348,11 @@ Public Class SSBIPC
 
 
     'Create PMS
-    Protected Overrides Sub MakeGlobXML(ByVal prs As SearchArea.Common.Parse, ByVal pos As Integer, ByVal makeShort As Boolean)
+    Protected Overrides Sub MakeGlobXML(ByVal prs As SearchArea.DownLoadCommon.Parse, ByVal pos As Integer, ByVal makeShort As Boolean)
         MakeCondXML(prs, pos, makeShort)
     End Sub
 
-    Private Sub MakeCondXML(ByVal prs As SearchArea.Common.Parse, ByVal pos As Integer, ByVal makeShort As Boolean)
+    Private Sub MakeCondXML(ByVal prs As SearchArea.DownLoadCommon.Parse, ByVal pos As Integer, ByVal makeShort As Boolean)
         Dim oStrIPC As String = ""
         Dim oStrECLA As String = ""
         Dim oStrICO As String = ""
@@ -545,7 +545,7 @@ Public Class SSBIPC
             ipcTab.SelectTab(ipcTab.TabPages.Item("tabList"))
 
         Catch ex As Exception
-            IxsaLix.Diagnostics.ErrorReporting.ReportError(ex)
+            Common.Diagnostics.ErrorReporting.ReportError(ex)
         End Try
     End Sub
 
@@ -761,7 +761,7 @@ Public Class SSBIPC
                 ipcText.Invoke(New MethodInvoker(AddressOf ResolveCompleted))
             End If
         Catch ex As Exception
-            IxsaLix.Diagnostics.ErrorReporting.ReportError(ex)
+            Common.Diagnostics.ErrorReporting.ReportError(ex)
         End Try
     End Sub
 

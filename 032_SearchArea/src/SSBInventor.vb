@@ -1,7 +1,7 @@
 Imports System.ComponentModel
 Imports System.Windows.Forms
 Imports System.Xml
-Imports IxsaLix.Controls
+Imports Common.Controls
 Imports LngSelect
 Imports IxsaLix.Types
 Imports SearchArea.Common

@@ -1,7 +1,7 @@
 Imports System.Xml
 Imports SearchArea.Common
-Imports IxsaLix.Controls
-Imports IxsaLix.Diagnostics
+Imports Common.Controls
+Imports Common.Diagnostics
 
 
 Public Class SSBPeriod

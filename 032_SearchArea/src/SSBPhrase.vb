@@ -1,5 +1,5 @@
 Imports SearchArea.Common
-Imports IxsaLix.Diagnostics
+Imports Common.Diagnostics
 
 Public Class SSBPhrase
     Inherits BaseSimpleSearchBlock

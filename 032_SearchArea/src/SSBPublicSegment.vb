@@ -1,8 +1,8 @@
 Imports SearchArea.Common
 Imports SearchArea.BaseSimpleSearchBlock
-Imports IxsaLix.Controls
+Imports Common.Controls
 Imports LngSelect
-Imports IxsaLix.Diagnostics
+Imports Common.Diagnostics
 Imports SIPServerTreeWPF
 
 Public Class SSBPublicSegment
@@ -32,7 +32,7 @@ Public Class SSBPublicSegment
         lblCount.TextAlign = ContentAlignment.BottomRight
         lblCount.AutoSize = True
         lblCount.Visible = False
-        btnSelect.TextAlign = SipSimpleButton.SipButtonTextAlign.MiddleLeft
+        btnSelect.TextAlign = SipSimpleButton.SipButtonTextAlign.left
         btnSelect.Font = New Font(btnSelect.Font.Name, 8.5F)
         With lstSgtList
             .Columns(.Columns.Add("sgt", "Segment")).Width = 480
@@ -66,7 +66,7 @@ Public Class SSBPublicSegment
 
     Private Sub btnSelect_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnSelect.Click
         Dim selList As New List(Of Long)
-        For Each sRow As IxsaLix.Controls.SipViewRow In lstSgtList.Rows
+        For Each sRow As Common.Controls.SipViewRow In lstSgtList.Rows
             'Fill Vm
             selList.Add(sRow.Key)
         Next sRow
@@ -197,11 +197,11 @@ Public Class SSBPublicSegment
         Return outType
     End Function
 
-    Protected Overrides Sub MakeGlobXML(ByVal prs As Common.Parse, ByVal pos As Integer, ByVal makeShort As Boolean)
+    Protected Overrides Sub MakeGlobXML(ByVal prs As DownLoadCommon.Parse, ByVal pos As Integer, ByVal makeShort As Boolean)
         MakeCondXML(prs, pos)
     End Sub
 
-    Private Sub MakeCondXML(ByVal prs As Common.Parse, ByVal pos As Integer)
+    Private Sub MakeCondXML(ByVal prs As DownLoadCommon.Parse, ByVal pos As Integer)
         Dim sgtLst As String = ""
         Dim sgtNameLst As String = ""
         MakeIdLists(sgtLst, sgtNameLst)
@@ -210,7 +210,7 @@ Public Class SSBPublicSegment
 
     Public Overrides Function GetSearch() As SearchBase
         Dim pSearch As PublicSegmentSearch = New PublicSegmentSearch()
-        For Each sRow As IxsaLix.Controls.SipViewRow In lstSgtList.Rows
+        For Each sRow As Common.Controls.SipViewRow In lstSgtList.Rows
             ' Rows with key 0 or less are left out of the search. MakeIdLists applies the same
             ' filter.
             If (sRow.Key > 0) Then
@@ -223,14 +223,14 @@ Public Class SSBPublicSegment
     End Function
 
     Public Shared Function CreateXml(ByVal sgtLst As String, ByVal sgtNameLst As String, ByVal withFam As Int64) As String
-        Dim prs As New SearchArea.Common.Parse
+        Dim prs As New SearchArea.DownLoadCommon.Parse
         prs.CreateXmlEty("Cnd")
         ' Any nonzero withFam means the whole family is included.
         SSBPublicSegment.CreateSearchXML(prs, 0, sgtLst, sgtNameLst, withFam <> 0)
         Return prs.GetSource
     End Function
 
-    Public Shared Sub CreateSearchXML(ByVal prs As Common.Parse, ByVal pos As Long, ByVal sgtLst As String, ByVal sgtNameLst As String, ByVal fam As Boolean)
+    Public Shared Sub CreateSearchXML(ByVal prs As DownLoadCommon.Parse, ByVal pos As Long, ByVal sgtLst As String, ByVal sgtNameLst As String, ByVal fam As Boolean)
         Dim include As Integer = 0
         If (fam) Then
             include = 1
@@ -248,7 +248,7 @@ Public Class SSBPublicSegment
     Private Sub MakeIdLists(ByRef outIdLst As String, ByRef outNameLst As String)
         outIdLst = ""
         outNameLst = ""
-        For Each sRow As IxsaLix.Controls.SipViewRow In lstSgtList.Rows
+        For Each sRow As Common.Controls.SipViewRow In lstSgtList.Rows
             If (sRow.Key > 0) Then
                 ' Ids are joined with no separator, and GetSgtListFromString splits them back into
                 ' nine-digit blocks.

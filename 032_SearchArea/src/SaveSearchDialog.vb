@@ -52,7 +52,7 @@ Public Class SaveSearchDialog
             mFormSearch.Init(FormOpenSaveSearch.ShowType.save, mLocation)
             mFormSearch.ShowLocation = True
             mFormSearch.defaultSelSearchName = defaultSelSearchNme
-            mFormSearch.ShowDialog(SearchAreaDialog)
+            mFormSearch.ShowDialog(SearchAreaDialog.Default)
             If (mFormSearch.isOK) Then
                 If Me.mFormSearch.replaceSelection Then
                     idToReplace = mFormSearch.SelectedSearch.id
@@ -79,7 +79,7 @@ Public Class SaveSearchDialog
             End If
             mFormSearch.Init(FormOpenSaveSearch.ShowType.open, mLocation)
             ' Modeless; the choice arrives later through FormSearch_SearchSelected.
-            mFormSearch.Show(SearchAreaDialog)
+            mFormSearch.Show(SearchAreaDialog.Default)
         End If
     End Sub
 
@@ -100,7 +100,7 @@ Public Class SaveSearchDialog
                 RaiseEvent SearchSelected(SearchIO.SearchObjectFromFile(filedlg.FileName), FormOpenSaveSearch.SearchSelectType.Open)
             End If
         Catch ex As Exception
-            IxsaLix.Diagnostics.ErrorReporting.ReportError(ex)
+            Common.Diagnostics.ErrorReporting.ReportError(ex)
             MsgBox(ex.Message, MsgBoxStyle.Critical)
         End Try
     End Sub

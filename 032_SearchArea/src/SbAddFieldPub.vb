@@ -1,6 +1,6 @@
 Imports System.Windows.Forms
-Imports IxsaLix.Controls
-Imports IxsaLix.Diagnostics
+Imports Common.Controls
+Imports Common.Diagnostics
 Imports VelneZa
 
 Public Class SbAddFieldPub
@@ -143,7 +143,7 @@ Public Class SbAddFieldPub
 
         ' Rows are added in ascending Id order, and each row is added with the field Id as its
         ' key.
-        Dim srt As IxsaLix.Collections.SortedList = New IxsaLix.Collections.SortedList(MeGlob.Glob.SvrAddFld.FieldList.Values, "Id")
+        Dim srt As Common.Collections.SortedObjectList = New Common.Collections.SortedObjectList(MeGlob.Glob.SvrAddFld.FieldList.Values, "Id", Common.Collections.SortedObjectList.AttributeType.prop)
 
         Dim f As AdditionalField = srt.First
 
@@ -171,9 +171,9 @@ Public Class SbAddFieldPub
 		SBDocComment.CheckRowsOnClick(sender, e.RowIndex, e.ColumnIndex)
 	End Sub
 
-	Protected Overrides Sub MakeGlobXML(ByVal prs As SearchArea.Common.Parse, ByVal pos As Integer, ByVal makeShort As Boolean)
+	Protected Overrides Sub MakeGlobXML(ByVal prs As SearchArea.DownLoadCommon.Parse, ByVal pos As Integer, ByVal makeShort As Boolean)
 		prs.xmlSrch.AddBrk(pos, "addfldpub")
-		prs.xmlSrch.AddCol("addfldpub", 0, VelneZa.xmlSearch.compareType.xsEqual)
+		prs.xmlSrch.AddCol("addfldpub", 0, xmlSearch.compareType.xsEqual)
 		prs.xmlSrch.AddMoreAttribute("wholefam", IncludeWholeFamNum.ToString)
         prs.xmlSrch.AddMoreAttribute("fldlst", GetSelectedFields)
 
@@ -311,7 +311,7 @@ Public Class SbAddFieldPub
 	End Function
 
 	Private Class AutoComplTextBox
-		Inherits IxsaLix.Controls.SmartTextBox
+		Inherits Common.Controls.SmartTextBox
 
 		Dim mAddFldBlock As SbAddFieldPub = Nothing
 
@@ -323,17 +323,17 @@ Public Class SbAddFieldPub
 
 		End Sub
 
-		Protected Overrides Function GetDropDownItems(ByVal inText As String) As IxsaLix.Controls.BaseSmartTextBox.ItemTemplate()
+		Protected Overrides Function GetDropDownItems(ByVal inText As String) As Common.Controls.BaseSmartTextBox.ItemTemplate()
 
-			Dim lst As List(Of IxsaLix.Controls.BaseSmartTextBox.ItemTemplate) = New List(Of IxsaLix.Controls.BaseSmartTextBox.ItemTemplate)
+			Dim lst As List(Of Common.Controls.BaseSmartTextBox.ItemTemplate) = New List(Of Common.Controls.BaseSmartTextBox.ItemTemplate)
 			Dim items() As String = MeGlob.Glob.AddFldAutoCompl.GetItemList(mAddFldBlock.GetSelFldIds)
-			Dim outArr() As IxsaLix.Controls.BaseSmartTextBox.ItemTemplate
+			Dim outArr() As Common.Controls.BaseSmartTextBox.ItemTemplate
 
 			For Each s As String In items
 				' Suggestions are limited to the fields ticked at the time of typing. Each item
 				' matches when its trimmed lower-case form starts with inText.
 				If s.Trim.ToLower.StartsWith(inText) Then
-					lst.Add(New IxsaLix.Controls.BaseSmartTextBox.ItemTemplate(s))
+					lst.Add(New Common.Controls.BaseSmartTextBox.ItemTemplate(s))
 				End If
 
 			Next

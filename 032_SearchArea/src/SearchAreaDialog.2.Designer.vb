@@ -1,8 +1,8 @@
 Imports LngSelect.LocalisedControls
-Imports IxsaLix.Controls
+Imports Common.Controls
 
 Partial Public Class SearchAreaDialog
-   Inherits IxsaLix.Forms.SipSimpleForm
+   Inherits Common.Forms.SipSimpleForm
 
    Friend WithEvents btnSearchWord As LngSelect.LocalisedControls.ToolStripMenuItem
    Friend WithEvents btnSearchHistory As LngSelect.LocalisedControls.ToolStripMenuItem

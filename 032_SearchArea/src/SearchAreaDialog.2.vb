@@ -2,13 +2,13 @@ Imports LngSelect
 Imports SipTextSearch
 Imports IxsaLix.Search
 Imports System.Windows.Forms
-Imports IxsaLix.Controls
+Imports Common.Controls
 Imports IxsaLix
-Imports IxsaLix.Diagnostics
+Imports Common.Diagnostics
 Imports SearchArea.Types
 
 Partial Public Class SearchAreaDialog
-    Inherits IxsaLix.Forms.SipSimpleForm
+    Inherits Common.Forms.SipSimpleForm
 
 #Region "Declarations"
 
@@ -16,7 +16,7 @@ Partial Public Class SearchAreaDialog
     Private simpleSearchInit As Boolean = False
     Private patNoSrchInit As Boolean = False
     Private noDropDownItemSelect As Boolean = False
-    Private patNoLst As New System.Collections.ArrayList
+    Private patNoLst As New List(Of PatentNumberParser.TypePatNo)
     Private patNoSearchOptions As PatSearchOption = PatSearchOption.[Nothing]
 #End Region
 
@@ -53,15 +53,6 @@ Partial Public Class SearchAreaDialog
 #Region "Public Events"
 #End Region
 
-    ''' <summary>
-    ''' The values are distinct bits, so options can be combined with Or and tested with And.
-    ''' </summary>
-    Public Enum PatSearchOption
-        [Nothing] = 0
-        AppSearch = 1
-        DocSearch = 2
-        ComplexApplication = 4
-    End Enum
 #End Region
 
     ''' <summary>
@@ -73,7 +64,7 @@ Partial Public Class SearchAreaDialog
     End Sub
 
 #Region "ShowFormDialog"
-    Dim IsOk As Boolean = False                                 'Flag for dialogresult
+    Friend IsOk As Boolean = False                                'Flag for dialogresult
     Dim SearchInResult As Boolean = False
 #Region "Public functions"
     Public Overloads Sub Show(ByVal parForm As System.Windows.Forms.Form)
@@ -226,7 +217,7 @@ Partial Public Class SearchAreaDialog
             Me.Text = "Melvovik"
             SetBtnSpace()
             SetControlsVisible()
-            tMnuBg = New IxsaLix.Controls.SipControlBackGround(Me.pnlHead, SipControlBackGround.SipControlGradientSyle.Reflexion)
+            tMnuBg = New Common.Controls.SipControlBackGround(Me.pnlHead, SipControlBackGround.SipControlGradientSyle.doubleGradient)
             Dim placeholder As String = LngSelect.LocalisationDb.GetLng(2836)
             ' The German label is shortened to fit the button. Replace changes every occurrence,
             ' not only the leading one.

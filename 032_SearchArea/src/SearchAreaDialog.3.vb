@@ -1,5 +1,5 @@
 Imports IxsaLix.Types
-Imports IxsaLix.Diagnostics
+Imports Common.Diagnostics
 Imports LngSelect.LocalisationDb
 
 Imports System.Windows.Forms
@@ -8,7 +8,7 @@ Imports SyntaxHighlighting
 Imports INavOptions
 
 Partial Public Class SearchAreaDialog
-    Inherits IxsaLix.Forms.SipSimpleForm
+    Inherits Common.Forms.SipSimpleForm
 
 #Region "Init Dialog"
 
@@ -34,7 +34,7 @@ Partial Public Class SearchAreaDialog
 #Region "Init Controls / Search Managers / Command Buttons "
 
     'Handles the changing of tabpages (not the initial one)
-    Public Sub tabCtrl_Selecting()
+    Public Sub tabCtrl_Selecting() Handles tabCtrlSearch.Selecting
 
         ''Set the search manager that is used..
         If tabCtrlSearch.SelectedTab.Name = "tabAdvSearch" Then
@@ -89,7 +89,7 @@ Partial Public Class SearchAreaDialog
 
     End Sub
 
-    Private Sub tabCtrlSearch_SelectedIndexChanged()
+    Private Sub tabCtrlSearch_SelectedIndexChanged() Handles tabCtrlSearch.SelectedIndexChanged
         ' The show-on-start checkbox is refreshed on every tab change.
         InitCBxShowOnStart()
     End Sub
@@ -449,7 +449,7 @@ Partial Public Class SearchAreaDialog
         ' list never triggers the prompt. Answering No cancels the whole search.
         If sObj.appendResultId > 0 Or sObj.saveResultId > 0 Then
             'Are you really append the search result on an existing result set?
-            Dim ResultBox As New IxsaLix.Forms.DialogBox
+            Dim ResultBox As New Common.Forms.DialogBox
             ResultBox.ShowYesNo("Do you really want to append search to a result set", "Append search result on result set?", ResultBox.Images.Question)
             If ResultBox.ClickedButton Is ResultBox.Buttons.Yes Then
                 Return True
@@ -636,7 +636,7 @@ Partial Public Class SearchAreaDialog
 #Region "GetNewResultSetName"
 
     Private Sub ShowFailMessage(ByVal isEmpty As Boolean)
-        Dim db As New IxsaLix.Forms.DialogBox
+        Dim db As New Common.Forms.DialogBox
         If isEmpty Then
             db.ShowOk(GetLng(2334), "SIP", db.Images.Warning)
         Else
@@ -712,7 +712,7 @@ Partial Public Class SearchAreaDialog
     End Sub
 
     Private Function GetNewResultSetName() As String
-        Dim dlgResultName As New IxsaLix.Forms.DialogBox
+        Dim dlgResultName As New Common.Forms.DialogBox
         Dim returnName As String = Nothing
 
         dlgResultName.ShowInput(GetLng(2309), "Create new result set")

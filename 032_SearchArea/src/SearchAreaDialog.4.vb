@@ -1,40 +1,34 @@
 Imports LngSelect.Lang
 Imports INavOptions
 Imports INavOptions.SimpleInterface
-Imports IxsaLix.Forms
-Imports IxsaLix.Controls
+Imports Common.Forms
+Imports Common.Controls
 Imports IxsaLix.Tools
 Imports IxsaLix.Types.Search
-Imports IxsaLix.Diagnostics
+Imports Common.Diagnostics
 Imports IxsaLix.Types
 Imports Ex
 Imports SearchObject = IxsaLix.Types.Search.[Object]
 
 Partial Public Class SearchAreaDialog
-    Inherits IxsaLix.Forms.SipSimpleForm
+    Inherits Common.Forms.SipSimpleForm
 
 
-    Public Enum PatSearchOption
-        patNo = 1
-        appNo = 2
-        all = 3
-
-    End Enum
 
     Public Delegate Sub ShowWordListEventHandler(parent As Control)
     Public Delegate Sub ShowSearchHistoryEventHandler(parent As Control)
     Public Delegate Sub ShowResultSetListEventHandler(parent As Control)
     Public Delegate Sub ShowSearchTreeEventHandler(parent As Control)
     Public Delegate Sub SearchAdvancedEventHandler(sObj As SearchObject, search As SearchBase, SearchInResult As Boolean, FullTextTerms As String)
-    Public Delegate Sub SearchPatNoEventHandler(patNoLst As ArrayList, patNoSearchOptions As PatSearchOption)
+    Public Delegate Sub SearchPatNoEventHandler(patNoLst As List(Of PatentNumberParser.TypePatNo), patNoSearchOptions As PatSearchOption)
 
 
 #Region "ResultSet"
 
     Private Sub INVOKE_SetResultSetItems()
-        Dim sResultSetItem1 As IxsaLix.Controls.SipDropDownButton = DirectCast(btnAppendResSet, SipDropDownButton)
+        Dim sResultSetItem1 As Common.Controls.SipDropDownButton = DirectCast(btnAppendResSet, SipDropDownButton)
         Dim selectedAppendItem As String = sResultSetItem1.SelectedKey
-        Dim sResultSetItem2 As IxsaLix.Controls.SipDropDownButton = DirectCast(btnSaveResSet, SipDropDownButton)
+        Dim sResultSetItem2 As Common.Controls.SipDropDownButton = DirectCast(btnSaveResSet, SipDropDownButton)
         Dim selectedSaveItem As String = sResultSetItem2.SelectedKey
 
         If selectedAppendItem.Trim.Length = 0 Then
@@ -61,9 +55,9 @@ Partial Public Class SearchAreaDialog
             'Make sorted list of result set names
 
             If itemNames.Length < 50 Then 'Ensure that only alphabetized order used if smaller then 50.
-                IxsaLix.Tools.Text.Sorter.SortStringList(itemNames)
+                Common.Tools.Text.Sorter.SortStringList(itemNames)
 
-                For Each name In itemNames
+                For Each name As String In itemNames
                     ' Each sorted name takes the first set whose name is equal ignoring case
                     ' and outer spaces, so sets with such equal names all show as that first
                     ' set.
@@ -128,7 +122,7 @@ Partial Public Class SearchAreaDialog
 
             ' A blank or non-numeric key opens the window with 0. A numeric key that is not a
             ' whole Int32 value throws and lands in the Catch below.
-            If IsNumeric(DirectCast(lstCtrl, IxsaLix.Controls.SipDropDownButton).SelectedKey) Then
+            If IsNumeric(DirectCast(lstCtrl, Common.Controls.SipDropDownButton).SelectedKey) Then
                 selectedResSetItem = Convert.ToInt32(DirectCast(lstCtrl, SipDropDownButton).SelectedKey)
             End If
 
@@ -209,7 +203,7 @@ Partial Public Class SearchAreaDialog
         Try
             Dim temp As New INavOptions.TempDirectory
             Dim r = SearchManager.MakeSearchReport
-            Dim key = UniqueKey.CreateKey()
+            Dim key = Common.Tools.UniqueKey.CreateKey()
             ' The file name uses the key without its sign, e.g. -1234 gives 1234.txt.
             If key < 0 Then key = -key
             Dim path = temp.Directory & "\" & key.ToString & ".txt"
@@ -332,15 +326,33 @@ Partial Public Class SearchAreaDialog
         Me.tabCtrlSearch.SelectedTab = Me.tabAdvSearch
     End Sub
 
-    Private Sub btnPubSgtSrch_CheckedChanged(newCheckState As Boolean) Handles btnPubSgtSrch.CheckedChanged
+    Private Sub btnPubSgtSrch_CheckedChanged(sender As Object, newCheckState As Boolean, ByRef cancel As Boolean) Handles btnPubSgtSrch.CheckedChanged
         ' Only turning the button off after initDone is checked. With an inactive or expired
         ' search service the button is forced back on.
-        If initDone AndAlso btnPubSgtSrch.Checked = False Then
+        If initDone AndAlso newCheckState = False Then
             If MeGlob.Glob.User.SearchActive = False Or MeGlob.Glob.User.SearchValid < Date.Now Then
                 MsgBox("Your search service has expired. You need a valid search service to start a global search.")
-                btnPubSgtSrch.Checked = True
+                cancel = True
 
             End If
         End If
+    End Sub
+
+    ''' <summary>
+    ''' After a change of language: each localised control reads its text again, and the open,
+    ''' save and tools menus are built anew.
+    ''' </summary>
+    Public Sub Translate()
+        TranslateControls(Me)
+        InitOpenSaveButtons()
+        SetToolsItems()
+    End Sub
+
+    Private Shared Sub TranslateControls(ByVal parent As Control)
+        For Each c As Control In parent.Controls
+            Dim l As LngSelect.ILocalisable = TryCast(c, LngSelect.ILocalisable)
+            If l IsNot Nothing AndAlso l.LngId <> 0 Then l.LngId = l.LngId
+            TranslateControls(c)
+        Next
     End Sub
 End Class

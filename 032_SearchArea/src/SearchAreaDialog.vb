@@ -6,7 +6,7 @@ Imports SearchArea.PatentNo.Controls
 
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Public Class SearchAreaDialog
-	Inherits IxsaLix.Forms.SipSimpleForm
+	Inherits Common.Forms.SipSimpleForm
 
     'Required by the Windows Form Designer
     Private components As System.ComponentModel.IContainer
@@ -92,7 +92,7 @@ Partial Public Class SearchAreaDialog
     ''' </summary>
     Public Event SearchAdvanced As SearchAdvancedEventHandler
 
-    Private tMnuBg As IxsaLix.Controls.SipControlBackGround
+    Private tMnuBg As Common.Controls.SipControlBackGround
 
     Private searchMngrAdv As MainSearchManager
     Private searchMngrSimple As MainSearchManager

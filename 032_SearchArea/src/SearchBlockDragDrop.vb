@@ -131,7 +131,7 @@ Public Class SearchBlockDragDrop
             End If
             ReDim returnCon(0)
             returnCon(0) = New ContFinal
-            DirectCast(returnCon(0), ContFinal).OpenFromSearchObj(tmpSo)
+            DirectCast(returnCon(0), ContFinal).OpenFromSearchObj(tmpSo, False)
             DirectCast(returnCon(0), ContFinal).Disable()
 
             'Öffnet die angeforderte Suchanfrage aus der Search-History
@@ -146,7 +146,7 @@ Public Class SearchBlockDragDrop
                         MeGlob.Glob.SearchHistory.SetShEtySearchQuery(entry)
                         ReDim returnCon(0)
                         returnCon(0) = New ContFinal
-                        DirectCast(returnCon(0), ContFinal).OpenFromSearchObj(entry.searchObject)
+                        DirectCast(returnCon(0), ContFinal).OpenFromSearchObj(entry.searchObject, False)
                         DirectCast(returnCon(0), ContFinal).Disable()
                     End If
                 End If
@@ -197,7 +197,7 @@ Public Class SearchBlockDragDrop
                     ' are skipped.
                     ReDim Preserve returnCon(returnCon.Length)
                     returnCon(returnCon.Length - 1) = New ContFinal
-                    DirectCast(returnCon(returnCon.Length - 1), ContFinal).OpenFromSearchObj(tmpSo2)
+                    DirectCast(returnCon(returnCon.Length - 1), ContFinal).OpenFromSearchObj(tmpSo2, False)
                     DirectCast(returnCon(returnCon.Length - 1), ContFinal).Disable()
                 End If
             Next

@@ -7,7 +7,7 @@ Public Class SearchBlockHelpViewer
         Try
             OpenHelp(sender.HelpLinkKey & "_")
         Catch ex As Exception
-            IxsaLix.Diagnostics.ErrorReporting.ReportError(ex)
+            Common.Diagnostics.ErrorReporting.ReportError(ex)
             MsgBox(ex.Message)
         End Try
     End Sub

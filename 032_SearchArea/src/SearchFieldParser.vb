@@ -125,7 +125,7 @@ Public Class SearchFieldParser
                 retStr = txt
             End If
         Catch ex As Exception
-            IxsaLix.Diagnostics.ErrorReporting.ReportError(ex)
+            Common.Diagnostics.ErrorReporting.ReportError(ex)
             retStr = ""
         End Try
 
@@ -149,10 +149,10 @@ Public Class SearchFieldParser
 
             x.XmlResolver = Nothing
             x.LoadXml(inFieldXml)
-            retStr = x.FirstChild.FirstChild.Attributes.Item("txt").Value.ToString
+            retStr = x.FirstChild.FirstChild.Attributes("txt").Value.ToString
 
         Catch ex As Exception
-            IxsaLix.Diagnostics.ErrorReporting.ReportError(ex)
+            Common.Diagnostics.ErrorReporting.ReportError(ex)
             retStr = ""
         End Try
         If retStr.Length > 0 Then
@@ -177,8 +177,8 @@ Public Class SearchFieldParser
             nde = x.FirstChild.FirstChild
             ' Both attributes are optional. A missing or blank name falls back to the result-set
             ' key.
-            If Not nde.Attributes.Item("rstnme") Is Nothing Then nam = nde.Attributes("rstnme").Value
-            If Not nde.Attributes.Item("rstset") Is Nothing Then qKey = nde.Attributes("rstset").Value
+            If Not nde.Attributes("rstnme") Is Nothing Then nam = nde.Attributes("rstnme").Value
+            If Not nde.Attributes("rstset") Is Nothing Then qKey = nde.Attributes("rstset").Value
 
             ' A session prefix is added only when a search history exists.
             If Not MeGlob.Glob.SearchHistory Is Nothing Then
@@ -188,7 +188,7 @@ Public Class SearchFieldParser
             retStr = LngSelect.LocalisationDb.GetLng(1774) & ": " & txt & nam
 
         Catch ex As Exception
-            IxsaLix.Diagnostics.ErrorReporting.ReportError(ex)
+            Common.Diagnostics.ErrorReporting.ReportError(ex)
         End Try
         ' Unlike most formatters, a failure here returns an empty string, not the label.
         Return retStr
@@ -241,7 +241,7 @@ Public Class SearchFieldParser
                 retStr = LngSelect.LocalisationDb.GetLng(1582)
             End If
         Catch ex As Exception
-            IxsaLix.Diagnostics.ErrorReporting.ReportError(ex)
+            Common.Diagnostics.ErrorReporting.ReportError(ex)
             retStr = LngSelect.LocalisationDb.GetLng(1582)
         End Try
 
@@ -275,7 +275,7 @@ Public Class SearchFieldParser
                 cmt = LngSelect.localisationdb.GetLng(66)
             End If
         Catch ex As Exception
-            IxsaLix.Diagnostics.ErrorReporting.ReportError(ex)
+            Common.Diagnostics.ErrorReporting.ReportError(ex)
             cmt = LngSelect.localisationdb.GetLng(66)
         End Try
 
@@ -307,7 +307,7 @@ Public Class SearchFieldParser
             End If
 
         Catch ex As Exception
-            IxsaLix.Diagnostics.ErrorReporting.ReportError(ex)
+            Common.Diagnostics.ErrorReporting.ReportError(ex)
             ret = LngSelect.LocalisationDb.GetLng(138)
         End Try
 
@@ -407,7 +407,7 @@ Public Class SearchFieldParser
             End If
 
         Catch ex As Exception
-            IxsaLix.Diagnostics.ErrorReporting.ReportError(ex)
+            Common.Diagnostics.ErrorReporting.ReportError(ex)
             retStr = LngSelect.LocalisationDb.GetLng(163)
         End Try
 
@@ -432,10 +432,10 @@ Public Class SearchFieldParser
             ' entry.
             sgtNam = nde.Attributes.GetNamedItem("sgtnamelist").Value
 
-            sgtList = IxsaLix.Tools.Text.Split("##", sgtNam)
+            sgtList = Common.Tools.Text.Split("##", sgtNam)
 
             For index = 0 To sgtList.Length - 1
-                sgt = IxsaLix.Tools.Text.Split("#", sgtList(index))
+                sgt = Common.Tools.Text.Split("#", sgtList(index))
 
                 ' Entries without a "#" are skipped here.
                 If sgt.Length > 1 Then
@@ -450,7 +450,7 @@ Public Class SearchFieldParser
             End If
 
         Catch ex As Exception
-            IxsaLix.Diagnostics.ErrorReporting.ReportError(ex)
+            Common.Diagnostics.ErrorReporting.ReportError(ex)
             retStr = LngSelect.LocalisationDb.GetLng(2836)
         End Try
 
@@ -473,10 +473,10 @@ Public Class SearchFieldParser
             nde = x.FirstChild.FirstChild
             resNam = nde.Attributes.GetNamedItem("resnamelist").Value
 
-            resList = IxsaLix.Tools.Text.Split("##", resNam)
+            resList = Common.Tools.Text.Split("##", resNam)
 
             For index = 0 To resList.Length - 1
-                res = IxsaLix.Tools.Text.Split("#", resList(index))
+                res = Common.Tools.Text.Split("#", resList(index))
                 ' Unlike segments, an entry without a "#" throws here, and the line falls back to
                 ' the label.
                 txt = txt & res(1) & "; "
@@ -489,7 +489,7 @@ Public Class SearchFieldParser
             End If
 
         Catch ex As Exception
-            IxsaLix.Diagnostics.ErrorReporting.ReportError(ex)
+            Common.Diagnostics.ErrorReporting.ReportError(ex)
             retStr = LngSelect.LocalisationDb.GetLng(1774)
         End Try
 
@@ -520,16 +520,16 @@ Public Class SearchFieldParser
             If typ = 1 Then
                 invNam = nde.Attributes.GetNamedItem("invnamelst").Value
 
-                invList = IxsaLix.Tools.Text.Split("##", invNam)
+                invList = Common.Tools.Text.Split("##", invNam)
 
                 ' The short form shows only the first inventor and gives no count of the others.
                 ' An entry without "#" throws, and the line falls back to the label.
                 If makeShort Then
-                    inv = IxsaLix.Tools.Text.Split("#", invList(0))
+                    inv = Common.Tools.Text.Split("#", invList(0))
                     txt = inv(1)
                 Else
                     For Each Str As String In invList
-                        inv = IxsaLix.Tools.Text.Split("#", Str)
+                        inv = Common.Tools.Text.Split("#", Str)
                         sb.Append(inv(1) & "; ")
                         cnt += 1
                         ' cnt is incremented after each append and checked afterwards, so at most
@@ -551,7 +551,7 @@ Public Class SearchFieldParser
             End If
 
         Catch ex As Exception
-            IxsaLix.Diagnostics.ErrorReporting.ReportError(ex)
+            Common.Diagnostics.ErrorReporting.ReportError(ex)
             retStr = LngSelect.LocalisationDb.GetLng(828)
         End Try
 
@@ -607,7 +607,7 @@ Public Class SearchFieldParser
             End If
 
         Catch ex As Exception
-            IxsaLix.Diagnostics.ErrorReporting.ReportError(ex)
+            Common.Diagnostics.ErrorReporting.ReportError(ex)
             retStr = LngSelect.LocalisationDb.GetLng(1770)
         End Try
 
@@ -679,7 +679,7 @@ Public Class SearchFieldParser
             End If
 
         Catch ex As Exception
-            IxsaLix.Diagnostics.ErrorReporting.ReportError(ex)
+            Common.Diagnostics.ErrorReporting.ReportError(ex)
             retStr = LngSelect.LocalisationDb.GetLng(72)
         End Try
 
@@ -726,8 +726,8 @@ Public Class SearchFieldParser
             ' All children of the root are scanned, and the last one whose val is "fterms" wins.
             ' The "F-Terms" prefix is not localised. An empty result lets Ipc drop the part.
             For Each typeNde As XmlNode In nde.ChildNodes
-                If typeNde.Attributes.Item("val").Value = "fterms" Then
-                    retStr = typeNde.Attributes.Item("txt").Value.ToString
+                If typeNde.Attributes("val").Value = "fterms" Then
+                    retStr = typeNde.Attributes("txt").Value.ToString
                 End If
             Next
 
@@ -739,7 +739,7 @@ Public Class SearchFieldParser
             End If
 
         Catch ex As Exception
-            IxsaLix.Diagnostics.ErrorReporting.ReportError(ex)
+            Common.Diagnostics.ErrorReporting.ReportError(ex)
             Return False
 
         End Try
@@ -759,8 +759,8 @@ Public Class SearchFieldParser
             nde = x.FirstChild
             ' Same scan as for F-Terms, keyed on "ipc7". The "IPC7" prefix is not localised.
             For Each typeNde As XmlNode In nde.ChildNodes
-                If typeNde.Attributes.Item("val").Value = "ipc7" Then
-                    retStr = typeNde.Attributes.Item("txt").Value.ToString
+                If typeNde.Attributes("val").Value = "ipc7" Then
+                    retStr = typeNde.Attributes("txt").Value.ToString
                 End If
             Next
 
@@ -771,7 +771,7 @@ Public Class SearchFieldParser
             End If
 
         Catch ex As Exception
-            IxsaLix.Diagnostics.ErrorReporting.ReportError(ex)
+            Common.Diagnostics.ErrorReporting.ReportError(ex)
             Return False
 
         End Try
@@ -877,7 +877,7 @@ Public Class SearchFieldParser
             End If
 
         Catch ex As Exception
-            IxsaLix.Diagnostics.ErrorReporting.ReportError(ex)
+            Common.Diagnostics.ErrorReporting.ReportError(ex)
             ' On error the bare label is returned, so Ipc still shows a heading for this part.
             ipcStr = LngSelect.LocalisationDb.GetLng(2392)
         End Try
@@ -915,10 +915,10 @@ Public Class SearchFieldParser
                 val = GetAssSearchType(typ)
                 assNam = nde.Attributes.GetNamedItem("assnamelst").Value
 
-                assList = IxsaLix.Tools.Text.Split("##", assNam)
+                assList = Common.Tools.Text.Split("##", assNam)
 
                 If makeShort Then
-                    ass = IxsaLix.Tools.Text.Split("#", assList(0))
+                    ass = Common.Tools.Text.Split("#", assList(0))
                     txt = ass(1)
                     ' Short form example: four applicants show as "First (3more)". The spacing is
                     ' exactly as coded.
@@ -932,12 +932,12 @@ Public Class SearchFieldParser
                     ' Answering No keeps the first 50 names and adds a count of the rest.
                     lastIndex = assList.Count
                     If assList.Count > 50 Then
-                        Dim dlg = New IxsaLix.Forms.DialogBox
+                        Dim dlg = New Common.Forms.DialogBox
                         dlg.ShowYesNo("There are more than 50 applicants in your list." & Chr(13) & Chr(10) & "Write all applicants to search report?")
                         If dlg.ClickedButton Is dlg.Buttons.No Then lastIndex = 50
                     End If
                     For i = 0 To lastIndex - 1
-                        ass = IxsaLix.Tools.Text.Split("#", assList(i))
+                        ass = Common.Tools.Text.Split("#", assList(i))
                         sb.Append(ass(1) & "; ")
                     Next
                     ' Example: 80 applicants and the answer No give 50 names followed by "30 more
@@ -962,7 +962,7 @@ Public Class SearchFieldParser
             End If
 
         Catch ex As Exception
-            IxsaLix.Diagnostics.ErrorReporting.ReportError(ex)
+            Common.Diagnostics.ErrorReporting.ReportError(ex)
             retStr = LngSelect.LocalisationDb.GetLng(120)
         End Try
 
@@ -976,11 +976,11 @@ Public Class SearchFieldParser
         ' by Trim and then Trim(","), so "X, Y, " becomes "X, Y".
         For Each nde In x.FirstChild.ChildNodes
             If Not nde.Attributes("val") Is Nothing Then
-                If nde.Attributes.Item("val").Value.ToLower.Equals("ass") Then
+                If nde.Attributes("val").Value.ToLower.Equals("ass") Then
                     retStr &= LngSelect.LocalisationDb.GetLng(5024)
-                ElseIf nde.Attributes.Item("val").Value.ToLower.Equals("assorg") Then
+                ElseIf nde.Attributes("val").Value.ToLower.Equals("assorg") Then
                     retStr &= LngSelect.LocalisationDb.GetLng(5023)
-                ElseIf nde.Attributes.Item("val").Value.ToLower.Equals("assinp") Then
+                ElseIf nde.Attributes("val").Value.ToLower.Equals("assinp") Then
                     retStr &= "INPADOC"
                 End If
                 retStr &= ", "
@@ -1104,7 +1104,7 @@ Public Class SearchFieldParser
 
 
         Catch ex As Exception
-            IxsaLix.Diagnostics.ErrorReporting.ReportError(ex)
+            Common.Diagnostics.ErrorReporting.ReportError(ex)
             retStr = LngSelect.LocalisationDb.GetLng(1769) 'Date
         End Try
         Return retStr
@@ -1129,7 +1129,7 @@ Public Class SearchFieldParser
                 retStr = LngSelect.LocalisationDb.GetLng(2329)
             End If
         Catch ex As Exception
-            IxsaLix.Diagnostics.ErrorReporting.ReportError(ex)
+            Common.Diagnostics.ErrorReporting.ReportError(ex)
             retStr = LngSelect.LocalisationDb.GetLng(2329) 'Country code
         End Try
 
@@ -1220,7 +1220,7 @@ Public Class SearchFieldParser
                 End If
             End If
         Catch ex As Exception
-            IxsaLix.Diagnostics.ErrorReporting.ReportError(ex)
+            Common.Diagnostics.ErrorReporting.ReportError(ex)
             retStr = LngSelect.LocalisationDb.GetLng(3011)
         End Try
         Return retStr
@@ -1275,7 +1275,7 @@ Public Class SearchFieldParser
                 End If
             End If
         Catch ex As Exception
-            IxsaLix.Diagnostics.ErrorReporting.ReportError(ex)
+            Common.Diagnostics.ErrorReporting.ReportError(ex)
             retStr = LngSelect.LocalisationDb.GetLng(3011)
         End Try
         Return retStr
@@ -1326,7 +1326,7 @@ Public Class SearchFieldParser
             End If
 
         Catch ex As Exception
-            IxsaLix.Diagnostics.ErrorReporting.ReportError(ex)
+            Common.Diagnostics.ErrorReporting.ReportError(ex)
             retStr = ""
         End Try
 
@@ -1349,7 +1349,7 @@ Public Class SearchFieldParser
             End If
 
         Catch ex As Exception
-            IxsaLix.Diagnostics.ErrorReporting.ReportError(ex)
+            Common.Diagnostics.ErrorReporting.ReportError(ex)
             Return ""
         End Try
     End Function
@@ -1394,7 +1394,7 @@ Public Class SearchFieldParser
             ' Removes the leading separator that the first item added.
             retStr = itemStr.Trim(";")
         Catch ex As Exception
-            IxsaLix.Diagnostics.ErrorReporting.ReportError(ex)
+            Common.Diagnostics.ErrorReporting.ReportError(ex)
             retStr = ""
         End Try
 
@@ -1434,7 +1434,7 @@ Public Class SearchFieldParser
 
             Return retStr
         Catch ex As Exception
-            IxsaLix.Diagnostics.ErrorReporting.ReportError(ex)
+            Common.Diagnostics.ErrorReporting.ReportError(ex)
             Return ""
         End Try
     End Function
@@ -1446,7 +1446,7 @@ Public Class SearchFieldParser
         If TryLoadXml(inXml, x) Then
             ' The type comes from the val of the root element. It is "" when the XML does not
             ' parse.
-            retStr = x.FirstChild.Attributes.Item("val").Value.ToString
+            retStr = x.FirstChild.Attributes("val").Value.ToString
         End If
 
         Return retStr
@@ -1463,7 +1463,7 @@ Public Class SearchFieldParser
             x.LoadXml(inXml)
             Return True
         Catch ex As Exception
-            IxsaLix.Diagnostics.ErrorReporting.ReportError(ex)
+            Common.Diagnostics.ErrorReporting.ReportError(ex)
             Return False
         End Try
     End Function

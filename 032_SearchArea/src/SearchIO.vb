@@ -131,7 +131,7 @@ Public Class SearchIO
   Public Shared Sub PrepareDragDrop(ByVal sObj As IxsaLix.Types.Search.Object, ByVal data As Object)
     Dim dirInfo As New INavOptions.TempDirectory
 
-    Dim fName As String = IxsaLix.FileSystem.SipFileSystemItem.GetFreeFileName(dirInfo.Directory, "isf")
+    Dim fName As String = Common.FileSystem.SipFileSystemItem.GetFreeFileName(dirInfo.Directory, "isf")
     Dim fInfo As New FileInfo(fName)
     If sObj Is Nothing Then Exit Sub
 
@@ -194,7 +194,7 @@ Public Class SearchIO
         SetSObjType(result, IxsaLix.Types.Search.Location.file)
       End If
     Catch ex As Exception
-      IxsaLix.Diagnostics.ErrorReporting.ReportError(ex)
+      Common.Diagnostics.ErrorReporting.ReportError(ex)
       result = Nothing
     End Try
 
@@ -211,7 +211,7 @@ Public Class SearchIO
       File.WriteAllText(path, SearchObjectToXml(sObj))
       Return True
     Catch ex As Exception
-      IxsaLix.Diagnostics.ErrorReporting.ReportError(ex)
+      Common.Diagnostics.ErrorReporting.ReportError(ex)
       Return False
     End Try
   End Function
@@ -231,7 +231,7 @@ Public Class SearchIO
   ''' Every nested sub-search gets its own new key, not its parent's.
   ''' </summary>
   Public Shared Sub SetSObjRandomId(ByRef sObj As IxsaLix.Types.Search.Object)
-    sObj.id = IxsaLix.Tools.UniqueKey.CreateKey
+    sObj.id = Common.Tools.UniqueKey.CreateKey
     For Each f As IxsaLix.Types.Search.Field In sObj.fields.Values
       If f.isSubSearch Then SetSObjRandomId(f.subSearchObj)
     Next
@@ -249,7 +249,7 @@ Public Class SearchIO
   ''' </summary>
   Public Shared Function SearchObjectToXml(ByVal inSObj As IxsaLix.Types.Search.Object) As String
     Dim str As String = SearchObject.SearchObjectToXml(inSObj)
-    Dim xml As New IxsaLix.Data.XML.Manager(str)
+    Dim xml As New Common.Data.XML.Manager(str)
 
     ' set the Ids for the SerachRelation to old style
     If xml.IsValid Then
@@ -299,7 +299,7 @@ Public Class SearchIO
   ''' Throws when the server request fails. A successful reply with no rows yields an empty list.
   ''' </summary>
   Public Shared Function GetSearchInfo(ByVal srchId As Long) As List(Of String)
-    Dim xml As New IxsaLix.Data.XML.Manager
+    Dim xml As New Common.Data.XML.Manager
     xml.AddTable("info")
     xml.AddField("action")
     xml.AddField("srchId")
@@ -311,7 +311,7 @@ Public Class SearchIO
     Dim result As String = ""
     If VelneZa.SimpleInterface.ExecuteProcess(VelneZa.ServerObject.Type.free_important_17, xml.ToString, result) Then
       Dim list As New List(Of String)
-      Dim xmlResp As New IxsaLix.Data.XML.Manager(result)
+      Dim xmlResp As New Common.Data.XML.Manager(result)
       xmlResp.SetTable("searchinfo")
       While Not xmlResp.EOF
         list.Add(xmlResp.ValStr("info"))

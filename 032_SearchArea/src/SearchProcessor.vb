@@ -91,6 +91,24 @@ Public Class SearchProcessor
     ''' Führt die Such abfrage aus. Speichert die Resultset ID in Sub und Results.
     ''' </summary>
     ''' <param name="s">die Such bedingung.</param>
+    ''' <summary>
+    ''' The action a saved search carries (its actionId); sent with the request of the root.
+    ''' </summary>
+    Private m_actionId As Integer
+
+    ''' <summary>
+    ''' Runs the search as ExecuteSearch does, the server carrying out the search's action on the
+    ''' result (info actionid of the root request).
+    ''' </summary>
+    Public Function ExecuteAction(ByVal s As SearchBase, ByVal actionId As Integer) As SearchResult
+        m_actionId = actionId
+        Try
+            Return ExecuteSearch(s)
+        Finally
+            m_actionId = 0
+        End Try
+    End Function
+
     Public Function ExecuteSearch(ByVal s As SearchBase) As SearchResult
 
         ' A top-level IsolatedSearch is unwrapped so that its inner search becomes the root.
@@ -132,6 +150,7 @@ Public Class SearchProcessor
             If isroot Then
                 xmlCreator.SaveasStaticResult = True
                 xmlCreator.SetFetchSize(100)
+                If m_actionId > 0 Then xmlCreator.AddInfo("actionid", m_actionId.ToString)
             Else
                 xmlCreator.SaveasStaticResult = False
                 xmlCreator.SetFetchSize(0)

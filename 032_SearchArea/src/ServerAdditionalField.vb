@@ -38,7 +38,7 @@ Public Class ServerAdditionalField
         ' The flag, not the list, guards the call: whatever the first call returns is kept,
         ' even Nothing, and the server is never asked again for this instance.
         If meListLoaded = False Then
-            meFieldList = VelneZa.InAdditionalField.GetFieldList(MeGlob.Glob.User.Id)
+            meFieldList = VelneZa.InAdditionalField.GetFieldList()
             meListLoaded = True
         End If
 

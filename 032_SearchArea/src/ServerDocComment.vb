@@ -80,7 +80,7 @@ Public Class ServerDocComment
         ' The loaded flag still decides: once the list has been read, no value of onlyIfEmpty
         ' reads it again, so these calls never refresh the cache.
         If (readList = True) And (meUsrLstLoaded = False) Then
-            meUsrLst = VelneZa.ServerDocComment.GetAllUsrInGroup(MeGlob.Glob.User.Id)
+            meUsrLst = Array.ConvertAll(VelneZa.ServerDocComment.GetAllUsrInGroup(MeGlob.Glob.User.Id), Function(m) New IxsaLix.Types.User(m.Id, m.Name) With {.PreName = m.PreName, .SurName = m.SurName, .Email = m.Email})
             meUsrLstLoaded = True
         End If
     End Sub
@@ -98,7 +98,7 @@ Public Class ServerDocComment
             readList = True
         End If
         If (readList = True) And (meStatLstLoaded = False) Then
-            meStatLst = VelneZa.ServerDocComment.GetCmtStatusList(MeGlob.Glob.User.Id)
+            meStatLst = VelneZa.ServerDocComment.GetCmtStatusList()
             meStatLstLoaded = True
         End If
     End Sub

@@ -15,7 +15,7 @@ Public Class ServerUserChecker
         Dim xmlSrc As String = ""
         Dim result() As IxsaLix.Types.User = New IxsaLix.Types.User() {}
         Dim Count As Long = 0
-        Dim myXMLMan As IxsaLix.Data.XML.Manager = New IxsaLix.Data.XML.Manager
+        Dim myXMLMan As Common.Data.XML.Manager = New Common.Data.XML.Manager
 
         xmlRet = ""
         Count = 0
@@ -36,7 +36,7 @@ Public Class ServerUserChecker
             xmlRet = ""
         End If
 
-        myXMLMan = New IxsaLix.Data.XML.Manager(xmlRet)
+        myXMLMan = New Common.Data.XML.Manager(xmlRet)
 
         If Not myXMLMan Is Nothing Then
             If myXMLMan.IsValid = True Then
@@ -63,4 +63,56 @@ Public Class ServerUserChecker
         Return result
     End Function
 
+
+    ''' <summary>
+    ''' The users of the network, from the address book that VelneZa keeps.
+    ''' </summary>
+    Public Shared Function GetUsersFromNetworkInfo() As List(Of VelneZa.User.Model)
+        Return VelneZa.NetworkGroups.Manager.GetAllUsers()
+    End Function
+
+    ''' <summary>
+    ''' The users a result list is shared with (reply table pubusr) and their rights by user id
+    ''' (table assUsr, into pmsTab).
+    ''' </summary>
+    Public Shared Function GetResultPubUser(ByVal resId As Long, ByVal usrId As Long, ByRef pmsTab As Hashtable) As List(Of VelneZa.User.Model)
+        Dim result As New List(Of VelneZa.User.Model)
+        Dim xMgr As New Common.Data.XML.Manager
+        Dim retStr As String = ""
+        xMgr.AddTable("info")
+        xMgr.AddNew()
+        xMgr.ValNum("rstid") = resId
+        xMgr.ValNum("usrid") = usrId
+        If Not VelneZa.SimpleInterface.ExecuteProcess(VelneZa.ServerObject.Type.GetResPubUser, xMgr.Source, retStr) Then Return result
+        xMgr = New Common.Data.XML.Manager(retStr)
+        pmsTab = New Hashtable
+        If xMgr.IsValid AndAlso xMgr.SetTable("assUsr") Then
+            While xMgr.Next
+                pmsTab(xMgr.ValNum("usrid")) = xMgr.ValNum("pms")
+            End While
+        End If
+        If xMgr.IsValid AndAlso xMgr.SetTable("pubusr") Then
+            While xMgr.Next
+                Dim usr As New VelneZa.User.Model(xMgr.ValNum("usrid"), xMgr.ValStr("usrnme"))
+                usr.PreName = xMgr.ValStr("prenme")
+                usr.SurName = xMgr.ValStr("nme")
+                usr.Company = xMgr.ValStr("cmpnme")
+                usr.Email = xMgr.ValStr("email")
+                result.Add(usr)
+            End While
+        End If
+        Return result
+    End Function
+
+    ''' <summary>
+    ''' A user of GetExistingUsers as the newer windows take it.
+    ''' </summary>
+    Public Shared Function ToModel(ByVal u As IxsaLix.Types.User) As VelneZa.User.Model
+        Dim m As New VelneZa.User.Model(u.Id, u.Name)
+        m.PreName = u.PreName
+        m.SurName = u.SurName
+        m.Company = u.Company
+        m.Email = u.Email
+        Return m
+    End Function
 End Class

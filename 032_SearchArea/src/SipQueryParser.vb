@@ -18,7 +18,7 @@ Public Class SipQueryParser
             CheckSyntax = Pars.Parse(queryIn, iPos, errDsc)
             errPos = iPos
         Catch ex As Exception
-            IxsaLix.Diagnostics.ErrorReporting.ReportError(ex)
+            Common.Diagnostics.ErrorReporting.ReportError(ex)
             CheckSyntax = True
         End Try
     End Function

@@ -4,13 +4,13 @@ Imports VelneZa
 ''' Suggests classification codes while typing, unless EnableOffer is False.
 ''' </summary>
 Public Class SmartIpcBox
-	Inherits IxsaLix.Controls.SmartTextBox
+	Inherits Common.Controls.SmartTextBox
 
 	Public EnableOffer As Boolean = True
 
 	Dim m_ipcClasses As List(Of IPCSelect.IPCItem)
 
-	Protected Overrides Function GetDropDownItems(ByVal inText As String) As IxsaLix.Controls.BaseSmartTextBox.ItemTemplate()
+	Protected Overrides Function GetDropDownItems(ByVal inText As String) As Common.Controls.BaseSmartTextBox.ItemTemplate()
 
 		' With EnableOffer False the drop-down always stays empty.
 		If Not EnableOffer Then
@@ -23,15 +23,15 @@ Public Class SmartIpcBox
 
 			Me.m_ipcClasses = New List(Of IPCSelect.IPCItem)(clas)
 
-			Dim lst As New List(Of IxsaLix.Controls.BaseSmartTextBox.ItemTemplate)
+			Dim lst As New List(Of Common.Controls.BaseSmartTextBox.ItemTemplate)
 
 			For Each ipc As IPCSelect.IPCItem In clas
-				lst.Add(New IxsaLix.Controls.BaseSmartTextBox.ItemTemplate(ipc.Text, ipc))
+				lst.Add(New Common.Controls.BaseSmartTextBox.ItemTemplate(ipc.Text, ipc))
 			Next
 
 			Return lst.ToArray
 		Catch ex As Exception
-			IxsaLix.Diagnostics.ErrorReporting.ReportError(ex)
+			Common.Diagnostics.ErrorReporting.ReportError(ex)
 			Return {}
 		End Try
 	End Function

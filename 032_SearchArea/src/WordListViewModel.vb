@@ -54,7 +54,7 @@ Public Class WordListViewModel : Inherits BaseViewModel
     Public Sub Search()
         ' Only null or empty is rejected, so a phrase of spaces is still sent to the server.
         If String.IsNullOrEmpty(_searchPhrase) Then
-            Dialogs.SipDialog.Show(LocalisationDb.GetLng(2864L), "Error", MessageBoxButtons.OK, MessageBoxIcon.Hand)
+            Common.Dialogs.SipDialog.Show(LocalisationDb.GetLng(2864L), "Error", MessageBoxButtons.OK, MessageBoxIcon.Hand)
         Else
             Status = LocalisationDb.GetLng(2297L)
             Dim wordListClient As New VelneZa.WordList(MeGlob.Glob.User.Id)
@@ -70,7 +70,7 @@ Public Class WordListViewModel : Inherits BaseViewModel
                 Status = LocalisationDb.GetLng(2863L) & " " & countWords.ToString
             Else
                 Status = "Server Error"
-                Dialogs.SipDialog.Show("Server Error", "Error", MessageBoxButtons.OK, MessageBoxIcon.Hand)
+                Common.Dialogs.SipDialog.Show("Server Error", "Error", MessageBoxButtons.OK, MessageBoxIcon.Hand)
             End If
         End If
 

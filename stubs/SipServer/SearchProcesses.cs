@@ -5,7 +5,8 @@
 //    the documents; the hit members become a result table (resultTables, resultMembers) and the
 //    first rows come back; 3: further rows of a result table; 1/124: number search (patSearchinfo
 //    + patlist); 7: applicant/inventor name lookup; 188: the plan of a full-text query.
-// "InNetworkSearch" (the window's search in public folders): the documents in the folders of the
+// Comments and additional fields: famComments, docComments and fieldValues as CoreProcesses.cs
+// keeps them. "InNetworkSearch" (the window's search in public folders): the documents in the folders of the
 // user's network and the user's own folders.
 // A result: <Search><info><V svrtabid svrtab maxdoc maxmem maxfam min/></info><result><V .../>
 // ...</result></Search>, one result row per member (its latest hit document).
@@ -103,6 +104,10 @@ static class SearchProcesses
             "memlst" => MemberDocs(Ids(col, "memlst")),
             "tmpresultcomp" => TempTable(col, unlink, user),
             "innetworksearch" => NetworkFolders(user),
+            "netcmt" => FamilyDocs(Data["famComments"].Where(c => Contains(c["cmt"], Attr(col, "txt"))).Select(c => c.Int("famid"))),
+            "doccmt" => Data["docComments"].Where(c => DocComment(col, c)).Select(c => c.Int("docid")),
+            "addfldpub" => Data["fieldValues"].Where(v => (Ids(col, "fldlst").Count == 0 || Ids(col, "fldlst").Contains(v.Int("fldid")))
+                && Contains(v["value"], Attr(col, "txt"))).Select(v => v.Int("docid")),
             "all" => Docs.Select(d => d.Int("docid")),
             _ => throw new Exception($"The search column {kind} is not supported"),
         };
@@ -133,6 +138,35 @@ static class SearchProcesses
     {
         var set = members.ToHashSet();
         return Docs.Where(d => set.Contains(d.Int("memid"))).Select(d => d.Int("docid"));
+    }
+
+    static IEnumerable<int> FamilyDocs(IEnumerable<int> families)
+    {
+        var set = families.ToHashSet();
+        return Docs.Where(d => set.Contains(d.Int("famid"))).Select(d => d.Int("docid"));
+    }
+
+    /// <summary>Every word of the text (wildcards * ?) is in the value; no words: any value.</summary>
+    static bool Contains(string value, string text) => Words(text).All(w => Like(value, w));
+
+    /// <summary>
+    /// A document comment (docComments) matches each part the column gives: txt (words), stat and
+    /// usr (lists of status and author ids), dte ("d", "&lt;d", "&gt;d" or "d1+d2", OLE dates, of
+    /// its creation).
+    /// </summary>
+    static bool DocComment(XElement col, Row c)
+    {
+        if (col.Attribute("txt") != null && !Contains(c["cmt"], Attr(col, "txt"))) return false;
+        if (col.Attribute("stat") != null && !Ids(col, "stat").Contains(c.Int("statid"))) return false;
+        if (col.Attribute("usr") != null && !Ids(col, "usr").Contains(c.Int("crUsr"))) return false;
+        var dte = Attr(col, "dte");
+        if (dte == "") return true;
+        var created = DateTime.TryParseExact(c["crDte"], "yyyyMMddHHmmss", CultureInfo.InvariantCulture, DateTimeStyles.None, out var v) ? v.Date : DateTime.MinValue;
+        DateTime Day(string s) => DateTime.FromOADate(ParseDouble(s)).Date;
+        if (dte.StartsWith("<")) return created < Day(dte[1..]);
+        if (dte.StartsWith(">")) return created > Day(dte[1..]);
+        var range = dte.Split('+');
+        return range.Length == 2 ? created >= Day(range[0]) && created <= Day(range[1]) : created == Day(dte);
     }
 
     static HashSet<int> WithFamilies(HashSet<int> docs)

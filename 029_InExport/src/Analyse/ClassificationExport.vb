@@ -66,7 +66,7 @@ Public Class ClassificationExport
     ''' Adds the column header.
     ''' </summary>
     ''' <param name="lst">The LST.</param>
-    Private Function AddColumnHeader(lst As List(Of IxsaLix.Types.Analyse.ClassificationExport))
+    Private Function AddColumnHeader(lst As List(Of IxsaLix.Types.Analyse.ClassificationExport)) As Row
         Dim eccV As New EditCellValues
         Dim clmCount As Integer = 2
 

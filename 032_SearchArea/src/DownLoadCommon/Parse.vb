@@ -140,7 +140,7 @@ Public Class Parse
     End Enum
 
 
-    Public Sub CreateSrchXml_AppInv_24Reintroduced(ByVal txt As String, _
+    Public Sub CreateSrchXml(ByVal txt As String, _
                                     ByVal colName As String, _
                                     ByVal srchType As Parse.SearchType, _
                                     Optional ByVal cmpType As xmlSearch.compareType = xmlSearch.compareType.xsDefault, _

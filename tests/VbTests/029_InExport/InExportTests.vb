@@ -17,6 +17,7 @@ Public Class InExportTests
     Public Sub New(ByVal server As SipServerFixture)
         Assert.True(VelneZa.SimpleInterface.InitServer(""))
         Assert.True(VelneZa.User.Login.Login("demo", "demo", Nothing, Nothing))
+        LngSelect.LocalisationDb.Load(Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "bin", "Lng.db")))
     End Sub
 
     ''' <summary>The cell texts of the sheet, row by row (shared strings resolved).</summary>

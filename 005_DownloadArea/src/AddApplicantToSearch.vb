@@ -10,28 +10,28 @@ Public Class AddApplicantToSearch
     If Not MeGlob.Glob1.Search.Visible Then
       MeGlob.Glob1.Search.OpenSearchDialog(False, Nothing, False)
     End If
-    MeGlob.Glob1.Search.SearchObject.AddAppSearch(lst, SearchArea.SBApplicant.AppSearchType.Standard)
+    MeGlob.Glob1.Search.SearchObject.AddAppSearch(lst, SearchArea.SBApplicant.AppSearchType.norm)
   End Sub
 
-  Public Sub AddtoBeltetoStdSearch(ByVal lst As Dictionary(Of Integer, String)) Implements InavBasics.IAddApplicantToSearch.AddtoBeltetoStdSearch
+  Public Sub AddtoSipStdSearch(ByVal lst As Dictionary(Of Integer, String)) Implements InavBasics.IAddApplicantToSearch.AddtoSipStdSearch
     If Not MeGlob.Glob1.Search.Visible Then
       MeGlob.Glob1.Search.OpenSearchDialog(False, Nothing, False)
     End If
-    MeGlob.Glob1.Search.SearchObject.AddAppSearch(lst, SearchArea.SBApplicant.AppSearchType.BeltetoStd)
+    MeGlob.Glob1.Search.SearchObject.AddAppSearch(lst, SearchArea.SBApplicant.AppSearchType.sipcls2)
   End Sub
 
   Public Sub AddToEpoStdSearch(ByVal lst As Dictionary(Of Integer, String)) Implements InavBasics.IAddApplicantToSearch.AddToEpoStdSearch
     If Not MeGlob.Glob1.Search.Visible Then
       MeGlob.Glob1.Search.OpenSearchDialog(False, Nothing, False)
     End If
-    MeGlob.Glob1.Search.SearchObject.AddAppSearch(lst, SearchArea.SBApplicant.AppSearchType.EpoStd)
+    MeGlob.Glob1.Search.SearchObject.AddAppSearch(lst, SearchArea.SBApplicant.AppSearchType.norm)
   End Sub
 
   Public Sub AddToOriginalSearch(ByVal lst As Dictionary(Of Integer, String)) Implements InavBasics.IAddApplicantToSearch.AddToOriginalSearch
     If Not MeGlob.Glob1.Search.Visible Then
       MeGlob.Glob1.Search.OpenSearchDialog(False, Nothing, False)
     End If
-    MeGlob.Glob1.Search.SearchObject.AddAppSearch(lst, SearchArea.SBApplicant.AppSearchType.Original)
+    MeGlob.Glob1.Search.SearchObject.AddAppSearch(lst, SearchArea.SBApplicant.AppSearchType.nonstd)
   End Sub
 
 End Class

@@ -19,7 +19,7 @@ Public Class AddFldTabCol
         Dock = DockStyle.Left
 
         mHeader.Text = inHeader
-        mHeader.TextAlign = Common.Controls.SipSimpleButton.SipButtonTextAlign.MiddleLeft
+        mHeader.TextAlign = Common.Controls.SipSimpleButton.SipButtonTextAlign.left
         _tooltip.SetToolTip(mHeader, inHeader)
         ' The header height is the text height plus the top margin on both sides. For example, 15
         ' px text with a 3 px margin gives 21.
@@ -35,7 +35,7 @@ Public Class AddFldTabCol
         mSaveButton.Dock = DockStyle.Right
         ' The button is kept square at the text box height, which is fixed at 22.
         mSaveButton.Width = mText.Height
-        mSaveButton.ButtonStyle = Common.Controls.SipSimpleButton.SipSimpleButtonStyle.Arrow
+        mSaveButton.ButtonStyle = Common.Controls.SipSimpleButton.SipSimpleButtonStyle.arrowDown
         ' The panel takes the text box height, which replaces the measured height set above.
         mTextPanel.Height = mText.Height
 

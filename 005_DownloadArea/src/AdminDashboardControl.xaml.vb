@@ -86,18 +86,18 @@ Public Class AdminDashboardElementViewModel
 
     Public Property StartAsSuperAdminCommand As New RelayCommand(Sub() StartAsSuperAdmin())
     Private Sub StartAsSuperAdmin()
-        MeGlob.Glob1.Process.StartInav(Nothing, Nothing, Nothing, VelneZa.User.InavStartType.STARTWITHSUPERADMIN)
+        MeGlob.Glob1.Process.StartInav(Nothing, Nothing, Nothing, VelneZa.User.InavStartType.SuperAdmin)
     End Sub
 
     Public Property StartWithoutProcessCommand As New RelayCommand(Sub() StartWithoutProcess())
     Private Sub StartWithoutProcess()
-        MeGlob.Glob1.Process.StartInav(Nothing, Nothing, Nothing, VelneZa.User.InavStartType.STARTWITHOUTPROCESS)
+        MeGlob.Glob1.Process.StartInav(Nothing, Nothing, Nothing, VelneZa.User.InavStartType.Regular)
     End Sub
 
     Public Property SelectProcessCommand As New RelayCommand2(AddressOf SelectProcess)
     Private Sub SelectProcess(process As Object)
         Dim selectedProcess As SIP.Core.Process.ProcessViewModel = DirectCast(process, SIP.Core.Process.ProcessViewModel)
-        MeGlob.Glob1.Process.StartInav(Nothing, Nothing, selectedProcess.Process, VelneZa.User.InavStartType.STARTWITHPROCESS)
+        MeGlob.Glob1.Process.StartInav(Nothing, Nothing, selectedProcess.Process, VelneZa.User.InavStartType.Process)
     End Sub
 
     Public Overrides Sub Refresh()

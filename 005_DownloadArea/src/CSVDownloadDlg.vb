@@ -14,16 +14,16 @@ Public Class CSVDownloadDlg
 
         Me.InitializeComponent()
         Dim strThisTitle As String = "CSV-Download"
-        Dim strThisQuestion As String = My.Resources.strings.pleaseSelectSeperatorAndPatentsToDownload
-        Dim strThisCompleteDownload As String = My.Resources.strings.downloadCompleteActiveResult
-        strThisCompleteDownload = strThisCompleteDownload + ": (" + Common.Tools.Text.FormatNum(resultMaxCount) + " " + My.Resources.strings.patents + ")"
-        Dim strThisListDownload As String = My.Resources.strings.myPatentList
+        Dim strThisQuestion As String = LngSelect.My.Resources.strings.pleaseSelectSeperatorAndPatentsToDownload
+        Dim strThisCompleteDownload As String = LngSelect.My.Resources.strings.downloadCompleteActiveResult
+        strThisCompleteDownload = strThisCompleteDownload + ": (" + Common.Tools.Text.FormatNum(resultMaxCount) + " " + LngSelect.My.Resources.strings.patents + ")"
+        Dim strThisListDownload As String = LngSelect.My.Resources.strings.myPatentList
         ' Portable licenses label the second button as selected patents instead of the patent
         ' list.
         If VelneZa.User.Login.ActiveUser.License.IsPortable = True Then
-            strThisListDownload = My.Resources.strings.selectedPatents
+            strThisListDownload = LngSelect.My.Resources.strings.selectedPatents
         End If
-        strThisListDownload = strThisListDownload + ": (" + Common.Tools.Text.FormatNum(nNofMemIds) + " " + My.Resources.strings.patents + ")"
+        strThisListDownload = strThisListDownload + ": (" + Common.Tools.Text.FormatNum(nNofMemIds) + " " + LngSelect.My.Resources.strings.patents + ")"
         Dim strThisCompleteText As String = strThisCompleteDownload
         Dim strThisListText As String = strThisListDownload
 
@@ -34,8 +34,8 @@ Public Class CSVDownloadDlg
         Me.btnSelectionDownload.Text = strThisListText
 
         Me.optComma.Checked = True
-        Me.optComma.Text = My.Resources.strings.comma
-        Me.optSemicolon.Text = My.Resources.strings.semicolon
+        Me.optComma.Text = LngSelect.My.Resources.strings.comma
+        Me.optSemicolon.Text = LngSelect.My.Resources.strings.semicolon
         Me.optLink.Checked = False
         Me.optLink.Text = "Use excel link"
         Me.chkCCDocnoKd.Checked = False

@@ -143,14 +143,14 @@ Public Class CSVDownloader
     End Function
 
     Private Function GetHeadLine(ByVal addFldHeader As String, ByVal separator As String) As String
-        Return """" & My.Resources.strings.DocNo & """" & separator &
-         """" & My.Resources.strings.title & """" & separator &
-         """" & My.Resources.strings.filingDate & """" & separator &
+        Return """" & LngSelect.My.Resources.strings.DocNo & """" & separator &
+         """" & LngSelect.My.Resources.strings.title & """" & separator &
+         """" & LngSelect.My.Resources.strings.filingDate & """" & separator &
          """First Publication""" & separator &
          """Granted""" & separator &
          """Prio""" & separator &
-         """" & My.Resources.strings.applicant & """" & separator &
-         """" & My.Resources.strings.inventor & """" & separator &
+         """" & LngSelect.My.Resources.strings.applicant & """" & separator &
+         """" & LngSelect.My.Resources.strings.inventor & """" & separator &
          addFldHeader & """Link"""
     End Function
 
@@ -158,7 +158,7 @@ Public Class CSVDownloader
         Dim ok As Boolean = False
 
         If memIds.Length = 0 And MeGlob.Glob1.Search.resultMaxCount = 0 Then
-            MsgBox(My.Resources.strings.nothingToDownload, MsgBoxStyle.Information, System.Windows.Forms.Application.ProductName)
+            MsgBox(LngSelect.My.Resources.strings.nothingToDownload, MsgBoxStyle.Information, System.Windows.Forms.Application.ProductName)
         Else
             Me.m_CSVDownloadDlg = New CSVDownloadDlg(MeGlob.Glob1.Search.resultMaxCount, memIds.Length)
             m_CSVDownloadDlg.ShowDialog()

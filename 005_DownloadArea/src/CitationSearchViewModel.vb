@@ -92,8 +92,8 @@ Public Class CitationSearchViewModel
     Public ReadOnly Property SelectionItems() As List(Of String)
         Get
             Dim list As New List(Of String)
-            list.Add (My.Resources.strings.completeResult )
-            list.Add (My.Resources.strings.markedPatents )
+            list.Add (LngSelect.My.Resources.strings.completeResult )
+            list.Add (LngSelect.My.Resources.strings.markedPatents )
             Return list
         End Get
 

@@ -41,7 +41,7 @@ Public Class ConditionMaker
     End If
   End Function
 
-  Public Shared Function CreateCompareRstCondition(ByVal rst1 As Global.Common.Types.TypeResult, ByVal rst2 As Global.Common.Types.TypeResult, ByVal op As String) As String
+  Public Shared Function CreateCompareRstCondition(ByVal rst1 As Global.IxsaLix.Types.TypeResult, ByVal rst2 As Global.IxsaLix.Types.TypeResult, ByVal op As String) As String
     Dim xMan As New Global.Common.Data.XML.Manager()
     xMan.AddTable("info")
     xMan.AddNew()

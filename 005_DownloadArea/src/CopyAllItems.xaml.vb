@@ -31,7 +31,7 @@ Partial Public Class CopyAllItems
         Me._ViewModel = vm
 
         Me.DataContext = vm
-        Me.Title = My.Resources.strings.copy_all_items
+        Me.Title = LngSelect.My.Resources.strings.copy_all_items
     End Sub
 
     Private Sub Ok_Click(ByVal sender As Object, ByVal e As RoutedEventArgs)

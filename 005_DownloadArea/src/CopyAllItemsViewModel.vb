@@ -50,32 +50,32 @@ Public Class CopyAllItemsViewModel
             ' The column key and its index must refer to the same column, because the index is the
             ' key that CopyAllRows receives.
             If MeGlob.Glob1.FormOverView.ctrlDwnldLst.Columns("colDocNo").Visible _
-                Then _itemsToCopy.Add(New CopyItem(True, My.Resources.strings.documentNumber, MeGlob.Glob1.FormOverView.ctrlDwnldLst.idxDocNo))
+                Then _itemsToCopy.Add(New CopyItem(True, LngSelect.My.Resources.strings.documentNumber, MeGlob.Glob1.FormOverView.ctrlDwnldLst.idxDocNo))
             If MeGlob.Glob1.FormOverView.ctrlDwnldLst.Columns("colFiled").Visible _
-                Then _itemsToCopy.Add(New CopyItem(True, My.Resources.strings.filingDate, MeGlob.Glob1.FormOverView.ctrlDwnldLst.idxFiled))
+                Then _itemsToCopy.Add(New CopyItem(True, LngSelect.My.Resources.strings.filingDate, MeGlob.Glob1.FormOverView.ctrlDwnldLst.idxFiled))
             If MeGlob.Glob1.FormOverView.ctrlDwnldLst.Columns("colApp").Visible _
-                Then _itemsToCopy.Add(New CopyItem(True, My.Resources.strings.applicant, MeGlob.Glob1.FormOverView.ctrlDwnldLst.idxApp))
+                Then _itemsToCopy.Add(New CopyItem(True, LngSelect.My.Resources.strings.applicant, MeGlob.Glob1.FormOverView.ctrlDwnldLst.idxApp))
             If MeGlob.Glob1.FormOverView.ctrlDwnldLst.Columns("colInv").Visible _
-                Then _itemsToCopy.Add(New CopyItem(True, My.Resources.strings.inventor, MeGlob.Glob1.FormOverView.ctrlDwnldLst.idxInv))
+                Then _itemsToCopy.Add(New CopyItem(True, LngSelect.My.Resources.strings.inventor, MeGlob.Glob1.FormOverView.ctrlDwnldLst.idxInv))
             If MeGlob.Glob1.FormOverView.ctrlDwnldLst.Columns("colLs").Visible _
-                Then _itemsToCopy.Add(New CopyItem(True, My.Resources.strings.legalStatus, MeGlob.Glob1.FormOverView.ctrlDwnldLst.idxLs))
+                Then _itemsToCopy.Add(New CopyItem(True, LngSelect.My.Resources.strings.legalStatus, MeGlob.Glob1.FormOverView.ctrlDwnldLst.idxLs))
             If MeGlob.Glob1.FormOverView.ctrlDwnldLst.Columns("colDocLnk").Visible _
-                Then _itemsToCopy.Add(New CopyItem(True, My.Resources.strings.documentLinks, MeGlob.Glob1.FormOverView.ctrlDwnldLst.idxDocLnk))
+                Then _itemsToCopy.Add(New CopyItem(True, LngSelect.My.Resources.strings.documentLinks, MeGlob.Glob1.FormOverView.ctrlDwnldLst.idxDocLnk))
 
             If MeGlob.Glob1.FormOverView.ctrlDwnldLst.Columns("colAppNo").Visible _
-               Then _itemsToCopy.Add(New CopyItem(True, My.Resources.strings.applicationNumber, MeGlob.Glob1.FormOverView.ctrlDwnldLst.idxAppNo))
+               Then _itemsToCopy.Add(New CopyItem(True, LngSelect.My.Resources.strings.applicationNumber, MeGlob.Glob1.FormOverView.ctrlDwnldLst.idxAppNo))
             If MeGlob.Glob1.FormOverView.ctrlDwnldLst.Columns("colFamSgtUsr").Visible _
-               Then _itemsToCopy.Add(New CopyItem(True, My.Resources.strings.nameOfAssigningUser, MeGlob.Glob1.FormOverView.ctrlDwnldLst.idxFamSgtUsr))
+               Then _itemsToCopy.Add(New CopyItem(True, LngSelect.My.Resources.strings.nameOfAssigningUser, MeGlob.Glob1.FormOverView.ctrlDwnldLst.idxFamSgtUsr))
             If MeGlob.Glob1.FormOverView.ctrlDwnldLst.Columns("colFamSgt").Visible _
-               Then _itemsToCopy.Add(New CopyItem(True, My.Resources.strings.assignmentDate, MeGlob.Glob1.FormOverView.ctrlDwnldLst.idxFamSgt))
+               Then _itemsToCopy.Add(New CopyItem(True, LngSelect.My.Resources.strings.assignmentDate, MeGlob.Glob1.FormOverView.ctrlDwnldLst.idxFamSgt))
             If MeGlob.Glob1.FormOverView.ctrlDwnldLst.Columns("colPublished").Visible _
-                Then _itemsToCopy.Add(New CopyItem(True, My.Resources.strings.firstPublished, MeGlob.Glob1.FormOverView.ctrlDwnldLst.idxPublished))
+                Then _itemsToCopy.Add(New CopyItem(True, LngSelect.My.Resources.strings.firstPublished, MeGlob.Glob1.FormOverView.ctrlDwnldLst.idxPublished))
             If MeGlob.Glob1.FormOverView.ctrlDwnldLst.Columns("colGranted").Visible _
-               Then _itemsToCopy.Add(New CopyItem(True, My.Resources.strings.granted, MeGlob.Glob1.FormOverView.ctrlDwnldLst.idxGranted))
+               Then _itemsToCopy.Add(New CopyItem(True, LngSelect.My.Resources.strings.granted, MeGlob.Glob1.FormOverView.ctrlDwnldLst.idxGranted))
             If MeGlob.Glob1.FormOverView.ctrlDwnldLst.Columns("colPrio").Visible _
-               Then _itemsToCopy.Add(New CopyItem(True, My.Resources.strings.priority, MeGlob.Glob1.FormOverView.ctrlDwnldLst.idxPrio))
+               Then _itemsToCopy.Add(New CopyItem(True, LngSelect.My.Resources.strings.priority, MeGlob.Glob1.FormOverView.ctrlDwnldLst.idxPrio))
             If MeGlob.Glob1.FormOverView.ctrlDwnldLst.Columns("colCitationFrw").Visible _
-               Then _itemsToCopy.Add(New CopyItem(True, My.Resources.strings.citations, MeGlob.Glob1.FormOverView.ctrlDwnldLst.idxCitationFrw))
+               Then _itemsToCopy.Add(New CopyItem(True, LngSelect.My.Resources.strings.citations, MeGlob.Glob1.FormOverView.ctrlDwnldLst.idxCitationFrw))
 
         Catch ex As Exception
 

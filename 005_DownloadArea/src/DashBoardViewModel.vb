@@ -32,7 +32,7 @@ Public Class DashBoardViewModel
             If lDefaultResTaskId > 0 Then
                 Dim lResTask As VelneZa.Tasks.Research.ResearchTask = VelneZa.Tasks.Research.ResearchTaskManager.GetResearchTask(lDefaultResTaskId)
                 If lResTask IsNot Nothing Then
-                    MeGlob.Glob1.Process.StartInav(VelneZa.Projects.ProjectManager.GetProject(lResTask.ProjectId), lResTask, Nothing, VelneZa.User.InavStartType.isUndefined)
+                    MeGlob.Glob1.Process.StartInav(VelneZa.Projects.ProjectManager.GetProject(lResTask.ProjectId), lResTask, Nothing, VelneZa.User.InavStartType.ResearchTask)
                 Else
                     lUserOptions.ValNum("defaultResearchTaskId") = 0
                 End If

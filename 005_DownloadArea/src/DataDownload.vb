@@ -45,8 +45,8 @@ Public Class DataDownload
   Private WithEvents meDataDownoad As New DocDataDownload_Itf
 
   Public Sub DownloadFullText(docId As Integer, memId As Integer, inLng As String, withLG As Boolean)
-    Dim Parameter As DownloadParameter = DownloadParameter.FullTextT Or DownloadParameter.FullTextA _
-                                         Or DownloadParameter.FullTextC Or DownloadParameter.FullTextD
+    Dim Parameter As DownloadParameter = DownloadParameter.Title Or DownloadParameter.Abstract _
+                                         Or DownloadParameter.Claims Or DownloadParameter.Description
     ' FullTextLG is requested only on demand; without it CheckForLG raises nothing.
     If withLG Then Parameter = Parameter Or DownloadParameter.FullTextLG
     meDataDownoad.DownloadAsync(New DownloadDocument(docId, memId, Parameter), inLng, True)
@@ -69,9 +69,9 @@ Public Class DataDownload
 
   Public Sub DownloadFamDocCmtAddFld(docId As Integer, memId As Integer)
     Dim Parameter As DownloadParameter = (DownloadParameter.Family Or
-                                          DownloadParameter.Memberships Or
+                                          DownloadParameter.SegmentAssignment Or
                                           DownloadParameter.AddFields Or
-                                          DownloadParameter.ClsText)
+                                          DownloadParameter.None)
     meDataDownoad.DownloadAsync(New DownloadDocument(docId, memId, Parameter), True)
   End Sub
 
@@ -83,7 +83,7 @@ Public Class DataDownload
                                           DownloadParameter.IPC Or
                                           DownloadParameter.Family Or
                                           DownloadParameter.AddFields Or
-                                          DownloadParameter.ClsText)
+                                          DownloadParameter.None)
     meDataDownoad.DownloadAsync(New DownloadDocument(docId, memId, Parameter), True)
   End Sub
 
@@ -94,11 +94,11 @@ Public Class DataDownload
 
   Public Sub DownloadComplete(docId As Integer, memId As Integer, inLng As String, bWithImage As Boolean)
     Dim Parameter As DownloadParameter = _
-    (DownloadParameter.Family Or DownloadParameter.FullTextA Or DownloadParameter.Applicant Or _
-    DownloadParameter.Comment Or DownloadParameter.IPC Or DownloadParameter.Memberships Or _
-    DownloadParameter.Inventor Or DownloadParameter.FullTextC Or DownloadParameter.FullTextD Or _
-    DownloadParameter.FullTextT Or DownloadParameter.Biblio Or DownloadParameter.FullTextLG Or _
-    DownloadParameter.AddFields Or DownloadParameter.ClsText)
+    (DownloadParameter.Family Or DownloadParameter.Abstract Or DownloadParameter.Applicant Or _
+    DownloadParameter.Comment Or DownloadParameter.IPC Or DownloadParameter.SegmentAssignment Or _
+    DownloadParameter.Inventor Or DownloadParameter.Claims Or DownloadParameter.Description Or _
+    DownloadParameter.Title Or DownloadParameter.Biblio Or DownloadParameter.FullTextLG Or _
+    DownloadParameter.AddFields Or DownloadParameter.None)
     ' Without the Image flag CheckForImage raises no ImageReady at all, not even the
     ' placeholder.
     If bWithImage Then Parameter = Parameter Or DownloadParameter.Image
@@ -225,8 +225,8 @@ Public Class DataDownload
   Private Sub CheckForFullText(doc As DownloadDocument)
 
     Dim checkPars() As DownloadParameter = New DownloadParameter() _
-                      {DownloadParameter.FullTextT, DownloadParameter.FullTextA,
-                       DownloadParameter.FullTextC, DownloadParameter.FullTextD}
+                      {DownloadParameter.Title, DownloadParameter.Abstract,
+                       DownloadParameter.Claims, DownloadParameter.Description}
     Dim hasFullText As Boolean = False
     Dim fullTextT As FullTextValue = Nothing
     Dim fullTextA As FullTextValue = Nothing
@@ -245,10 +245,10 @@ Public Class DataDownload
         docNr = fulltext.OrgDocNO
         kindCode = fulltext.OrgKD
         strDocNr = (cc & " " & docNr & " " & kindCode).Trim.ToUpper
-        If check = DownloadParameter.FullTextT Then fullTextT = fulltext
-        If check = DownloadParameter.FullTextA Then fullTextA = fulltext
-        If check = DownloadParameter.FullTextC Then fullTextC = fulltext
-        If check = DownloadParameter.FullTextD Then fullTextD = fulltext
+        If check = DownloadParameter.Title Then fullTextT = fulltext
+        If check = DownloadParameter.Abstract Then fullTextA = fulltext
+        If check = DownloadParameter.Claims Then fullTextC = fulltext
+        If check = DownloadParameter.Description Then fullTextD = fulltext
         hasFullText = True
       End If
     Next

@@ -159,12 +159,12 @@ Public Class DownloadAreaStartPage
         ' database link opens it as not internal.
         internal = (sender Is lnkNetworkSearch)
 
-        SearchArea.MeGlob.Glob1.Search.OpenSearchDialog(False, Nothing, internal)
+        MeGlob.Glob1.Search.OpenSearchDialog(False, Nothing, internal)
     End Sub
 
     ' init new segmnt form
     Private Sub lnkSegment_LinkClicked(ByVal sender As SipStartPageLink) Handles lnkPublicSegments.LinkClicked
-        SearchArea.MeGlob.Glob1.FormOverView.ShowPublicSegments(0, 0)
+        MeGlob.Glob1.FormOverView.ShowPublicSegments(0, 0)
 
     End Sub
 
@@ -248,16 +248,16 @@ Public Class DownloadAreaStartPage
 #End Region
 
     Public Sub Translate()
-        lblTopTitle.Text = My.Resources.strings.fastAccessToWeldaBexPortable
-        lblTopText.Text = My.Resources.strings.selectWhatYouWantToDo
-        lnkNetworkSearch.Text = My.Resources.strings.searchInOwnStock
-        lnkSearch.Text = My.Resources.strings.searchInSearch4ipDatabase
-        lnkPublicSegments.Text = My.Resources.strings.folderSegments
-        lnkHelp.Text = My.Resources.strings.onlineHelp
+        lblTopTitle.Text = LngSelect.My.Resources.strings.fastAccessToWeldaBexPortable
+        lblTopText.Text = LngSelect.My.Resources.strings.selectWhatYouWantToDo
+        lnkNetworkSearch.Text = LngSelect.My.Resources.strings.searchInOwnStock
+        lnkSearch.Text = LngSelect.My.Resources.strings.searchInSearch4ipDatabase
+        lnkPublicSegments.Text = LngSelect.My.Resources.strings.folderSegments
+        lnkHelp.Text = LngSelect.My.Resources.strings.onlineHelp
 
-        lblTipp.ParseTextWithLinks(My.Resources.strings.hintUseSynonymHighlighting)
-        chkDontShow.Text = My.Resources.strings.dontDisplayThisPageAgain
-        tmpLbl.Text = My.Resources.strings.thisSiteCanBeOpenedInTheMenuBar
+        lblTipp.ParseTextWithLinks(LngSelect.My.Resources.strings.hintUseSynonymHighlighting)
+        chkDontShow.Text = LngSelect.My.Resources.strings.dontDisplayThisPageAgain
+        tmpLbl.Text = LngSelect.My.Resources.strings.thisSiteCanBeOpenedInTheMenuBar
         'adjust width of layout
         Dim s As SizeF
         ' The title width drives the content panel width, so a translated title must be
@@ -278,7 +278,7 @@ Public Class DownloadAreaStartPage
         If VelneZa.User.Login.ActiveUser.IsProcessServiceActive Then
             _wpfHost = New Integration.ElementHost()
             _wpfHost.Dock = DockStyle.Fill
-            Dim ctlDashBoard = New DashBoard()
+            Dim ctlDashBoard = New DashBoard() With {.DataContext = New DashBoardViewModel()}
             _wpfHost.Child = ctlDashBoard
             Controls.Add(_wpfHost)
         Else
@@ -315,7 +315,7 @@ Public Class DownloadAreaStartPage
         Dim s As SizeF
 
         lblTopTitle = New Label()
-        lblTopTitle.Text = My.Resources.strings.fastAccessToWeldaBexPortable
+        lblTopTitle.Text = LngSelect.My.Resources.strings.fastAccessToWeldaBexPortable
         lblTopTitle.Font = New Font("Verdana", 18, FontStyle.Bold)
         lblTopTitle.Size = New Size(50, 40)
         lblTopTitle.Dock = DockStyle.Top
@@ -339,7 +339,7 @@ Public Class DownloadAreaStartPage
         lblTopText.ContextMenuStrip = Nothing
 
 
-        lblTopText.Text = My.Resources.strings.selectWhatYouWantToDo
+        lblTopText.Text = LngSelect.My.Resources.strings.selectWhatYouWantToDo
 
 
         pnlMainContent.Controls.Add(lblTopText)
@@ -426,7 +426,7 @@ Public Class DownloadAreaStartPage
         lblTipp.BackColor = Color.White
         lblTipp.Cursor = Cursors.Arrow
         lblTipp.ContextMenuStrip = Nothing
-        lblTipp.ParseTextWithLinks(My.Resources.strings.hintUseSynonymHighlighting)
+        lblTipp.ParseTextWithLinks(LngSelect.My.Resources.strings.hintUseSynonymHighlighting)
 
         ' The image panel is added last, so it docks at the top. Below it come a 30 px gap and
         ' then the tip text.
@@ -458,12 +458,12 @@ Public Class DownloadAreaStartPage
         Dim ret As Control()
 
         ' Both search links share the same help key, so their help clicks open the same topic.
-        lnkNetworkSearch = New SipStartPageLink(My.Resources.strings.searchInOwnStock, "G_Lnk_Help_Search")
-        lnkSearch = New SipStartPageLink(My.Resources.strings.searchInSearch4ipDatabase, "G_Lnk_Help_Search")
-        lnkPublicSegments = New SipStartPageLink(My.Resources.strings.folderSegments, "G_Lnk_Help_Segments")
+        lnkNetworkSearch = New SipStartPageLink(LngSelect.My.Resources.strings.searchInOwnStock, "G_Lnk_Help_Search")
+        lnkSearch = New SipStartPageLink(LngSelect.My.Resources.strings.searchInSearch4ipDatabase, "G_Lnk_Help_Search")
+        lnkPublicSegments = New SipStartPageLink(LngSelect.My.Resources.strings.folderSegments, "G_Lnk_Help_Segments")
         ' All four links are always created, so their event handlers stay wired. Only the
         ' returned array decides which of them are shown.
-        lnkHelp = New SipStartPageLink(My.Resources.strings.onlineHelp, "G_Lnk_Help_OnlineHelp", False)
+        lnkHelp = New SipStartPageLink(LngSelect.My.Resources.strings.onlineHelp, "G_Lnk_Help_OnlineHelp", False)
 
 
         If IsSearchActive() Then
@@ -493,7 +493,7 @@ Public Class DownloadAreaStartPage
         chkDontShow = New CheckBox()
         chkDontShow.Dock = DockStyle.Bottom
         chkDontShow.Font = New Drawing.Font("Verdana", 12, FontStyle.Bold)
-        chkDontShow.Text = My.Resources.strings.dontDisplayThisPageAgain
+        chkDontShow.Text = LngSelect.My.Resources.strings.dontDisplayThisPageAgain
 
         ' The checkbox stores the inverse of the ShowStartPage setting: checked means the page
         ' is not shown.
@@ -502,7 +502,7 @@ Public Class DownloadAreaStartPage
         tmpLbl.Dock = DockStyle.Bottom
         tmpLbl.Font = New Drawing.Font("Verdana", 12, FontStyle.Regular)
 
-        tmpLbl.Text = My.Resources.strings.thisSiteCanBeOpenedInTheMenuBar
+        tmpLbl.Text = LngSelect.My.Resources.strings.thisSiteCanBeOpenedInTheMenuBar
         pnlMainContent.Controls.Add(chkDontShow)
 
         pnlMainContent.Controls.Add(tmpLbl)

@@ -90,14 +90,13 @@ Public Class FamilyRTFTable
         Dim cellData As New List(Of Common.Data.RTF.Element)
         Dim cellData2 As New List(Of Common.Data.RTF.Element)
 
-        If VelneZa.User.Login.StartMode = VelneZa.User.InavStartType.SearchBase Then
+        If VelneZa.User.Login.StartMode = VelneZa.User.InavStartType.Regular Then
             cellData.Add(New Common.Data.RTF.Image(GetMemStatImage(pat)))
-        ElseIf VelneZa.User.Login.StartMode = VelneZa.User.InavStartType.Tasks OrElse VelneZa.User.Login.StartMode = VelneZa.User.InavStartType.TaskEdit Then
-            ' In task modes the task status icon is shown when the status is known. Only TaskEdit
-            ' falls back to the edit icon, and Tasks then shows no image.
+        ElseIf VelneZa.User.Login.StartMode = VelneZa.User.InavStartType.TaskProject Then
+            ' In task mode the task status icon is shown when the status is known, else the edit icon.
             If VelneZa.Tasks.TaskStatusManager.GetTaskStatus.ContainsKey(pat.TaskStatId) Then
                 cellData.Add(New Common.Data.RTF.Image(Common.Imaging.Graphics.ImageFromByte(VelneZa.Tasks.TaskStatusManager.GetTaskStatus(pat.TaskStatId).Icon)))
-            ElseIf VelneZa.User.Login.StartMode = VelneZa.User.InavStartType.TaskEdit Then
+            ElseIf VelneZa.User.Login.StartMode = VelneZa.User.InavStartType.TaskProject Then
                 cellData.Add(New Common.Data.RTF.Image(My.Resources.Edit_16))
             End If
         End If
@@ -501,7 +500,7 @@ Public Class FamilyRTFTable
     Private Function CreateTableText(ByVal rtfDoc As Common.Data.RTF.Document, ByVal rtfTab As Common.Data.RTF.Table, ByVal showIcon As Boolean) As String
         Dim maxTabSizeLst As Dictionary(Of Integer, Integer) = GetMaxCellsSize(rtfTab)
 
-        Dim sb As New Text.StringBuilder
+        Dim sb As New System.Text.StringBuilder
         Dim g As Drawing.Graphics = Drawing.Graphics.FromImage(New Bitmap(1, 1))
         Dim dpiX As Integer = Convert.ToInt32(g.DpiX)
         ' Twips per screen pixel, e.g. 1440 / 96 dpi = 15. It scales the tab stops below.

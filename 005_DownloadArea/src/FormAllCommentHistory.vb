@@ -114,9 +114,9 @@ Public Class FormAllCommentHistory
         btnCmtHstr.Text = LocalisationDb.GetLng(2255) 'Historie
         cmdSveCmt.Text = LocalisationDb.GetLng(211) 'Speichern
         cmdCancel.Text = LocalisationDb.GetLng(24) 'Abbrechen
-        lblAddFld.Text = LocalisationDb.GetLng(1582) & " (" & My.Resources.strings.documentSpecific & ")" 'Zusaetzliche Felder
+        lblAddFld.Text = LocalisationDb.GetLng(1582) & " (" & LngSelect.My.Resources.strings.documentSpecific & ")" 'Zusaetzliche Felder
         lblFamCmt.Text = LocalisationDb.GetLng(2429) 'Firmenabstract
-        lblPatCmt.Text = LocalisationDb.GetLng(147) & " " & LocalisationDb.GetLng(2255) & " (" & My.Resources.strings.zenvaTec & ")"
+        lblPatCmt.Text = LocalisationDb.GetLng(147) & " " & LocalisationDb.GetLng(2255) & " (" & LngSelect.My.Resources.strings.zenvaTec & ")"
         Me.Text = LocalisationDb.GetLng(66) & " " & LocalisationDb.GetLng(2255)
         cmdSveCmt.TooltipText = ""
     End Sub
@@ -606,7 +606,7 @@ Public Class FormAllCommentHistory
     Private Function AskUserForDelete() As Boolean
         AskUserForDelete = False
 
-        If MsgBox(LngSelect.LocalisationDb.GetLng(2083) & " " & My.Resources.strings.DocumentComment & "?", MsgBoxStyle.Question Or MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
+        If MsgBox(LngSelect.LocalisationDb.GetLng(2083) & " " & LngSelect.My.Resources.strings.DocumentComment & "?", MsgBoxStyle.Question Or MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
             AskUserForDelete = True
         End If
     End Function
@@ -814,7 +814,7 @@ Public Class FormAllCommentHistory
             If Not Uri.TryCreate("http://" & linkText, UriKind.Absolute, linkUri) Then Exit Sub
         End If
         If linkUri.Scheme = Uri.UriSchemeHttp OrElse linkUri.Scheme = Uri.UriSchemeHttps OrElse linkUri.Scheme = Uri.UriSchemeMailto Then
-            Process.Start(linkUri.AbsoluteUri)
+            System.Diagnostics.Process.Start(linkUri.AbsoluteUri)
         End If
     End Sub
 

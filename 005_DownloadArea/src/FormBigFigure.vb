@@ -11,6 +11,7 @@ Public Class FormBigFigure
 
     Public Event ImageRotationChanged(sender As Control, imgPos As Integer, rotation As RotateFlipType)
     Public Event ImagePositionChanged(sender As Control, imgPos As Integer)
+    Private Delegate Sub InvokeDelegate()
 
     ''' <summary>
     ''' Gets the multipage image control that represents the image page currently displayed. 

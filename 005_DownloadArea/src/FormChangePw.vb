@@ -9,12 +9,12 @@ Public Class FormChangePw
 #Region "Private Methods"
     Private Sub FormChangePw_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
 
-        Me.Text = My.Resources.strings.changePassword
-        Me.btnCancel.Text = My.Resources.strings.cancel
-        Me.btnOk.Text = My.Resources.strings.ok
-        Me.lblOldPw.Text = My.Resources.strings.oldPassword & ":"
-        Me.lblNewPw.Text = My.Resources.strings.newPassword & ":"
-        Me.lblConfirmPw.Text = My.Resources.strings.confirmPassword & ":"
+        Me.Text = LngSelect.My.Resources.strings.changePassword
+        Me.btnCancel.Text = LngSelect.My.Resources.strings.cancel
+        Me.btnOk.Text = LngSelect.My.Resources.strings.ok
+        Me.lblOldPw.Text = LngSelect.My.Resources.strings.oldPassword & ":"
+        Me.lblNewPw.Text = LngSelect.My.Resources.strings.newPassword & ":"
+        Me.lblConfirmPw.Text = LngSelect.My.Resources.strings.confirmPassword & ":"
 
         ' If the caller preset oldPwd, focus skips to the new password.
         txtOldPw.Text = oldPwd
@@ -29,16 +29,16 @@ Public Class FormChangePw
                             ByVal e As System.EventArgs) Handles btnOk.Click
         Try
             If txtOldPw.Text = "" Then
-                MsgBox(My.Resources.strings.insertOldPasswordFirst)
+                MsgBox(LngSelect.My.Resources.strings.insertOldPasswordFirst)
                 txtOldPw.Focus()
             ElseIf txtNewPw.Text.Length < 6 Then
-                MsgBox(My.Resources.strings.lessThanSixLettersAreNotAllowed)
+                MsgBox(LngSelect.My.Resources.strings.lessThanSixLettersAreNotAllowed)
                 txtNewPw.Focus()
             ElseIf txtNewPw.Text <> txtPwConfirm.Text Then
-                MsgBox(My.Resources.strings.confirmPasswordFieldNotEqualToNewPasswordField)
+                MsgBox(LngSelect.My.Resources.strings.confirmPasswordFieldNotEqualToNewPasswordField)
                 txtPwConfirm.Focus()
             ElseIf (ChangePw() = True) Then
-                MsgBox(My.Resources.strings.passwordChanged)
+                MsgBox(LngSelect.My.Resources.strings.passwordChanged)
                 ' newPwd is set only after the server accepted the change. The caller reads it to
                 ' learn the new password.
                 newPwd = txtNewPw.Text
@@ -51,7 +51,7 @@ Public Class FormChangePw
                 newPwd = ""
             End If
         Catch ex As Exception
-            MsgBox(My.Resources.strings.passwordChangeFailed & vbCrLf & ex.Message)
+            MsgBox(LngSelect.My.Resources.strings.passwordChangeFailed & vbCrLf & ex.Message)
         End Try
     End Sub
 

@@ -143,14 +143,14 @@ Partial Class FormCompareResultSet
         Me.btnOPEN.ButtonStyle = CType(1024, Common.Controls.SipSimpleButton.SipSimpleButtonStyle)
         Me.btnOPEN.ButtonText = "OPEN"
         Me.btnOPEN.Checked = False
-        Me.btnOPEN.ColorStyle = Common.Controls.Constants.Colors.ColorStyle.Plain
+        Me.btnOPEN.ColorStyle = Common.Controls.Constants.Colors.ColorStyle.blue
         Me.btnOPEN.DrawEdge = False
         Me.btnOPEN.FixedBackColor = System.Drawing.Color.Transparent
         Me.btnOPEN.FixedMStat = Common.Controls.Constants.MouseState.Normal
         Me.btnOPEN.Font = New System.Drawing.Font("Verdana", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.btnOPEN.GlowEnabled = False
         Me.btnOPEN.Image = My.Resources.Resources.Open1
-        Me.btnOPEN.ImageAlign = Common.Controls.SipSimpleButton.SipButtonImageAlign.TopCenter
+        Me.btnOPEN.ImageAlign = Common.Controls.SipSimpleButton.SipButtonImageAlign.center
         Me.btnOPEN.LngId = 0
         Me.btnOPEN.Location = New System.Drawing.Point(13, 12)
         Me.btnOPEN.Name = "btnOPEN"
@@ -159,7 +159,7 @@ Partial Class FormCompareResultSet
         Me.btnOPEN.Size = New System.Drawing.Size(117, 100)
         Me.btnOPEN.TabIndex = 4
         Me.btnOPEN.Text = "OPEN"
-        Me.btnOPEN.TextAlign = Common.Controls.SipSimpleButton.SipButtonTextAlign.BottomCenter
+        Me.btnOPEN.TextAlign = Common.Controls.SipSimpleButton.SipButtonTextAlign.center
         Me.btnOPEN.ToolTip = ""
         Me.btnOPEN.UseFixedBackColor = True
         '
@@ -171,14 +171,14 @@ Partial Class FormCompareResultSet
         Me.btnNOT2.ButtonStyle = CType(1024, Common.Controls.SipSimpleButton.SipSimpleButtonStyle)
         Me.btnNOT2.ButtonText = "NOT"
         Me.btnNOT2.Checked = False
-        Me.btnNOT2.ColorStyle = Common.Controls.Constants.Colors.ColorStyle.Plain
+        Me.btnNOT2.ColorStyle = Common.Controls.Constants.Colors.ColorStyle.blue
         Me.btnNOT2.DrawEdge = False
         Me.btnNOT2.FixedBackColor = System.Drawing.Color.Transparent
         Me.btnNOT2.FixedMStat = Common.Controls.Constants.MouseState.Normal
         Me.btnNOT2.Font = New System.Drawing.Font("Verdana", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.btnNOT2.GlowEnabled = False
         Me.btnNOT2.Image = My.Resources.Resources.Not2
-        Me.btnNOT2.ImageAlign = Common.Controls.SipSimpleButton.SipButtonImageAlign.TopCenter
+        Me.btnNOT2.ImageAlign = Common.Controls.SipSimpleButton.SipButtonImageAlign.center
         Me.btnNOT2.LngId = 0
         Me.btnNOT2.Location = New System.Drawing.Point(634, 12)
         Me.btnNOT2.Name = "btnNOT2"
@@ -187,7 +187,7 @@ Partial Class FormCompareResultSet
         Me.btnNOT2.Size = New System.Drawing.Size(160, 100)
         Me.btnNOT2.TabIndex = 3
         Me.btnNOT2.Text = "NOT"
-        Me.btnNOT2.TextAlign = Common.Controls.SipSimpleButton.SipButtonTextAlign.BottomCenter
+        Me.btnNOT2.TextAlign = Common.Controls.SipSimpleButton.SipButtonTextAlign.center
         Me.btnNOT2.ToolTip = ""
         Me.btnNOT2.UseFixedBackColor = True
         '
@@ -199,14 +199,14 @@ Partial Class FormCompareResultSet
         Me.btnNOT1.ButtonStyle = CType(1024, Common.Controls.SipSimpleButton.SipSimpleButtonStyle)
         Me.btnNOT1.ButtonText = "NOT"
         Me.btnNOT1.Checked = False
-        Me.btnNOT1.ColorStyle = Common.Controls.Constants.Colors.ColorStyle.Plain
+        Me.btnNOT1.ColorStyle = Common.Controls.Constants.Colors.ColorStyle.blue
         Me.btnNOT1.DrawEdge = False
         Me.btnNOT1.FixedBackColor = System.Drawing.Color.Transparent
         Me.btnNOT1.FixedMStat = Common.Controls.Constants.MouseState.Normal
         Me.btnNOT1.Font = New System.Drawing.Font("Verdana", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.btnNOT1.GlowEnabled = False
         Me.btnNOT1.Image = My.Resources.Resources.Not1
-        Me.btnNOT1.ImageAlign = Common.Controls.SipSimpleButton.SipButtonImageAlign.TopCenter
+        Me.btnNOT1.ImageAlign = Common.Controls.SipSimpleButton.SipButtonImageAlign.center
         Me.btnNOT1.LngId = 0
         Me.btnNOT1.Location = New System.Drawing.Point(468, 12)
         Me.btnNOT1.Name = "btnNOT1"
@@ -215,7 +215,7 @@ Partial Class FormCompareResultSet
         Me.btnNOT1.Size = New System.Drawing.Size(160, 100)
         Me.btnNOT1.TabIndex = 2
         Me.btnNOT1.Text = "NOT"
-        Me.btnNOT1.TextAlign = Common.Controls.SipSimpleButton.SipButtonTextAlign.BottomCenter
+        Me.btnNOT1.TextAlign = Common.Controls.SipSimpleButton.SipButtonTextAlign.center
         Me.btnNOT1.ToolTip = ""
         Me.btnNOT1.UseFixedBackColor = True
         '
@@ -227,14 +227,14 @@ Partial Class FormCompareResultSet
         Me.btnAND.ButtonStyle = CType(1024, Common.Controls.SipSimpleButton.SipSimpleButtonStyle)
         Me.btnAND.ButtonText = "AND"
         Me.btnAND.Checked = False
-        Me.btnAND.ColorStyle = Common.Controls.Constants.Colors.ColorStyle.Plain
+        Me.btnAND.ColorStyle = Common.Controls.Constants.Colors.ColorStyle.blue
         Me.btnAND.DrawEdge = False
         Me.btnAND.FixedBackColor = System.Drawing.Color.Transparent
         Me.btnAND.FixedMStat = Common.Controls.Constants.MouseState.Normal
         Me.btnAND.Font = New System.Drawing.Font("Verdana", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.btnAND.GlowEnabled = False
         Me.btnAND.Image = My.Resources.Resources.And1
-        Me.btnAND.ImageAlign = Common.Controls.SipSimpleButton.SipButtonImageAlign.TopCenter
+        Me.btnAND.ImageAlign = Common.Controls.SipSimpleButton.SipButtonImageAlign.center
         Me.btnAND.LngId = 0
         Me.btnAND.Location = New System.Drawing.Point(302, 12)
         Me.btnAND.Name = "btnAND"
@@ -243,7 +243,7 @@ Partial Class FormCompareResultSet
         Me.btnAND.Size = New System.Drawing.Size(160, 100)
         Me.btnAND.TabIndex = 1
         Me.btnAND.Text = "AND"
-        Me.btnAND.TextAlign = Common.Controls.SipSimpleButton.SipButtonTextAlign.BottomCenter
+        Me.btnAND.TextAlign = Common.Controls.SipSimpleButton.SipButtonTextAlign.center
         Me.btnAND.ToolTip = ""
         Me.btnAND.UseFixedBackColor = True
         '
@@ -255,14 +255,14 @@ Partial Class FormCompareResultSet
         Me.btnOR.ButtonStyle = CType(1024, Common.Controls.SipSimpleButton.SipSimpleButtonStyle)
         Me.btnOR.ButtonText = "OR"
         Me.btnOR.Checked = False
-        Me.btnOR.ColorStyle = Common.Controls.Constants.Colors.ColorStyle.Plain
+        Me.btnOR.ColorStyle = Common.Controls.Constants.Colors.ColorStyle.blue
         Me.btnOR.DrawEdge = False
         Me.btnOR.FixedBackColor = System.Drawing.Color.Transparent
         Me.btnOR.FixedMStat = Common.Controls.Constants.MouseState.Normal
         Me.btnOR.Font = New System.Drawing.Font("Verdana", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.btnOR.GlowEnabled = False
         Me.btnOR.Image = My.Resources.Resources.Or1
-        Me.btnOR.ImageAlign = Common.Controls.SipSimpleButton.SipButtonImageAlign.TopCenter
+        Me.btnOR.ImageAlign = Common.Controls.SipSimpleButton.SipButtonImageAlign.center
         Me.btnOR.LngId = 0
         Me.btnOR.Location = New System.Drawing.Point(136, 12)
         Me.btnOR.Name = "btnOR"
@@ -271,7 +271,7 @@ Partial Class FormCompareResultSet
         Me.btnOR.Size = New System.Drawing.Size(160, 100)
         Me.btnOR.TabIndex = 0
         Me.btnOR.Text = "OR"
-        Me.btnOR.TextAlign = Common.Controls.SipSimpleButton.SipButtonTextAlign.BottomCenter
+        Me.btnOR.TextAlign = Common.Controls.SipSimpleButton.SipButtonTextAlign.center
         Me.btnOR.ToolTip = ""
         Me.btnOR.UseFixedBackColor = True
         '

@@ -87,7 +87,7 @@ Public Class FormCorpAbstrCmtHistory
 
         lstCmt.Rows.Clear()
         For Each _member As KeyValuePair(Of Long, FamilyComment) In meCommentList
-            lstCmt.AddRow(CInt(_member.Key), _member.Value.LastModified, _member.Value.LastModUser.Name, _member.Value.Comment)
+            lstCmt.AddRow(CInt(_member.Key), New Object() {_member.Value.LastModified, _member.Value.LastModUser.Name, _member.Value.Comment})
         Next
 
         ' Column 0 is Last Modified, so descending order puts the newest version first.

@@ -43,7 +43,7 @@ Public Class FormExcelExport
         ' Dieser Aufruf ist für Windows Form-Designer erforderlich.
         InitializeComponent()
 
-        colAddFldName.HeaderText = My.Resources.strings.fieldName
+        colAddFldName.HeaderText = LngSelect.My.Resources.strings.fieldName
 
         Translate()
 
@@ -61,47 +61,47 @@ Public Class FormExcelExport
     End Sub
 
     Public Sub Translate()
-        LabelHintExcelExport.Text = My.Resources.strings.hintExcelExport
-        btnFamilyView.Text = My.Resources.strings.selectFamilyMembers
+        LabelHintExcelExport.Text = LngSelect.My.Resources.strings.hintExcelExport
+        btnFamilyView.Text = LngSelect.My.Resources.strings.selectFamilyMembers
 
-        btnOk.Text = My.Resources.strings.ok
-        btnCancel.Text = My.Resources.strings.cancel
-        btnChkAll.Text = My.Resources.strings.selectAll
+        btnOk.Text = LngSelect.My.Resources.strings.ok
+        btnCancel.Text = LngSelect.My.Resources.strings.cancel
+        btnChkAll.Text = LngSelect.My.Resources.strings.selectAll
         btnHelp.Text = "?"
-        chkCititation.Text = My.Resources.strings.citations
-        chkPriority.Text = My.Resources.strings.priority
-        chkFiledYearNumb.Text = My.Resources.strings.applicationDateNumber
-        chkPriorityDate.Text = My.Resources.strings.priorityDate
-        chkBxSgt.Text = My.Resources.strings.patentContainingFolder
-        chkGrant.Text = My.Resources.strings.granted
-        chkPdfLink.Text = My.Resources.strings.pdfDownloadLink
+        chkCititation.Text = LngSelect.My.Resources.strings.citations
+        chkPriority.Text = LngSelect.My.Resources.strings.priority
+        chkFiledYearNumb.Text = LngSelect.My.Resources.strings.applicationDateNumber
+        chkPriorityDate.Text = LngSelect.My.Resources.strings.priorityDate
+        chkBxSgt.Text = LngSelect.My.Resources.strings.patentContainingFolder
+        chkGrant.Text = LngSelect.My.Resources.strings.granted
+        chkPdfLink.Text = LngSelect.My.Resources.strings.pdfDownloadLink
         chkCpc.Text = "CPC"
         chkBxIPC.Text = "IPC"
-        chkBxOppDate.Text = My.Resources.strings.OppositionDate
-        chkBxFamLegalStat.Text = My.Resources.strings.legalStatusOfZenvaTec
-        chkBxLegalStat.Text = My.Resources.strings.simplifiedLegalStatus
-        chkBxNoDocLink.Text = My.Resources.strings.noDocLink
-        chkBxInternalFamId.Text = My.Resources.strings.internalFamID
-        chkBxApplicant.Text = My.Resources.strings.applicant
-        chkBxInventor.Text = My.Resources.strings.inventor
-        chkBxImg.Text = My.Resources.strings.image
-        chkBxTitle.Text = My.Resources.strings.title
-        chkBxAbst.Text = My.Resources.strings.abstract
-        chkBxPub.Text = My.Resources.strings.publishedDate
-        chkBxFiled.Text = My.Resources.strings.filed
-        chkBxCorpAbst.Text = My.Resources.strings.corporateAbst
-        chkBxZenvaTec.Text = My.Resources.strings.zenvaTec
+        chkBxOppDate.Text = LngSelect.My.Resources.strings.OppositionDate
+        chkBxFamLegalStat.Text = LngSelect.My.Resources.strings.legalStatusOfZenvaTec
+        chkBxLegalStat.Text = LngSelect.My.Resources.strings.simplifiedLegalStatus
+        chkBxNoDocLink.Text = LngSelect.My.Resources.strings.noDocLink
+        chkBxInternalFamId.Text = LngSelect.My.Resources.strings.internalFamID
+        chkBxApplicant.Text = LngSelect.My.Resources.strings.applicant
+        chkBxInventor.Text = LngSelect.My.Resources.strings.inventor
+        chkBxImg.Text = LngSelect.My.Resources.strings.image
+        chkBxTitle.Text = LngSelect.My.Resources.strings.title
+        chkBxAbst.Text = LngSelect.My.Resources.strings.abstract
+        chkBxPub.Text = LngSelect.My.Resources.strings.publishedDate
+        chkBxFiled.Text = LngSelect.My.Resources.strings.filed
+        chkBxCorpAbst.Text = LngSelect.My.Resources.strings.corporateAbst
+        chkBxZenvaTec.Text = LngSelect.My.Resources.strings.zenvaTec
         LabelMax.Text = "max."
 
-        gbExportDetails.Text = My.Resources.strings.bibliographicData
-        gbCompanyDetails.Text = My.Resources.strings.companySpecificData
-        LabelCommentStatus.Text = My.Resources.strings.commentStatus
-        LabelAdditionalFields.Text = My.Resources.strings.additionalFields
+        gbExportDetails.Text = LngSelect.My.Resources.strings.bibliographicData
+        gbCompanyDetails.Text = LngSelect.My.Resources.strings.companySpecificData
+        LabelCommentStatus.Text = LngSelect.My.Resources.strings.commentStatus
+        LabelAdditionalFields.Text = LngSelect.My.Resources.strings.additionalFields
 
-        btnNone.Text = "<" & My.Resources.strings.none & ">"
-        btnHighestStatusCommentOfZenvaTec.Text = My.Resources.strings.highestStatusCommentOfZenvaTec
-        btnLastStatusCommentOfDocument.Text = My.Resources.strings.lastStatusCommentOfDocument
-        btnLastStatusCommentOfZenvaTec.Text = My.Resources.strings.lastStatusCommentOfZenvaTec
+        btnNone.Text = "<" & LngSelect.My.Resources.strings.none & ">"
+        btnHighestStatusCommentOfZenvaTec.Text = LngSelect.My.Resources.strings.highestStatusCommentOfZenvaTec
+        btnLastStatusCommentOfDocument.Text = LngSelect.My.Resources.strings.lastStatusCommentOfDocument
+        btnLastStatusCommentOfZenvaTec.Text = LngSelect.My.Resources.strings.lastStatusCommentOfZenvaTec
     End Sub
 
 #Region "Forms/Controls Events"
@@ -165,11 +165,11 @@ Public Class FormExcelExport
         If allChk Then
             ChkAll(False)
             allChk = False
-            btnChkAll.Text = My.Resources.strings.selectAll
+            btnChkAll.Text = LngSelect.My.Resources.strings.selectAll
         Else
             ChkAll(True)
             allChk = True
-            btnChkAll.Text = My.Resources.strings.unselectAll
+            btnChkAll.Text = LngSelect.My.Resources.strings.unselectAll
         End If
     End Sub
 
@@ -190,7 +190,7 @@ Public Class FormExcelExport
             resMemIds = CType(MeGlob.Glob1.FormOverView.GetSelMemIds(), Integer())
 
             If resMemIds.Length = 0 Then
-                MsgBox(My.Resources.strings.nothingToDownload, MsgBoxStyle.Information, Application.ProductName)
+                MsgBox(LngSelect.My.Resources.strings.nothingToDownload, MsgBoxStyle.Information, Application.ProductName)
                 Return
             Else
                 ' The limit counts selected documents, not family members.

@@ -88,69 +88,69 @@ Partial Public Class FormMainOverView
     ''' <summary>Übersetzung der Meüpunkte direkt aus den Strings</summary>
     ''' <remarks>Umstellung als String Funktion wg Vistaproblem</remarks>
     Protected Sub TranslateMenu()
-        Me.colRank.HeaderText = My.Resources.strings.rank
-        Me.colReadStat.HeaderText = My.Resources.strings.shortStatus
-        Me.colReadStat.ToolTipText = My.Resources.strings.status
-        Me.colDocCmt.HeaderText = My.Resources.strings.shortComment
-        Me.colDocCmt.ToolTipText = My.Resources.strings.comment
-        Me.colDocNo.HeaderText = My.Resources.strings.DocNo
-        Me.colApp.HeaderText = My.Resources.strings.applicant
-        Me.colInv.HeaderText = My.Resources.strings.inventor
-        Me.colFamSgt.HeaderText = My.Resources.strings.assignmentDate
-        Me.colFamSgtUsr.HeaderText = My.Resources.strings.username
-        Me.colFiled.HeaderText = My.Resources.strings.filed
-        Me.colPublished.HeaderText = My.Resources.strings.firstPublication
-        Me.colGranted.HeaderText = My.Resources.strings.granted
-        Me.colPrio.HeaderText = My.Resources.strings.priority
+        Me.colRank.HeaderText = LngSelect.My.Resources.strings.rank
+        Me.colReadStat.HeaderText = LngSelect.My.Resources.strings.shortStatus
+        Me.colReadStat.ToolTipText = LngSelect.My.Resources.strings.status
+        Me.colDocCmt.HeaderText = LngSelect.My.Resources.strings.shortComment
+        Me.colDocCmt.ToolTipText = LngSelect.My.Resources.strings.comment
+        Me.colDocNo.HeaderText = LngSelect.My.Resources.strings.DocNo
+        Me.colApp.HeaderText = LngSelect.My.Resources.strings.applicant
+        Me.colInv.HeaderText = LngSelect.My.Resources.strings.inventor
+        Me.colFamSgt.HeaderText = LngSelect.My.Resources.strings.assignmentDate
+        Me.colFamSgtUsr.HeaderText = LngSelect.My.Resources.strings.username
+        Me.colFiled.HeaderText = LngSelect.My.Resources.strings.filed
+        Me.colPublished.HeaderText = LngSelect.My.Resources.strings.firstPublication
+        Me.colGranted.HeaderText = LngSelect.My.Resources.strings.granted
+        Me.colPrio.HeaderText = LngSelect.My.Resources.strings.priority
 
-        Me.FileToolStripMenuItem.Text = My.Resources.strings.file
-        Me.ExportAsToolStripMenuItem.Text = My.Resources.strings.export
-        Me.DownloadCSVToolStripMenuItem.Text = My.Resources.strings.csvFile
-        Me.ExcelExportToolStripMenuItem.Text = My.Resources.strings.excelExport
-        Me.WordExportToolStripMenuItem.Text = My.Resources.strings.wordExport
-        Me.PDFExportToolStripMenuItem.Text = My.Resources.strings.pdfExport
+        Me.FileToolStripMenuItem.Text = LngSelect.My.Resources.strings.file
+        Me.ExportAsToolStripMenuItem.Text = LngSelect.My.Resources.strings.export
+        Me.DownloadCSVToolStripMenuItem.Text = LngSelect.My.Resources.strings.csvFile
+        Me.ExcelExportToolStripMenuItem.Text = LngSelect.My.Resources.strings.excelExport
+        Me.WordExportToolStripMenuItem.Text = LngSelect.My.Resources.strings.wordExport
+        Me.PDFExportToolStripMenuItem.Text = LngSelect.My.Resources.strings.pdfExport
 
-        Me.ClearToolStripMenuItem.Text = My.Resources.strings.clear
+        Me.ClearToolStripMenuItem.Text = LngSelect.My.Resources.strings.clear
 
-        Me.ChangePwdToolStripMenuItem.Text = My.Resources.strings.changePassword
-        Me.ExitToolStripMenuItem.Text = My.Resources.strings.logOut
+        Me.ChangePwdToolStripMenuItem.Text = LngSelect.My.Resources.strings.changePassword
+        Me.ExitToolStripMenuItem.Text = LngSelect.My.Resources.strings.logOut
 
-        Me.FolderToolStripMenuItem.Text = My.Resources.strings.folder
-        Me.FolderSelectionAndAdministrationToolStripMenuItem.Text = My.Resources.strings.folderSelectionAdministration
-        Me.FolderAssignmentToolStripMenuItem.Text = My.Resources.strings.assignToFolder
+        Me.FolderToolStripMenuItem.Text = LngSelect.My.Resources.strings.folder
+        Me.FolderSelectionAndAdministrationToolStripMenuItem.Text = LngSelect.My.Resources.strings.folderSelectionAdministration
+        Me.FolderAssignmentToolStripMenuItem.Text = LngSelect.My.Resources.strings.assignToFolder
 
-        Me.EditToolStripMenuItem.Text = My.Resources.strings.edit
-        Me.SetReadToolStripMenuItem.Text = My.Resources.strings.markAsRead
-        Me.MarkReadToolStripMenuItem.Text = My.Resources.strings.selected
-        Me.MarkAllReadToolStripMenuItem.Text = My.Resources.strings.displayed
-        Me.SetUnReadToolStripMenuItem.Text = My.Resources.strings.markAsUnread
-        Me.MarkUnReadToolStripMenuItem.Text = My.Resources.strings.selected
-        Me.MarkAllUnreadToolStripMenuItem.Text = My.Resources.strings.displayed
-        Me.SetNotRelToolStripMenuItem.Text = My.Resources.strings.markAsNotRelevant
-        Me.MarkNotRelToolStripMenuItem.Text = My.Resources.strings.selected
-        Me.MarkAllNotRelToolStripMenuItem.Text = My.Resources.strings.displayed
-        Me.CopyMarkedToolStripMenuItem.Text = My.Resources.strings.copy
-        Me.KopierenToolStripMenuItem.Text = My.Resources.strings.copy_all_items
+        Me.EditToolStripMenuItem.Text = LngSelect.My.Resources.strings.edit
+        Me.SetReadToolStripMenuItem.Text = LngSelect.My.Resources.strings.markAsRead
+        Me.MarkReadToolStripMenuItem.Text = LngSelect.My.Resources.strings.selected
+        Me.MarkAllReadToolStripMenuItem.Text = LngSelect.My.Resources.strings.displayed
+        Me.SetUnReadToolStripMenuItem.Text = LngSelect.My.Resources.strings.markAsUnread
+        Me.MarkUnReadToolStripMenuItem.Text = LngSelect.My.Resources.strings.selected
+        Me.MarkAllUnreadToolStripMenuItem.Text = LngSelect.My.Resources.strings.displayed
+        Me.SetNotRelToolStripMenuItem.Text = LngSelect.My.Resources.strings.markAsNotRelevant
+        Me.MarkNotRelToolStripMenuItem.Text = LngSelect.My.Resources.strings.selected
+        Me.MarkAllNotRelToolStripMenuItem.Text = LngSelect.My.Resources.strings.displayed
+        Me.CopyMarkedToolStripMenuItem.Text = LngSelect.My.Resources.strings.copy
+        Me.KopierenToolStripMenuItem.Text = LngSelect.My.Resources.strings.copy_all_items
 
-        Me.ViewToolStripMenuItem.Text = My.Resources.strings.view
-        Me.ImageViewerToolStripMenuItem.Text = My.Resources.strings.imager
-        Me.ImageToolStripMenuItem.Text = My.Resources.strings.image
-        Me.AbstractToolStripMenuItem.Text = My.Resources.strings.abstract
-        Me.FamCmtToolStripMenuItem.Text = My.Resources.strings.corporateAbst
-        Me.HighlightingToolStripMenuItem.Text = My.Resources.strings.highlighting
-        Me.OnePerFamToolStripMenuItem.Text = My.Resources.strings.oneFamilyMember
-        Me.ColumnsToolStripMenuItem.Text = My.Resources.strings.additionalFields
+        Me.ViewToolStripMenuItem.Text = LngSelect.My.Resources.strings.view
+        Me.ImageViewerToolStripMenuItem.Text = LngSelect.My.Resources.strings.imager
+        Me.ImageToolStripMenuItem.Text = LngSelect.My.Resources.strings.image
+        Me.AbstractToolStripMenuItem.Text = LngSelect.My.Resources.strings.abstract
+        Me.FamCmtToolStripMenuItem.Text = LngSelect.My.Resources.strings.corporateAbst
+        Me.HighlightingToolStripMenuItem.Text = LngSelect.My.Resources.strings.highlighting
+        Me.OnePerFamToolStripMenuItem.Text = LngSelect.My.Resources.strings.oneFamilyMember
+        Me.ColumnsToolStripMenuItem.Text = LngSelect.My.Resources.strings.additionalFields
 
-        Me.FindToolStripMenuItem.Text = My.Resources.strings.search
-        Me.OpenResearchToolStripMenuItem.Text = My.Resources.strings.openSearch
-        Me.ManageResearchToolStripMenuItem.Text = My.Resources.strings.manageSearch
-        Me.PatentNumberToolStripMenuItem.Text = My.Resources.strings.patentNumber
-        Me.CitationsToolStripMenuItem.Text = My.Resources.strings.citations
-        Me.CleverSearchToolStripMenuItem.Text = My.Resources.strings.cleverSearch
+        Me.FindToolStripMenuItem.Text = LngSelect.My.Resources.strings.search
+        Me.OpenResearchToolStripMenuItem.Text = LngSelect.My.Resources.strings.openSearch
+        Me.ManageResearchToolStripMenuItem.Text = LngSelect.My.Resources.strings.manageSearch
+        Me.PatentNumberToolStripMenuItem.Text = LngSelect.My.Resources.strings.patentNumber
+        Me.CitationsToolStripMenuItem.Text = LngSelect.My.Resources.strings.citations
+        Me.CleverSearchToolStripMenuItem.Text = LngSelect.My.Resources.strings.cleverSearch
 
         '>>GETTEXT
-        Me.ResultToolStripMenuItem.Text = My.Resources.strings.ResultSet
-        Me.NextToolStripMenuItem.Text = My.Resources.strings.Next
+        Me.ResultToolStripMenuItem.Text = LngSelect.My.Resources.strings.ResultSet
+        Me.NextToolStripMenuItem.Text = LngSelect.My.Resources.strings.Next
 
         ' These load amounts are fixed labels and are not translated.
         Me.Next50ToolStripMenuItem.Text = "+50"
@@ -158,82 +158,82 @@ Partial Public Class FormMainOverView
         Me.Next5000ToolStripMenuItem.Text = "+5000"
         Me.NextCompleteToolStripMenuItem.Text = "+10000"
 
-        Me.ResultSetToolStripMenuItem.Text = My.Resources.strings.manageResultSets
-        Me.ResultSetSortOrderToolStripMenuItem.Text = My.Resources.strings.sortResultSet
+        Me.ResultSetToolStripMenuItem.Text = LngSelect.My.Resources.strings.manageResultSets
+        Me.ResultSetSortOrderToolStripMenuItem.Text = LngSelect.My.Resources.strings.sortResultSet
         '<<GETTEXT
 
-        Me.ExtrasToolStripMenuItem.Text = My.Resources.strings.tools
-        Me.OptionsToolStripMenuItem.Text = My.Resources.strings.options
-        Me.ShowPatentViewToolStripMenuItem.Text = My.Resources.strings.detailView
-        Me.SetToTopToolStripMenuItem.Text = My.Resources.strings.setToTop
-        Me.SearchHistoryToolStripMenuItem.Text = My.Resources.strings.history
+        Me.ExtrasToolStripMenuItem.Text = LngSelect.My.Resources.strings.tools
+        Me.OptionsToolStripMenuItem.Text = LngSelect.My.Resources.strings.options
+        Me.ShowPatentViewToolStripMenuItem.Text = LngSelect.My.Resources.strings.detailView
+        Me.SetToTopToolStripMenuItem.Text = LngSelect.My.Resources.strings.setToTop
+        Me.SearchHistoryToolStripMenuItem.Text = LngSelect.My.Resources.strings.history
 
-        Me.ShowHighlightingMenuToolStripMenuItem.Text = My.Resources.strings.editHighlightingScheme
-        Me.ApplicantGroupingToolStripMenuItem.Text = My.Resources.strings.applicantGrouping
-        Me.ApplicantRelationToolStripMenuItem.Text = My.Resources.strings.applicantRelation
-        Me.OpenKeyWordsToolStripMenuItem.Text = My.Resources.strings.wordStatistic
+        Me.ShowHighlightingMenuToolStripMenuItem.Text = LngSelect.My.Resources.strings.editHighlightingScheme
+        Me.ApplicantGroupingToolStripMenuItem.Text = LngSelect.My.Resources.strings.applicantGrouping
+        Me.ApplicantRelationToolStripMenuItem.Text = LngSelect.My.Resources.strings.applicantRelation
+        Me.OpenKeyWordsToolStripMenuItem.Text = LngSelect.My.Resources.strings.wordStatistic
 
-        Me.AnalyseToolStripMenuItem.Text = My.Resources.strings.analysis
+        Me.AnalyseToolStripMenuItem.Text = LngSelect.My.Resources.strings.analysis
 
-        Me.TopIPCToolStripMenuItem.Text = My.Resources.strings.topIpc
-        Me.TopIpcToolStripMenuItemAll.Text = My.Resources.strings.allFoundResults
-        Me.TopIpcToolStripMenuItemSelected.Text = My.Resources.strings.selectedResults
-        Me.TopIpcToolStripMenuItemVisible.Text = My.Resources.strings.displayedResults
-        Me.TopIpcToolStripMenuItemRead.Text = My.Resources.strings.readResults
-        Me.TopIpcToolStripMenuItemNotRel.Text = My.Resources.strings.notRelevantResults
-        Me.TopIpcToolStripMenuItemUnread.Text = My.Resources.strings.unreadResults
+        Me.TopIPCToolStripMenuItem.Text = LngSelect.My.Resources.strings.topIpc
+        Me.TopIpcToolStripMenuItemAll.Text = LngSelect.My.Resources.strings.allFoundResults
+        Me.TopIpcToolStripMenuItemSelected.Text = LngSelect.My.Resources.strings.selectedResults
+        Me.TopIpcToolStripMenuItemVisible.Text = LngSelect.My.Resources.strings.displayedResults
+        Me.TopIpcToolStripMenuItemRead.Text = LngSelect.My.Resources.strings.readResults
+        Me.TopIpcToolStripMenuItemNotRel.Text = LngSelect.My.Resources.strings.notRelevantResults
+        Me.TopIpcToolStripMenuItemUnread.Text = LngSelect.My.Resources.strings.unreadResults
 
-        Me.TopCPCToolStripMenuItem.Text = My.Resources.strings.topCpc
-        Me.TopCPCToolStripMenuItemAll.Text = My.Resources.strings.allFoundResults
-        Me.TopCPCToolStripMenuItemSelected.Text = My.Resources.strings.selectedResults
-        Me.TopCPCToolStripMenuItemVisible.Text = My.Resources.strings.displayedResults
-        Me.TopCPCToolStripMenuItemRead.Text = My.Resources.strings.readResults
-        Me.TopCPCToolStripMenuItemNotRel.Text = My.Resources.strings.notRelevantResults
-        Me.TopCPCToolStripMenuItemUnread.Text = My.Resources.strings.unreadResults
+        Me.TopCPCToolStripMenuItem.Text = LngSelect.My.Resources.strings.topCpc
+        Me.TopCPCToolStripMenuItemAll.Text = LngSelect.My.Resources.strings.allFoundResults
+        Me.TopCPCToolStripMenuItemSelected.Text = LngSelect.My.Resources.strings.selectedResults
+        Me.TopCPCToolStripMenuItemVisible.Text = LngSelect.My.Resources.strings.displayedResults
+        Me.TopCPCToolStripMenuItemRead.Text = LngSelect.My.Resources.strings.readResults
+        Me.TopCPCToolStripMenuItemNotRel.Text = LngSelect.My.Resources.strings.notRelevantResults
+        Me.TopCPCToolStripMenuItemUnread.Text = LngSelect.My.Resources.strings.unreadResults
 
-        Me.TopAppToolStripMenuItem.Text = My.Resources.strings.topApplicantsAutoGrouping
-        Me.TopAppUserClassToolStripMenuItem.Text = My.Resources.strings.topApplicantsManGrouping
+        Me.TopAppToolStripMenuItem.Text = LngSelect.My.Resources.strings.topApplicantsAutoGrouping
+        Me.TopAppUserClassToolStripMenuItem.Text = LngSelect.My.Resources.strings.topApplicantsManGrouping
 
-        Me.GraphicalAnlToolStripMenuItem.Text = My.Resources.strings.graphicalAnalysis
-        Me.GraphicalAnlToolStripMenuItemAll.Text = My.Resources.strings.allFoundResults
-        Me.GraphicalAnlToolStripMenuItemSelected.Text = My.Resources.strings.selectedResults
-        Me.GraphicalAnlToolStripMenuItemVisible.Text = My.Resources.strings.displayedResults
-        Me.GraphicalAnlToolStripMenuItemRead.Text = My.Resources.strings.readResults
-        Me.GraphicalAnlToolStripMenuItemNotRel.Text = My.Resources.strings.notRelevantResults
-        Me.GraphicalAnlToolStripMenuItemUnread.Text = My.Resources.strings.unreadResults
+        Me.GraphicalAnlToolStripMenuItem.Text = LngSelect.My.Resources.strings.graphicalAnalysis
+        Me.GraphicalAnlToolStripMenuItemAll.Text = LngSelect.My.Resources.strings.allFoundResults
+        Me.GraphicalAnlToolStripMenuItemSelected.Text = LngSelect.My.Resources.strings.selectedResults
+        Me.GraphicalAnlToolStripMenuItemVisible.Text = LngSelect.My.Resources.strings.displayedResults
+        Me.GraphicalAnlToolStripMenuItemRead.Text = LngSelect.My.Resources.strings.readResults
+        Me.GraphicalAnlToolStripMenuItemNotRel.Text = LngSelect.My.Resources.strings.notRelevantResults
+        Me.GraphicalAnlToolStripMenuItemUnread.Text = LngSelect.My.Resources.strings.unreadResults
 
-        Me.AdministrationToolStripMenuItem.Text = My.Resources.strings.administration
-        Me.ManageProjectsToolStripMenuItem.Text = My.Resources.strings.manageOrganisationUnits
-        Me.ManageProcessesToolStripMenuItem.Text = My.Resources.strings.manageProcesses
-        Me.AssignTasksToolStripMenuItem.Text = My.Resources.strings.assignEditTask
-        Me.ManageWorkFlowToolStripMenuItem.Text = My.Resources.strings.manageWorkflow
-        Me.ManageAutosearchToolStripMenuItem.Text = My.Resources.strings.manageAutoSearch
-        Me.AutoLoginToolStripMenuItem.Text = My.Resources.strings.autologin
+        Me.AdministrationToolStripMenuItem.Text = LngSelect.My.Resources.strings.administration
+        Me.ManageProjectsToolStripMenuItem.Text = LngSelect.My.Resources.strings.manageOrganisationUnits
+        Me.ManageProcessesToolStripMenuItem.Text = LngSelect.My.Resources.strings.manageProcesses
+        Me.AssignTasksToolStripMenuItem.Text = LngSelect.My.Resources.strings.assignEditTask
+        Me.ManageWorkFlowToolStripMenuItem.Text = LngSelect.My.Resources.strings.manageWorkflow
+        Me.ManageAutosearchToolStripMenuItem.Text = LngSelect.My.Resources.strings.manageAutoSearch
+        Me.AutoLoginToolStripMenuItem.Text = LngSelect.My.Resources.strings.autologin
 
-        Me.HelpDropdownToolStripMenu.Text = My.Resources.strings.help
-        Me.AboutToolStripMenuItem.Text = My.Resources.strings.about
+        Me.HelpDropdownToolStripMenu.Text = LngSelect.My.Resources.strings.help
+        Me.AboutToolStripMenuItem.Text = LngSelect.My.Resources.strings.about
         ' "..." is added unless the translated text already ends with a period, so a translation
         ' ending in "..." is not extended.
         If Not Me.AboutToolStripMenuItem.Text.EndsWith(".") Then
             Me.AboutToolStripMenuItem.Text &= "..."
         End If
 
-        Me.HelpToolStripMenuItem.Text = My.Resources.strings.onlineHelp
-        Me.ChangeLogToolStripMenuItem.Text = My.Resources.strings.changeLog
+        Me.HelpToolStripMenuItem.Text = LngSelect.My.Resources.strings.onlineHelp
+        Me.ChangeLogToolStripMenuItem.Text = LngSelect.My.Resources.strings.changeLog
         Me.Check4UpdateToolStripMenuItem.Text = "Update..."
 
-        Me.LanguageToolStripMenuItem.Text = My.Resources.strings.language
-        Me.LngDEToolStripMenuItem.Text = My.Resources.strings.german
-        Me.LngENToolStripMenuItem.Text = My.Resources.strings.english
+        Me.LanguageToolStripMenuItem.Text = LngSelect.My.Resources.strings.language
+        Me.LngDEToolStripMenuItem.Text = LngSelect.My.Resources.strings.german
+        Me.LngENToolStripMenuItem.Text = LngSelect.My.Resources.strings.english
 
-        Me.ToolStripButtonOpenResearch.Text = My.Resources.strings.search
-        Me.ToolStripTextBoxPatentNumber.Text = My.Resources.strings.patentNumber
-        Me.ToolStripButtonOpenPatentNumber.ToolTipText = My.Resources.strings.searchPatent
-        Me.ToolStripButtonDlgSearchPatentNumber.ToolTipText = My.Resources.strings.dialogSearchPatentnumber
-        Me.ToolStripButtonCitations.Text = My.Resources.strings.citations
-        Me.ToolStripButtonSearchHistory.Text = My.Resources.strings.history
+        Me.ToolStripButtonOpenResearch.Text = LngSelect.My.Resources.strings.search
+        Me.ToolStripTextBoxPatentNumber.Text = LngSelect.My.Resources.strings.patentNumber
+        Me.ToolStripButtonOpenPatentNumber.ToolTipText = LngSelect.My.Resources.strings.searchPatent
+        Me.ToolStripButtonDlgSearchPatentNumber.ToolTipText = LngSelect.My.Resources.strings.dialogSearchPatentnumber
+        Me.ToolStripButtonCitations.Text = LngSelect.My.Resources.strings.citations
+        Me.ToolStripButtonSearchHistory.Text = LngSelect.My.Resources.strings.history
 
-        Me.ToolStripButtonSearchMoreSwitch.Text = My.Resources.strings.load
+        Me.ToolStripButtonSearchMoreSwitch.Text = LngSelect.My.Resources.strings.load
         Me.ToolStripButtonMoreAmount1.Text = "+50"
         Me.ToolStripButtonMoreAmount2.Text = "+500"
         Me.ToolStripButtonMoreAmount3.Text = "+5000"
@@ -241,36 +241,36 @@ Partial Public Class FormMainOverView
 
         DisplayHowManyMoreText()
 
-        Me.ToolStripButtonFilterOnOff.Text = My.Resources.strings.filter
-        Me.ToolStripButtonShowUnRead.Text = My.Resources.strings.unread
-        Me.ToolStripButtonShowRead.Text = My.Resources.strings.read
-        Me.ToolStripButtonShowNotRel.Text = My.Resources.strings.notRelevant
-        Me.ToolStripButtonAutoPageEventSwitch.Text = My.Resources.strings.page
-        Me.ToolStripButtonAutoPageEventSwitch.ToolTipText = My.Resources.strings.autoPage
-        Me.ToolStripDropDownButtonAutoPageEvent.ToolTipText = My.Resources.strings.autoPage
+        Me.ToolStripButtonFilterOnOff.Text = LngSelect.My.Resources.strings.filter
+        Me.ToolStripButtonShowUnRead.Text = LngSelect.My.Resources.strings.unread
+        Me.ToolStripButtonShowRead.Text = LngSelect.My.Resources.strings.read
+        Me.ToolStripButtonShowNotRel.Text = LngSelect.My.Resources.strings.notRelevant
+        Me.ToolStripButtonAutoPageEventSwitch.Text = LngSelect.My.Resources.strings.page
+        Me.ToolStripButtonAutoPageEventSwitch.ToolTipText = LngSelect.My.Resources.strings.autoPage
+        Me.ToolStripDropDownButtonAutoPageEvent.ToolTipText = LngSelect.My.Resources.strings.autoPage
 
         ' Each entry shows the seconds of its own timing, so the labels follow any change in
         ' GetAutoPageTimingSec.
-        Me.ToolStripMenuItemAutoPageTimerInterval1.Text = String.Format(My.Resources.strings.autoPageEverySeconds, Me.GetAutoPageTimingSec(EnumAvailableAutoPageTimings.eAvailableTimingDefault))
-        Me.ToolStripMenuItemAutoPageTimerInterval2.Text = String.Format(My.Resources.strings.autoPageEverySeconds, Me.GetAutoPageTimingSec(EnumAvailableAutoPageTimings.eAvailableTimingInterval2))
-        Me.ToolStripMenuItemAutoPageTimerInterval3.Text = String.Format(My.Resources.strings.autoPageEverySeconds, Me.GetAutoPageTimingSec(EnumAvailableAutoPageTimings.eAvailableTimingInterval3))
-        Me.ToolStripMenuItemAutoPageTimerInterval4.Text = String.Format(My.Resources.strings.autoPageEverySeconds, Me.GetAutoPageTimingSec(EnumAvailableAutoPageTimings.eAvailableTimingInterval4))
+        Me.ToolStripMenuItemAutoPageTimerInterval1.Text = String.Format(LngSelect.My.Resources.strings.autoPageEverySeconds, Me.GetAutoPageTimingSec(EnumAvailableAutoPageTimings.eAvailableTimingDefault))
+        Me.ToolStripMenuItemAutoPageTimerInterval2.Text = String.Format(LngSelect.My.Resources.strings.autoPageEverySeconds, Me.GetAutoPageTimingSec(EnumAvailableAutoPageTimings.eAvailableTimingInterval2))
+        Me.ToolStripMenuItemAutoPageTimerInterval3.Text = String.Format(LngSelect.My.Resources.strings.autoPageEverySeconds, Me.GetAutoPageTimingSec(EnumAvailableAutoPageTimings.eAvailableTimingInterval3))
+        Me.ToolStripMenuItemAutoPageTimerInterval4.Text = String.Format(LngSelect.My.Resources.strings.autoPageEverySeconds, Me.GetAutoPageTimingSec(EnumAvailableAutoPageTimings.eAvailableTimingInterval4))
         Me.DisplaySecondsAutoPageEvent()
 
-        Me.ToolStripButtonFolderSelectionAndAdministration.ToolTipText = My.Resources.strings.folderSelectionAdministration
-        Me.ToolStripButtonFolderAssignment.ToolTipText = My.Resources.strings.assignToFolder
+        Me.ToolStripButtonFolderSelectionAndAdministration.ToolTipText = LngSelect.My.Resources.strings.folderSelectionAdministration
+        Me.ToolStripButtonFolderAssignment.ToolTipText = LngSelect.My.Resources.strings.assignToFolder
 
-        Me.ToolStripButtonShowDlgHighlighting.ToolTipText = My.Resources.strings.editHighlightingScheme
-        Me.ToolStripButtonApplicantGrouping.Text = My.Resources.strings.applicantGrouping
-        Me.ToolStripButtonOpenKeyWords.Text = My.Resources.strings.wordStatistic
-        Me.ToolStripButtonCleverSearch.Text = My.Resources.strings.cleverSearch
-        Me.ToolStripButtonDashBoard.Text = My.Resources.strings.dashboard
+        Me.ToolStripButtonShowDlgHighlighting.ToolTipText = LngSelect.My.Resources.strings.editHighlightingScheme
+        Me.ToolStripButtonApplicantGrouping.Text = LngSelect.My.Resources.strings.applicantGrouping
+        Me.ToolStripButtonOpenKeyWords.Text = LngSelect.My.Resources.strings.wordStatistic
+        Me.ToolStripButtonCleverSearch.Text = LngSelect.My.Resources.strings.cleverSearch
+        Me.ToolStripButtonDashBoard.Text = LngSelect.My.Resources.strings.dashboard
 
 
-        Me.lblLoaded.Text = My.Resources.strings.loaded & ":"
-        Me.lblResult.Text = My.Resources.strings.result & ":"
+        Me.lblLoaded.Text = LngSelect.My.Resources.strings.loaded & ":"
+        Me.lblResult.Text = LngSelect.My.Resources.strings.result & ":"
 
-        Me.ToolStripButtonExitImager.Text = My.Resources.strings.closeImager
+        Me.ToolStripButtonExitImager.Text = LngSelect.My.Resources.strings.closeImager
 
         'skalierung der Anzhlenfelder iom untereren Bereich. colWidths are set in designer
         Me.lblStat.Width = 250
@@ -345,7 +345,7 @@ Partial Public Class FormMainOverView
         m_bCloseWithoutAsking = True
         ' Saving a one-time auto-login only happens when permanent auto-login is off and the
         ' password is stored.
-        If Not InavUserIni.Instance.AutoLogin And ExtendedInterface.Default.SvePw Then InavUserIni.Instance.OneTimeAutoLogin = True
+        If Not InavUserIni.Instance.AutoLogin And INavOptions.ExtendedInterface.Default.SvePw Then InavUserIni.Instance.OneTimeAutoLogin = True
         Me.Close()
     End Sub
 
@@ -356,7 +356,7 @@ Partial Public Class FormMainOverView
     Private Sub FormMainOverView_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         ' Closing goes ahead without a prompt only after CloseWithoutAsking. Otherwise, answering
         ' No cancels the close and skips all cleanup below.
-        If Not m_bCloseWithoutAsking AndAlso (MsgBox(My.Resources.strings.doYouReallyWantToClose, MsgBoxStyle.Question Or MsgBoxStyle.YesNo, MainTitle) = MsgBoxResult.No) Then
+        If Not m_bCloseWithoutAsking AndAlso (MsgBox(LngSelect.My.Resources.strings.doYouReallyWantToClose, MsgBoxStyle.Question Or MsgBoxStyle.YesNo, MainTitle) = MsgBoxResult.No) Then
             e.Cancel = True
 
         Else
@@ -365,7 +365,7 @@ Partial Public Class FormMainOverView
             td.DeleteDirectory()
 
             Me.Abort()
-            HideChildForms()
+            AusblendenOffenerFenster()
             Glob1.Search.HideHighlightingMenu()
             Glob1.PubSgtPool.CloseAllWindows()
             ' Server data is uploaded before the auto-page timer stops and before the init thread
@@ -503,7 +503,7 @@ Partial Public Class FormMainOverView
     Private Property ResultListViewMask As ResultListViewOptions
         Get
             If Glob1.Server IsNot Nothing Then
-                Return CType(UserOptions.GetValNum(ViewSettingName, 1525, True), ResultListViewOptions)
+                Return CType(VelneZa.ServerUserOptions.UserOptions.GetValNum(ViewSettingName, 1525, True), ResultListViewOptions)
             Else
                 Return ResultListViewOptions.none
             End If
@@ -511,7 +511,7 @@ Partial Public Class FormMainOverView
         Set(value As ResultListViewOptions)
             ' Each assignment stores the mask and calls UpdateView. Callers therefore write only
             ' when the value actually changes.
-            UserOptions.ValNum(ViewSettingName) = Convert.ToInt32(value)
+            VelneZa.ServerUserOptions.UserOptions.ValNum(ViewSettingName) = Convert.ToInt32(value)
             UpdateView()
         End Set
     End Property
@@ -596,7 +596,7 @@ Partial Public Class FormMainOverView
     Private Sub ShowPublicSegmentForms()
         ' Each stored pair holds a segment id in Val1. Val2 = 1 reopens that segment in the
         ' assignment view. Any other value opens the general segment view, and the id is ignored.
-        Dim listOfOpenPublicSegments = New ServerOptionList(UserOptions, "ShowTreeViewLst").GetOptionList()
+        Dim listOfOpenPublicSegments = New ServerOptionList(VelneZa.ServerUserOptions.UserOptions, "ShowTreeViewLst").GetOptionList()
         For Each segmenrPair As ServerOptionList.SvrOpt In listOfOpenPublicSegments
             Dim SegmentId = segmenrPair.Val1
             If segmenrPair.Val2 = 1 Then
@@ -637,7 +637,7 @@ Partial Public Class FormMainOverView
         KeyInput.Clear()
         ' The shortcut list is rebuilt from the user's stored XML. ChangeKeyEvents instead
         ' registers the list already in memory, without reloading it.
-        ShortcutList.DefaultList.FromXml(UserOptions.ValClob("Shortcuts"))
+        ShortcutList.DefaultList.FromXml(VelneZa.ServerUserOptions.UserOptions.ValClob("Shortcuts"))
         For Each shortcut As Shortcuts.Shortcut In ShortcutList.DefaultList
             AddKeyCombination(shortcut.KeyData)
         Next shortcut

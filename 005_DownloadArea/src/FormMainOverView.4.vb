@@ -9,7 +9,7 @@ Imports VelneZa.Tasks
 Imports Shortcuts
 Imports LngSelect
 Imports System.Text
-Imports Common.Types
+Imports IxsaLix.Types
 Imports ActionItems
 
 Partial Public Class FormMainOverView
@@ -26,34 +26,34 @@ Partial Public Class FormMainOverView
     ''' stays on the current one. Types not listed do nothing.
     ''' </summary>
     Private Sub ExecuteShortcutAction(ByVal scType As ShortcutType)
-        If scType = ShortcutType.NextPatent Then
+        If scType = ShortcutType.NEXT_PATENT Then
             MeGlob.Glob1.SelectNextPatent()
-        ElseIf scType = ShortcutType.PrevPatent Then
+        ElseIf scType = ShortcutType.PREV_PATENT Then
             MeGlob.Glob1.SelectPrevPatent()
-        ElseIf scType = ShortcutType.NextImage Then
+        ElseIf scType = ShortcutType.NEXT_IMAGE Then
             MeGlob.Glob1.SelectNextImage()
-        ElseIf scType = ShortcutType.PrevImage Then
+        ElseIf scType = ShortcutType.PREV_IMAGE Then
             MeGlob.Glob1.SelectPrevImage()
-        ElseIf scType = ShortcutType.DeleteReadStatus Then
-            MeGlob.Glob1.SetMemStat(GetSelMemIds, SipPatentMember.ReadStatus.Unbekannt)
+        ElseIf scType = ShortcutType.SET_UNREAD Then
+            MeGlob.Glob1.SetMemStat(GetSelMemIds, SipPatentMember.ReadStatus.unread)
             RefreshStatus()
-        ElseIf scType = ShortcutType.SetReadStatus Then
-            MeGlob.Glob1.SetMemStat(GetSelMemIds, SipPatentMember.ReadStatus.Had)
-            RefreshStatus()
-            MeGlob.Glob1.SelectNextPatent()
-        ElseIf scType = ShortcutType.SetNotInteresting Then
-            MeGlob.Glob1.SetMemStat(GetSelMemIds, SipPatentMember.ReadStatus.NotInteresting)
+        ElseIf scType = ShortcutType.SET_READ Then
+            MeGlob.Glob1.SetMemStat(GetSelMemIds, SipPatentMember.ReadStatus.read)
             RefreshStatus()
             MeGlob.Glob1.SelectNextPatent()
-        ElseIf scType = ShortcutType.AssignToSegment1 Then
+        ElseIf scType = ShortcutType.SET_NOTREL Then
+            MeGlob.Glob1.SetMemStat(GetSelMemIds, SipPatentMember.ReadStatus.notrelevant)
+            RefreshStatus()
+            MeGlob.Glob1.SelectNextPatent()
+        ElseIf scType = ShortcutType.SEGMENT_ASSIGN1 Then
             ExecuteSegmentAssignShortcut(scType)
-        ElseIf scType = ShortcutType.AssignToSegment2 Then
+        ElseIf scType = ShortcutType.SEGMENT_ASSIGN2 Then
             ExecuteSegmentAssignShortcut(scType)
-        ElseIf scType = ShortcutType.AssignToSegment3 Then
+        ElseIf scType = ShortcutType.SEGMENT_ASSIGN3 Then
             ExecuteSegmentAssignShortcut(scType)
-        ElseIf scType = ShortcutType.AssignToSegment4 Then
+        ElseIf scType = ShortcutType.SEGMENT_ASSIGN4 Then
             ExecuteSegmentAssignShortcut(scType)
-        ElseIf scType = ShortcutType.AssignToSegment5 Then
+        ElseIf scType = ShortcutType.SEGMENT_ASSIGN5 Then
             ExecuteSegmentAssignShortcut(scType)
         End If
     End Sub
@@ -434,7 +434,7 @@ Partial Public Class FormMainOverView
         Me.Text = String.Format("{0} - {1}", Me.MainTitle, VelneZa.ClientVersion.Version)
         ' In search start mode the title carries only this fixed part; process, task, unit and
         ' folder are not shown.
-        If VelneZa.User.Login.StartMode = VelneZa.User.InavStartType.Search Then
+        If VelneZa.User.Login.StartMode = VelneZa.User.InavStartType.Regular Then
             titleParts.Add("Search4ip")
         Else
             ' Each part needs an object with Id above zero and a non-empty name; the folder part
@@ -442,21 +442,21 @@ Partial Public Class FormMainOverView
             If Not ProcessManager.ActiveProcess Is Nothing _
                 AndAlso Not ProcessManager.ActiveProcess.Id <= 0 _
                 AndAlso Not ProcessManager.ActiveProcess.Name.Length = 0 Then
-                titleParts.Add(My.Resources.strings.process & ": " & ProcessManager.ActiveProcess.Name)
+                titleParts.Add(LngSelect.My.Resources.strings.process & ": " & ProcessManager.ActiveProcess.Name)
             End If
             If Not TaskManager.ActiveTask Is Nothing _
                 AndAlso Not TaskManager.ActiveTask.Id <= 0 _
                 AndAlso Not TaskManager.ActiveTask.Name.Length = 0 Then
-                titleParts.Add(My.Resources.strings.task & ": " & TaskManager.ActiveTask.Name)
+                titleParts.Add(LngSelect.My.Resources.strings.task & ": " & TaskManager.ActiveTask.Name)
             End If
             If Not ProjectManager.ActiveProject Is Nothing _
                 AndAlso Not ProjectManager.ActiveProject.Id <= 0 _
                 AndAlso Not ProjectManager.ActiveProject.Name.Length = 0 Then
-                titleParts.Add(My.Resources.strings.organisationUnit & ": " & ProjectManager.ActiveProject.Name)
+                titleParts.Add(LngSelect.My.Resources.strings.organisationUnit & ": " & ProjectManager.ActiveProject.Name)
             End If
             If Not SegmentModel.DefaultSegment Is Nothing _
                 AndAlso Not SegmentModel.DefaultSegment.Id <= 0 Then
-                titleParts.Add(My.Resources.strings.folder & ": " & SegmentModel.DefaultSegment.Name)
+                titleParts.Add(LngSelect.My.Resources.strings.folder & ": " & SegmentModel.DefaultSegment.Name)
             End If
         End If
         Dim newTitle As New StringBuilder(Me.Text)
@@ -503,7 +503,7 @@ Partial Public Class FormMainOverView
         ' The search dialog is opened first when hidden, so the applicants are added to a visible
         ' search.
         If Not MeGlob.Glob1.Search.Visible Then MeGlob.Glob1.Search.OpenSearchDialog(False, Nothing, False)
-        MeGlob.Glob1.Search.SearchObject.AddAppSearch(lst, SBApplicant.AppSearchType.ApplicantHighlightAdded)
+        MeGlob.Glob1.Search.SearchObject.AddAppSearch(lst, SBApplicant.AppSearchType.usergrp)
     End Sub
 
     Private Sub ToolStripButtonSearchHistory_Click(sender As System.Object, e As System.EventArgs) Handles ToolStripButtonSearchHistory.Click
@@ -530,7 +530,7 @@ Partial Public Class FormMainOverView
 
     Private Sub ToolStripTextBoxPatentNumber_GotFocus(ByVal sender As Object, ByVal e As EventArgs) Handles ToolStripTextBoxPatentNumber.GotFocus
         ' Selecting the placeholder text lets typing replace it.
-        If Me.ToolStripTextBoxPatentNumber.Text = My.Resources.strings.patentNumber Then
+        If Me.ToolStripTextBoxPatentNumber.Text = LngSelect.My.Resources.strings.patentNumber Then
             Me.ToolStripTextBoxPatentNumber.SelectAll()
         End If
     End Sub
@@ -539,7 +539,7 @@ Partial Public Class FormMainOverView
     ''' Bound to Click despite its name; it makes the same selection as on focus.
     ''' </summary>
     Private Sub ToolStripTextBoxPatentNumber_MouseEnter(ByVal sender As Object, ByVal e As EventArgs) Handles ToolStripTextBoxPatentNumber.Click
-        If Me.ToolStripTextBoxPatentNumber.Text = My.Resources.strings.patentNumber Then
+        If Me.ToolStripTextBoxPatentNumber.Text = LngSelect.My.Resources.strings.patentNumber Then
             Me.ToolStripTextBoxPatentNumber.SelectAll()
         End If
     End Sub
@@ -551,11 +551,11 @@ Partial Public Class FormMainOverView
     Private Sub RunPatNoSearch(ByVal sPatNoText As String)
         Try
             ' The placeholder text counts as no input, so nothing is searched.
-            If sPatNoText = My.Resources.strings.patentNumber Then
+            If sPatNoText = LngSelect.My.Resources.strings.patentNumber Then
                 Me.ToolStripTextBoxPatentNumber.SelectAll()
                 Exit Sub
             End If
-            Dim sPatNoL As List(Of String) = SearchArea.PatentNumberParser.GetPatNoList(sPatNoText)
+            Dim sPatNoL As List(Of SearchArea.PatentNumberParser.TypePatNo) = SearchArea.PatentNumberParser.GetPatNoList(sPatNoText)
             MeGlob.Glob1.Search.RunPatNoSearch(sPatNoL)
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.Critical)
@@ -622,7 +622,7 @@ Partial Public Class FormMainOverView
         ' One Word export form is kept in Glob1. A new one is made only when none exists or the
         ' last one was disposed; otherwise the open one is restored from minimized and raised.
         If MeGlob.Glob1.FrmWordExport Is Nothing OrElse MeGlob.Glob1.FrmWordExport.IsDisposed Then
-            MeGlob.Glob1.FrmWordExport = New FormWordExport
+            MeGlob.Glob1.FrmWordExport = New WordExport.FormWordExport
         Else
             If MeGlob.Glob1.FrmWordExport.WindowState = FormWindowState.Minimized Then MeGlob.Glob1.FrmWordExport.WindowState = FormWindowState.Normal
             MeGlob.Glob1.FrmWordExport.BringToFront()

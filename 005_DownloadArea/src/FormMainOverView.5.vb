@@ -67,7 +67,7 @@ Partial Public Class FormMainOverView
 
             ' Member ids decide emptiness; with none selected no export window opens.
             If lstMemberId.Length = 0 Then
-                MsgBox(My.Resources.strings.nothingToDownload, MsgBoxStyle.Information, Application.ProductName)
+                MsgBox(LngSelect.My.Resources.strings.nothingToDownload, MsgBoxStyle.Information, Application.ProductName)
                 Exit Sub
             End If
 
@@ -136,7 +136,7 @@ Partial Public Class FormMainOverView
             End If
 
             If lstMemberId.Count() < 1 Then
-                MsgBox(My.Resources.strings.nothingToDownload, MsgBoxStyle.Information, Application.ProductName)
+                MsgBox(LngSelect.My.Resources.strings.nothingToDownload, MsgBoxStyle.Information, Application.ProductName)
                 Exit Sub
             End If
 
@@ -156,7 +156,7 @@ Partial Public Class FormMainOverView
             End If
 
             If lstFamilyDocId.Count() < 1 Then
-                MsgBox(My.Resources.strings.nothingToDownload, MsgBoxStyle.Information, Application.ProductName)
+                MsgBox(LngSelect.My.Resources.strings.nothingToDownload, MsgBoxStyle.Information, Application.ProductName)
                 Exit Sub
             End If
 
@@ -247,7 +247,7 @@ Partial Public Class FormMainOverView
         ' more gives 550 and is refused.
         If curDspTilesCount + _MoreTilesAmount > maxDspTilesCount Then
             bLimitReached = True
-            MsgBox(My.Resources.strings.maxNofDisplayedTiles.Replace("%string1%", maxDspTilesCount.ToString()), MsgBoxStyle.Information)
+            MsgBox(LngSelect.My.Resources.strings.maxNofDisplayedTiles.Replace("%string1%", maxDspTilesCount.ToString()), MsgBoxStyle.Information)
         End If
         ' The menu is refreshed whether or not the limit was hit.
         UpdateMenu(Me.ImageViewerIsActive) 'debug
@@ -386,7 +386,7 @@ Partial Public Class FormMainOverView
 
     Private Sub MarkNotRelToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MarkNotRelToolStripMenuItem.Click
         Try
-            Glob1.SetMemStat(GetSelMemIds(), SipPatentMember.ReadStatus.notRel)
+            Glob1.SetMemStat(GetSelMemIds(), SipPatentMember.ReadStatus.notrelevant)
             RefreshStatus()
         Catch ex As Exception
             MsgBox(ex.Message)
@@ -413,7 +413,7 @@ Partial Public Class FormMainOverView
 
     Private Sub MarkAllNotRelToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MarkAllNotRelToolStripMenuItem.Click
         Try
-            Glob1.SetMemStat(GetMemIds(), SipPatentMember.ReadStatus.notRel)
+            Glob1.SetMemStat(GetMemIds(), SipPatentMember.ReadStatus.notrelevant)
             RefreshStatus()
         Catch ex As Exception
             MsgBox(ex.Message)

@@ -10,7 +10,7 @@ Imports Common.Controls
 Imports Common.Data
 Imports Common.Data.XML
 Imports Common.FormHosts
-Imports Common.Types
+Imports IxsaLix.Types
 
 Imports DocumentLinkBrowser
 Imports DocumentLinkBrowser.Types
@@ -515,7 +515,7 @@ Partial Public Class FormMainOverView
                     condi = ConditionMaker.CreatePatNoCondition(SearchArea.PatentNumberParser.GetPatNoList(searchTerm), 0)
                     If MeGlob.Glob1.Server.ExecutePatNoSearch(condi, ErgSatz) Then
                         ' A dropped text search always asks for a new history entry.
-                        LoadResultSet(New Common.Types.TypeResult(GetServerTab(ErgSatz), ""), True) ' als Kriterium muss "NewSearch" genuegen
+                        LoadResultSet(New IxsaLix.Types.TypeResult(GetServerTab(ErgSatz), ""), True) ' als Kriterium muss "NewSearch" genuegen
                     End If
                 End If
             ElseIf e.Data.GetDataPresent(DataFormats.FileDrop) Then
@@ -528,14 +528,14 @@ Partial Public Class FormMainOverView
                     If myFile.EndsWith(".irs") Then
                         LoadResultSet(VelneZa.ResultSet.ResulSet.Instance.ResultFromFile(myFile), True)
                     ElseIf myFile.EndsWith(".isf") Then
-                        Dim so As Common.Types.Search.Object = MeGlob.Glob1.Search.GetSearchObjectFromFile(myFile)
+                        Dim so As IxsaLix.Types.Search.Object = MeGlob.Glob1.Search.GetSearchObjectFromFile(myFile)
                         MeGlob.Glob1.Search.RunStdSearch(so, False)
                     End If
                 End If
             End If
             Exit Sub
         ElseIf e.Data.GetDataPresent("searchObject") Then
-            Dim so As Common.Types.Search.Object = e.Data.GetData("searchObject")
+            Dim so As IxsaLix.Types.Search.Object = e.Data.GetData("searchObject")
             MeGlob.Glob1.Search.RunStdSearch(so, False)
             Exit Sub
         ElseIf e.Data.GetDataPresent("shEntryToLoad") Then
@@ -545,7 +545,7 @@ Partial Public Class FormMainOverView
                 Dim BasEty As History.Entry.Base = SearchHistory.Instance.GetEntryFromShId(CInt(SHIdToLoad))
                 If BasEty IsNot Nothing AndAlso BasEty.EtyType = History.Entry.EntryType.search Then
                     ' jetzt aus der Suchhistory das Suchobjekt
-                    Dim SearchObject As Common.Types.Search.Object = SearchHistory.Instance.GetSearchObject(Convert.ToInt64(SHIdToLoad))
+                    Dim SearchObject As IxsaLix.Types.Search.Object = SearchHistory.Instance.GetSearchObject(Convert.ToInt64(SHIdToLoad))
                     If SearchObject IsNot Nothing Then
                         MeGlob.Glob1.Search.RunStdSearch(SearchObject, False)
                     End If
@@ -557,7 +557,7 @@ Partial Public Class FormMainOverView
             ' A server tab id of 0 or less loads nothing.
             If serverTabId > 0 Then
                 ' e.Data must be a Windows Forms DataObject for this cast.
-                LoadResultSet(New Common.Types.TypeResult(serverTabId, ""), MakeSHEntry(DirectCast(e.Data, System.Windows.Forms.DataObject)))
+                LoadResultSet(New IxsaLix.Types.TypeResult(serverTabId, ""), MakeSHEntry(DirectCast(e.Data, System.Windows.Forms.DataObject)))
                 Exit Sub
             End If
 
@@ -587,7 +587,7 @@ Partial Public Class FormMainOverView
     ''' <param name="inRst"></param>
     ''' <param name="inMakeShEntry"></param>
     ''' <remarks>Vgl SearchManager.ExecuteSerialBualLoop Aufruf</remarks>
-    Public Sub LoadResultSet(ByVal inRst As Common.Types.TypeResult, ByVal inMakeShEntry As Boolean)
+    Public Sub LoadResultSet(ByVal inRst As IxsaLix.Types.TypeResult, ByVal inMakeShEntry As Boolean)
         ' If a result is open and the new key differs, the user chooses to open or compare. If the
         ' key is the same, nothing happens. If no result is open, a key above 0 is loaded
         ' directly.
@@ -611,7 +611,7 @@ Partial Public Class FormMainOverView
                 Else
                     ' Every answer other than open goes to the compare, with the dropped result
                     ' first and the current one second.
-                    MeGlob.Glob1.Search.CompareResultSet(r, inRst, New Common.Types.TypeResult(CLng(MeGlob.Glob1.Search.serverTabId), ""))
+                    MeGlob.Glob1.Search.CompareResultSet(r, inRst, New IxsaLix.Types.TypeResult(CLng(MeGlob.Glob1.Search.serverTabId), ""))
                 End If
             End If
 
@@ -708,7 +708,7 @@ Partial Public Class FormMainOverView
     End Sub
 
     Private Sub DisplaySecondsAutoPageEvent()
-        Dim s0 = My.Resources.strings.seconds
+        Dim s0 = LngSelect.My.Resources.strings.seconds
         ' The first three characters of the seconds string serve as the short unit, giving text
         ' like "5" followed by those characters. The resource must have at least three characters.
         Dim s = s0.Substring(0, 3)
@@ -906,7 +906,7 @@ Partial Public Class FormMainOverView
                     bTreat = False
                 End If
                 If Not bTreat Then
-                    MsgBox(My.Resources.strings.languageChangedMessage,
+                    MsgBox(LngSelect.My.Resources.strings.languageChangedMessage,
                            MsgBoxStyle.Information,
                            MainTitle)
                 End If

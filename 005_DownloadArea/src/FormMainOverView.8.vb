@@ -31,10 +31,10 @@ Partial Public Class FormMainOverView
     ''' The dialog is modeless. On failure the error is shown and Nothing is returned, which the
     ''' menu handler stores in ApplicantRelation.
     ''' </summary>
-    Function OpenApplicantRelation() As SelectSipStdDialog
+    Function OpenApplicantRelation() As ApplicantClass2.SelectSipStdDialog
 
         Try
-            Dim selectDialog = New SelectSipStdDialog With {
+            Dim selectDialog = New ApplicantClass2.SelectSipStdDialog With {
                 .AddToSearch = New AddApplicantToSearch}
 
             selectDialog.Show()
@@ -553,6 +553,163 @@ Partial Public Class FormMainOverView
         eAvailableTimingInterval3 = 3
         eAvailableTimingInterval4 = 4
     End Enum
+
+    Delegate Sub DelegateWithoutArguments()
+
+    ''' <summary>
+    ''' The exit button shows only in the image viewer; the extra columns belong to the list.
+    ''' </summary>
+    Public Sub UpdateMenu(ByVal isImageViewer As Boolean)
+        ToolStripButtonExitImager.Visible = isImageViewer
+        ColumnsToolStripMenuItem.Enabled = Not isImageViewer
+    End Sub
+
+    ''' <summary>
+    ''' Sets the checks of the view and filter items from the stored view mask.
+    ''' </summary>
+    Private Sub SetViewChecks()
+        Dim mask As ResultListViewOptions = ResultListViewMask
+        ImageToolStripMenuItem.Checked = (mask And ResultListViewOptions.image) <> 0
+        ImageViewerToolStripMenuItem.Checked = (mask And ResultListViewOptions.imageViewer) <> 0
+        AbstractToolStripMenuItem.Checked = (mask And ResultListViewOptions.abstract) <> 0
+        FamCmtToolStripMenuItem.Checked = (mask And ResultListViewOptions.famcmt) <> 0
+        OnePerFamToolStripMenuItem.Checked = (mask And ResultListViewOptions.onePerFam) <> 0
+        SetReadToolStripMenuItem.Checked = (mask And ResultListViewOptions.showRead) <> 0
+        ToolStripButtonShowRead.Checked = SetReadToolStripMenuItem.Checked
+        SetUnReadToolStripMenuItem.Checked = (mask And ResultListViewOptions.showUnRead) <> 0
+        ToolStripButtonShowUnRead.Checked = SetUnReadToolStripMenuItem.Checked
+        SetNotRelToolStripMenuItem.Checked = (mask And ResultListViewOptions.showNotRel) <> 0
+        ToolStripButtonShowNotRel.Checked = SetNotRelToolStripMenuItem.Checked
+    End Sub
+
+    ''' <summary>
+    ''' Builds the Columns menu from the list's optional columns (item name = column key) and
+    ''' applies the visibility stored under ColumnVisibleList. Runs on the init thread.
+    ''' </summary>
+    Private Sub InitColumnOptions()
+        Dim cols = ctrlDwnldLst.GetColumnList()
+        Dim opts As New VelneZa.ServerOptionList(VelneZa.ServerUserOptions.UserOptions, "ColumnVisibleList")
+        Dim visible As New Dictionary(Of Integer, Boolean)
+        For Each o In opts.GetOptionList()
+            visible(o.Val1) = o.Val2 = 1
+        Next
+        Invoke(Sub()
+                   ColumnsToolStripMenuItem.DropDownItems.Clear()
+                   For Each c In cols
+                       Dim item As New ToolStripMenuItem(c.Value) With {.Name = c.Key.ToString(), .Checked = visible.ContainsKey(c.Key) AndAlso visible(c.Key)}
+                       ColumnsToolStripMenuItem.DropDownItems.Add(item)
+                   Next
+               End Sub)
+        For Each c In cols
+            ctrlDwnldLst.SetColumnVisible(c.Key, visible.ContainsKey(c.Key) AndAlso visible(c.Key))
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Creates the tile viewer in its host, in the place of the result list.
+    ''' </summary>
+    Private Sub InitImageViewer()
+        imViewer = New ImageViewer()
+        imageViewerHost = New ElementHost With {.Dock = DockStyle.Fill, .Visible = False, .Child = imViewer}
+        Me.Controls.Add(imageViewerHost)
+        imageViewerHost.BringToFront()
+    End Sub
+
+    Public Sub UpdateProgressStatus(ByVal count As Integer)
+        StatusViewer.Instance.SetText(CStr(count), False, StatusViewer.typeStat.Loaded)
+    End Sub
+
+    ''' <summary>
+    ''' An open word statistic follows the selection.
+    ''' </summary>
+    Public Sub SetKeyWordsDocIds()
+        If KeyWords.KeyWords_Itf.Visible Then
+            Dim ids = GetSelDocIdsInt()
+            Dim ftl As New VelneZa.DocDataDownload.FullTextLoader(ids, LngSelect.LocalisationDb.SelectedLng)
+            ftl.Download()
+            KeyWords.KeyWords_Itf.SetKeyWordsDocIds(ids, ftl)
+        End If
+    End Sub
+
+    Private Sub HelpToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles HelpToolStripMenuItem.Click
+        ShowHelp()
+    End Sub
+
+    Private Sub FormMainOverView_HelpRequested(sender As Object, hlpevent As HelpEventArgs) Handles Me.HelpRequested
+        hlpevent.Handled = True
+        ShowHelp()
+    End Sub
+
+    Private Sub ShowHelp()
+        Try
+            VelneZa.HelpLink.OpenHelp("G_Lnk_Help_Search4ip_")
+        Catch ex As Exception
+            MsgBox(ex.Message)
+        End Try
+    End Sub
+
+    Private Sub AboutToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles AboutToolStripMenuItem.Click
+        Dim about As New WindowAbout()
+        ElementHost.EnableModelessKeyboardInterop(about)
+        about.ShowDialog()
+    End Sub
+
+    ''' <summary>
+    ''' Opens the ChangeLog.txt shipped beside the program, when there is one.
+    ''' </summary>
+    Private Sub ChangeLogToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles ChangeLogToolStripMenuItem.Click
+        Dim fn As String = Path.Combine(System.Windows.Forms.Application.StartupPath, "ChangeLog.txt")
+        If File.Exists(fn) Then System.Diagnostics.Process.Start(fn)
+    End Sub
+
+    Private Sub Check4UpdateToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles Check4UpdateToolStripMenuItem.Click
+        Check4Update(False)
+    End Sub
+
+    Private Sub OptionsToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles OptionsToolStripMenuItem.Click
+        m_frmOpt2 = New InavOptionsUi.FormOptionsWPF(New InavOptionsUi.OptionsViewModel(VelneZa.MessageCompClient.CustomProxyCfg.Default(), VelneZa.User.Login.ActiveUser.Id, VelneZa.User.Login.ActiveUser.PlusServiceActive))
+        ElementHost.EnableModelessKeyboardInterop(m_frmOpt2)
+        m_frmOpt2.Show()
+    End Sub
+
+    Private Sub ApplicantGrouping_Click(sender As Object, e As EventArgs) Handles ApplicantGroupingToolStripMenuItem.Click, ToolStripButtonApplicantGrouping.Click
+        ApplicantForm = ApplicantClass2.AssignApplicantToGroupDialog.OpenDialog(VelneZa.User.Login.ActiveUser.Id, Glob1.Search.serverTabId)
+        If ApplicantForm IsNot Nothing Then ApplicantForm.Show()
+    End Sub
+
+    ''' <summary>
+    ''' Starts the clever search for the first selected patent, as the patent view does.
+    ''' </summary>
+    Private Sub CleverSearch_Click(sender As Object, e As EventArgs) Handles CleverSearchToolStripMenuItem.Click, ToolStripButtonCleverSearch.Click
+        Dim docIds = GetSelDocIdsInt()
+        Dim memIds = GetSelMemIds()
+        If docIds.Length > 0 AndAlso memIds.Length > 0 Then Glob1.StartCleverSearch(docIds(0), memIds(0))
+    End Sub
+
+    Private Sub OpenKeyWords_Click(sender As Object, e As EventArgs) Handles OpenKeyWordsToolStripMenuItem.Click, ToolStripButtonOpenKeyWords.Click
+        KeyWords.KeyWords_Itf.ShowDialog()
+        SetKeyWordsDocIds()
+    End Sub
+
+    Private Sub ResultSetSortOrderToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles ResultSetSortOrderToolStripMenuItem.Click
+        Using frm As New FormSortOrder(ctrlDwnldLst)
+            frm.ShowDialog(Me)
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' A right click on the list opens the read-status and copy menu.
+    ''' </summary>
+    Private Sub ctrlDwnldLst_MouseDown(sender As Object, e As MouseEventArgs) Handles ctrlDwnldLst.MouseDown
+        If e.Button <> MouseButtons.Right Then Exit Sub
+        If mResLstCntxMenu Is Nothing Then
+            mResLstCntxMenu = New SipResultListContextMenu()
+            mResLstCntxMenu.AddReadStatImage(0, My.Resources.Unread_13)
+            mResLstCntxMenu.AddReadStatImage(8, My.Resources.Read_13)
+            mResLstCntxMenu.AddReadStatImage(24, My.Resources.NotRel_13)
+        End If
+        mResLstCntxMenu.Show(ctrlDwnldLst, e.Location, TryCast(VelneZa.Tasks.TaskManager.ActiveTask, VelneZa.Tasks.Task))
+    End Sub
 
     ''' <summary>
     ''' Each member is a separate bit so options can be combined. A new member needs a bit not

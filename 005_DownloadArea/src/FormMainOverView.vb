@@ -84,14 +84,13 @@ Partial Class FormMainOverView
 #Region "Member Vars"
     Private actSelectionButton As Integer
     ''' <summary>
-    ''' An enum field that is never assigned holds the value 0, so this starts as whichever
-    ''' SearchMoreIndex member has value 0, or as an unnamed 0 if no member has it.
+    ''' Starts at the default amount (+50).
     ''' </summary>
-    Private _actSearchMoreButtonIndex As SearchManager.EnumSearchMoreIndex
+    Private _actSearchMoreButtonIndex As SearchManager.EnumSearchMoreIndex = SearchManager.EnumSearchMoreIndex.eSearchMoreIndex_Default
     ''' <summary>
-    ''' Same rule as above: an unassigned timing starts at value 0 of EnumAvailableAutoPageTimings.
+    ''' Starts at the default interval (3 s).
     ''' </summary>
-    Private _eAutoPageTiming As EnumAvailableAutoPageTimings
+    Private _eAutoPageTiming As EnumAvailableAutoPageTimings = EnumAvailableAutoPageTimings.eAvailableTimingDefault
     Private _bIsPlaying As Boolean
 
 #End Region
@@ -219,7 +218,7 @@ Partial Class FormMainOverView
     ''' and removed with RemoveHandler.
     ''' </summary>
     Public ApplicantForm As AssignApplicantToGroupDialog
-    Public ApplicantRelation As SearchArea.SelectSipStdDialog
+    Public ApplicantRelation As ApplicantClass2.SelectSipStdDialog
 #End Region
 
 #Region "Image Viewer"

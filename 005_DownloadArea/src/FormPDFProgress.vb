@@ -15,7 +15,7 @@ Public Class FormPDFProgress
         LabelCount.Text = ""
         lblMessage.Text = ""
 
-        btnOK.Text = My.Resources.strings.execute
+        btnOK.Text = LngSelect.My.Resources.strings.execute
         chkOpenPDF.Checked = False
         chkOpenFolder.Checked = True
 

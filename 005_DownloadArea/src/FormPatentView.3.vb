@@ -123,7 +123,7 @@ Partial Public Class FormPatentView
     End Sub
 
     Public Sub Translate()
-        Me.Text = My.Resources.strings.detailView
+        Me.Text = LngSelect.My.Resources.strings.detailView
 
         lstIpc.FlatStyle = FlatStyle.Flat
         lstIpc.FlatStyle = FlatStyle.Popup
@@ -138,28 +138,28 @@ Partial Public Class FormPatentView
         lblInventor.Text = LngSelect.ExtendedInterface.Inventor & ":"
         lblOpposition.Text = LngSelect.ExtendedInterface.Opposition & ":"
 
-        ViewToolStripMenuItem.Text = My.Resources.strings.view
-        ToolsToolStripMenuItem.Text = My.Resources.strings.tools
+        ViewToolStripMenuItem.Text = LngSelect.My.Resources.strings.view
+        ToolsToolStripMenuItem.Text = LngSelect.My.Resources.strings.tools
         btnReadNotRel.Text = LngSelect.ExtendedInterface.UnRead
 
         txtDocCmt.GreyedText = LngSelect.ExtendedInterface.Comment
 
-        btnSgtAssign.Text = My.Resources.strings.AssignPatent
-        btnWorkFlowHistory.Text = My.Resources.strings.WorkFlowHistory
-        btnUp.Text = My.Resources.strings.Previous
-        btnDown.Text = My.Resources.strings.Next
+        btnSgtAssign.Text = LngSelect.My.Resources.strings.AssignPatent
+        btnWorkFlowHistory.Text = LngSelect.My.Resources.strings.WorkFlowHistory
+        btnUp.Text = LngSelect.My.Resources.strings.Previous
+        btnDown.Text = LngSelect.My.Resources.strings.Next
 
-        _Tooltip1.SetToolTip(btnDocComment, My.Resources.strings.commentHistory & "/" & My.Resources.strings.additionalFields)
-        _Tooltip1.SetToolTip(btnHLMenu, My.Resources.strings.editHighlightingScheme)
-        _Tooltip1.SetToolTip(btnKeywordsMenu, My.Resources.strings.wordStatistic)
-        _Tooltip1.SetToolTip(btnFTLG, My.Resources.strings.fullTextDownload)
-        btnShowAddFld.Text = My.Resources.strings.DocumentComment
+        _Tooltip1.SetToolTip(btnDocComment, LngSelect.My.Resources.strings.commentHistory & "/" & LngSelect.My.Resources.strings.additionalFields)
+        _Tooltip1.SetToolTip(btnHLMenu, LngSelect.My.Resources.strings.editHighlightingScheme)
+        _Tooltip1.SetToolTip(btnKeywordsMenu, LngSelect.My.Resources.strings.wordStatistic)
+        _Tooltip1.SetToolTip(btnFTLG, LngSelect.My.Resources.strings.fullTextDownload)
+        btnShowAddFld.Text = LngSelect.My.Resources.strings.DocumentComment
         lblAddFldTab.Text = LocalisationDb.GetLng(1582) & ":"
         lblAddFldTab.Font = New Font(lblAddFldTab.Font, FontStyle.Bold)
         lblDocCmtStat.Text = LocalisationDb.GetLng(2533) & ":"
         lblDocCmtStat.Font = New Font(lblDocCmtStat.Font, FontStyle.Bold)
-        btnSaveAddFld.Text = My.Resources.strings.save
-        btnCnclAddFld.Text = My.Resources.strings.cancel
+        btnSaveAddFld.Text = LngSelect.My.Resources.strings.save
+        btnCnclAddFld.Text = LngSelect.My.Resources.strings.cancel
     End Sub
 
     Private Sub ImplementStyle()
@@ -277,7 +277,7 @@ Partial Public Class FormPatentView
                 btnDocComment.Visible = False
             End If
 
-            If User.Login.StartMode <> VelneZa.User.InavStartType.Recherche Then
+            If User.Login.StartMode <> VelneZa.User.InavStartType.Regular Then
                 btnReadNotRel.Visible = False
             End If
 
@@ -297,7 +297,7 @@ Partial Public Class FormPatentView
             _noSplitSave = False
             AdaptCommentArea()
             btnShowAllImgBtn = Me.picImage.btnShowAllBtn
-            btnShowAllImgBtn.ToolTip = My.Resources.strings.showAll
+            btnShowAllImgBtn.ToolTip = LngSelect.My.Resources.strings.showAll
 
             ' At 700 ms per tick, with the icon toggling on each tick, one fade-and-restore cycle
             ' takes 1.4 seconds.
@@ -413,9 +413,9 @@ Partial Public Class FormPatentView
                 meMemId = vp.Patent.MemId
                 meScrollPos = 0
 
-                ' Read and not-relevant marks are only set in Recherche mode, matching the button
+                ' Read and not-relevant marks are only set in Regular mode, matching the button
                 ' that Load hides in other modes.
-                If User.Login.StartMode = VelneZa.User.InavStartType.Recherche Then
+                If User.Login.StartMode = VelneZa.User.InavStartType.Regular Then
                     SetReadNotRel(vp.Patent.MemId, vp.IsRead, vp.IsNotRelevant)
                 End If
 
@@ -519,7 +519,7 @@ Partial Public Class FormPatentView
 
                 Case EventType.MemStat
                     Invoke(New MethodInvoker(Sub()
-                                                 SetMemStat(CType(v, MemStatValue))
+                                                 SetMemStat(meMemId, CType(v, MemStatValue).IsRead, CType(v, MemStatValue).IsNotRel)
                                              End Sub))
 
                 Case EventType.SetTaskItemStat

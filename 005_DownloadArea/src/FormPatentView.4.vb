@@ -28,7 +28,7 @@ Partial Public Class FormPatentView
     ''' </summary>
     Private Sub SetActualTaskItemStatus(ByVal ts As Tasks.Items.Model)
         m_TaskItem = ts
-        If (User.Login.StartMode = User.InavStartType.InavJobSilent) Then
+        If (User.Login.StartMode = User.InavStartType.Process) Then
             If Me.InvokeRequired Then
                 Me.Invoke(New MethodInvoker(Sub() btnTaskCmtInfo.Visible = False))
             Else
@@ -44,7 +44,7 @@ Partial Public Class FormPatentView
                 End If
             Next
 
-        ElseIf (User.Login.StartMode = User.InavStartType.InavTaskList) Then
+        ElseIf (User.Login.StartMode = User.InavStartType.TaskProject) Then
 
             Me.Invoke(New MethodInvoker(Sub() SetAllTaskItemStatBtnEnabled(True)))
             Me.Invoke(New MethodInvoker(Sub() SetAllTaskItemStatBtnVisible(True)))
@@ -81,7 +81,7 @@ Partial Public Class FormPatentView
             If (Not m_TaskItem Is Nothing) Then
                 ' In both branches, buttons whose status ID equals the item's are checked and
                 ' every other button is unchecked.
-                If (m_TaskItem.Stat.Type = Tasks.TaskStatType.CommentCombination) Then
+                If (m_TaskItem.Stat.Type = Tasks.TaskStatType.ResearchTask) Then
                     ' SET / Activate the Buttons for the comment combination task
                     For Each c As Control In pnlTaskItemCtrls.Controls
                         If (TypeOf (c) Is TaskItemStatButton) Then
@@ -91,7 +91,7 @@ Partial Public Class FormPatentView
                             Else
                                 ' Invoke waits until the delegate has run, so b is still the
                                 ' button of this pass.
-                                Me.Invoke(New MethodInvoker(Sub() b.UnsetChecked()))
+                                Me.Invoke(New MethodInvoker(Sub() b.SetChecked(False, False)))
                             End If
                         End If
                     Next
@@ -103,7 +103,7 @@ Partial Public Class FormPatentView
                             If (m_TaskItem.Stat.ID = b.TaskItemStat.ID) Then
                                 b.SetChecked(True, False)
                             Else
-                                Me.Invoke(New MethodInvoker(Sub() b.UnsetChecked()))
+                                Me.Invoke(New MethodInvoker(Sub() b.SetChecked(False, False)))
                             End If
                         End If
                     Next
@@ -112,7 +112,7 @@ Partial Public Class FormPatentView
                 For Each c As Control In pnlTaskItemCtrls.Controls
                     If (TypeOf (c) Is TaskItemStatButton) Then
                         Dim b As TaskItemStatButton = c
-                        Me.Invoke(New MethodInvoker(Sub() b.UnsetChecked()))
+                        Me.Invoke(New MethodInvoker(Sub() b.SetChecked(False, False)))
                     End If
                 Next
             End If
@@ -506,19 +506,19 @@ Partial Public Class FormPatentView
                 End If
                 msl.End = msl.Start + 1
                 appendLinks.Add(msl)
-                If (FamilyRTFTable.ColumnVisible(sArray, FamilyColumn.PdfDoc)) Then
+                If (FamilyRTFTable.ColumnVisible(sArray, Column.LS)) Then
                     pdfL.Start = mvStart
                     pdfL.End = pdfL.Start + 1
                     mvStart = mvStart + 6
                     appendLinks.Add(pdfL)
                 End If
-                If (FamilyRTFTable.ColumnVisible(sArray, FamilyColumn.EpBlattA)) Then
+                If (FamilyRTFTable.ColumnVisible(sArray, Column.PDF)) Then
                     epL.Start = mvStart
                     epL.End = epL.Start + 1
                     mvStart = mvStart + 6
                     appendLinks.Add(epL)
                 End If
-                If (FamilyRTFTable.ColumnVisible(sArray, FamilyColumn.Bulletin)) Then
+                If (FamilyRTFTable.ColumnVisible(sArray, Column.Lnk)) Then
                     wdL.Start = mvStart
                     wdL.End = wdL.Start + 1
                     mvStart = mvStart + 6

@@ -51,15 +51,15 @@ Partial Public Class FormPatentView
         End If
         ' NOT_RELEVANT takes priority over READ when both flags are True.
         If isNotRel Then
-            btnReadNotRel.ReadState = SIP.ReadState.NOT_RELEVANT
+            btnReadNotRel.ReadState = VelneZa.SipPatentMember.ReadStatus.notrelevant
             btnReadNotRel.Image = My.Resources.NotRel_13
             btnReadNotRel.Text = LngSelect.ExtendedInterface.NotRelevant
         ElseIf isRead Then
-            btnReadNotRel.ReadState = SIP.ReadState.READ
+            btnReadNotRel.ReadState = VelneZa.SipPatentMember.ReadStatus.read
             btnReadNotRel.Image = My.Resources.Read_13
             btnReadNotRel.Text = LngSelect.ExtendedInterface.Read
         Else
-            btnReadNotRel.ReadState = SIP.ReadState.UNREAD
+            btnReadNotRel.ReadState = VelneZa.SipPatentMember.ReadStatus.unread
             btnReadNotRel.Image = My.Resources.Unread_13
             btnReadNotRel.Text = LngSelect.ExtendedInterface.UnRead
         End If
@@ -76,11 +76,11 @@ Partial Public Class FormPatentView
             If pat.MemId = inMemId Then
                 reload = True
                 If isNotRel Then
-                    pat.ReadStat = SIP.ReadState.NOT_RELEVANT
+                    pat.ReadStat = VelneZa.SipPatentMember.ReadStatus.notrelevant
                 ElseIf isRead Then
-                    pat.ReadStat = SIP.ReadState.READ
+                    pat.ReadStat = VelneZa.SipPatentMember.ReadStatus.read
                 Else
-                    pat.ReadStat = SIP.ReadState.UNREAD
+                    pat.ReadStat = VelneZa.SipPatentMember.ReadStatus.unread
                 End If
             End If
 
@@ -95,10 +95,10 @@ Partial Public Class FormPatentView
     ''' read.
     ''' </summary>
     Public Sub GetReadStat(ByRef isRead As Boolean, ByRef isNotRel As Boolean)
-        If btnReadNotRel.ReadState = SIP.ReadState.NOT_RELEVANT Then
+        If btnReadNotRel.ReadState = VelneZa.SipPatentMember.ReadStatus.notrelevant Then
             isRead = True
             isNotRel = True
-        ElseIf btnReadNotRel.ReadState = SIP.ReadState.READ Then
+        ElseIf btnReadNotRel.ReadState = VelneZa.SipPatentMember.ReadStatus.read Then
             isRead = True
             isNotRel = False
         Else
@@ -144,7 +144,7 @@ Partial Public Class FormPatentView
     ''' Initialize large version of figure
     ''' </summary>
     Private Sub picImage_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles picImage.DoubleClick
-        Dim thStart As New ParameterizedThreadStart(AddressOf fq)
+        Dim thStart As New ParameterizedThreadStart(AddressOf picImage_DoubleClick_INVOKE)
         Dim thRun As New Thread(thStart)
         thRun.Start()
     End Sub
@@ -267,13 +267,13 @@ Partial Public Class FormPatentView
     Public Function GetNextReadStatus(ByVal ReadStatusIn As VelneZa.SipPatentMember.ReadStatus) As VelneZa.SipPatentMember.ReadStatus
         Dim newReadStatus As VelneZa.SipPatentMember.ReadStatus
         Select Case ReadStatusIn
-            Case SIP.ReadState.UNREAD
-                newReadStatus = SIP.ReadState.READ
+            Case VelneZa.SipPatentMember.ReadStatus.unread
+                newReadStatus = VelneZa.SipPatentMember.ReadStatus.read
                 Exit Select
-            Case SIP.ReadState.READ
-                newReadStatus = SIP.ReadState.NOT_RELEVANT
+            Case VelneZa.SipPatentMember.ReadStatus.read
+                newReadStatus = VelneZa.SipPatentMember.ReadStatus.notrelevant
                 Exit Select
-            Case SIP.ReadState.NOT_RELEVANT
+            Case VelneZa.SipPatentMember.ReadStatus.notrelevant
                 newReadStatus = 0
                 Exit Select
         End Select
@@ -293,24 +293,24 @@ Partial Public Class FormPatentView
             If citTree Is Nothing Then citTree = New CitationTree_Itf
             btnReadNotRel.ReadState = newReadState
             Select Case newReadState
-                Case SIP.ReadState.READ
+                Case VelneZa.SipPatentMember.ReadStatus.read
                     btnReadNotRel.Image = My.Resources.Read_13
-                    btnReadNotRel.Text = My.Resources.strings.read
-                    If citTree.getStatus IsNot Nothing Then citTree.changeStatus(meDocId, SIP.ReadState.READ)
+                    btnReadNotRel.Text = LngSelect.My.Resources.strings.read
+                    If citTree.getStatus IsNot Nothing Then citTree.changeStatus(meDocId, VelneZa.SipPatentMember.ReadStatus.read)
                     If meFamily.ContainsKey(meDocId) Then
                         RaiseEvent ButtonClick(ButtonClickType.Read, meFamily(meDocId))
                     End If
-                Case SIP.ReadState.NOT_RELEVANT
+                Case VelneZa.SipPatentMember.ReadStatus.notrelevant
                     btnReadNotRel.Image = My.Resources.NotRel_13
-                    btnReadNotRel.Text = My.Resources.strings.notRelevant
-                    If citTree.getStatus IsNot Nothing Then citTree.changeStatus(meDocId, SIP.ReadState.NOT_RELEVANT)
+                    btnReadNotRel.Text = LngSelect.My.Resources.strings.notRelevant
+                    If citTree.getStatus IsNot Nothing Then citTree.changeStatus(meDocId, VelneZa.SipPatentMember.ReadStatus.notrelevant)
                     If meFamily.ContainsKey(meDocId) Then
                         RaiseEvent ButtonClick(ButtonClickType.NotRel, meFamily(meDocId))
                     End If
-                Case SIP.ReadState.UNREAD
+                Case VelneZa.SipPatentMember.ReadStatus.unread
                     btnReadNotRel.Image = My.Resources.Unread_13
-                    btnReadNotRel.Text = My.Resources.strings.unread
-                    If citTree.getStatus IsNot Nothing Then citTree.changeStatus(meDocId, SIP.ReadState.UNREAD)
+                    btnReadNotRel.Text = LngSelect.My.Resources.strings.unread
+                    If citTree.getStatus IsNot Nothing Then citTree.changeStatus(meDocId, VelneZa.SipPatentMember.ReadStatus.unread)
                     If meFamily.ContainsKey(meDocId) Then
                         RaiseEvent ButtonClick(ButtonClickType.UnRead, meFamily(meDocId))
                     End If
@@ -323,12 +323,12 @@ Partial Public Class FormPatentView
     Private Sub SetControlEnabled(ByVal ctrl As Control, ByVal isEnabled As Boolean)
         ctrl.Enabled = isEnabled
     End Sub
-    Private Sub SetButtonCheck(ByVal btn As SipToolStripButtonControl, ByVal isChecked As Boolean)
+    Private Sub SetButtonCheck(ByVal btn As Common.Controls.SipToolStripButtonControl, ByVal isChecked As Boolean)
         If isChecked = True Then
-            btn.FixedMStat = Common.Controls.Constants.MouseState.CHECKED
+            btn.FixedMStat = Common.Controls.Constants.MouseState.down
             btn.SetChecked(True, False)
         Else
-            btn.FixedMStat = Common.Controls.Constants.MouseState.UNCHECKED
+            btn.FixedMStat = Common.Controls.Constants.MouseState.none
             btn.SetChecked(False, False)
         End If
     End Sub
@@ -357,7 +357,7 @@ Partial Public Class FormPatentView
                (linkUri.Scheme = Uri.UriSchemeHttp OrElse
                 linkUri.Scheme = Uri.UriSchemeHttps OrElse
                 linkUri.Scheme = Uri.UriSchemeMailto) Then
-                Process.Start(linkUri.OriginalString)
+                System.Diagnostics.Process.Start(linkUri.OriginalString)
             End If
         Catch ex As Exception
             MsgBox("Error in handler txtPatentInfo.LinkClicked: " & ex.Message, MsgBoxStyle.Critical)
@@ -425,7 +425,7 @@ Partial Public Class FormPatentView
             ' whole link stays inside the Body parameter instead of splitting the mailto query.
             ' The subject joins CC and DocNo with no space, e.g. "EP" and "1234567" give
             ' "EP1234567".
-            Process.Start("mailto:?Subject=interesting patent: " & meFamily(meDocId).CC & meFamily(meDocId).DocNo & _
+            System.Diagnostics.Process.Start("mailto:?Subject=interesting patent: " & meFamily(meDocId).CC & meFamily(meDocId).DocNo & _
                           "&Body=http://www.patentportal.example/13_Data/PatentViewer.aspx%3Ftyp=1%26ff=%26d=" & meDocId.ToString)
         Catch ex As Exception
             MessageBox.Show(ex.Message, "Error", MessageBoxButton.OK, MessageBoxImage.Error)
@@ -531,9 +531,9 @@ Partial Public Class FormPatentView
                     End If
                 End If
             ElseIf TypeOf l Is MemStatLink Then
-                If VelneZa.User.Login.StartMode = VelneZa.User.InavStartType.RESEARCH_TASK Then
+                If VelneZa.User.Login.StartMode = VelneZa.User.InavStartType.ResearchTask Then
                     SwitchReserchTaskStat(CType(l, MemStatLink).DocId)
-                ElseIf VelneZa.User.Login.StartMode = VelneZa.User.InavStartType.EXPLORE_FAMILY Then
+                ElseIf VelneZa.User.Login.StartMode = VelneZa.User.InavStartType.Regular Then
                     Dim sl As MemStatLink = CType(l, MemStatLink)
                     SwitchMemStat(sl)
                 End If
@@ -574,7 +574,7 @@ Partial Public Class FormPatentView
             If pat.IsNotRel Then
                 pat.ReadStat = VelneZa.SipPatentMember.ReadStatus.UNREAD
             ElseIf pat.IsRead Then
-                pat.ReadStat = VelneZa.SipPatentMember.ReadStatus.NOT_RELEVANT
+                pat.ReadStat = VelneZa.SipPatentMember.ReadStatus.notrelevant
             Else
                 pat.ReadStat = VelneZa.SipPatentMember.ReadStatus.READ
             End If
@@ -629,7 +629,7 @@ Partial Public Class FormPatentView
             linkStr = MeGlob.Glob1.ServerOptions.ValStr("G_Lnk_LegStatInfo")
             linkStr = linkStr.Replace("{LG}", LngSelect.ExtendedInterface.Language)
             linkStr = linkStr.Replace("{memid}", memId.ToString)
-            Process.Start(linkStr)
+            System.Diagnostics.Process.Start(linkStr)
         Catch ex As Exception
             MsgBox("Error in function ShowLegalStatus: " & ex.Message, MsgBoxStyle.Critical)
         End Try
@@ -637,7 +637,7 @@ Partial Public Class FormPatentView
 
     Private Sub StartBrowser(ByVal docId As Long)
         Try
-            Process.Start(GetTaldeMexLink(docId))
+            System.Diagnostics.Process.Start(GetTaldeMexLink(docId))
         Catch ex As Exception
             MsgBox("Error in function StartBrowser: " & ex.Message, MsgBoxStyle.Critical)
         End Try

@@ -236,18 +236,18 @@ Partial Public Class FormPatentView
 
         Dim btnHL As ToolStripMenuItem = GetToolItem("itmHL", "Highlighting", btnHLMenu.Image)
         Dim btnOriginal As ToolStripMenuItem = GetToolItem("itmPDF", "Original", picDownloadPdf.Image)
-        Dim btnLegalStatus As ToolStripMenuItem = GetToolItem("itmLS", My.Resources.strings.legalStatus,
+        Dim btnLegalStatus As ToolStripMenuItem = GetToolItem("itmLS", LngSelect.My.Resources.strings.legalStatus,
                                                               picLegStat.Image)
         Dim btnEmail As ToolStripMenuItem = GetToolItem("itmEMail", "E-Mail", My.Resources.E_Mail_16)
-        Dim btnComment As ToolStripMenuItem = GetToolItem("itmDocCmt", My.Resources.strings.comment, btnDocComment.Image)
-        Dim btnFamChart As ToolStripMenuItem = GetToolItem("itmFamChart", My.Resources.strings.familyChart,
+        Dim btnComment As ToolStripMenuItem = GetToolItem("itmDocCmt", LngSelect.My.Resources.strings.comment, btnDocComment.Image)
+        Dim btnFamChart As ToolStripMenuItem = GetToolItem("itmFamChart", LngSelect.My.Resources.strings.familyChart,
                                                            My.Resources.famChart)
-        Dim btnCitTree As ToolStripMenuItem = GetToolItem("itmCitTree", My.Resources.strings.citationTree,
+        Dim btnCitTree As ToolStripMenuItem = GetToolItem("itmCitTree", LngSelect.My.Resources.strings.citationTree,
                                                                  My.Resources.citTree)
-        Dim btnCleverSearch As ToolStripMenuItem = GetToolItem("itmCleverSearch", My.Resources.strings.cleverSearch,
+        Dim btnCleverSearch As ToolStripMenuItem = GetToolItem("itmCleverSearch", LngSelect.My.Resources.strings.cleverSearch,
                                                                My.Resources.sql_join)
-        Dim btnKeywords As ToolStripMenuItem = GetToolItem("itmKeyWords", My.Resources.strings.wordStatistic, btnKeywordsMenu.Image)
-        Dim btnDocLink As ToolStripMenuItem = GetToolItem("itmLinks", My.Resources.strings.documentLinks, My.Resources.File_20)
+        Dim btnKeywords As ToolStripMenuItem = GetToolItem("itmKeyWords", LngSelect.My.Resources.strings.wordStatistic, btnKeywordsMenu.Image)
+        Dim btnDocLink As ToolStripMenuItem = GetToolItem("itmLinks", LngSelect.My.Resources.strings.documentLinks, My.Resources.File_20)
 
         ToolsToolStripMenuItem.Height = 22
 
@@ -327,9 +327,9 @@ Partial Public Class FormPatentView
             ViewToolStripMenuItem.DropDownItems.Add(GetToolItem(20.ToString, "Legal Status"))
             ViewToolStripMenuItem.DropDownItems.Add(GetToolItem(30.ToString, "PDF"))
             ViewToolStripMenuItem.DropDownItems.Add(GetToolItem(25.ToString, "Link"))
-            ViewToolStripMenuItem.DropDownItems.Add(GetToolItem(35.ToString, My.Resources.strings.applicationNumber))
-            ViewToolStripMenuItem.DropDownItems.Add(GetToolItem(40.ToString, My.Resources.strings.published))
-            ViewToolStripMenuItem.DropDownItems.Add(GetToolItem(50.ToString, My.Resources.strings.filed))
+            ViewToolStripMenuItem.DropDownItems.Add(GetToolItem(35.ToString, LngSelect.My.Resources.strings.applicationNumber))
+            ViewToolStripMenuItem.DropDownItems.Add(GetToolItem(40.ToString, LngSelect.My.Resources.strings.published))
+            ViewToolStripMenuItem.DropDownItems.Add(GetToolItem(50.ToString, LngSelect.My.Resources.strings.filed))
 
             If INavOptions.ExtendedInterface.AllowAddFieldsFeature Then
                 meFullTextHandler.SetAddFldList(addFld)
@@ -566,7 +566,7 @@ Partial Public Class FormPatentView
         InitTaskItemStatButtons()
 
 
-        If User.Login.StartMode = User.InavStartType.ReadNotRel Then
+        If User.Login.StartMode = User.InavStartType.Regular Then
             ToolStrip2.Items.Add(btnReadNotRel)
         End If
     End Sub
@@ -582,7 +582,7 @@ Partial Public Class FormPatentView
             Exit Sub
         End If
 
-        If User.Login.ActiveUser.IsProcessServiceActive AndAlso TaskManager.ActiveTask.Type = BaseTask.TaskType.Process_m Then
+        If User.Login.ActiveUser.IsProcessServiceActive AndAlso TaskManager.ActiveTask.Type = BaseTask.TaskType.Task Then
             btnWorkFlowHistory.Visible = True
             btnSep5.Visible = True
         End If

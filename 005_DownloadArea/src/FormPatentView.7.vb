@@ -64,7 +64,7 @@ Partial Public Class FormPatentView
   Private Sub SetTaskItemStatBtnChecked(isChecked As Boolean)
     For Each c As Control In pnlTaskItemCtrls.Controls
       If TypeOf c Is TaskItemStatButton Then
-        DirectCast(c, TaskItemStatButton).SetChecked(isChecked)
+        DirectCast(c, TaskItemStatButton).SetChecked(isChecked, False)
       End If
     Next
   End Sub
@@ -106,11 +106,11 @@ Partial Public Class FormPatentView
   Private Sub SetTaskItemStatBtnEnabled(btn As TaskItemStatButton)
 
     ' Outside project mode the button's Enabled state is left untouched.
-    If User.Login.StartMode <> User.InavStartType.eProj Then Return
+    If User.Login.StartMode <> User.InavStartType.TaskProject Then Return
 
-    If btn.TaskItemStat.Type = VelneZa.Tasks.TaskStatType.Done OrElse
-       btn.TaskItemStat.Type = VelneZa.Tasks.TaskStatType.Irrelevant OrElse
-       btn.TaskItemStat.Type = VelneZa.Tasks.TaskStatType.TO_DO Then
+    If btn.TaskItemStat.Type = VelneZa.Tasks.TaskStatType.Finish OrElse
+       btn.TaskItemStat.Type = VelneZa.Tasks.TaskStatType.NotRelevant OrElse
+       btn.TaskItemStat.Type = VelneZa.Tasks.TaskStatType.Edit Then
 
       btn.Enabled = False
     Else
@@ -133,19 +133,19 @@ Partial Public Class FormPatentView
 
       ' In research mode at most one button stays checked: all are cleared, then only the clicked
       ' one is set from newCheckstate.
-      If User.Login.StartMode = User.InavStartType.eResearch Then
+      If User.Login.StartMode = User.InavStartType.ResearchTask Then
 
         For Each c As Control In pnlTaskItemCtrls.Controls
           If TypeOf c Is TaskItemStatButton Then
-            DirectCast(c, TaskItemStatButton).SetChecked(False)
+            DirectCast(c, TaskItemStatButton).SetChecked(False, False)
           End If
         Next
         If newCheckstate = False Then
           VelneZa.Tasks.Research.ResearchTaskManager.RemovePatent(VelneZa.Tasks.TaskManager.ActiveTask.Id, meDocId)
-          btn.SetChecked(False)
+          btn.SetChecked(False, False)
         Else
           VelneZa.Tasks.Research.ResearchTaskManager.AddPatent(VelneZa.Tasks.TaskManager.ActiveTask.Id, meDocId, btn.TaskItemStat.ID)
-          btn.SetChecked(True)
+          btn.SetChecked(True, False)
         End If
         RaiseEvent TaskItemStatChanged()
         ' The button state has already been set explicitly, so the button's own toggle is
@@ -153,13 +153,13 @@ Partial Public Class FormPatentView
         cancel = True
         If newCheckstate = True Then MoveForward()
 
-      ElseIf User.Login.StartMode = User.InavStartType.eProj Then
+      ElseIf User.Login.StartMode = User.InavStartType.TaskProject Then
 
         ' With no task item the click returns without setting cancel.
         If m_TaskItem Is Nothing Then Return
 
         ' A NOT_RELEVANT task item refuses every status change.
-        If m_TaskItem.Stat.Type = VelneZa.Tasks.TaskStatType.NOT_RELEVANT Then
+        If m_TaskItem.Stat.Type = VelneZa.Tasks.TaskStatType.NotRelevant Then
           cancel = True
         Else
           If newCheckstate = True Then
@@ -169,11 +169,11 @@ Partial Public Class FormPatentView
             If changeReturn.success Then
               For Each c As Control In pnlTaskItemCtrls.Controls
                 If TypeOf c Is TaskItemStatButton Then
-                  DirectCast(c, TaskItemStatButton).SetChecked(False)
+                  DirectCast(c, TaskItemStatButton).SetChecked(False, False)
                 End If
               Next
 
-              btn.SetChecked(True)
+              btn.SetChecked(True, False)
 
               RaiseEvent TaskItemStatChanged()
               cancel = True
@@ -229,7 +229,7 @@ Partial Public Class FormPatentView
 
       If bWithConfirmation Then
         ' Answering No skips saving but keeps both change flags set, so the next leave asks again.
-        If MsgBox(My.Resources.strings.QuestionSaveInput, MsgBoxStyle.Question + MsgBoxStyle.YesNo) = MsgBoxResult.No Then
+        If MsgBox(LngSelect.My.Resources.strings.QuestionSaveInput, MsgBoxStyle.Question + MsgBoxStyle.YesNo) = MsgBoxResult.No Then
           bSave = False
         End If
       End If
@@ -464,8 +464,8 @@ Partial Public Class FormPatentView
     If mDocNoMenu Is Nothing Then
       mDocNoMenu = New SipContextMenu()
       ' These item names are matched in mDocNoMenu_ItemClicked and must stay in sync.
-      mDocNoMenu.Items.Add(My.Resources.strings.copy).Name = "itmCopy"
-      mDocNoMenu.Items.Add(My.Resources.strings.copyLink).Name = "itmLinkCopy"
+      mDocNoMenu.Items.Add(LngSelect.My.Resources.strings.copy).Name = "itmCopy"
+      mDocNoMenu.Items.Add(LngSelect.My.Resources.strings.copyLink).Name = "itmLinkCopy"
     End If
 
     mDocNoMenu.Show(Me.LabelDocNo, 0, LabelDocNo.Height)
@@ -481,7 +481,7 @@ Partial Public Class FormPatentView
           Windows.Forms.Clipboard.SetText(LabelDocNo.Text)
         End If
       ElseIf e.ClickedItem.Name = "itmLinkCopy" Then
-        Windows.Forms.Clipboard.SetText(GetInventionExplorerLink(meDocId))
+        Windows.Forms.Clipboard.SetText(GetTaldeMexLink(meDocId))
       End If
     Catch ex As Exception
       MessageBox.Show(ex.Message, "Error", MessageBoxButton.OK, MessageBoxImage.Error)

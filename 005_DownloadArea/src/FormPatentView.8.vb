@@ -64,9 +64,9 @@ Partial Public Class FormPatentView
         Try
             window = New WindowTaskEditInfo
             menuButtonData = New List(Of TaskEditInfoModel)
-            ' Evaluation mode has no task headers or task statuses and lists every comment status.
+            ' Regular mode has no task headers or task statuses and lists every comment status.
             ' Other modes list only the statuses configured on the active task.
-            If User.Login.StartMode <> InavStartType.Evaluation Then
+            If User.Login.StartMode <> InavStartType.Regular Then
                 menuButtonData.Add(New TaskEditInfoModel(Nothing, "Aufgaben", TaskEditInfoModelType.Header))
                 For Each stat In TaskStatusManager.GetTaskStatus().Values
                     If TaskManager.ActiveTask.Status.Contains(stat.ID) Then
@@ -75,7 +75,7 @@ Partial Public Class FormPatentView
                 Next
             End If
             menuButtonData.Add(New TaskEditInfoModel(Nothing, "Kommentare", TaskEditInfoModelType.CmtHeader))
-            If User.Login.StartMode <> InavStartType.Evaluation Then
+            If User.Login.StartMode <> InavStartType.Regular Then
                 ' Comment statuses are filtered by the task's DocCmtStatus only for research
                 ' tasks. Other task types get only the header.
                 If TaskManager.ActiveTask IsNot Nothing AndAlso TaskManager.ActiveTask.Type = BaseTask.TaskType.ResearchTask Then
@@ -300,7 +300,7 @@ Partial Public Class FormPatentView
 
         Catch Outex As OutOfMemoryException
             Dim mess As String = ""
-            mess = My.Resources.strings.notEnoughMemoryToDisplayAllPages
+            mess = LngSelect.My.Resources.strings.notEnoughMemoryToDisplayAllPages
             Invoke(Sub() SetProgressBarOnError(mess))
         Catch ex As Exception
             Invoke(Sub() SetProgressBarOnError("Error: " & ex.Message))
@@ -320,7 +320,7 @@ Partial Public Class FormPatentView
     End Sub
 
     Private Sub SetProgressBarOnNoImG()
-        prgImg.Text = My.Resources.strings.noFurtherImages
+        prgImg.Text = LngSelect.My.Resources.strings.noFurtherImages
         picImage.SetActImagePosition(0)
     End Sub
 

@@ -53,7 +53,7 @@ Partial Public Class FormPatentView
     ''' isDelete marks the change as a deletion; s and sHighest are passed as separate Model values.
     ''' </summary>
     Public Delegate Sub DocCommentStatusChangedEventHandler(ByVal famId As Integer, ByVal memId As Integer, _
-           ByVal docId As Integer, ByVal cmtId As Integer, ByVal s As Model, ByVal sHighest As Model, ByVal isDelete As Boolean)
+           ByVal docId As Integer, ByVal cmtId As Integer, ByVal s As VelneZa.Evaluation.Status.Model, ByVal sHighest As VelneZa.Evaluation.Status.Model, ByVal isDelete As Boolean)
     Public Delegate Sub PatentChangeEventHandler(ByVal p As SipPatentMember)
     Public Delegate Sub ButtonClickEventHandler(ByVal t As ButtonClickType, ByVal actPat As SipPatentMember)
     Public Delegate Sub SearchButtonClickEventHandler(ByVal t As ButtonClickType, ByVal lst As Dictionary(Of Integer, String))
@@ -72,5 +72,10 @@ Partial Public Class FormPatentView
     ''' Carries no data; a subscriber must read the current task item state itself.
     ''' </summary>
     Public Delegate Sub TaskItemStatChangedEventHandler()
+
+    ''' <summary>
+    ''' Argument-less delegate for the Invoke calls that clear the view's controls.
+    ''' </summary>
+    Private Delegate Sub clrList()
 
 End Class

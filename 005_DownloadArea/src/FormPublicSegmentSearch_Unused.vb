@@ -14,7 +14,7 @@ Partial Public Class FormPublicSegmentSearch_Unused
         Me.ctrlSearchList.Rows.Clear()
     End Sub
 
-    Public Sub AddSearch(ByVal sObj As Common.Types.Search.[Object])
+    Public Sub AddSearch(ByVal sObj As IxsaLix.Types.Search.[Object])
         ' Entries with id 0 get an empty last-modified cell.
         If sObj.id = 0 Then
             Me.ctrlSearchList.AddRow(sObj.id, New Object() {sObj.name, ""})

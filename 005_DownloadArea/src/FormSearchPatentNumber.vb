@@ -1,7 +1,7 @@
 Imports System.ComponentModel
 
 Imports LngSelect
-Imports strings = DownloadArea.My.Resources.strings
+Imports strings = LngSelect.My.Resources.strings
 
 Public Class FormSearchPatentNumber
     Inherits Common.Forms.SipSimpleForm

@@ -33,9 +33,9 @@ Public Class FormSemantikSearch
     End Sub
 
     Sub Translate()
-        Me.Text = My.Resources.strings.cleverSearch
+        Me.Text = LngSelect.My.Resources.strings.cleverSearch
 
-        lblSrchPhrase.Text = My.Resources.strings.searchPhrase
+        lblSrchPhrase.Text = LngSelect.My.Resources.strings.searchPhrase
         cmdStrtSearch.Text = "Clever Search"
     End Sub
 #End Region
@@ -54,17 +54,17 @@ Public Class FormSemantikSearch
         Dim column1 As New DataGridViewColumn
         column1.Width = 45
         column1.SortMode = DataGridViewColumnSortMode.Automatic
-        column1.HeaderText = My.Resources.strings.word
+        column1.HeaderText = LngSelect.My.Resources.strings.word
         column1.Name = "clmWord"
 
         Dim column2 As New DataGridViewColumn
         column2.SortMode = DataGridViewColumnSortMode.Automatic
-        column2.HeaderText = My.Resources.strings.count
+        column2.HeaderText = LngSelect.My.Resources.strings.count
         column2.Name = "clmCount"
 
         Dim column3 As New DataGridViewColumn
         column3.SortMode = DataGridViewColumnSortMode.Automatic
-        column3.HeaderText = My.Resources.strings.score
+        column3.HeaderText = LngSelect.My.Resources.strings.score
         column3.Name = "clmScore"
 
         lstWords.Columns.Add(column1)
@@ -171,7 +171,7 @@ Public Class FormSemantikSearch
                 Me.ctrlPhrase.Selection.Start = position1
                 Me.ctrlPhrase.Selection.Length = position2 - position1
                 Me.ctrlPhrase.Focus()
-                MsgBox(My.Resources.strings.missingOperator & " ("" ... " & operatorStr & " ... """ & ")")
+                MsgBox(LngSelect.My.Resources.strings.missingOperator & " ("" ... " & operatorStr & " ... """ & ")")
             End If
         Else
             ' Marks one character at the offset where parsing failed.

@@ -42,11 +42,11 @@ Public Class FormSetToTop
         InitializeComponent()
 
         ' Fügen Sie Initialisierungen nach dem InitializeComponent()-Aufruf hinzu.
-        Me.Text = My.Resources.strings.setToTop
-        Me.DataGridViewTextBoxColumn4.HeaderText = My.Resources.strings.country
-        Me.DataGridViewTextBoxColumn2.HeaderText = My.Resources.strings.country
-        colCountry.HeaderText = My.Resources.strings.country
-        Me.CountryColumn.HeaderText = My.Resources.strings.country
+        Me.Text = LngSelect.My.Resources.strings.setToTop
+        Me.DataGridViewTextBoxColumn4.HeaderText = LngSelect.My.Resources.strings.country
+        Me.DataGridViewTextBoxColumn2.HeaderText = LngSelect.My.Resources.strings.country
+        colCountry.HeaderText = LngSelect.My.Resources.strings.country
+        Me.CountryColumn.HeaderText = LngSelect.My.Resources.strings.country
 
         lblAllEtys.Text = LngSelect.LocalisationDb.GetLng(268)
         lblTopList.Text = "Top List " & LngSelect.LocalisationDb.GetLng(32)

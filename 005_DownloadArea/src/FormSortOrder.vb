@@ -9,14 +9,14 @@ Public Class FormSortOrder
 
         m_resultList = resultList
 
-        colDirection.HeaderText = My.Resources.strings.direction
-        colName.HeaderText = My.Resources.strings.order
+        colDirection.HeaderText = LngSelect.My.Resources.strings.direction
+        colName.HeaderText = LngSelect.My.Resources.strings.order
         ' This overrides the designer's EditProgrammatically so the direction combo opens on the
         ' first click. Only the direction column stays editable.
         lstSortOrder.EditMode = DataGridViewEditMode.EditOnEnter
         colIdx.ReadOnly = True
         colName.ReadOnly = True
-        colDirection.Items.AddRange(New Object() {My.Resources.strings.ascending, My.Resources.strings.descending})
+        colDirection.Items.AddRange(New Object() {LngSelect.My.Resources.strings.ascending, LngSelect.My.Resources.strings.descending})
         colDirection.DisplayStyle = DataGridViewComboBoxDisplayStyle.DropDownButton
 
     End Sub
@@ -25,7 +25,7 @@ Public Class FormSortOrder
 
         Me.Icon = Drawing.Icon.FromHandle(My.Resources.sort.GetHicon)
 
-        Me.Text = My.Resources.strings.order 'sortieren
+        Me.Text = LngSelect.My.Resources.strings.order 'sortieren
 
 
         ' Header sorting is disabled so row order changes only through the up and down buttons.
@@ -43,11 +43,11 @@ Public Class FormSortOrder
         For Each field As SortField In existingSortOrder
             ' Rows with key 100 or 101 are never listed, so ApplySettings never uploads them.
             If Not (field.Key = 100 Or field.Key = 101) Then
-                lstSortOrder.AddRow(field.Key, (lstSortOrder.Rows.Count + 1).ToString, field.Text, "")
+                lstSortOrder.AddRow(field.Key, New Object() {(lstSortOrder.Rows.Count + 1).ToString, field.Text, ""})
             End If
         Next
 
-        For Each row As DataGridViewRowExt In lstSortOrder.Rows
+        For Each row As RentaRia.DataGridViewRowExt In lstSortOrder.Rows
             Dim combo As DataGridViewComboBoxCell = row.Cells(colDirection.Index)
             Dim i As Integer = 0
             ' Any direction other than Descending is shown as ascending.
@@ -71,7 +71,7 @@ Public Class FormSortOrder
 
     Private Sub lstSortOrder_CellValueChanged(sender As System.Object, e As System.Windows.Forms.DataGridViewCellEventArgs) Handles lstSortOrder.CellValueChanged
         If e.ColumnIndex = colDirection.Index And e.RowIndex > -1 Then
-            Dim Row As DataGridViewRowExt = lstSortOrder.Rows(e.RowIndex)
+            Dim Row As RentaRia.DataGridViewRowExt = lstSortOrder.Rows(e.RowIndex)
             Dim value = lstSortOrder.Rows(e.RowIndex).Cells(e.ColumnIndex).Value
         End If
     End Sub

@@ -194,7 +194,7 @@ Public Class FullTextHandler
     Dim doctable As Common.Data.RTF.ColorTable = Common.Data.RTF.Parser.GetColorTable(inText)
 
     Dim colorList As New Common.Collections.SortedListOf(Of Common.Data.RTF.Color)(
-      doctable.Values.ToArray, "Index", Common.Collections.SortedListOf.AttributeType.AsNumeric
+      doctable.Values.ToArray, "Index", Common.Collections.SortedListOf.AttributeType.field
     )
 
     Dim col = colorList.Last
@@ -211,8 +211,8 @@ Public Class FullTextHandler
 
     col = colorList.Last
     While col IsNot Nothing
-      If Not rtfDoc.ColorTable.ContainsKey(col.Color) Then rtfDoc.ColorTable.Add(New Common.Data.RTF.Color(col.Color))
-      Dim newId As Integer = rtfDoc.ColorTable.GetColorIndex(col.Color)
+      If Not rtfDoc.ColorTable.ContainsKey(col.ColorObject) Then rtfDoc.ColorTable.Add(New Common.Data.RTF.Color(col.ColorObject))
+      Dim newId As Integer = rtfDoc.ColorTable.GetColorIndex(col.ColorObject)
       Dim ColorTagOld As String = "\cf#" & col.Index.ToString & "#"
       Dim ColorTagNew As String = "\cf" & newId.ToString
       Dim hiColorTagOld As String = "\highlight#" & col.Index.ToString & "#"

@@ -80,20 +80,20 @@ Public Class TaskItemStatButton : Inherits LngSelect.LocalisedControls.SipToolSt
         TaskItemStat = s
         Me.Name = "btnTaskItemStat_" + s.ID.ToString
         Me.Dock = DockStyle.Right
-        Me.ButtonStyle = SipSimpleButton.SipSimpleButtonStyle.eFlat
-        Me.BackGroundStyle = Common.Controls.SipToolStripButtonControl.SipToolButtonBGStyle.WithBackGround
+        Me.ButtonStyle = Common.Controls.SipSimpleButton.SipSimpleButtonStyle.normal
+        Me.BackGroundStyle = Common.Controls.SipToolStripButtonControl.SipToolButtonBGStyle.style
         Me.Font = New Font(ButtonFont, ButtonFont.Style)
         ' The width is twice the measured text width to leave room for the icon, so 45 px of text
         ' gives a 90 px button. The text is measured before its first letter is capitalized.
         Dim s_Width As Single = Me.CreateGraphics().MeasureString(s.Text, Me.Font).Width
         Me.Size = New Size(System.Convert.ToInt32(2 * s_Width), 22)
-        Me.TextAlign = SipSimpleButton.SipButtonTextAlign.eTextRight
+        Me.TextAlign = Common.Controls.SipSimpleButton.SipButtonTextAlign.rigthOfImage
         Me.Text = SetFirstCharUp(s.Text)
         Me.ToolTip = "Status setzen: " + s.Text
-        Me.ImageAlign = SipSimpleButton.SipButtonImageAlign.eImageLeft
+        Me.ImageAlign = Common.Controls.SipSimpleButton.SipButtonImageAlign.left
         Me.Image = Common.Imaging.Graphics.CreateThumbnail(Common.Imaging.Graphics.ImageFromByte(s.Icon), 16, 16)
-        If s.Type = VelneZa.Tasks.TaskStatType.External Then
-            Me.ColorStyle = Common.Controls.Constants.Colors.ColorStyle.eGreen
+        If s.Type = VelneZa.Tasks.TaskStatType.Regular Then
+            Me.ColorStyle = Common.Controls.Constants.Colors.ColorStyle.green
         End If
     End Sub
     ''' <summary>
@@ -117,8 +117,8 @@ Public Class DocCmtStatButton : Inherits LngSelect.LocalisedControls.SipToolStri
         Me.Name = "docCmtStat_" + stat.Id.ToString
         Me.Dock = DockStyle.Right
         Me.Size = New Size(22, 22)
-        Me.ButtonStyle = SipSimpleButton.SipSimpleButtonStyle.eOnlyImage
-        Me.BackGroundStyle = Common.Controls.SipToolStripButtonControl.SipToolButtonBGStyle.WithBackGround
+        Me.ButtonStyle = Common.Controls.SipSimpleButton.SipSimpleButtonStyle.image
+        Me.BackGroundStyle = Common.Controls.SipToolStripButtonControl.SipToolButtonBGStyle.style
         Me.ToolTip = stat.Text
         If stat.IconImage IsNot Nothing Then
             ' Icons larger than 16 px in either direction are scaled to exactly 16x16, ignoring

@@ -32,7 +32,7 @@ Public Class GlobalDeclarations1
     Public Analyse As ChartCreator.ChartCreator_Itf
 
     Public FrmExcelExport As FormExcelExport
-    Public FrmWordExport As FormWordExport
+    Public FrmWordExport As WordExport.FormWordExport
 
     Public WithEvents ServerMemStat As VelneZa.ServerMemStat = Nothing
     Public Process As New Process()
@@ -45,7 +45,7 @@ Public Class GlobalDeclarations1
     Private mLsImgLst As New Dictionary(Of LSType, Image)
 
     Private meServerOptions As ServerUserOptions = Nothing
-    Private meOptions As ExtendedInterface = Nothing
+    Private meOptions As INavOptions.ExtendedInterface = Nothing
     Private meFormBigFig As FormBigFigure = Nothing
 
     Private mLsPicLock As Object = New Object()
@@ -96,17 +96,17 @@ Public Class GlobalDeclarations1
         SyncLock mLsPicLock
             If Not mLsImgLst.ContainsKey(ls) Then
                 Select Case ls
-                    Case LSType.NOT_SPEC
+                    Case LSType.NotSpecified
                         mLsImgLst.Add(ls, My.Resources.RS_NotSpec_20)
                     Case LSType.GRANTED
                         mLsImgLst.Add(ls, My.Resources.RS_Granted_20)
                     Case LSType.PUBLISHED
                         mLsImgLst.Add(ls, My.Resources.RS_Published_20)
-                    Case LSType.UTILITY_MODEL
+                    Case LSType.Utility
                         mLsImgLst.Add(ls, My.Resources.RS_Utility_20)
                     Case LSType.DEAD
                         mLsImgLst.Add(ls, My.Resources.RS_Dead_20)
-                    Case LSType.UNDEF
+                    Case LSType.NotSet
                         mLsImgLst.Add(ls, My.Resources.RS_NotSpec_20)
                     Case Else
                         mLsImgLst.Add(ls, My.Resources.RS_NotSpec_20)
@@ -412,7 +412,7 @@ Public Class GlobalDeclarations1
     ''' window is opened; otherwise only its document is set, and only that path uses doReload.
     ''' </summary>
     Public Sub ShowDocComment(ByVal docId As Long, ByVal memId As Long, ByVal famId As Long, ByVal cc As String, ByVal docNo As String, ByVal kd As String, ByVal doReload As Boolean, ByVal openIfClosed As Boolean)
-        If ExtendedInterface.AllowCommentFeature Then
+        If INavOptions.ExtendedInterface.AllowCommentFeature Then
             If openIfClosed Then
                 DocCommentHistoryView.OpenCmtHistory(Nothing, cc, docNo, kd, "Loading . . . ", docId, memId, famId, VelneZa.User.Login.ActiveUser)
             Else
@@ -436,7 +436,7 @@ Public Class GlobalDeclarations1
         ElseIf t = ButtonClickType.Back Then
             SelectPrevPatent()
         ElseIf t = ButtonClickType.Read Then
-            SetNewReadStatus(actPat.MemId, VelneZa.SipPatentMember.ReadStatus.Relevant, False)
+            SetNewReadStatus(actPat.MemId, VelneZa.SipPatentMember.ReadStatus.read, False)
         ElseIf t = ButtonClickType.NotRel Then
             SetNewReadStatus(actPat.MemId, VelneZa.SipPatentMember.ReadStatus.NotRelevant, False)
         ElseIf t = ButtonClickType.UnRead Then
@@ -530,7 +530,7 @@ Public Class GlobalDeclarations1
                 Next
                 Search.SearchObject.AddIPCSearch(items.ToArray())
             ElseIf t = ButtonClickType.SearchAPP Then
-                Search.SearchObject.AddAppSearch(lst, SBApplicant.AppSearchType.comb1)
+                Search.SearchObject.AddAppSearch(lst, SBApplicant.AppSearchType.norm)
             ElseIf t = ButtonClickType.SearchINV Then
                 Search.SearchObject.AddInvSearch(lst)
             End If
@@ -548,7 +548,7 @@ Public Class GlobalDeclarations1
         MeGlob.Glob1.ShowDocComment(p, True, False)
     End Sub
 
-    Private Sub StartCleverSearch(ByVal docId As Integer, memId As Integer) Handles m_PatentView.StartCleverSearch
+    Friend Sub StartCleverSearch(ByVal docId As Integer, memId As Integer) Handles m_PatentView.StartCleverSearch
         ' A form the user has closed is disposed, so a new one is made in that case as well.
         If SmiltySrch Is Nothing Then
             SmiltySrch = New FormSemantikSearch
@@ -584,11 +584,11 @@ Public Class GlobalDeclarations1
     End Sub
 
 
-    Public Sub ResultSetSelected(ByVal result As Common.Types.TypeResult) Handles m_FormResultSetOverview.ResultSelected
+    Public Sub ResultSetSelected(ByVal result As IxsaLix.Types.TypeResult) Handles m_FormResultSetOverview.ResultSelected
         Dim strTmp As String = ""
         ' Only the result Id is passed on. The overview is hidden only when loading succeeds, so
         ' it stays open after a failure.
-        If Search.LoadResultSet(New Common.Types.TypeResult(result.Id, ""), strTmp, True, 0, "") Then
+        If Search.LoadResultSet(New IxsaLix.Types.TypeResult(result.Id, ""), strTmp, True, 0, "") Then
             m_FormResultSetOverview.Hide()
 
         End If

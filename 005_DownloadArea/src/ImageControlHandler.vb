@@ -45,7 +45,7 @@ Public Class ImageControlHandler
     prgBar.RedPercent = 0
     prgBar.GreenPercent = 0
     prgBar.GrayPercent = 0
-    prgBar.Text = My.Resources.strings.searchingForFigures
+    prgBar.Text = LngSelect.My.Resources.strings.searchingForFigures
   End Sub
 
   Public Shared Sub SetProg(ByVal prgBar As SipProgressBar, ByVal p As ProgressValue)
@@ -69,7 +69,7 @@ Public Class ImageControlHandler
       Else
         prgBar.GreenPercent = 0
         prgBar.RedPercent = 0
-        prgBar.Text = My.Resources.strings.downloadFailed
+        prgBar.Text = LngSelect.My.Resources.strings.downloadFailed
       End If
     Catch ex As Exception
       ' Errors raised on the UI thread are reported here and do not reach the caller of Invoke.
@@ -89,9 +89,9 @@ Public Class ImageControlHandler
     prgBar.GrayPercent = 0
 
     If isAvailable Then
-      prgBar.Text = My.Resources.strings.loadingFigures
+      prgBar.Text = LngSelect.My.Resources.strings.loadingFigures
     Else
-      prgBar.Text = My.Resources.strings.noFiguresAvailable
+      prgBar.Text = LngSelect.My.Resources.strings.noFiguresAvailable
     End If
   End Sub
 

@@ -99,7 +99,7 @@ Public Class ImageDownload
 
     Private Sub ExecuteFile(ByVal f As String)
         Try
-            Process.Start(f)
+            System.Diagnostics.Process.Start(f)
         Catch ex As Exception
             Me.m_Owner.SetErrorMessage(m_ImageLoader.GetCC_DocNo_Kd & ": " & ex.Message)
         End Try
@@ -149,7 +149,7 @@ Public Class ImageDownload
 
     Private Sub ExecuteSingleFile(ByVal f As String)
         Try
-            Process.Start(f)
+            System.Diagnostics.Process.Start(f)
         Catch ex As Exception
             MsgBox(m_ImageLoader.GetCC_DocNo_Kd & ": " & ex.Message, MsgBoxStyle.OkOnly + MsgBoxStyle.Information, My.Application.Info.Title)
         End Try

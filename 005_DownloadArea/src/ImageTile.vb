@@ -195,13 +195,13 @@ Public Class ImageTile
 
 
     ''' <summary>
-    ''' Cycles read to later to unknown. Any other status, unread included, goes to read.
+    ''' Cycles read to not relevant to unread. Any other status, unread included, goes to read.
     ''' </summary>
     Public Shared Function SwappedStatus(status As VelneZa.SipPatentMember.ReadStatus) As VelneZa.SipPatentMember.ReadStatus
         If status = VelneZa.SipPatentMember.ReadStatus.read Then
-            Return VelneZa.SipPatentMember.ReadStatus.later
-        ElseIf status = VelneZa.SipPatentMember.ReadStatus.later Then
-            Return VelneZa.SipPatentMember.ReadStatus.unknown
+            Return VelneZa.SipPatentMember.ReadStatus.notrelevant
+        ElseIf status = VelneZa.SipPatentMember.ReadStatus.notrelevant Then
+            Return VelneZa.SipPatentMember.ReadStatus.unread
         Else
             Return VelneZa.SipPatentMember.ReadStatus.read
         End If
@@ -221,7 +221,7 @@ Public Class ImageTile
     End Property
     Public ReadOnly Property VisibilityNotRelevant As Visibility
         Get
-            If ReadStatus = VelneZa.SipPatentMember.ReadStatus.later Then
+            If ReadStatus = VelneZa.SipPatentMember.ReadStatus.notrelevant Then
                 Return Windows.Visibility.Visible
             Else
                 Return Windows.Visibility.Collapsed
@@ -229,12 +229,12 @@ Public Class ImageTile
         End Get
     End Property
     ''' <summary>
-    ''' Visible for every status except read and later, so exactly one of the three markers is
+    ''' Visible for every status except read and not relevant, so exactly one of the three markers is
     ''' visible.
     ''' </summary>
     Public ReadOnly Property VisibilityUnread As Visibility
         Get
-            If (ReadStatus <> VelneZa.SipPatentMember.ReadStatus.later _
+            If (ReadStatus <> VelneZa.SipPatentMember.ReadStatus.notrelevant _
                     And ReadStatus <> VelneZa.SipPatentMember.ReadStatus.read) Then
                 Return Windows.Visibility.Visible
             Else

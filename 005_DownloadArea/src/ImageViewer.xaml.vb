@@ -216,6 +216,76 @@ Public Class ImageViewer
     Me.DataContextVM.RefreshStatus()
   End Sub
 
+  Friend Sub ShowEmptyMessage()
+    Me.DataContextVM.ShowEmptyMessage()
+  End Sub
+
+  Friend Function GetSelFamIds() As Integer()
+    Dim pm As SearchArea.PatentMember = Nothing
+    Return (From memId In GetSelMemIds() Where Me.DataContextVM.Result.MemberList.TryGetValue(memId, pm) Select pm.FamId).Distinct.ToArray
+  End Function
+
+  Friend Sub ReShowList()
+    Me.DataContextVM.CreateImages()
+  End Sub
+
+  ''' <summary>
+  ''' The tiles inside the visible part of the list.
+  ''' </summary>
+  Friend Function GetVisibleMemIds() As Integer()
+    Return (From img In Me.DataContextVM.Images Where img.IsInScrollView Select img.MemID).ToArray
+  End Function
+
+  Friend Function GetReadMemIds() As Integer()
+    Return (From img In Me.DataContextVM.Images Where img.ReadStatus = SipPatentMember.ReadStatus.read Select img.MemID).ToArray
+  End Function
+
+  ''' <summary>
+  ''' Tiles keep the order of the result; sorting rebuilds them.
+  ''' </summary>
+  Friend Sub PerformSort()
+    Me.DataContextVM.CreateImages()
+  End Sub
+
+  ''' <summary>
+  ''' Tiles show no comment status, task status or status columns; they only redraw their marks.
+  ''' </summary>
+  Friend Sub UpdateDocCmt()
+    RefreshStatus()
+  End Sub
+
+  Friend Sub UpdateTaskStat()
+    RefreshStatus()
+  End Sub
+
+  Friend Sub SetMemStatColVisible(ByVal v As Boolean)
+    RefreshStatus()
+  End Sub
+
+  Friend Sub InitTaskStatColumns()
+    RefreshStatus()
+  End Sub
+
+  Friend Sub ScrollToRowByKey(ByVal memId As Long)
+    Dim img = Me.DataContextVM.Images.FirstOrDefault(Function(t) t.MemID = memId)
+    If img IsNot Nothing Then lstTiles.ScrollIntoView(img)
+  End Sub
+
+  Friend Sub SelectRowByKey(ByVal memId As Long)
+    For Each img In Me.DataContextVM.Images
+      img.IsSelected = (img.MemID = memId)
+    Next
+    ScrollToRowByKey(memId)
+  End Sub
+
+  ''' <summary>
+  ''' Shows the first selected tile in the patent view.
+  ''' </summary>
+  Friend Sub ShowPatentData()
+    Dim img = Me.DataContextVM.Images.FirstOrDefault(Function(t) t.IsSelected)
+    If img IsNot Nothing Then Me.DataContextVM.SelectPatent(img)
+  End Sub
+
   Private Sub ListBox_MouseDoubleClick(sender As Object, e As System.Windows.Input.MouseButtonEventArgs)
     If m_bEnablePatentView Then
       ' OriginalSource is the element actually clicked. Its DataContext must be an ImageTile for

@@ -20,6 +20,11 @@ Public Class ImageViewerVM
 
     Private _images As ObservableCollection(Of ImageTile)
     Private m_result As SearchResult
+    Friend ReadOnly Property Result As SearchResult
+        Get
+            Return m_result
+        End Get
+    End Property
     Public Shared Property ImageLoading As System.Windows.Media.ImageSource
     Public Shared ImageNotAvailable As System.Windows.Media.ImageSource
     Public Shared ImageError As System.Windows.Media.ImageSource
@@ -118,7 +123,7 @@ Public Class ImageViewerVM
         Me.Message = info
     End Sub
 
-    Private Sub ShowEmptyMessage()
+    Friend Sub ShowEmptyMessage()
         Me.Message = "No patents found"
     End Sub
 
@@ -314,13 +319,13 @@ Public Class ImageViewerVM
 
     ''' <summary>
     ''' Advances the status of bild. When bild becomes read, the unread tiles between the nearest
-    ''' earlier read tile and bild are marked later.
+    ''' earlier read tile and bild are marked not relevant.
     ''' </summary>
     Public Sub SwapStatusBefore(bild As ImageTile)
         Dim oNextUnread As ImageTile
         Dim nIndex As Integer
 
-        ' SwappedStatus yields read only when bild is neither read nor later.
+        ' SwappedStatus yields read only when bild is neither read nor not relevant.
         If ImageTile.SwappedStatus(bild.ReadStatus) <> SR.SipPatentMember.ReadStatus.read Then
             ' Toggle current status only
             bild.SwapStatus()
@@ -333,8 +338,8 @@ Public Class ImageViewerVM
             nIndex = Me.Images.IndexOf(bild)
             Dim oSelection As IEnumerable(Of ImageTile)
             ' Example: statuses read, unread, unread, bild at index 3 give nLast = 0. Tiles 1 and
-            ' 2 become later, and tile 0 stays read. Only tiles whose status is exactly unread are
-            ' picked, so unknown ones are left.
+            ' 2 become not relevant, and tile 0 stays read. Only tiles whose status is exactly unread are
+            ' picked.
             If oNextUnread Is Nothing Then
                 oSelection = From x In Me.Images Where x.ReadStatus = VelneZa.SipPatentMember.ReadStatus.unread And nIndex > Me.Images.IndexOf(x)
             Else
@@ -352,7 +357,7 @@ Public Class ImageViewerVM
             ' because its own index is never below nIndex.
             For Each other In oSelection.ToList()
 
-                other.ReadStatus = VelneZa.SipPatentMember.ReadStatus.later
+                other.ReadStatus = VelneZa.SipPatentMember.ReadStatus.notrelevant
                 other.Save()
             Next
 

@@ -15,7 +15,7 @@ Public Class OverallViewRtfCreator
 
   Public Shared Function GetRtf(ByVal ctrlList As SipResultList, ByVal imageEnabled As Boolean, ByVal inRows As DataGridViewSelectedRowCollection, Optional ByVal noHeader As Boolean = False) As String
     ' build RTF
-    Dim rtfBuilder As New Document
+    Dim rtfBuilder As New Common.Data.RTF.Document
     Dim rowImage As System.Drawing.Image
     Dim rtf As String = ""
     Dim title As String
@@ -35,7 +35,7 @@ Public Class OverallViewRtfCreator
     Next
     ' Sorting by the row's Index property gives grid order; the selected-rows collection is in
     ' selection order.
-    Dim sortedRows As New SortedListOf(Of SipViewRow)(rows.ToArray, "Index", SortedListOf.AttributeType.GetProperty)
+    Dim sortedRows As New SortedListOf(Of SipViewRow)(rows.ToArray, "Index", SortedListOf.AttributeType.prop)
 
     ' load values to create RTF
     Dim sortedRow As SipViewRow = sortedRows.Next
@@ -102,7 +102,7 @@ Public Class OverallViewRtfCreator
   ''' </summary>
   Public Shared Function GetRtf(ByVal ctrlList As SipResultList, ByVal inRows As DataGridViewSelectedRowCollection, Optional ByVal noHeader As Boolean = False) As String
     ' build RTF
-    Dim rtfBuilder As New Document
+    Dim rtfBuilder As New Common.Data.RTF.Document
     Dim rtf As String = ""
     Dim title As String
     Dim isIncorrect As Boolean = False
@@ -117,7 +117,7 @@ Public Class OverallViewRtfCreator
       Dim row As SipViewRow = TryCast(item, SipViewRow)
       If Not row Is Nothing Then rows.Add(row)
     Next
-    Dim sortedRows As New SortedListOf(Of SipViewRow)(rows.ToArray, "Index", SortedListOf.AttributeType.GetProperty)
+    Dim sortedRows As New SortedListOf(Of SipViewRow)(rows.ToArray, "Index", SortedListOf.AttributeType.prop)
 
     ' load values to create RTF
     Dim sortedRow As SipViewRow = sortedRows.Next
@@ -176,7 +176,7 @@ Public Class OverallViewRtfCreator
 
     For Each row As Table.Row In rtfTable.Rows.Values
       Dim tableTitle() As Text = New Text() {}
-      Dim doc As New Document
+      Dim doc As New Common.Data.RTF.Document
       ' The title is parsed as RTF, and its elements are cloned and made bold without changing the
       ' parsed document.
       doc.RTF = inTitle

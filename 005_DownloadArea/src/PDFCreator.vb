@@ -14,12 +14,12 @@ Public Class PDFCreator
         Sub New(inDoc As Document)
             MyBase.New()
             mDoc = inDoc
-            mPgSectList = mDoc.ImageInfo.Sections.GetSections(PageType.AllTypes)
+            mPgSectList = mDoc.ImageInfo.Sections.GetSections(CType(0, PageType))
         End Sub
 
         ''' <summary>
         ''' init of mDoc and mPgSectList must have been done
-        ''' (mDoc = doc, mPgSectList = mDoc.ImageInfo.Sections.GetSections(PageType.AllTypes))
+        ''' (mDoc = doc, mPgSectList = mDoc.ImageInfo.Sections.GetSections(CType(0, PageType)))
         ''' before first call of GetBookmarkText(pos) 
         ''' </summary>
         Public Overrides Function GetBookmarkText(pos As Integer) As String

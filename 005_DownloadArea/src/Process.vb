@@ -77,7 +77,7 @@ Public Class Process
 
     Private Sub TH_AssignPatent(ByVal m As SearchArea.PatentMember, ByVal statId As Long, ByVal statCmt As String)
 
-        If (VelneZa.Tasks.TaskManager.ActiveTask.Type = VelneZa.Tasks.BaseTask.TaskType.UserTask) Then
+        If (VelneZa.Tasks.TaskManager.ActiveTask.Type = VelneZa.Tasks.BaseTask.TaskType.Task) Then
             SetUserTaskItemStat(CLng(m.DocId), statId, statCmt)
         ElseIf (VelneZa.Tasks.TaskManager.ActiveTask.Type = VelneZa.Tasks.BaseTask.TaskType.ResearchTask) Then
             If Not m.TaskItem Is Nothing Then
@@ -144,7 +144,7 @@ Public Class Process
 
         If VelneZa.Processes.ProcessManager.ActiveProcess Is Nothing AndAlso _
             VelneZa.Tasks.TaskManager.ActiveTask IsNot Nothing Then
-            If VelneZa.Tasks.TaskManager.ActiveTask.Type = VelneZa.Tasks.BaseTask.TaskType.UserTask Then
+            If VelneZa.Tasks.TaskManager.ActiveTask.Type = VelneZa.Tasks.BaseTask.TaskType.Task Then
                 VelneZa.Processes.ProcessManager.ActiveProcess = VelneZa.Processes.ProcessManager.GetProcesses(DirectCast(VelneZa.Tasks.TaskManager.ActiveTask, VelneZa.Tasks.Task).ProcessId)
             Else
                 VelneZa.Processes.ProcessManager.ActiveProcess = Nothing

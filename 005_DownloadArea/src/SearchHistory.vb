@@ -56,7 +56,7 @@ Public Class SearchHistory
 
     End Sub
 
-    Public Sub Show()
+    Public Sub Show() Implements ISearchHistory.Show
         If _form.IsVisible Then
             _form.Activate()
             If _form.WindowState = System.Windows.WindowState.Minimized Then
@@ -81,17 +81,17 @@ Public Class SearchHistory
         End If
     End Sub
 
-    Public Sub Close()
+    Public Sub Close() Implements ISearchHistory.Close
         _form.Close()
     End Sub
 
-    Public Function AddPatNumSearch(ByVal cond As String) As Entry.PatNoSearch
+    Public Function AddPatNumSearch(ByVal cond As String) As Entry.PatNoSearch Implements ISearchHistory.AddPatNumSearch
         Dim ety = _viewModel.AddPatNumSearch(cond)
         _form.ScollToEnd()
         Return ety
     End Function
 
-    Public Function AddSearch(ByVal cond As String) As Entry.Base
+    Public Function AddSearch(ByVal cond As String) As Entry.Base Implements ISearchHistory.AddSearch
         Dim res As Entry.Search = Nothing
         ' May be called from worker threads. Invoke is synchronous, so res is set before it is
         ' returned.
@@ -104,37 +104,37 @@ Public Class SearchHistory
         Return res
     End Function
 
-    Public Function INV_AddSearch(ByVal cond As String) As Entry.Search
+    Public Function INV_AddSearch(ByVal cond As String) As Entry.Search Implements ISearchHistory.INV_AddSearch
         Dim ety = _viewModel.AddSearch(cond)
         _form.ScollToEnd()
         Return ety
     End Function
 
-    Public Function AddResultSet(ByVal rstId As Long, ByVal rstName As String) As Entry.ResultSet
+    Public Function AddResultSet(ByVal rstId As Long, ByVal rstName As String) As Entry.ResultSet Implements ISearchHistory.AddResultSet
         Dim ety = _viewModel.AddResultSet(rstId, rstName)
         _form.ScollToEnd()
         Return ety
     End Function
 
-    Public Function AddCitationSearch(ByVal cond As String) As Entry.CitationSearch
+    Public Function AddCitationSearch(ByVal cond As String) As Entry.CitationSearch Implements ISearchHistory.AddCitationSearch
         Dim ety = _viewModel.AddCitationSearch(cond)
         _form.ScollToEnd()
         Return ety
     End Function
 
-    Public Function AddCleverSearch(ByVal cond As String) As Entry.CleverSearch
+    Public Function AddCleverSearch(ByVal cond As String) As Entry.CleverSearch Implements ISearchHistory.AddCleverSearch
         Dim ety = _viewModel.AddCleverSearch(cond)
         _form.ScollToEnd()
         Return ety
     End Function
 
-    Public Function AddResultCompare(ByVal cond As String) As Entry.ResultCompare
+    Public Function AddResultCompare(ByVal cond As String) As Entry.ResultCompare Implements ISearchHistory.AddResultCompare
         Dim ety = _viewModel.AddResultCompare(cond)
         _form.ScollToEnd()
         Return ety
     End Function
 
-    Public Function AddMultipleResultCompare(ByVal cond As String) As Entry.MultipleResultCompare
+    Public Function AddMultipleResultCompare(ByVal cond As String) As Entry.MultipleResultCompare Implements ISearchHistory.AddMultipleResultCompare
         Dim ety = _viewModel.AddMultipleResultCompare(cond)
         _form.ScollToEnd()
         Return ety
@@ -144,7 +144,7 @@ Public Class SearchHistory
     ''' Nothing is ignored. Only the first view-model entry with a matching id raises
     ''' PropertyChanged.
     ''' </summary>
-    Public Sub UpdateEty(ByVal ety As Entry.Base)
+    Public Sub UpdateEty(ByVal ety As Entry.Base) Implements ISearchHistory.UpdateEty
         If Not ety Is Nothing Then
             ety.Update()
             For Each e In _viewModel.HistoryList
@@ -156,7 +156,7 @@ Public Class SearchHistory
         End If
     End Sub
 
-    Public Sub SetError(ety As Entry.Base, errMsg As String)
+    Public Sub SetError(ety As Entry.Base, errMsg As String) Implements ISearchHistory.SetError
         ' The error is appended only when the last request state is above -5. The message goes on
         ' a new line after any existing text.
         If SimpleInterface.GetLastRequestReturnState() > -5 Then
@@ -188,7 +188,7 @@ Public Class SearchHistory
             ' Loads only when the entry has a result set that differs from the current one. The
             ' second argument is True when a result set is already loaded.
             If ety.RstId > 0 And MeGlob.Glob1.Search.serverTabId <> ety.RstId Then
-                MeGlob.Glob1.FormOverView.LoadResultSet(New Common.Types.TypeResult(ety.RstId, ""), Not MeGlob.Glob1.Search.serverTabId <= 0)
+                MeGlob.Glob1.FormOverView.LoadResultSet(New IxsaLix.Types.TypeResult(ety.RstId, ""), Not MeGlob.Glob1.Search.serverTabId <= 0)
             End If
         Catch ex As Exception
             MsgBox(ex.Message)
@@ -196,7 +196,7 @@ Public Class SearchHistory
     End Sub
 
     Private Sub mFormViewModel_OpenEntrySelected(ety As HistoryEntryViewModel) Handles _viewModel.OpenEntrySelected
-        If ety.Type = Entry.EntryType.PatNoSearch Then
+        If ety.Type = Entry.EntryType.PatNumSearch Then
             MeGlob.Glob1.Search.OpenPatNoDialog(ety.Cond)
         ElseIf ety.Type = Entry.EntryType.Search Then
             MeGlob.Glob1.Search.ShowSearchFromSearchObject(SearchEntryEncoder.SearchObjectFromXml(ety.Cond))
@@ -210,7 +210,7 @@ Public Class SearchHistory
     Private Sub mFormViewModel_EntrySelected(ety As HistoryEntryViewModel) Handles _viewModel.ShowResultSelected
         Try
             If ety.RstId > 0 Then
-                MeGlob.Glob1.Search.LoadResultSet(New Common.Types.TypeResult(ety.RstId, ""), "", False, 0, ety.FtTerms)
+                MeGlob.Glob1.Search.LoadResultSet(New IxsaLix.Types.TypeResult(ety.RstId, ""), "", False, 0, ety.FtTerms)
             Else
                 mFormViewModel_OpenEntrySelected(ety)
             End If
@@ -223,7 +223,7 @@ Public Class SearchHistory
     ''' Returns the display index of the first entry with this result set id, or an empty string
     ''' when there is none.
     ''' </summary>
-    Public Function GetEntryNameFromResultSet(rstId As Long) As String
+    Public Function GetEntryNameFromResultSet(rstId As Long) As String Implements ISearchHistory.GetEntryNameFromResultSet
         For Each e In _viewModel.HistoryList
             If e.RstId = rstId Then
                 Return e.Idx.ToString
@@ -235,8 +235,8 @@ Public Class SearchHistory
     ''' <summary>
     ''' Returns Nothing when the id is unknown or the entry is not a Search entry.
     ''' </summary>
-    Public Function GetSearchObject(shId As Long) As Common.Types.Search.Object
-        Dim res As Common.Types.Search.Object = Nothing
+    Public Function GetSearchObject(shId As Long) As IxsaLix.Types.Search.Object Implements ISearchHistory.GetSearchObject
+        Dim res As IxsaLix.Types.Search.Object = Nothing
         For Each e In _viewModel.HistoryList
             If e.Id = shId Then
                 If e.Type = Entry.EntryType.Search Then
@@ -250,7 +250,7 @@ Public Class SearchHistory
         Return res
     End Function
 
-    Public Function GetEntryFromShId(shId As Long) As Entry.Base
+    Public Function GetEntryFromShId(shId As Long) As Entry.Base Implements ISearchHistory.GetEntryFromShId
         Dim res As Entry.Base = Nothing
 
         For Each vme In _viewModel.HistoryList
@@ -269,7 +269,7 @@ Public Class SearchHistory
     ''' Matches the index case-insensitively, either as given or with every "r" removed, so "R12"
     ''' finds entry 12.
     ''' </summary>
-    Public Function GetEntryFromName(name As String) As Entry.Base
+    Public Function GetEntryFromName(name As String) As Entry.Base Implements ISearchHistory.GetEntryFromName
         For Each vme In _viewModel.HistoryList
             If String.Equals(vme.Idx.ToString, name, StringComparison.OrdinalIgnoreCase) Then
                 Return vme.model
@@ -283,7 +283,7 @@ Public Class SearchHistory
     ''' <summary>
     ''' entfernt Einträge, die serverseitig nicht mehr vorhanden sind
     ''' </summary>
-    Public Sub Update()
+    Public Sub Update() Implements ISearchHistory.Update
         If Not _viewModel Is Nothing Then
             _viewModel.Update()
         End If

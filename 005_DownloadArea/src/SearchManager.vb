@@ -1,8 +1,8 @@
 Imports System.IO
 Imports Common.DB
-Imports Common.Types
-Imports Common.Types.Search
-Imports Common.Types.TypeResult
+Imports IxsaLix.Types
+Imports IxsaLix.Types.Search
+Imports IxsaLix.Types.TypeResult
 Imports DocumentLinkBrowser
 Imports FamilyView
 Imports RentaRia
@@ -94,7 +94,7 @@ Public Class SearchManager
       sM.InitSearchObject()
     End If
 
-    m_frmResearchOverview.Init(FormResearchOverview.EShowType.SelectSearchOnly, Location.SearchHistory, FormResearchOverview.EContextType.Select)
+    m_frmResearchOverview.Init(FormResearchOverview.EShowType.open, Location.server, FormResearchOverview.EContextType.eDownloadArea)
     m_frmResearchOverview.Show()
   End Sub
 
@@ -104,7 +104,7 @@ Public Class SearchManager
   ''' <param name="sObj"></param>
   ''' <returns></returns>
   ''' <remarks></remarks>
-  Public Function CreateSearchReport(ByVal sObj As Common.Types.Search.Object) As String
+  Public Function CreateSearchReport(ByVal sObj As IxsaLix.Types.Search.Object) As String
     Return (SearchObject.CreateSearchReport(sObj))
   End Function
 
@@ -171,10 +171,10 @@ Public Class SearchManager
   ''' <param name="sObj"></param>
   ''' <param name="t"></param>
   ''' <remarks></remarks>
-  Private Sub FormResearchOverview_SearchSelected(ByVal sObj As Common.Types.Search.Object, ByVal t As FormResearchOverview.SearchSelectType) Handles m_frmResearchOverview.OpenOrExecuteSelectedSearch
-    If (t = FormResearchOverview.SearchSelectType.Advanced) Then
+  Private Sub FormResearchOverview_SearchSelected(ByVal sObj As IxsaLix.Types.Search.Object, ByVal t As FormResearchOverview.SearchSelectType) Handles m_frmResearchOverview.OpenOrExecuteSelectedSearch
+    If (t = FormResearchOverview.SearchSelectType.Open) Then
       OpenSearchDialog(False, sObj, False)
-    ElseIf (t = FormResearchOverview.SearchSelectType.Standard) Then
+    ElseIf (t = FormResearchOverview.SearchSelectType.Execute) Then
       RunStdSearch(sObj, False)
     End If
   End Sub
@@ -295,11 +295,11 @@ Public Class SearchManager
       Next
 
       If Not owned2 Then
-        SearchAreaDialog.ResetToNothing()
+        SearchAreaDialog.ResetFormMain()
         owner = MeGlob.Glob1.FormOverView
       End If
       SearchAreaDialog.Default.CreateHandle()
-      SearchAreaDialog.Default._SearchObject = inSObj
+      SearchAreaDialog.Default.SearchObject = inSObj
       SearchAreaDialog.Default.Show(owner, clearSearch, checkPublicSegments)
 
     Catch ex As Exception
@@ -355,7 +355,7 @@ Public Class SearchManager
     thr.Start()
   End Sub
 
-  Private Sub THREAD_RunStdSearchAsync(ByVal sObj As Common.Types.Search.Object, ByVal search As SearchArea.SearchBase, ByVal searchInResult As Boolean, ByVal ftTerms As String)
+  Private Sub THREAD_RunStdSearchAsync(ByVal sObj As IxsaLix.Types.Search.Object, ByVal search As SearchArea.SearchBase, ByVal searchInResult As Boolean, ByVal ftTerms As String)
     'create history entry for this search
     Try
       HideStartpage()
@@ -421,7 +421,7 @@ Public Class SearchManager
   End Sub
 
 
-  Private Function RunStdSearch_Intern(ByVal sObj As Common.Types.Search.Object, ByVal search As SearchArea.SearchBase, ByVal searchInResult As Boolean) As SearchArea.SearchResult
+  Private Function RunStdSearch_Intern(ByVal sObj As IxsaLix.Types.Search.Object, ByVal search As SearchArea.SearchBase, ByVal searchInResult As Boolean) As SearchArea.SearchResult
     ' Searching inside a result needs an open result; serverTabId 0 means none is loaded.
     If ((searchInResult) AndAlso (serverTabId = 0)) Then
       Throw New Exception("No result opened")
@@ -438,7 +438,7 @@ Public Class SearchManager
         ' Narrows the new search to the current result: the search AND a ResultSearch on the
         ' current serverTabId.
         Dim locSearch As New SearchArea.SearchOperator
-        locSearch.Type = SearchArea.SearchOperator.SearchOperatorType.[And]
+        locSearch.Type = SearchArea.SearchOperator.SearchOperatorType.andoperator
         locSearch.Search1 = search
         Dim searchInResult1 As New SearchArea.ResultSearch
         searchInResult1.ServerTabId = serverTabId
@@ -529,7 +529,7 @@ Public Class SearchManager
     ' which is in MaxCount.
     resultActCount = x.EndIndex - x.StartIndex
     StatusViewer.Instance.SetResultCount(resultMaxDocCount, resultMaxMemCount, resultMaxFamCount)
-    StatusViewer.Instance.SetText(CStr(resultActCount), True, typeStat.Loaded, 0)
+    StatusViewer.Instance.SetText(CStr(resultActCount), True, StatusViewer.typeStat.Loaded, 0)
   End Sub
 #End Region
 
@@ -582,7 +582,7 @@ Public Class SearchManager
     ' open, and nothing is requested.
     If (MeGlob.Glob1.Search.serverTabId = 0) Then
       ' remote client
-      MsgBox(My.Resources.strings.cantGetMoreLastResultNotAvailable, MsgBoxStyle.Information)
+      MsgBox(LngSelect.My.Resources.strings.cantGetMoreLastResultNotAvailable, MsgBoxStyle.Information)
       Return isOK
     End If
     isOK = MeGlob.Glob1.Server.SearchMore(rstCnt, resStr, svrCreateUser, True)
@@ -596,7 +596,7 @@ Public Class SearchManager
 
   Public Sub ResultList_PatentSelected(ByVal memId As Integer, ByVal docId As Integer, ByVal title As String, ByVal abst As String, ByVal applicant As String, ByVal inventor As String, ByVal filed As Date, ByVal cc As String, ByVal docNo As String, ByVal kd As String, ByVal img As Image)
     If (memId > 0) Then
-      If (VelneZa.User.Login.StartMode = InavStartType.Research) Then
+      If (VelneZa.User.Login.StartMode = InavStartType.ResearchTask) Then
         ' The active task's member is updated only when the client runs in Research start mode.
         ResearchTaskManager.SetActualMemId_Async(TaskManager.ActiveTask.Id, memId)
       End If
@@ -683,12 +683,12 @@ Public Class SearchManager
       ' This is used only for visual presentation and reports.
       ' Task resulution data should be downloaded from WS server with different parameters.
       If (MeGlob.Glob1.PubSgtPool.GetVisibleFormCount > 0) AndAlso meClickHandler.MayHandle(500) Then
-        Dim doc As New Document(docId, memId, DownloadParameter.Segments_All)
-        DataDownloader.Download(New Document() {doc}, "", False)
+        Dim doc As New VelneZa.DocDataDownload.Document(docId, memId, DownloadParameter.Segment)
+        DataDownloader.Download(New VelneZa.DocDataDownload.Document() {doc}, "", False)
         ' A document without segment data clears the selection. A value that is not a SegmentValue
         ' leaves the selection unchanged.
-        If (doc.Values.ContainsKey(DownloadParameter.Segments_All)) Then
-          Dim val As SegmentValue = TryCast(doc.Values.Item(DownloadParameter.Segments_All), SegmentValue)
+        If (doc.Values.ContainsKey(DownloadParameter.Segment)) Then
+          Dim val As SegmentValue = TryCast(doc.Values.Item(DownloadParameter.Segment), SegmentValue)
           If (val IsNot Nothing) Then
             If (val.SgtList.Count > 0) Then
               MeGlob.Glob1.PubSgtPool.SetSegmentSelection(val.SgtList.ToArray)
@@ -835,7 +835,7 @@ Public Class SearchManager
       shEty.FromSearchResult(searchResult.ResultSetId, searchResult.DocCount, searchResult.MemCount, searchResult.FamCount)
       SearchHistory.Instance.UpdateEty(shEty)
     Else
-      Dim msg As String = My.Resources.strings.theComparisonBroughtNoResult
+      Dim msg As String = LngSelect.My.Resources.strings.theComparisonBroughtNoResult
       MsgBox(msg, MsgBoxStyle.Information)
       MeGlob.Glob1.FormOverView.ShowErrorMessage(msg)
       SearchHistory.Instance.SetError(shEty, msg)
@@ -1064,7 +1064,7 @@ Public Class SearchManager
   ''' <param name="idList">sorted list of server ids (currently coma separated)</param>
   ''' <returns></returns>
   ''' <remarks></remarks>
-  Public Function CreateRstSearchObject(ByVal idList As String) As Common.Types.Search.Object
+  Public Function CreateRstSearchObject(ByVal idList As String) As IxsaLix.Types.Search.Object
     Dim xmlCond As String = ConditionMaker.CreateStdResultSetCondition(idList, True)
     Return CreateSearchObject(xmlCond)
   End Function
@@ -1076,7 +1076,7 @@ Public Class SearchManager
   ''' <param name="sgtName"></param>
   ''' <returns></returns>
   ''' <remarks></remarks>
-  Public Function CreatePubSgtSearchObject(ByVal sgtId As Long, ByVal sgtName As String) As Common.Types.Search.Object
+  Public Function CreatePubSgtSearchObject(ByVal sgtId As Long, ByVal sgtName As String) As IxsaLix.Types.Search.Object
     Dim xmlCond As String = ConditionMaker.CreatePublicSegmentCondition(sgtId, sgtName, True)
     Return CreateSearchObject(xmlCond)
   End Function
@@ -1087,11 +1087,11 @@ Public Class SearchManager
   ''' <param name="xmlCond">a search condition which replaces levels as the whole sObj</param>
   ''' <returns></returns>
   ''' <remarks></remarks>
-  Private Function CreateSearchObject(ByVal xmlCond As String) As Common.Types.Search.Object
+  Private Function CreateSearchObject(ByVal xmlCond As String) As IxsaLix.Types.Search.Object
     ' A single field at position 0 holds the whole condition, so the object is a result-type
     ' advanced search with no other levels.
-    Dim sObj As New Common.Types.Search.Object
-    Dim sField As New Common.Types.Search.Field
+    Dim sObj As New IxsaLix.Types.Search.Object
+    Dim sField As New IxsaLix.Types.Search.Field
     sField.pos = 0
     sField.isSubSearch = False
     sField.op = "and"
@@ -1181,10 +1181,10 @@ Public Class SearchManager
   ''' A visible search area gets the object loaded into the existing dialog; otherwise the dialog is
   ''' opened with it.
   ''' </summary>
-  Public Sub ShowSearchFromSearchObject(ByVal inSObj As Common.Types.Search.Object) Handles m_FormSegmentDetails.OpenSearchFomSearchObj
+  Public Sub ShowSearchFromSearchObject(ByVal inSObj As IxsaLix.Types.Search.Object) Handles m_FormSegmentDetails.OpenSearchFomSearchObj
     If (SearchObject.Visible) Then
       SearchObject.SelectAdvSearch()
-      SearchAreaDialog.Default.LoadSearchObject_FromSegmentDetails(inSObj)
+      SearchAreaDialog.Default.LoadSearchObject(inSObj)
     Else
       OpenSearchDialog(False, inSObj, False)
     End If

@@ -7,7 +7,7 @@ Public Class ServerSortOrder
     Dim tempColLst As SortFieldCollection = StringToList(CType(VelneZa.ServerUserOptions.UserOptions, ServerOptions).ValStr("ColumnSortDirection"))
     Dim tempDefList As SortFieldCollection = MeGlob.Glob1.FormOverView.GetSortFields
     ' Stored entries are walked in Pos order, so colLst holds them ordered by saved position.
-    Dim slTempColLst As New SortedListOf(Of SortField)(tempColLst.ToArray, "Pos")
+    Dim slTempColLst As New SortedListOf(Of SortField)(tempColLst.ToArray, "Pos", SortedListOf.AttributeType.field)
 
     Dim sortField As SortField = slTempColLst.First
     While Not sortField Is Nothing

@@ -75,9 +75,9 @@ Public Class SortLink
         mSortId = sortId
     End Sub
     ''' <summary>
-    ''' Document is only the field default; every constructor overwrites it.
+    ''' Doc is only the field default; every constructor overwrites it.
     ''' </summary>
-    Private mSortId As Column = Column.Document
+    Private mSortId As Column = Column.Doc
     Public ReadOnly Property Sort() As Column
         Get
             Return mSortId

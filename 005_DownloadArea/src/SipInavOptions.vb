@@ -9,10 +9,10 @@ Public Class SipInavOptions
         Get
             ' Reads and writes the user options store on every access; nothing is cached in this
             ' class.
-            Return UserOptions.UserOptions.ValBool(Options.DownAreaMarkSrchWords)
+            Return ServerUserOptions.UserOptions.ValBool(Options.DownAreaMarkSrchWords)
         End Get
         Set(ByVal value As Boolean)
-            UserOptions.UserOptions.ValBool(Options.DownAreaMarkSrchWords) = value
+            ServerUserOptions.UserOptions.ValBool(Options.DownAreaMarkSrchWords) = value
         End Set
     End Property
 

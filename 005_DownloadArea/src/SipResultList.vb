@@ -223,19 +223,19 @@ Public Class SipResultList
     ' also refreshes colKeyIdxList, so SetColumnVisible and SetColumnWidth ignore these keys
     ' until it has run after SetColumnIndexes.
     Dim dicCols As New Dictionary(Of Integer, String)
-    dicCols.Add(100001, My.Resources.strings.filingDate)
-    dicCols.Add(100002, My.Resources.strings.applicant)
-    dicCols.Add(100003, My.Resources.strings.inventor)
-    dicCols.Add(100005, My.Resources.strings.legalStatus)
+    dicCols.Add(100001, LngSelect.My.Resources.strings.filingDate)
+    dicCols.Add(100002, LngSelect.My.Resources.strings.applicant)
+    dicCols.Add(100003, LngSelect.My.Resources.strings.inventor)
+    dicCols.Add(100005, LngSelect.My.Resources.strings.legalStatus)
     dicCols.Add(100006, "PDF")
-    dicCols.Add(100007, My.Resources.strings.documentLinks)
-    dicCols.Add(100008, My.Resources.strings.applicationNumber)
-    dicCols.Add(100009, My.Resources.strings.nameOfAssigningUser)
-    dicCols.Add(100010, My.Resources.strings.assignmentDate)
-    dicCols.Add(100011, My.Resources.strings.firstPublished)
-    dicCols.Add(100012, My.Resources.strings.granted)
-    dicCols.Add(100013, My.Resources.strings.priority)
-    dicCols.Add(100014, My.Resources.strings.citations)
+    dicCols.Add(100007, LngSelect.My.Resources.strings.documentLinks)
+    dicCols.Add(100008, LngSelect.My.Resources.strings.applicationNumber)
+    dicCols.Add(100009, LngSelect.My.Resources.strings.nameOfAssigningUser)
+    dicCols.Add(100010, LngSelect.My.Resources.strings.assignmentDate)
+    dicCols.Add(100011, LngSelect.My.Resources.strings.firstPublished)
+    dicCols.Add(100012, LngSelect.My.Resources.strings.granted)
+    dicCols.Add(100013, LngSelect.My.Resources.strings.priority)
+    dicCols.Add(100014, LngSelect.My.Resources.strings.citations)
 
     SetColumnKeyIndex(100001, idxFiled)
     SetColumnKeyIndex(100002, idxApp)
@@ -312,7 +312,7 @@ Public Class SipResultList
         Dim list As List(Of TaskStat) = New List(Of TaskStat)((From s As TaskStat In TaskStatusManager.GetTaskStatus().Values Order By s.Value))
         For Each s As TaskStat In list
           If TaskManager.ActiveTask.Status.Contains(s.ID) Then
-            If s.Type <> TaskStatType.StartTime And s.Type <> TaskStatType.Duration Then
+            If s.Type <> TaskStatType.Deadline And s.Type <> TaskStatType.DeadlineFinish Then
               AddTaskStatColumn(s)
             End If
           End If
@@ -861,7 +861,7 @@ Public Class SipResultList
     Try
       If Me.Rows.Count = 0 Then Exit Sub
 
-      If VelneZa.User.Login.StartMode = User.InavStartType.Standard Then Exit Sub
+      If VelneZa.User.Login.StartMode = User.InavStartType.Regular Then Exit Sub
       If TaskManager.ActiveTask IsNot Nothing Then
         Dim clst As New List(Of Long)
         For Each Mem As SearchArea.PatentMember In Me.MemberList.Values
@@ -887,7 +887,7 @@ Public Class SipResultList
     Try
       If Me.Rows.Count = 0 Then Exit Sub
 
-      If VelneZa.User.Login.StartMode = User.InavStartType.Standard Then Exit Sub
+      If VelneZa.User.Login.StartMode = User.InavStartType.Regular Then Exit Sub
 
       Dim doccmtxml As String = VelneZa.Evaluation.DocCmt.GetCommentsForResultXML(Me.GetMemIds)
 
@@ -926,9 +926,9 @@ Public Class SipResultList
     cell.Image = Me.GetDocStatImage(stat)
     Dim LblName As String = ""
     Select Case stat
-      Case SipPatentMember.ReadStatus.Unread : LblName = My.Resources.strings.unread
-      Case SipPatentMember.ReadStatus.Read : LblName = My.Resources.strings.read
-      Case SipPatentMember.ReadStatus.NotRelevant : LblName = My.Resources.strings.notRelevant
+      Case SipPatentMember.ReadStatus.Unread : LblName = LngSelect.My.Resources.strings.unread
+      Case SipPatentMember.ReadStatus.Read : LblName = LngSelect.My.Resources.strings.read
+      Case SipPatentMember.ReadStatus.NotRelevant : LblName = LngSelect.My.Resources.strings.notRelevant
     End Select
     cell.ToolTipText = LblName
   End Sub
@@ -1042,7 +1042,7 @@ Public Class SipResultList
       row(idxFamSgt) = ""
     End If
 
-    If inPatMem.LegalStatus = LSType.None Then
+    If inPatMem.LegalStatus = LSType.NotSet Then
       row(idxLs) = ""
     Else
       row(idxLs) = VelneZa.SipPatentMember.GetLsName(inPatMem.LegalStatus)
@@ -1162,7 +1162,7 @@ Public Class SipResultList
           cmpValue = New PatentMemberCompareValue(cmp, sortDir)
       End Select
     Catch ex As Exception
-      cmpValue = New PatentMemberCompareValue(PatMem.Rank, SortOrder.Ascending)
+      cmpValue = New PatentMemberCompareValue(CInt(PatMem.Rank), SortOrder.Ascending)
     End Try
     Return cmpValue
   End Function
@@ -1283,7 +1283,7 @@ Public Class SipResultList
       oldRow.Cells(idxFamSgtUsr).Value = ""
       oldRow.Cells(idxFamSgt).Value = ""
     End If
-    If selMember.LegalStatus = LSType.None Then
+    If selMember.LegalStatus = LSType.NotSet Then
       oldRow.Cells(idxLs).Value = ""
     Else
       oldRow.Cells(idxLs).Value = VelneZa.SipPatentMember.GetLsName(selMember.LegalStatus)
@@ -2512,22 +2512,22 @@ Public Class SipResultList
     If mSortFieldList Is Nothing Then
       mSortFieldList = New SortFieldCollection
       mSortFieldList.Add(New SortField(idxRank, 102, "Rank"))
-      mSortFieldList.Add(New SortField(idxReadStat, 103, My.Resources.strings.unreadReadNotRelevant))
-      mSortFieldList.Add(New SortField(idxDocCmt, 104, My.Resources.strings.commentStatus))
-      mSortFieldList.Add(New SortField(idxDocNo, 106, My.Resources.strings.documentNumber))
-      mSortFieldList.Add(New SortField(idxFiled, 107, My.Resources.strings.filed))
-      mSortFieldList.Add(New SortField(idxApp, 108, My.Resources.strings.applicant))
-      mSortFieldList.Add(New SortField(idxInv, 109, My.Resources.strings.inventor))
-      mSortFieldList.Add(New SortField(idxLs, 110, My.Resources.strings.legalStatus))
-      mSortFieldList.Add(New SortField(idxDocLnk, 112, My.Resources.strings.documentLinks))
-      mSortFieldList.Add(New SortField(idxTitle, 113, My.Resources.strings.title))
-      mSortFieldList.Add(New SortField(idxAppNo, 114, My.Resources.strings.appNo))
-      mSortFieldList.Add(New SortField(idxFamSgtUsr, 115, My.Resources.strings.nameOfAssigningUser))
-      mSortFieldList.Add(New SortField(idxFamSgt, 116, My.Resources.strings.assignmentDate))
-      mSortFieldList.Add(New SortField(idxPublished, 117, My.Resources.strings.firstPublication))
-      mSortFieldList.Add(New SortField(idxGranted, 118, My.Resources.strings.granted))
-      mSortFieldList.Add(New SortField(idxPrio, 119, My.Resources.strings.priority))
-      mSortFieldList.Add(New SortField(idxCitationFrw, 120, My.Resources.strings.citations))
+      mSortFieldList.Add(New SortField(idxReadStat, 103, LngSelect.My.Resources.strings.unreadReadNotRelevant))
+      mSortFieldList.Add(New SortField(idxDocCmt, 104, LngSelect.My.Resources.strings.commentStatus))
+      mSortFieldList.Add(New SortField(idxDocNo, 106, LngSelect.My.Resources.strings.documentNumber))
+      mSortFieldList.Add(New SortField(idxFiled, 107, LngSelect.My.Resources.strings.filed))
+      mSortFieldList.Add(New SortField(idxApp, 108, LngSelect.My.Resources.strings.applicant))
+      mSortFieldList.Add(New SortField(idxInv, 109, LngSelect.My.Resources.strings.inventor))
+      mSortFieldList.Add(New SortField(idxLs, 110, LngSelect.My.Resources.strings.legalStatus))
+      mSortFieldList.Add(New SortField(idxDocLnk, 112, LngSelect.My.Resources.strings.documentLinks))
+      mSortFieldList.Add(New SortField(idxTitle, 113, LngSelect.My.Resources.strings.title))
+      mSortFieldList.Add(New SortField(idxAppNo, 114, LngSelect.My.Resources.strings.appNo))
+      mSortFieldList.Add(New SortField(idxFamSgtUsr, 115, LngSelect.My.Resources.strings.nameOfAssigningUser))
+      mSortFieldList.Add(New SortField(idxFamSgt, 116, LngSelect.My.Resources.strings.assignmentDate))
+      mSortFieldList.Add(New SortField(idxPublished, 117, LngSelect.My.Resources.strings.firstPublication))
+      mSortFieldList.Add(New SortField(idxGranted, 118, LngSelect.My.Resources.strings.granted))
+      mSortFieldList.Add(New SortField(idxPrio, 119, LngSelect.My.Resources.strings.priority))
+      mSortFieldList.Add(New SortField(idxCitationFrw, 120, LngSelect.My.Resources.strings.citations))
 
 
     End If
@@ -2631,7 +2631,7 @@ Public Class SipResultList
           Dim LegalStatusUrl As String = ServerUserOptions.UserOptions.ValStr("G_Lnk_LegStatInfo")
           LegalStatusUrl = LegalStatusUrl.Replace("{LG}", LngSelect.LocalisationDb.SelectedLng.ToUpper)
           LegalStatusUrl = LegalStatusUrl.Replace("{memid}", row.Key.ToString)
-          Process.Start(LegalStatusUrl)
+          System.Diagnostics.Process.Start(LegalStatusUrl)
         ElseIf cell.ColumnIndex = Me.Columns("colPdf").Index Then
           Dim pdfMem As PatentMember = Nothing
           If Me.GetMember(row.Key, pdfMem) Then

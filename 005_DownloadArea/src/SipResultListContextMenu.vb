@@ -40,20 +40,20 @@ Public Class SipResultListContextMenu
     ''' </summary>
     ''' 
     Public Shadows Sub Show(control As Control, position As Point, inTask As Tasks.Task)
-        ' The menu is built and shown only in Cb start mode; in any other mode nothing appears.
-        If StartMode = VelneZa.User.InavStartType.Cb Then
+        ' The menu is built and shown only in Regular start mode; in any other mode nothing appears.
+        If StartMode = VelneZa.User.InavStartType.Regular Then
             ' The items are rebuilt on every show. Reassigning the WithEvents fields moves the
             ' Click handlers to the new copy items.
             Items.Clear()
 
-            Items.Add(New DocStatMenuItem(2014, readStatImageList(0), SipPatentMember.ReadStatus.nix))
-            Items.Add(New DocStatMenuItem(2013, readStatImageList(8), SipPatentMember.ReadStatus.kapiert))
-            Items.Add(New DocStatMenuItem(2400, readStatImageList(24), SipPatentMember.ReadStatus.wichtig))
+            Items.Add(New DocStatMenuItem(2014, readStatImageList(0), SipPatentMember.ReadStatus.unread))
+            Items.Add(New DocStatMenuItem(2013, readStatImageList(8), SipPatentMember.ReadStatus.read))
+            Items.Add(New DocStatMenuItem(2400, readStatImageList(24), SipPatentMember.ReadStatus.notrelevant))
             Items.Add(New ToolStripSeparator())
 
             Try
-                _copySelectedRows = New DocStatMenuItem(705, My.Resources.copy, SipPatentMember.ReadStatus.wichtig)
-                _copyAllItems = New DocStatMenuItem(7180, My.Resources.copy, SipPatentMember.ReadStatus.wichtig)
+                _copySelectedRows = New DocStatMenuItem(705, My.Resources.copy, SipPatentMember.ReadStatus.notrelevant)
+                _copyAllItems = New DocStatMenuItem(7180, My.Resources.copy, SipPatentMember.ReadStatus.notrelevant)
                 Items.Add(_copySelectedRows)
                 Items.Add(_copyAllItems)
 
@@ -91,8 +91,8 @@ Public Class SipResultListContextMenu
     ''' <remarks></remarks>
     Private Sub SipResultListContextMenu_ItemClicked(ByVal sender As Object, ByVal srcCtrl As Control, ByVal e As ToolStripItemClickedEventArgs) Handles MyBase.ItemClicked
         ' The captions are compared with localised texts 7180 and 705. Without this, clicking a
-        ' copy item would also set the selected members to wichtig.
-        If TypeOf e.ClickedItem Is DocStatMenuItem AndAlso Not e.ClickedItem.Text = Getlng(7180) AndAlso Not e.ClickedItem.Text = Getlng(705) Then
+        ' copy item would also set the selected members to not relevant.
+        If TypeOf e.ClickedItem Is DocStatMenuItem AndAlso Not e.ClickedItem.Text = LngSelect.LocalisationDb.GetLng(7180) AndAlso Not e.ClickedItem.Text = LngSelect.LocalisationDb.GetLng(705) Then
             SetMemStat(TryCast(e.ClickedItem, DocStatMenuItem))
         End If
     End Sub

@@ -137,12 +137,12 @@ Public Class SipResultListRow
     Private Sub CreateChangeEvent()
         If TypeOf SubTextControl Is SubTextHLBox Then
             AddHandler CType(SubTextControl, SubTextHLBox).SomethingChanged, AddressOf SubText_Changed
-            AddHandler CType(SubTextControl, SubTextHLBox).FormattedText.HlSchema.SynonymGroupAdded, AddressOf SubText_StyleChanged
+            AddHandler CType(CType(SubTextControl, SubTextHLBox).FormattedText.HlSchema, BELTETO.UO.IUserObjectList(Of BELTETO.TextHighlighting.SynonymGroup)).ItemAdded, AddressOf SubText_StyleChanged
             AddHandler CType(SubTextControl, SubTextHLBox).FormattedText.HlSchema.SynonymAdded, AddressOf SubText_StyleChanged2
         End If
     End Sub
 
-    Private Sub SubText_StyleChanged(synGrp As SIP.TextHighlighting.SynonymGroup)
+    Private Sub SubText_StyleChanged(synGrp As BELTETO.TextHighlighting.SynonymGroup)
         ' Only acts while the global MarkSearchWords option is off.
         If Not SipInavOptions.MarkSearchWords Then
             Glob1.FormOverView.SetHighlightingEnabled(True)

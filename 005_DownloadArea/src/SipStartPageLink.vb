@@ -46,7 +46,7 @@ Public Class SipStartPageLink
     btnHelp.Dock = DockStyle.Right
     btnHelp.Text = "?"
     btnHelp.Width = 22
-    btnHelp.ColorStyle = ColorStyle.STARTPAGE
+    btnHelp.ColorStyle = ColorStyle.green
 
     Me.Dock = DockStyle.Top
     Me.Height = 22

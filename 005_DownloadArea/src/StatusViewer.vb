@@ -73,22 +73,22 @@ Public Class StatusViewer
   Public Sub INVOKE_SetProgressValue(ByVal cnt As Integer, ByVal s As VelneZa.SipPatentMember.ReadStatus)
     ' Other ReadStatus values leave the bar unchanged. Items(0) must be a SipToolStripProgressBar,
     ' or the cast throws.
-    If s = VelneZa.SipPatentMember.ReadStatus.Correct Then
+    If s = VelneZa.SipPatentMember.ReadStatus.read Then
       DirectCast(statBar.Items(0), Common.Controls.SipToolStripProgressBar).GreenPercent = cnt
-    ElseIf s = VelneZa.SipPatentMember.ReadStatus.Error Then
+    ElseIf s = VelneZa.SipPatentMember.ReadStatus.notrelevant Then
       DirectCast(statBar.Items(0), Common.Controls.SipToolStripProgressBar).RedPercent = cnt
     End If
   End Sub
 
   Public Sub SetResultCount(ByVal docCnt As Long, ByVal memCnt As Long, ByVal famCnt As Long)
-    Dim txt As String = My.Resources.strings.result & ": "
+    Dim txt As String = LngSelect.My.Resources.strings.result & ": "
 
     ' The breakdown needs both docCnt and famCnt above zero. For example, 120, 300, 80 shows all
     ' three counts, while docCnt 0 shows only memCnt, 300.
     If docCnt > 0 And famCnt > 0 Then
-      txt &= common.Tools.Text.FormatNum(docCnt) & " " & My.Resources.strings.documents & "; "
-      txt &= common.Tools.Text.FormatNum(memCnt) & " " & My.Resources.strings.sippatents & "; "
-      txt &= common.Tools.Text.FormatNum(famCnt) & " " & My.Resources.strings.families
+      txt &= common.Tools.Text.FormatNum(docCnt) & " " & LngSelect.My.Resources.strings.documents & "; "
+      txt &= common.Tools.Text.FormatNum(memCnt) & " " & LngSelect.My.Resources.strings.sippatents & "; "
+      txt &= common.Tools.Text.FormatNum(famCnt) & " " & LngSelect.My.Resources.strings.families
     Else
       txt &= common.Tools.Text.FormatNum(memCnt)
     End If
@@ -122,21 +122,21 @@ Public Class StatusViewer
           End If
           ' Convert.ToInt64 turns Nothing into 0 but throws on an empty string, which ends at
           ' errhandler.
-          statText = My.Resources.strings.result & ": " & common.Tools.Text.FormatNum(Convert.ToInt64(statText))
+          statText = LngSelect.My.Resources.strings.result & ": " & common.Tools.Text.FormatNum(Convert.ToInt64(statText))
         Case typeStat.Loaded
           ' IsNumeric also accepts text such as "2.5", which Convert.ToInt64 rejects, so such text
           ' sets nothing.
           If IsNumeric(statText) Then
-            statText = My.Resources.strings.loaded & ": " & common.Tools.Text.FormatNum(Convert.ToInt64(statText))
+            statText = LngSelect.My.Resources.strings.loaded & ": " & common.Tools.Text.FormatNum(Convert.ToInt64(statText))
           End If
         Case typeStat.Displayed
           If IsNumeric(statText) Then
-            statText = My.Resources.strings.displayed & ": " & common.Tools.Text.FormatNum(Convert.ToInt64(statText))
+            statText = LngSelect.My.Resources.strings.displayed & ": " & common.Tools.Text.FormatNum(Convert.ToInt64(statText))
           End If
 
         Case typeStat.selected
           If IsNumeric(statText) Then
-            statText = My.Resources.strings.selected & ": " & common.Tools.Text.FormatNum(Convert.ToInt64(statText))
+            statText = LngSelect.My.Resources.strings.selected & ": " & common.Tools.Text.FormatNum(Convert.ToInt64(statText))
           End If
       End Select
       SetStatText(txtType, statText)

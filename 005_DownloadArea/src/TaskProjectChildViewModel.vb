@@ -63,20 +63,20 @@ Public Class TaskProjectChildViewModel
         Get
             Dim lTaskActionSB As New StringBuilder
             Dim lTaskType As String = ""
-            If (_task.TaskActionType And Task.tTaskActionType.assign) = Task.tTaskActionType.assign Then
-                lTaskType = My.Resources.strings.assign
+            If (_task.TaskActionType And VelneZa.Tasks.TaskActionType.assign) = VelneZa.Tasks.TaskActionType.assign Then
+                lTaskType = LngSelect.My.Resources.strings.assign
             End If
-            If (_task.TaskActionType And Task.tTaskActionType.evaluate) = Task.tTaskActionType.evaluate Then
-                lTaskType = My.Resources.strings.evaluate
+            If (_task.TaskActionType And VelneZa.Tasks.TaskActionType.evaluate) = VelneZa.Tasks.TaskActionType.evaluate Then
+                lTaskType = LngSelect.My.Resources.strings.evaluate
             End If
-            If (_task.TaskActionType And Task.tTaskActionType.advancedEvaluation) = Task.tTaskActionType.advancedEvaluation Then
-                lTaskType = My.Resources.strings.advancedEvaluation
+            If (_task.TaskActionType And VelneZa.Tasks.TaskActionType.AdvanceEvaluate) = VelneZa.Tasks.TaskActionType.AdvanceEvaluate Then
+                lTaskType = LngSelect.My.Resources.strings.advancedEvaluation
             End If
-            If lTaskActionSB.Length = 0 AndAlso (_task.TaskActionType And Task.tTaskActionType.read) = Task.tTaskActionType.read Then
-                lTaskType = My.Resources.strings.read
+            If lTaskActionSB.Length = 0 AndAlso (_task.TaskActionType And VelneZa.Tasks.TaskActionType.read) = VelneZa.Tasks.TaskActionType.read Then
+                lTaskType = LngSelect.My.Resources.strings.read
             End If
-            If (_task.TaskActionType And Task.tTaskActionType.evaluateOptional) = Task.tTaskActionType.evaluateOptional Then
-                lTaskType = My.Resources.strings.evaluateOptional
+            If (_task.TaskActionType And VelneZa.Tasks.TaskActionType.evaluateOptional) = VelneZa.Tasks.TaskActionType.evaluateOptional Then
+                lTaskType = LngSelect.My.Resources.strings.evaluateOptional
             End If
             lTaskActionSB.Append(String.Format("- {0}{1}", lTaskType, vbNewLine))
             Return lTaskActionSB.ToString()
@@ -85,13 +85,13 @@ Public Class TaskProjectChildViewModel
 
     Public ReadOnly Property Activities As String
         Get
-            Return String.Format("{0}:", My.Resources.strings.activities)
+            Return String.Format("{0}:", LngSelect.My.Resources.strings.activities)
         End Get
     End Property
 
     Public ReadOnly Property OpenPatents As String
         Get
-            Return String.Format("{0}: ", My.Resources.strings.openPatents)
+            Return String.Format("{0}: ", LngSelect.My.Resources.strings.openPatents)
         End Get
     End Property
 

@@ -87,7 +87,7 @@ Public Class DocNoValue
 
     Public LsText As String = ""
     Public LsColor As Drawing.Color = Drawing.Color.Black
-    Public Ls As VelneZa.LSType = VelneZa.LSType.Unknown
+    Public Ls As VelneZa.LSType = VelneZa.LSType.NotSet
     Public DocId As Long = 0
 
     Public Sub New(inControl As String, inDocNo As String, inLsText As String, inLsColor As Drawing.Color, inLs As VelneZa.LSType, inDocId As Long)

@@ -129,7 +129,7 @@ Public Class UserDashboardElementViewModel
             MeGlob.Glob1.Process.StartInav(Projects.ProjectManager.GetProject(lTaskProject.ProjectId),
                                            TaskManager.GetTask(lTaskProject.TaskId),
                                            Nothing,
-                                           User.InavStartType.isUndefined)
+                                           User.InavStartType.TaskProject)
             MeGlob.Glob1.Process.ShowOpenPatents(lTaskProject.TaskId, lTaskProject.ProjectId)
         End If
     End Sub
@@ -141,7 +141,7 @@ Public Class UserDashboardElementViewModel
     ''' <remarks></remarks>
     Public Sub SelectStatus(value As TaskProjectStatusViewModel)
         If value IsNot Nothing Then
-            MeGlob.Glob1.Process.StartInav(value.Project, value.Task, Nothing, User.InavStartType.isUndefined)
+            MeGlob.Glob1.Process.StartInav(value.Project, value.Task, Nothing, User.InavStartType.TaskProject)
             MeGlob.Glob1.Process.ShowTaskStatResult(value.Task.Id, value.Project.Id, value.TaskItemStat)
         End If
     End Sub
@@ -167,10 +167,10 @@ Public Class UserDashboardElementViewModel
     End Sub
 
     Private Sub LoadInformation_Async()
-        Dim lSearchAction As Threading.ThreadStart = Sub() LoadInformation()
+        Dim lSearchAction As System.Threading.ThreadStart = Sub() LoadInformation()
         ' Each call starts a new thread, and overlapping refreshes wait for each other on the
         ' SyncLock in LoadInformation.
-        Dim lThread As Threading.Thread = New Threading.Thread(lSearchAction)
+        Dim lThread As System.Threading.Thread = New System.Threading.Thread(lSearchAction)
         lThread.Name = "UserDashboardElementViewModel::LoadInformation_Async"
         lThread.Start()
     End Sub

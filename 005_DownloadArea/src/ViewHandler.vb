@@ -171,7 +171,7 @@ Public Class ViewHandler
 
     Private Sub TH_LoadTaskInfo()
         ' Task status
-        If (VelneZa.User.Login.StartMode <> VelneZa.User.InavStartType.Task) Then
+        If (VelneZa.User.Login.StartMode <> VelneZa.User.InavStartType.Regular) Then
             Dim taskItm = VelneZa.Tasks.Items.ItemManager.GetPatentUserTaskItem(VelneZa.Tasks.TaskManager.ActiveTask.Id, VelneZa.Projects.ProjectManager.ActiveProject.Id, meDocId)
             DoRaiseEvent(New SetTaskItemStatVal(taskItm), EventType.SetTaskItemStat)
         End If
@@ -346,10 +346,10 @@ Public Class ViewHandler
         ClearControl("prgImg")
     End Sub
     ''' <summary>
-    ''' Raised only in Task start mode.
+    ''' Raised only in Regular start mode.
     ''' </summary>
     Private Sub SetMemStat(ByVal p As VelneZa.SipPatentMember)
-        If VelneZa.User.Login.StartMode = VelneZa.User.InavStartType.Task Then
+        If VelneZa.User.Login.StartMode = VelneZa.User.InavStartType.Regular Then
             Dim e As New MemStatValue
             e.IsRead = p.IsRead
             e.IsNotRel = p.IsNotRel
@@ -717,7 +717,7 @@ Public Class ViewHandler
     ''' </summary>
     Private Sub SetDocNo(ByVal inControl As String, ByVal inPat As VelneZa.SipPatentMember)
         Dim stat$ = inPat.LegalStatusName
-        If inPat.LegalStatus = VelneZa.LSType.Unknown Then stat = ""
+        If inPat.LegalStatus = VelneZa.LSType.NotSet Then stat = ""
         DoRaiseEvent(New DocNoValue(inControl, inPat.FullName, stat, inPat.LegalStatusColor, inPat.LegalStatus, inPat.DocId), EventType.DocNo)
     End Sub
 
@@ -743,10 +743,10 @@ Public Class ViewHandler
                 Dim itm As IPCSelect.IPCItem = Nothing
                 If itms.TryGetValue(id, itm) Then
 
-                    If (itm.Type And IPCSelect.IPCItemType.CPC) = IPCSelect.IPCItemType.CPC And (lst(id).Type And VelneZa.DocDataDownload.IPCValue.ClassificationValue.Types.CPC) = VelneZa.DocDataDownload.IPCValue.ClassificationValue.Types.CPC Then
+                    If (itm.Type And IPCSelect.IPCItemType.CPC) = IPCSelect.IPCItemType.CPC And (lst(id).Type And VelneZa.DocDataDownload.IPCValue.ClassificationType.CPC) = VelneZa.DocDataDownload.IPCValue.ClassificationType.CPC Then
                         cpcList.Add(itm)
                     End If
-                    If (itm.Type And IPCSelect.IPCItemType.IPC) = IPCSelect.IPCItemType.IPC And (lst(id).Type And VelneZa.DocDataDownload.IPCValue.ClassificationValue.Types.IPC) = VelneZa.DocDataDownload.IPCValue.ClassificationValue.Types.IPC Then
+                    If (itm.Type And IPCSelect.IPCItemType.IPC) = IPCSelect.IPCItemType.IPC And (lst(id).Type And VelneZa.DocDataDownload.IPCValue.ClassificationType.IPC) = VelneZa.DocDataDownload.IPCValue.ClassificationType.IPC Then
                         ipcList.Add(itm)
                     End If
                 End If

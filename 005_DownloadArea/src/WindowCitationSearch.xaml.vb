@@ -48,7 +48,7 @@ Partial Public Class WindowCitationSearch
 
 
         Me.DataContext = vm
-        Me.Title = My.Resources.strings.citationSearch
+        Me.Title = LngSelect.My.Resources.strings.citationSearch
     End Sub
 
     Private Sub Ok_Click(ByVal sender As Object, ByVal e As RoutedEventArgs)

@@ -201,7 +201,7 @@ Partial Class FormTranslation
         Me.btnCancel.ButtonStyle = CType(1024, Common.Controls.SipSimpleButton.SipSimpleButtonStyle)
         Me.btnCancel.ButtonText = ""
         Me.btnCancel.Checked = False
-        Me.btnCancel.ColorStyle = Common.Controls.Constants.Colors.ColorStyle.NotDefined
+        Me.btnCancel.ColorStyle = Common.Controls.Constants.Colors.ColorStyle.blue
         Me.btnCancel.Dock = System.Windows.Forms.DockStyle.Fill
         Me.btnCancel.DrawEdge = True
         Me.btnCancel.FixedBackColor = System.Drawing.SystemColors.Control
@@ -231,7 +231,7 @@ Partial Class FormTranslation
         Me.btnOk.ButtonStyle = CType(1024, Common.Controls.SipSimpleButton.SipSimpleButtonStyle)
         Me.btnOk.ButtonText = ""
         Me.btnOk.Checked = False
-        Me.btnOk.ColorStyle = Common.Controls.Constants.Colors.ColorStyle.NotDefined
+        Me.btnOk.ColorStyle = Common.Controls.Constants.Colors.ColorStyle.blue
         Me.btnOk.Dock = System.Windows.Forms.DockStyle.Fill
         Me.btnOk.DrawEdge = True
         Me.btnOk.FixedBackColor = System.Drawing.SystemColors.Control

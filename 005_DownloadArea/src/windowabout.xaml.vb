@@ -48,7 +48,7 @@ Partial Public Class WindowAbout
             If User.Login.ActiveUser.SearchActive Then
                 ' The date is day.month.year with no zero padding, so day 5 of month 3 shows as
                 ' "5.3." followed by the year.
-                str &= My.Resources.strings.searchServiceValidUntil & ": " &
+                str &= LngSelect.My.Resources.strings.searchServiceValidUntil & ": " &
                     User.Login.ActiveUser.SearchValid.Day & "." &
                     User.Login.ActiveUser.SearchValid.Month & "." &
                     User.Login.ActiveUser.SearchValid.Year & vbCrLf
@@ -56,7 +56,7 @@ Partial Public Class WindowAbout
             End If
 
             If User.Login.ActiveUser.LSActive Then
-                str &= My.Resources.strings.automaticLegalStatusServiceValidUntil & ": " &
+                str &= LngSelect.My.Resources.strings.automaticLegalStatusServiceValidUntil & ": " &
                      User.Login.ActiveUser.LSValid.Date.Day & "." &
                      User.Login.ActiveUser.LSValid.Month & "." &
                      User.Login.ActiveUser.LSValid.Year & vbCrLf
@@ -70,7 +70,7 @@ Partial Public Class WindowAbout
     Private Sub Hyperlink_RequestNavigate(sender As Object, e As RequestNavigateEventArgs)
         ' Hands the link to the shell, which opens it with the default handler; both hyperlinks in
         ' the window use this.
-        Process.Start(e.Uri.ToString())
+        System.Diagnostics.Process.Start(e.Uri.ToString())
     End Sub
 
     Private Sub Button_Click(sender As Object, e As RoutedEventArgs)

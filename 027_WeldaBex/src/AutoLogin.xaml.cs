@@ -5,7 +5,6 @@ using System.Reflection;
 using System.Threading;
 using System.Windows;
 using System.Windows.Controls;
-using BusinessLogic.enuCommands;
 using VelneZa;
 namespace WeldaBex
 {
@@ -124,8 +123,8 @@ namespace WeldaBex
                     if (userCredentials != null)
                     {
                         WeldaBexApp.Login(userCredentials.UserName, userCredentials.Password, savePassword: true, autoLogin: true);
-                        // doLogin only means that stored credentials were found and Login was
-                        // called with them.
+                        // A refused login throws, so doLogin stays false and Main shows the
+                        // manual dialog with the server's message.
                         doLogin = true;
                     }
                     else

@@ -165,7 +165,7 @@ namespace WeldaBex
         private void AppClose()
         {
             //force a test against server: after update no valid webcsars in user.ini
-            if (!INavOptions.InavUserIni.Instance.AutoLogin && ExtendedInterface.Default.SvePw)
+            if (!INavOptions.InavUserIni.Instance.AutoLogin && INavOptions.ExtendedInterface.Default.SvePw)
             {
                 INavOptions.InavUserIni.Instance.OneTimeAutoLogin = true;
             }
@@ -226,7 +226,7 @@ namespace WeldaBex
             if (!m_bServerConnected)
             {
                 // Appends the port that failed, for example " (Port 5060)".
-                m_ErrMsg += string.Format(" (Port {0})", SimpleInterface.SipServerPort);
+                m_ErrMsg += string.Format(" (Port {0})", VelneZa.SimpleInterface.SipServerPort);
                 //retry
                 this.Dispatcher.Invoke((System.Windows.Forms.MethodInvoker)(() =>
                 {
@@ -237,15 +237,15 @@ namespace WeldaBex
                     this.lblLoginResult.Text = this.m_connectinfo;
                 }));
                 // The first port is kept so that both ports can appear in the error text.
-                int iCurrentPort = SimpleInterface.SipServerPort;
+                int iCurrentPort = VelneZa.SimpleInterface.SipServerPort;
                 // The second attempt uses the fallback port. On success the fallback port stays
                 // set, and on failure the default port is restored below.
-                SimpleInterface.SetFallbackPort();
+                VelneZa.SimpleInterface.SetFallbackPort();
                 m_bServerConnected = model.FirstServerConnect(ref m_ErrMsg);
                 if (!m_bServerConnected)
                 {
-                    m_ErrMsg += string.Format(" (Port {0} and {1})", iCurrentPort, SimpleInterface.SipServerPort);
-                    SimpleInterface.SetDefaultPort();
+                    m_ErrMsg += string.Format(" (Port {0} and {1})", iCurrentPort, VelneZa.SimpleInterface.SipServerPort);
+                    VelneZa.SimpleInterface.SetDefaultPort();
                 }
             }
         }

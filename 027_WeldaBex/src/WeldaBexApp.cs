@@ -40,7 +40,7 @@ namespace WeldaBex
 			//	Get public IP from SipServer then alternative from whatismyipaddress.com
 			try
 			{
-				if (!VelneZa.SimpleInterface.GetClientIpAddress(out m_publicIP))
+				if (!VelneZa.SimpleInterface.GetClientIpAddress(ref m_publicIP))
 				{
                     var externalIP = (new WebClient()).DownloadString("https://ipv4bot.whatismyipaddress.com/");
                     m_publicIP = externalIP.Replace("\n", "");
@@ -77,7 +77,8 @@ namespace WeldaBex
 					bool bConnected = InitServer(out AuthErrorMsg);
 
 					/* Init user options */
-					ExtendedInterface.Default.InitOptionsDB();
+					INavOptions.ExtendedInterface.Default.InitOptionsDB();
+					INavOptions.WindowPositionManager.Create();
 					bool? isAutoLogin = false;
 					// The login dialog is created even when auto-login runs, so Login can close it
 					// and it can show the auto-login error.
@@ -143,7 +144,7 @@ namespace WeldaBex
 			try
 			{
 				// Kill ends the process at once. No code after this call runs in this process.
-				Process.GetCurrentProcess().Kill();
+				System.Diagnostics.Process.GetCurrentProcess().Kill();
 			}
 			catch (Exception ex)
 			{
@@ -153,7 +154,8 @@ namespace WeldaBex
 
 		private static bool InitServer(out string AuthErrorMsg)
 		{
-			return VelneZa.SimpleInterface.InitServer(out AuthErrorMsg); ;
+			AuthErrorMsg = "";
+			return VelneZa.SimpleInterface.InitServer(ref AuthErrorMsg); ;
 		}
 
 		public static string GetVersionString()
@@ -237,7 +239,7 @@ namespace WeldaBex
 			if (VelneZa.User.Login.Login(username, password, out strErrorCode, out xmlMngr))
 			{
 				// Everything below runs only when the server accepts the credentials. On a refusal
-				// this method changes nothing.
+				// this method changes nothing and throws the server's message for the dialog.
 				_lookupTimer = new DispatcherTimer();
 				_lookupTimer.Tick += LookupTimer_Tick;
 				_lookupTimer.Interval = new TimeSpan(0, 0, 1);
@@ -283,14 +285,14 @@ namespace WeldaBex
 					SessionExpiredException.SessionExpiredHandler = new SessionExpiredHandler(username, null) { dlg = new SessionExpiredDialog() };
 				}
 
-				User.Login.ActiveUser.License.Add(User.License.LicenseType.SupportCenterPr);
+				VelneZa.User.Login.ActiveUser.License.Add(VelneZa.User.License.LicenseType.SupportCenterPr);
 
 				// Save credentials
 				CredentialStore cs = new CredentialStore();
 				if (savePassword)
 				{
 					cs.SetLoginUsrNmePw(username, password);
-					ExtendedInterface.Default.SvePw = savePassword;
+					INavOptions.ExtendedInterface.Default.SvePw = savePassword;
 					// A one-time auto-login leaves the permanent AutoLogin setting unchanged and
 					// is used up here.
 					if(!InavUserIni.Instance.OneTimeAutoLogin)
@@ -299,7 +301,7 @@ namespace WeldaBex
 				}
 				else
 				{
-					ExtendedInterface.Default.SvePw = false;
+					INavOptions.ExtendedInterface.Default.SvePw = false;
 					// The username is still stored, with the password cleared.
 					cs.SetLoginUsrNmePw(username, "");
 				}
@@ -311,6 +313,8 @@ namespace WeldaBex
 				downloadAreaMngr.Startup();
 				Close();
 			}
+			else
+				throw new Exception(strErrorCode);
 		}
 
 		private static void InitSharedObjects(Common.Data.XML.Manager x)

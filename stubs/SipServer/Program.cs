@@ -68,6 +68,7 @@ static class Server
         AnalysisProcesses.Register();
         CsvProcesses.Register();
         SearchProcesses.Register();
+        CompareProcesses.Register();
 
         var listener = new TcpListener(IPAddress.Loopback, port);
         listener.Start();

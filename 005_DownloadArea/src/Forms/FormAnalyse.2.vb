@@ -13,7 +13,7 @@ Partial Public Class FormAnalyse
         InitializeComponent()
 
         ' Fügen Sie Initialisierungen nach dem InitializeComponent()-Aufruf hinzu.
-        Me.Text = My.Resources.strings.analysis
+        Me.Text = LngSelect.My.Resources.strings.analysis
     End Sub
 
     ''' <summary>
@@ -127,19 +127,19 @@ Partial Public Class FormAnalyse
         ' come from resource strings, not from the localisation database.
         Me.Translate()
         ' ComboBeoxen füllen
-        Me.fam_comboCountrysPerYear.Items.Add(My.Resources.strings.countries)
-        Me.fam_comboCountrysPerYear.Items.Add(My.Resources.strings.priorityCountries)
+        Me.fam_comboCountrysPerYear.Items.Add(LngSelect.My.Resources.strings.countries)
+        Me.fam_comboCountrysPerYear.Items.Add(LngSelect.My.Resources.strings.priorityCountries)
         ' The item order must match the index checks in imgCntrYear_DoubleClick: 0 gives Countries
         ' and 1 gives PriorCountries.
         Me.fam_comboCountrysPerYear.SelectedIndex = 0
 
-        Me.fam_comboCountrys.Items.Add(My.Resources.strings.countries)
-        Me.fam_comboCountrys.Items.Add(My.Resources.strings.priorityCountries)
+        Me.fam_comboCountrys.Items.Add(LngSelect.My.Resources.strings.countries)
+        Me.fam_comboCountrys.Items.Add(LngSelect.My.Resources.strings.priorityCountries)
         ' The item order must match the index checks in imgCntrCake_Click.
         Me.fam_comboCountrys.SelectedIndex = 0
 
-        Me.fam_comboApplicantsPerYear.Items.Add(My.Resources.strings.groupingAuto)
-        Me.fam_comboApplicantsPerYear.Items.Add(My.Resources.strings.groupingManu)
+        Me.fam_comboApplicantsPerYear.Items.Add(LngSelect.My.Resources.strings.groupingAuto)
+        Me.fam_comboApplicantsPerYear.Items.Add(LngSelect.My.Resources.strings.groupingManu)
         ' Index 0 maps to ApplicantAnalise.Auto and index 1 to Manu in imgAppYear_DoubleClick.
         Me.fam_comboApplicantsPerYear.SelectedIndex = 0
 
@@ -152,15 +152,15 @@ Partial Public Class FormAnalyse
         Me.fam_ComboTopClass.SelectedIndex = 0
 
         ' ----------------------------------------------------
-        Me.mem_comboCountrys.Items.Add(My.Resources.strings.countries)
+        Me.mem_comboCountrys.Items.Add(LngSelect.My.Resources.strings.countries)
         ' The member tab offers only plain countries, so index 0 is the only choice.
         Me.mem_comboCountrys.SelectedIndex = 0
 
-        Me.mem_comboCountrysPerYear.Items.Add(My.Resources.strings.countries)
+        Me.mem_comboCountrysPerYear.Items.Add(LngSelect.My.Resources.strings.countries)
         Me.mem_comboCountrysPerYear.SelectedIndex = 0
 
-        Me.mem_comboApplicantsPerYear.Items.Add(My.Resources.strings.groupingAuto)
-        Me.mem_comboApplicantsPerYear.Items.Add(My.Resources.strings.groupingManu)
+        Me.mem_comboApplicantsPerYear.Items.Add(LngSelect.My.Resources.strings.groupingAuto)
+        Me.mem_comboApplicantsPerYear.Items.Add(LngSelect.My.Resources.strings.groupingManu)
         Me.mem_comboApplicantsPerYear.SelectedIndex = 0
 
         Me.mem_comboTopClassYear.Items.Add("IPC")
@@ -172,11 +172,11 @@ Partial Public Class FormAnalyse
         Me.mem_comboTopClass.SelectedIndex = 0
         ' -----------------------------------------------------
 
-        Me.comboDate.Items.Add(My.Resources.strings.filed)
-        Me.comboDate.Items.Add(My.Resources.strings.published)
-        Me.comboDate.Items.Add(My.Resources.strings.granted)
-        Me.comboDate.Items.Add(My.Resources.strings.priority)
-        Me.comboDate.Items.Add(My.Resources.strings.firstPublished)
+        Me.comboDate.Items.Add(LngSelect.My.Resources.strings.filed)
+        Me.comboDate.Items.Add(LngSelect.My.Resources.strings.published)
+        Me.comboDate.Items.Add(LngSelect.My.Resources.strings.granted)
+        Me.comboDate.Items.Add(LngSelect.My.Resources.strings.priority)
+        Me.comboDate.Items.Add(LngSelect.My.Resources.strings.firstPublished)
         ' Sucht nach new DateType.priority
         Me.comboDate.SelectedIndex = 3
 
@@ -212,7 +212,7 @@ Partial Public Class FormAnalyse
         ' The new font copies the current button font and only adds the bold style.
         Me.btnHelp.Font = New Font(Me.btnHelp.Font, FontStyle.Bold)
         Me.btnHelp.ForeColor = Color.Blue
-        Me.btnHelp.TooltipText = My.Resources.strings.help
+        Me.btnHelp.TooltipText = LngSelect.My.Resources.strings.help
     End Sub
 
 #Region "Functions for Controls"
@@ -257,11 +257,11 @@ Partial Public Class FormAnalyse
 
 
             If Me.fam_comboCountrysPerYear.SelectedIndex = 0 Then
-                rlTyp = VelneZa.Analyse.CountryAnalise.Countries
+                rlTyp = VelneZa.Analyse.CountryAnalise.Countrys
             ElseIf Me.fam_comboCountrysPerYear.SelectedIndex = 1 Then
-                rlTyp = VelneZa.Analyse.CountryAnalise.PriorCountries
+                rlTyp = VelneZa.Analyse.CountryAnalise.PrioCountrys
             ElseIf Me.fam_comboCountrysPerYear.SelectedIndex = 2 Then
-                rlTyp = VelneZa.Analyse.CountryAnalise.Equivalents
+                rlTyp = VelneZa.Analyse.CountryAnalise.NamedCountrys
             End If
 
             ' Convert.ToInt16 throws an OverflowException for values outside -32768 to 32767 and
@@ -303,11 +303,11 @@ Partial Public Class FormAnalyse
 
 
             If Me.fam_comboCountrys.SelectedIndex = 0 Then
-                rlTyp = VelneZa.Analyse.CountryAnalise.Countries
+                rlTyp = VelneZa.Analyse.CountryAnalise.Countrys
             ElseIf Me.fam_comboCountrys.SelectedIndex = 1 Then
-                rlTyp = VelneZa.Analyse.CountryAnalise.PriorCountries
+                rlTyp = VelneZa.Analyse.CountryAnalise.PrioCountrys
             ElseIf Me.fam_comboCountrys.SelectedIndex = 2 Then
-                rlTyp = VelneZa.Analyse.CountryAnalise.Equivalents
+                rlTyp = VelneZa.Analyse.CountryAnalise.NamedCountrys
             End If
             Me.Cursor = Cursors.WaitCursor
 
@@ -337,7 +337,7 @@ Partial Public Class FormAnalyse
             ' -1 means no segment is selected. The user is sent to the public segment overview and
             ' no analysis starts.
             If Glob1.PubSgtPool.GetSelectedSegmentId = -1 Then
-                MsgBox(My.Resources.strings.selectSegmentBeforeStartingAnalysis, MsgBoxStyle.Information, My.Application.Info.Title)
+                MsgBox(LngSelect.My.Resources.strings.selectSegmentBeforeStartingAnalysis, MsgBoxStyle.Information, My.Application.Info.Title)
                 Glob1.FormOverView.ShowPublicSegments(0, 0)
                 Exit Sub
             End If
@@ -364,7 +364,7 @@ Partial Public Class FormAnalyse
             End If
 
             If Glob1.PubSgtPool.GetSelectedSegmentId = -1 Then
-                MsgBox(My.Resources.strings.selectSegmentBeforeStartingAnalysis, MsgBoxStyle.Information, My.Application.Info.Title)
+                MsgBox(LngSelect.My.Resources.strings.selectSegmentBeforeStartingAnalysis, MsgBoxStyle.Information, My.Application.Info.Title)
                 Glob1.FormOverView.ShowPublicSegments(0, 0)
                 Exit Sub
             End If
@@ -392,7 +392,7 @@ Partial Public Class FormAnalyse
             End If
 
             If Glob1.PubSgtPool.GetSelectedSegmentId = -1 Then
-                MsgBox(My.Resources.strings.selectSegmentBeforeStartingAnalysis, MsgBoxStyle.Information, My.Application.Info.Title)
+                MsgBox(LngSelect.My.Resources.strings.selectSegmentBeforeStartingAnalysis, MsgBoxStyle.Information, My.Application.Info.Title)
                 Glob1.FormOverView.ShowPublicSegments(0, 0)
                 Exit Sub
             End If
@@ -472,9 +472,9 @@ Partial Public Class FormAnalyse
             ' If the selected index matches no branch, app keeps its enum default, the member with
             ' value zero.
             If Me.fam_comboApplicantsPerYear.SelectedIndex = 0 Then
-                app = VelneZa.Analyse.ApplicantAnalise.Auto
+                app = VelneZa.Analyse.ApplicantAnalise.AutomaticClassification
             ElseIf Me.fam_comboApplicantsPerYear.SelectedIndex = 1 Then
-                app = VelneZa.Analyse.ApplicantAnalise.Manu
+                app = VelneZa.Analyse.ApplicantAnalise.UserClassification
             End If
             Dim fromYear As Short = Convert.ToInt16(Me.fam_nudFromAppYear.Value)
             Dim toYear As Short = Convert.ToInt16(Me.fam_nudToAppYear.Value)
@@ -559,6 +559,159 @@ Partial Public Class FormAnalyse
     End Sub
 
 #End Region
+
+#End Region
+
+#Region "Remaining charts, scope and date"
+
+    ''' <summary>
+    ''' Creates the shared analysis object on first use, as the handlers above do.
+    ''' </summary>
+    Private Sub InitAnalyse()
+        If _sipAnalyse Is Nothing Then
+            _sipAnalyse = New ChartCreator.ChartCreator_Itf
+        End If
+        If Glob1.Analyse Is Nothing Then
+            Glob1.Analyse = _sipAnalyse
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' False, with a message, when there is no search result on the server to analyse.
+    ''' </summary>
+    Public Function CheckResultList() As Boolean
+        If Glob1.Search.serverTabId = 0 Then
+            MsgBox("No valid SearchResult for Analyse", MsgBoxStyle.Critical, Application.ProductName)
+            Return False
+        End If
+        Return True
+    End Function
+
+    ''' <summary>
+    ''' The member ids of the scope chosen by the option buttons, from the result list of the main
+    ''' window; Nothing for all results.
+    ''' </summary>
+    Public Function GetMemLst() As Integer()
+        If optSelected.Checked Then Return Glob1.FormOverView.GetSelMemIds()
+        If optDisplayed.Checked Then Return Glob1.FormOverView.GetVisibleMemIds()
+        If optRead.Checked Then Return Glob1.FormOverView.GetReadMemIds()
+        If optNotRel.Checked Then Return Glob1.FormOverView.GetNotRelMemIds()
+        If optUnread.Checked Then Return Glob1.FormOverView.GetUnReadMemIds()
+        Return Nothing
+    End Function
+
+    ''' <summary>
+    ''' The date chosen in comboDate; its items are in the order of AnalyseDate.
+    ''' </summary>
+    Public Function GetDateType() As VelneZa.Analyse.AnalyseDate
+        Return CType(Me.comboDate.SelectedIndex, VelneZa.Analyse.AnalyseDate)
+    End Function
+
+    ''' <summary>
+    ''' Runs one chart for the member list of the chosen scope (Nothing for all results).
+    ''' </summary>
+    Private Sub RunChart(ByVal chart As Action(Of Integer()))
+        Try
+            InitAnalyse()
+            If CheckResultList() = False Then
+                Exit Sub
+            End If
+            Dim lstMem As Integer() = Nothing
+            If optAll.Checked = False Then
+                lstMem = GetMemLst()
+            End If
+            Me.Cursor = Cursors.WaitCursor
+            chart(lstMem)
+            Me.Cursor = Cursors.Default
+        Catch ex As Exception
+            Me.Cursor = Cursors.Default
+            MsgBox(ex.Message, MsgBoxStyle.Critical)
+        End Try
+    End Sub
+
+    Private Sub fam_imgTopClass_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles fam_imgTopClass.Click
+        RunChart(Sub(lstMem) Glob1.Analyse.CreateTopIpc(False, Me.fam_ComboTopClass.SelectedIndex = 0, Glob1.Search.serverTabId, lstMem))
+    End Sub
+
+    Private Sub fam_imgTopClassYear_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles fam_imgTopClassYear.Click
+        RunChart(Sub(lstMem) Glob1.Analyse.CreateTopIpcPerYear(False, Convert.ToInt16(Me.fam_nudFromTopClassYear.Value), Convert.ToInt16(Me.fam_nudToTopClassYear.Value), Me.fam_comboTopClassYear.SelectedIndex = 0, GetDateType, lstMem, Glob1.Search.serverTabId))
+    End Sub
+
+    Private Sub fam_imgTopRs_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles fam_imgTopRs.Click
+        RunChart(Sub(lstMem) Glob1.Analyse.CreateTopLegalStatus(Glob1.Search.serverTabId, False, lstMem))
+    End Sub
+
+    ''' <summary>
+    ''' Evaluations per year; like imgTopEv_Click, through the user server when service 127 is on.
+    ''' </summary>
+    Private Sub fam_imgTopEvPerYear_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles fam_imgTopEvPerYear.Click
+        Dim fromYear As Short = Convert.ToInt16(Me.fam_nudFromEvYear.Value)
+        Dim toYear As Short = Convert.ToInt16(Me.fam_nudToEvYear.Value)
+        RunChart(Sub(lstMem)
+                     If VelneZa.ServerUserOptions.UserOptions.InternServerOption <> 1 AndAlso VelneZa.ServerUserOptions.UserOptions.InternServerServices.Contains("127") Then
+                         Dim famPrio() As VelneZa.Analyse.FamYear = Glob1.Analyse.GetFamYear(VelneZa.User.Login.ActiveUser, Glob1.Search.serverTabId, fromYear, toYear, GetDateType, lstMem)
+                         If famPrio Is Nothing Then
+                             MsgBox("Server Error in Analyse", MsgBoxStyle.Critical)
+                         Else
+                             Glob1.Analyse.StartTopEvPerYearUserServer(VelneZa.User.Login.ActiveUser, Glob1.Search.serverTabId, famPrio)
+                         End If
+                     Else
+                         Glob1.Analyse.StartTopEv(Glob1.Search.serverTabId, True, GetDateType, lstMem, fromYear, toYear)
+                     End If
+                 End Sub)
+    End Sub
+
+    Private Sub mem_imgCntrYear_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mem_imgCntrYear.Click
+        RunChart(Sub(lstMem) Glob1.Analyse.StartCcPerYear(Glob1.Search.serverTabId, Convert.ToInt16(Me.mem_nudFromCntrYear.Value), Convert.ToInt16(Me.mem_nudToCntrYear.Value), VelneZa.Analyse.CountryAnalise.Countrys, True, GetDateType, lstMem))
+    End Sub
+
+    Private Sub mem_imgCntrCake_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mem_imgCntrCake.Click
+        RunChart(Sub(lstMem) Glob1.Analyse.CreateTopCountries(Glob1.Search.serverTabId, VelneZa.Analyse.CountryAnalise.Countrys, True, lstMem))
+    End Sub
+
+    Private Sub mem_imgPatYear_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mem_imgPatYear.Click
+        RunChart(Sub(lstMem) Glob1.Analyse.CreateTopPatentsPerYear(Glob1.Search.serverTabId, Convert.ToInt16(Me.mem_nudFromPatYear.Value), Convert.ToInt16(Me.mem_nudToPatYear.Value), True, GetDateType, lstMem))
+    End Sub
+
+    Private Sub mem_imgAppYear_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mem_imgAppYear.Click
+        Dim app As VelneZa.Analyse.ApplicantAnalise = VelneZa.Analyse.ApplicantAnalise.AutomaticClassification
+        If Me.mem_comboApplicantsPerYear.SelectedIndex = 1 Then app = VelneZa.Analyse.ApplicantAnalise.UserClassification
+        RunChart(Sub(lstMem) Glob1.Analyse.StartTopApplicantsPerYear(Glob1.Search.serverTabId, Convert.ToInt16(Me.mem_nudFromAppYear.Value), Convert.ToInt16(Me.mem_nudToAppYear.Value), app, True, GetDateType, lstMem))
+    End Sub
+
+    Private Sub mem_imgTopRs_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mem_imgTopRs.Click
+        RunChart(Sub(lstMem) Glob1.Analyse.CreateTopLegalStatus(Glob1.Search.serverTabId, True, lstMem))
+    End Sub
+
+    Private Sub mem_imgTopClass_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mem_imgTopClass.Click
+        RunChart(Sub(lstMem) Glob1.Analyse.CreateTopIpc(True, Me.mem_comboTopClass.SelectedIndex = 0, Glob1.Search.serverTabId, lstMem))
+    End Sub
+
+    Private Sub mem_imgTopClassYear_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mem_imgTopClassYear.Click
+        RunChart(Sub(lstMem) Glob1.Analyse.CreateTopIpcPerYear(True, Convert.ToInt16(Me.mem_nudFromTopClassYear.Value), Convert.ToInt16(Me.mem_nudToTopClassYear.Value), Me.mem_comboTopClassYear.SelectedIndex = 0, GetDateType, lstMem, Glob1.Search.serverTabId))
+    End Sub
+
+    ''' <summary>
+    ''' Opens a saved chart file.
+    ''' </summary>
+    Private Sub btnOpen_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnOpen.Click
+        Try
+            If Me.OpenFileDialog1.ShowDialog(Me) = DialogResult.OK Then
+                InitAnalyse()
+                _sipAnalyse.Open(Me.OpenFileDialog1.FileName)
+            End If
+        Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.Critical)
+        End Try
+    End Sub
+
+    Private Sub btnHelp_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnHelp.Click, Me.HelpRequested
+        Try
+            VelneZa.HelpLink.OpenHelp("G_Lnk_Help_Search4ip_")
+        Catch ex As Exception
+            MsgBox(ex.Message)
+        End Try
+    End Sub
 
 #End Region
 

@@ -676,6 +676,9 @@ Public Class FormAllCommentHistory
     End Sub
 
     Private Sub ShowInitializeRow()
+        If Me.IsHandleCreated Then
+            dataGridVwPatCmt.Invoke(New MethodInvoker(Sub() INVOKE_ShowInitializeRow()))
+        End If
     End Sub
 
     Private Sub INVOKE_ShowInitializeRow()
@@ -686,7 +689,7 @@ Public Class FormAllCommentHistory
             v = Nothing
         Next
         rowValues(0) = "Initialize ..."
-        dataGridVwPatCmt.Rows.Add(-99, rowValues)
+        dataGridVwPatCmt.AddRow(-99, rowValues)
     End Sub
 
     ''' <summary>

@@ -4,7 +4,11 @@ Public Class Process
 
     End Sub
 
-    Private _taskAssignWindow As SIP.Core.Tasks.WindowTaskAssign
+    ''' <summary>
+    ''' A SIP.Core.Tasks.WindowTaskAssign. Typed Object so that this class, and with it MeGlob.Glob1, also loads
+    ''' where WPF is missing (Mono); only ShowTaskAssign needs WPF.
+    ''' </summary>
+    Private _taskAssignWindow As Object
 
     Private _taskAssignWindowViewModel As SIP.Core.Tasks.TaskAssignWindowViewModel
 

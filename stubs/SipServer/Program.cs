@@ -69,6 +69,7 @@ static class Server
         CsvProcesses.Register();
         SearchProcesses.Register();
         CompareProcesses.Register();
+        DocCommentProcesses.Register();
 
         var listener = new TcpListener(IPAddress.Loopback, port);
         listener.Start();

@@ -1,0 +1,81 @@
+Imports System.Threading
+Imports DownloadArea
+Imports VelneZa.DocDataDownload
+
+''' <summary>
+''' The document data of the patent view from the stand-in server, loaded as its ViewHandler loads
+''' it (DataDownload; the window itself holds WPF types and does not load on Mono).
+''' Server data: DE 10001234 A1 is document 100 (member 10), EP 1120001 A1 document 101 (member 11),
+''' both of family 1; the window of big figures loads its figures from the image server.
+''' </summary>
+<Collection("SipServer")>
+Public Class PatentViewDataTests
+
+    Public Sub New(ByVal server As SipServerFixture)
+        Assert.True(VelneZa.SimpleInterface.InitServer(""))
+        Assert.True(VelneZa.User.Login.Login("demo", "demo", Nothing, Nothing))
+    End Sub
+
+    <Fact>
+    Public Sub CompleteDownloadOfTheViewGivesBiblioTextsAndFamilyThenReportsReady()
+        Dim dl As New DataDownload
+        Dim done As New ManualResetEventSlim
+        Dim claims As FullTextValue = Nothing, title As FullTextValue = Nothing
+        Dim family As Dictionary(Of Long, VelneZa.SipPatentMember) = Nothing
+        Dim biblio As BiblioValue = Nothing
+        AddHandler dl.FullTextReady, Sub(t, a, c, d, updateRtf)
+                                         title = t
+                                         claims = c
+                                         Assert.False(updateRtf)
+                                     End Sub
+        AddHandler dl.FamilyReady, Sub(f, updateRtf) family = f
+        AddHandler dl.BiblioReady, Sub(b) biblio = b
+        AddHandler dl.CompleteDownloadReady, Sub() done.Set()
+
+        dl.DownloadComplete(101, 11, "", False)
+
+        Assert.True(done.Wait(20000))
+        Assert.StartsWith("1. Mounting rail for solar modules on a pitched roof", claims.Text)
+        Assert.NotNull(biblio)
+        Assert.All({100L, 101L, 102L, 103L}, Sub(id) Assert.Contains(id, family.Keys))
+    End Sub
+
+    <Fact>
+    Public Sub TextsInAnotherLanguageComeAsPartialUpdateWithTheLanguagesOfTheDocument()
+        Dim dl As New DataDownload
+        Dim done As New ManualResetEventSlim
+        Dim title As FullTextValue = Nothing, updates As Boolean = False
+        Dim languages As Dictionary(Of TextType, List(Of String)) = Nothing, asked As String = ""
+        AddHandler dl.FullTextReady, Sub(t, a, c, d, updateRtf)
+                                         title = t
+                                         updates = updateRtf
+                                     End Sub
+        AddHandler dl.FullTextLGReady, Sub(lg, requestedLng)
+                                           languages = lg
+                                           asked = requestedLng
+                                           done.Set()
+                                       End Sub
+
+        dl.DownloadFullText(100, 10, "DE", True)
+
+        Assert.True(done.Wait(20000))
+        Assert.Equal("Montageschiene f" & ChrW(252) & "r Solarmodule", title.Text)
+        Assert.True(updates)
+        Assert.Equal("DE", asked)
+        Assert.Contains("EN", languages(TextType.Title).Select(Function(l) l.ToUpper()))
+    End Sub
+
+    <Fact>
+    Public Sub BigFigureWindowShowsAllFiguresOfTheDocument()
+        Assert.True(VelneZa.SimpleInterface.TestImageServer())
+        Using frm As New FormBigFigure
+            frm.CreateControl()
+            Dim handle = frm.Handle
+
+            frm.LoadImages(100)
+
+            Assert.True(frm.MultipageImage.Images.Count > 0)
+            Assert.Equal(frm.MultipageImage.Images.Count, frm.MultipageImage.TotalImageCount)
+        End Using
+    End Sub
+End Class

@@ -395,6 +395,7 @@ Partial Public Class FormMainOverView
     ''' Initialization after login.
     ''' </summary>
     Private Sub FormMainOverView_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        StatusViewer.Instance.Init(Me.statBar)
         If InitForm() Then
             Me.InitKeyEvents()
             ' Load already runs on the UI thread, so this Invoke runs synchronously before the

@@ -189,12 +189,12 @@ Public Class ExcelEvalImport
             allPatNos &= vbNewLine & eval.docNo
         Next
 
-        patNos = SearchArea.PatentNumberParser.GetPatNoList(allPatNos)
-        Dim sql As String = xpd.CreatePatNoCondition(patNos)
+        patNos = New ArrayList(SearchArea.PatentNumberParser.GetPatNoList(allPatNos))
+        Dim sql As String = xpd.CreatePatNoCondition(patNos, 0)
         cntPatNos = 1
 
         If SimpleInterface.ExecuteProcess(cntPatNos, sql, procData) = True Then
-            xpd.GetMemIdDocIds(docIds, memIds, procData)
+            xpd.GetMemIdDocIds(memIds, docIds, procData)
 
             For i = 0 To docIds.Count - 1
                 For Each eval As EvaluationComment In evalCmtLst.Values
@@ -234,11 +234,11 @@ Public Class ExcelEvalImport
 
         Dim stuffXML As String
 
-        stuffXML = ServerDocComment.GetCmtStatListXML(usrId)
+        stuffXML = ServerDocComment.GetCmtStatListXML()
         Dim aditionalData As String = ""
 
         SimpleInterface.ExecuteProcess(ServerObject.Type.DoSql, stuffXML, aditionalData)
-        cmtStatList = ServerDocComment.CreateCmtStatusListFromXML(New IxsaLix.Data.XML.Manager(aditionalData))
+        cmtStatList = ServerDocComment.CreateCmtStatusListFromXML(New Common.Data.XML.Manager(aditionalData))
         initCmtStatListDone = True
 
     End Sub
@@ -260,11 +260,11 @@ Public Class ExcelEvalImport
     End Function
     Private Function GetCmtLst(ByVal docId As Long, ByVal memId As Long) As DocCommentList
 
-        Dim sql As String = ServerDocComment.GetCommentListXML(docId, memId, usrId)
+        Dim sql As String = ServerDocComment.GetCommentListXML(docId, memId)
         Dim addData As String = ""
 
         If SimpleInterface.ExecuteProcess(ServerObject.Type.DoSql, sql, addData) Then
-            Return ServerDocComment.CreateCommentListFromXML(New IxsaLix.Data.XML.Manager(addData))
+            Return ServerDocComment.CreateCommentListFromXML(New Common.Data.XML.Manager(addData))
         Else
             Return Nothing
         End If

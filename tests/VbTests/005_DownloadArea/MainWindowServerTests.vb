@@ -14,13 +14,14 @@ Public Class MainWindowServerTests
         VelneZa.ServerUserOptions.CreateOptions(VelneZa.User.Login.ActiveUser.Id)
     End Sub
 
-    ''' <summary>LoadPublicSegmentPatents: the folder's patents as a new result table.</summary>
+    ''' <summary>LoadPublicSegmentPatents: the folder's patents as a new result table, whose rows the list then loads.</summary>
     <Fact>
     Public Sub LoadingAFolderGivesAResultTableOfItsPatents()
         Dim result = SearchArea.SearchResult.Parse(New ServerCommunicator().GetSvrTabFromSgt(100000011, False, False))
 
         Assert.True(result.ResultSetId > 0)
         Assert.Equal(3, result.MemCount)
+        result.LoadMore(50)
         Assert.Equal({10, 21, 22}, result.MemberList.Values.Select(Function(m) m.MemId).OrderBy(Function(i) i))
     End Sub
 

@@ -49,7 +49,9 @@ Public Class SelectUserAssGroupDialog
 
         Me.m_GroupBack = New UserAssGroupView(userAssign)
 
-        ' start base dialog data retrieving
+        ' start base dialog data retrieving; the window handle comes first, since the worker
+        ' reports back through Invoke
+        Me.CreateHandle()
         Dim loadThread As New Threading.Thread(AddressOf Me.LoadGroupsThread)
         loadThread.Start()
 

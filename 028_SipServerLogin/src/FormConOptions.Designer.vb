@@ -169,17 +169,17 @@ Partial Class FormConOptions
         Me.btnOk.AllowDrag = False
         Me.btnOk.BackColor = System.Drawing.SystemColors.Control
         Me.btnOk.BackgroundGradientStyle = System.Drawing.Drawing2D.LinearGradientMode.Vertical
-        Me.btnOk.ButtonStyle = CType((IxsaLix.Controls.SipSimpleButton.SipSimpleButtonStyle.DOT_NET_20_BUTTON_STYLE Or IxsaLix.Controls.SipSimpleButton.SipSimpleButtonStyle.PAINT_BACKGROUND), IxsaLix.Controls.SipSimpleButton.SipSimpleButtonStyle)
+        Me.btnOk.ButtonStyle = Common.Controls.SipSimpleButton.SipSimpleButtonStyle.normal
         Me.btnOk.ButtonText = "Ok"
         Me.btnOk.Checked = False
-        Me.btnOk.ColorStyle = IxsaLix.Controls.Constants.Colors.ColorStyle.BLUE_COLOR_STYLE
+        Me.btnOk.ColorStyle = Common.Controls.Constants.Colors.ColorStyle.blue
         Me.btnOk.DrawEdge = True
         Me.btnOk.FixedBackColor = System.Drawing.SystemColors.Control
-        Me.btnOk.FixedMStat = IxsaLix.Controls.Constants.MouseState.DefaultState
+        Me.btnOk.FixedMStat = Common.Controls.Constants.MouseState.none
         Me.btnOk.Font = New System.Drawing.Font("Verdana", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.btnOk.GlowEnabled = False
         Me.btnOk.Image = Nothing
-        Me.btnOk.ImageAlign = IxsaLix.Controls.SipSimpleButton.SipButtonImageAlign.IMAGE_ALIGN_LEFT
+        Me.btnOk.ImageAlign = Common.Controls.SipSimpleButton.SipButtonImageAlign.left
         Me.btnOk.LngId = 122L
         Me.btnOk.Location = New System.Drawing.Point(121, 255)
         Me.btnOk.Name = "btnOk"
@@ -188,7 +188,7 @@ Partial Class FormConOptions
         Me.btnOk.Size = New System.Drawing.Size(114, 23)
         Me.btnOk.TabIndex = 12
         Me.btnOk.Text = "Ok"
-        Me.btnOk.TextAlign = IxsaLix.Controls.SipSimpleButton.SipButtonTextAlign.TEXT_ALIGN_CENTER
+        Me.btnOk.TextAlign = Common.Controls.SipSimpleButton.SipButtonTextAlign.center
         Me.btnOk.ToolTip = ""
         Me.btnOk.UseFixedBackColor = False
         '
@@ -197,17 +197,17 @@ Partial Class FormConOptions
         Me.btnAbort.AllowDrag = False
         Me.btnAbort.BackColor = System.Drawing.SystemColors.Control
         Me.btnAbort.BackgroundGradientStyle = System.Drawing.Drawing2D.LinearGradientMode.Vertical
-        Me.btnAbort.ButtonStyle = CType((IxsaLix.Controls.SipSimpleButton.SipSimpleButtonStyle.DOT_NET_20_BUTTON_STYLE Or IxsaLix.Controls.SipSimpleButton.SipSimpleButtonStyle.PAINT_BACKGROUND), IxsaLix.Controls.SipSimpleButton.SipSimpleButtonStyle)
+        Me.btnAbort.ButtonStyle = Common.Controls.SipSimpleButton.SipSimpleButtonStyle.normal
         Me.btnAbort.ButtonText = "Cancel"
         Me.btnAbort.Checked = False
-        Me.btnAbort.ColorStyle = IxsaLix.Controls.Constants.Colors.ColorStyle.BLUE_COLOR_STYLE
+        Me.btnAbort.ColorStyle = Common.Controls.Constants.Colors.ColorStyle.blue
         Me.btnAbort.DrawEdge = True
         Me.btnAbort.FixedBackColor = System.Drawing.SystemColors.Control
-        Me.btnAbort.FixedMStat = IxsaLix.Controls.Constants.MouseState.DefaultState
+        Me.btnAbort.FixedMStat = Common.Controls.Constants.MouseState.none
         Me.btnAbort.Font = New System.Drawing.Font("Verdana", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.btnAbort.GlowEnabled = False
         Me.btnAbort.Image = Nothing
-        Me.btnAbort.ImageAlign = IxsaLix.Controls.SipSimpleButton.SipButtonImageAlign.IMAGE_ALIGN_LEFT
+        Me.btnAbort.ImageAlign = Common.Controls.SipSimpleButton.SipButtonImageAlign.left
         Me.btnAbort.LngId = 24L
         Me.btnAbort.Location = New System.Drawing.Point(241, 255)
         Me.btnAbort.Name = "btnAbort"
@@ -216,7 +216,7 @@ Partial Class FormConOptions
         Me.btnAbort.Size = New System.Drawing.Size(118, 23)
         Me.btnAbort.TabIndex = 13
         Me.btnAbort.Text = "Cancel"
-        Me.btnAbort.TextAlign = IxsaLix.Controls.SipSimpleButton.SipButtonTextAlign.TEXT_ALIGN_CENTER
+        Me.btnAbort.TextAlign = Common.Controls.SipSimpleButton.SipButtonTextAlign.center
         Me.btnAbort.ToolTip = ""
         Me.btnAbort.UseFixedBackColor = False
         '

@@ -1,7 +1,7 @@
 Option Explicit On
 Option Strict On
 
-Imports MessageCompClient
+Imports VelneZa.MessageCompClient
 Imports System.Net
 
 Public Class FormConOptions
@@ -17,45 +17,46 @@ Public Class FormConOptions
     End Sub
 
     Private Sub GetProxyOptionsFromConfigFile()
-        Dim _proxOptions As ConnectionConfig = INavOptions.ProxyConfig.GetConnectionOptions()
+        Dim _proxOptions As CustomProxyCfg = CustomProxyCfg.Default().GetCfg()
 
         ' Saved values load only when an address or user name is set.
-        If Not String.IsNullOrEmpty(_proxOptions.ProxyAdress) Or Not String.IsNullOrEmpty(_proxOptions.ProxyUserName) Then
-            txtProxyAdr.Text = _proxOptions.ProxyAdress
+        If Not String.IsNullOrEmpty(_proxOptions.ProxyAddress) Or Not String.IsNullOrEmpty(_proxOptions.ProxyUserName) Then
+            txtProxyAdr.Text = _proxOptions.ProxyAddress
             txtProxyPort.Text = _proxOptions.ProxyPort.ToString
             txtProxyPwd.Text = _proxOptions.ProxyPassword
             txtProxyUsr.Text = _proxOptions.ProxyUserName
         End If
     End Sub
 
-    Public Sub SetProxyOptions(ByVal _proxyOptions As ConnectionConfig)
-        Me.txtProxyAdr.Text = _proxyOptions.ProxyAdress
+    Public Sub SetProxyOptions(ByVal _proxyOptions As CustomProxyCfg)
+        Me.txtProxyAdr.Text = _proxyOptions.ProxyAddress
         Me.txtProxyPort.Text = _proxyOptions.ProxyPort.ToString
         Me.txtProxyPwd.Text = _proxyOptions.ProxyPassword
         Me.txtProxyUsr.Text = _proxyOptions.ProxyUserName
     End Sub
 
-    Public Function GetProxyOptions() As ConnectionConfig
-        ' The values go into the shared ConnectionConfig.Default, so the returned object is that
+    Public Function GetProxyOptions() As CustomProxyCfg
+        ' The values go into the shared CustomProxyCfg.Default, so the returned object is that
         ' same instance.
-        ConnectionConfig.Default.ProxyAdress = Me.txtProxyAdr.Text
+        CustomProxyCfg.Default.ProxyAddress = Me.txtProxyAdr.Text
+        CustomProxyCfg.Default.UseProxy = Me.txtProxyAdr.Text <> ""
         ' An empty or non-integer port throws here; btnOk_Click catches it and shows the message
         ' in lblStat.
-        ConnectionConfig.Default.ProxyPort = Integer.Parse(Me.txtProxyPort.Text)
-        ConnectionConfig.Default.ProxyPassword = Me.txtProxyPwd.Text
-        ConnectionConfig.Default.ProxyUserName = Me.txtProxyUsr.Text
-        Return ConnectionConfig.Default
+        CustomProxyCfg.Default.ProxyPort = Integer.Parse(Me.txtProxyPort.Text)
+        CustomProxyCfg.Default.ProxyPassword = Me.txtProxyPwd.Text
+        CustomProxyCfg.Default.ProxyUserName = Me.txtProxyUsr.Text
+        Return CustomProxyCfg.Default
     End Function
 
     Private Sub btnOk_Click(sender As System.Object, e As System.EventArgs) Handles btnOk.Click
         Try
             Dim _proxy As IWebProxy
-            Dim _conOptions As ConnectionConfig = GetProxyOptions()
+            Dim _conOptions As CustomProxyCfg = GetProxyOptions()
             _proxy = _conOptions.GetProxy()
             ' The dialog still closes with OK when this test fails; only the global proxy stays
             ' unchanged.
-            If ConnectionConfig.Default.TestProxy("http://www.vendor.example/download/inav/downMsg.txt", _proxy) Then
-                ConnectionConfig.Default.SetGlobalProxy(_proxy)
+            If CustomProxyCfg.Default.TestProxy(_proxy, "") Then
+                CustomProxyCfg.Default.SetGlobalProxy(_proxy)
             End If
             DialogResult = Windows.Forms.DialogResult.OK
             Close()

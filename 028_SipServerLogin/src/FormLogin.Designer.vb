@@ -1,6 +1,6 @@
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class FormLogin
-    Inherits IxsaLix.Forms.SipSimpleForm
+    Inherits Common.Forms.SipSimpleForm
 
     'Form overrides dispose to clean up the component list.
     <System.Diagnostics.DebuggerNonUserCode()> _
@@ -139,17 +139,17 @@ Partial Class FormLogin
     Me.btnLogin.AllowDrag = False
     Me.btnLogin.BackColor = System.Drawing.SystemColors.Control
     Me.btnLogin.BackgroundGradientStyle = System.Drawing.Drawing2D.LinearGradientMode.Vertical
-    Me.btnLogin.ButtonStyle = CType(1024, IxsaLix.Controls.SipSimpleButton.SipSimpleButtonStyle)
+    Me.btnLogin.ButtonStyle = CType(1024, Common.Controls.SipSimpleButton.SipSimpleButtonStyle)
     Me.btnLogin.ButtonText = "Login"
     Me.btnLogin.Checked = False
-    Me.btnLogin.ColorStyle = IxsaLix.Controls.Constants.Colors.ColorStyle.Gradient
+    Me.btnLogin.ColorStyle = Common.Controls.Constants.Colors.ColorStyle.blue
     Me.btnLogin.DrawEdge = True
     Me.btnLogin.FixedBackColor = System.Drawing.SystemColors.Control
-    Me.btnLogin.FixedMStat = IxsaLix.Controls.Constants.MouseState.NONE
+    Me.btnLogin.FixedMStat = Common.Controls.Constants.MouseState.NONE
     Me.btnLogin.Font = New System.Drawing.Font("Verdana", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
     Me.btnLogin.GlowEnabled = False
     Me.btnLogin.Image = Nothing
-    Me.btnLogin.ImageAlign = IxsaLix.Controls.SipSimpleButton.SipButtonImageAlign.TopRight
+    Me.btnLogin.ImageAlign = Common.Controls.SipSimpleButton.SipButtonImageAlign.right
     Me.btnLogin.LngId = CType(2180, Long)
     Me.btnLogin.Location = New System.Drawing.Point(33, 36)
     Me.btnLogin.Margin = New System.Windows.Forms.Padding(5, 3, 5, 3)
@@ -159,7 +159,7 @@ Partial Class FormLogin
     Me.btnLogin.Size = New System.Drawing.Size(80, 23)
     Me.btnLogin.TabIndex = 0
     Me.btnLogin.Text = "Login"
-    Me.btnLogin.TextAlign = IxsaLix.Controls.SipSimpleButton.SipButtonTextAlign.Center
+    Me.btnLogin.TextAlign = Common.Controls.SipSimpleButton.SipButtonTextAlign.Center
     Me.btnLogin.ToolTip = ""
     Me.btnLogin.UseFixedBackColor = False
     '
@@ -168,17 +168,17 @@ Partial Class FormLogin
     Me.btnCancel.AllowDrag = False
     Me.btnCancel.BackColor = System.Drawing.SystemColors.Control
     Me.btnCancel.BackgroundGradientStyle = System.Drawing.Drawing2D.LinearGradientMode.Vertical
-    Me.btnCancel.ButtonStyle = CType(1024, IxsaLix.Controls.SipSimpleButton.SipSimpleButtonStyle)
+    Me.btnCancel.ButtonStyle = CType(1024, Common.Controls.SipSimpleButton.SipSimpleButtonStyle)
     Me.btnCancel.ButtonText = "Cancel"
     Me.btnCancel.Checked = False
-    Me.btnCancel.ColorStyle = IxsaLix.Controls.Constants.Colors.ColorStyle.Gradient
+    Me.btnCancel.ColorStyle = Common.Controls.Constants.Colors.ColorStyle.blue
     Me.btnCancel.DrawEdge = True
     Me.btnCancel.FixedBackColor = System.Drawing.SystemColors.Control
-    Me.btnCancel.FixedMStat = IxsaLix.Controls.Constants.MouseState.NONE
+    Me.btnCancel.FixedMStat = Common.Controls.Constants.MouseState.NONE
     Me.btnCancel.Font = New System.Drawing.Font("Verdana", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
     Me.btnCancel.GlowEnabled = False
     Me.btnCancel.Image = Nothing
-    Me.btnCancel.ImageAlign = IxsaLix.Controls.SipSimpleButton.SipButtonImageAlign.TopRight
+    Me.btnCancel.ImageAlign = Common.Controls.SipSimpleButton.SipButtonImageAlign.right
     Me.btnCancel.LngId = CType(24, Long)
     Me.btnCancel.Location = New System.Drawing.Point(130, 36)
     Me.btnCancel.Margin = New System.Windows.Forms.Padding(5, 3, 5, 3)
@@ -188,7 +188,7 @@ Partial Class FormLogin
     Me.btnCancel.Size = New System.Drawing.Size(80, 23)
     Me.btnCancel.TabIndex = 1
     Me.btnCancel.Text = "Cancel"
-    Me.btnCancel.TextAlign = IxsaLix.Controls.SipSimpleButton.SipButtonTextAlign.Center
+    Me.btnCancel.TextAlign = Common.Controls.SipSimpleButton.SipButtonTextAlign.Center
     Me.btnCancel.ToolTip = ""
     Me.btnCancel.UseFixedBackColor = False
     '
@@ -244,17 +244,17 @@ Partial Class FormLogin
     Me.btnConOpt.AllowDrag = False
     Me.btnConOpt.BackColor = System.Drawing.SystemColors.Control
     Me.btnConOpt.BackgroundGradientStyle = System.Drawing.Drawing2D.LinearGradientMode.Vertical
-    Me.btnConOpt.ButtonStyle = CType(1024, IxsaLix.Controls.SipSimpleButton.SipSimpleButtonStyle)
+    Me.btnConOpt.ButtonStyle = CType(1024, Common.Controls.SipSimpleButton.SipSimpleButtonStyle)
     Me.btnConOpt.ButtonText = "Options"
     Me.btnConOpt.Checked = False
-    Me.btnConOpt.ColorStyle = IxsaLix.Controls.Constants.Colors.ColorStyle.Gradient
+    Me.btnConOpt.ColorStyle = Common.Controls.Constants.Colors.ColorStyle.blue
     Me.btnConOpt.DrawEdge = True
     Me.btnConOpt.FixedBackColor = System.Drawing.SystemColors.Control
-    Me.btnConOpt.FixedMStat = IxsaLix.Controls.Constants.MouseState.NONE
+    Me.btnConOpt.FixedMStat = Common.Controls.Constants.MouseState.NONE
     Me.btnConOpt.Font = New System.Drawing.Font("Verdana", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
     Me.btnConOpt.GlowEnabled = False
     Me.btnConOpt.Image = Nothing
-    Me.btnConOpt.ImageAlign = IxsaLix.Controls.SipSimpleButton.SipButtonImageAlign.TopRight
+    Me.btnConOpt.ImageAlign = Common.Controls.SipSimpleButton.SipButtonImageAlign.right
     Me.btnConOpt.LngId = 8
     Me.btnConOpt.Location = New System.Drawing.Point(470, 144)
     Me.btnConOpt.Margin = New System.Windows.Forms.Padding(5, 3, 5, 3)
@@ -264,7 +264,7 @@ Partial Class FormLogin
     Me.btnConOpt.Size = New System.Drawing.Size(91, 23)
     Me.btnConOpt.TabIndex = 11
     Me.btnConOpt.Text = "Options"
-    Me.btnConOpt.TextAlign = IxsaLix.Controls.SipSimpleButton.SipButtonTextAlign.Center
+    Me.btnConOpt.TextAlign = Common.Controls.SipSimpleButton.SipButtonTextAlign.Center
     Me.btnConOpt.ToolTip = ""
     Me.btnConOpt.UseFixedBackColor = False
     '

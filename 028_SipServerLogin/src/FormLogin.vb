@@ -5,7 +5,7 @@ Imports IxsaLix.Types
 Imports VelneZa
 
 Public Class FormLogin
-	Inherits IxsaLix.Forms.SipSimpleForm
+	Inherits Common.Forms.SipSimpleForm
 
 	''' <summary>
 	''' The mutex is requested as owned when it is created. If this thread got it, the WaitOne below
@@ -92,13 +92,13 @@ Public Class FormLogin
       If mutex.WaitOne(TimeSpan.Zero, True) Then
         mutex.ReleaseMutex()
       Else
-        Dim drb As New IxsaLix.Forms.DialogBox
+        Dim drb As New Common.Forms.DialogBox
         drb.ShowOk("The Invention Navigator Portable is already running!", "SIP")
         Application.Exit()
         Exit Sub
       End If
     Catch ex As Exception
-      IxsaLix.Diagnostics.ErrorReporting.ReportError(ex)
+      Common.Diagnostics.ErrorReporting.ReportError(ex)
       MsgBox(ex.Message)
     End Try
 
@@ -107,8 +107,8 @@ Public Class FormLogin
       DeleteTempPath()
 
       'initialise logging
-      IxsaLix.Diagnostics.Log.Active = Glob.Options.LoggingActive
-      IxsaLix.Diagnostics.Log.LogDirectory = New INavOptions.TempDirectory().Directory
+      Common.Diagnostics.Log.Active = Glob.Options.LoggingActive
+      Common.Diagnostics.Log.LogDirectory = New INavOptions.TempDirectory().Directory
       Log("Start")
 
       Invoke(New MethodInvoker(Sub() SetLoggingMsg()))
@@ -125,7 +125,7 @@ Public Class FormLogin
       meAutoLogin = Glob.Options.AutoLogin
       lblVersion.ForeColor = Color.Blue
     Catch ex As Exception
-      IxsaLix.Diagnostics.ErrorReporting.ReportError(ex)
+      Common.Diagnostics.ErrorReporting.ReportError(ex)
       MsgBox(ex.Message)
       Me.Close()
     End Try
@@ -165,7 +165,7 @@ Public Class FormLogin
       End If
 
     Catch ex As Exception
-      IxsaLix.Diagnostics.ErrorReporting.ReportError(ex)
+      Common.Diagnostics.ErrorReporting.ReportError(ex)
       MsgBox(ex.Message)
       Me.Close()
     End Try
@@ -200,7 +200,7 @@ Public Class FormLogin
         ' LogoDefault.png.
         picBxNetLogo.Image = New Bitmap(img, picBxNetLogo.Size.Width, picBxNetLogo.Size.Height)
       Catch ex As Exception
-        IxsaLix.Diagnostics.ErrorReporting.ReportError(ex)
+        Common.Diagnostics.ErrorReporting.ReportError(ex)
         MsgBox("unable to show logo: " & ex.Message)
       End Try
     End If
@@ -257,15 +257,15 @@ Public Class FormLogin
     If IO.File.Exists(Application.StartupPath & "\PortableUpdaterV2.exe") Then
       Dim pVm As New PortableVersionManager
       If pVm.NewVersionAvailable Then
-        ' OkOnly is 0, so this style is just YesNo. After Yes, End terminates the process whether
-        ' or not the updater started.
+        ' OkOnly is 0, so this style is just YesNo. After Yes, Environment.Exit ends the process
+        ' whether or not the updater started.
         If MsgBox("New version available, install now?", MsgBoxStyle.YesNo Or MsgBoxStyle.OkOnly, "update available") = MsgBoxResult.Yes Then
           Try
             Call Shell(Application.StartupPath & "\PortableUpdaterV2.exe", AppWinStyle.NormalFocus)
           Catch ex As Exception
             MsgBox("unable to start PortableUpdaterV2.exe: " & ex.Message)
           End Try
-          End
+          Environment.Exit(0)
         End If
       End If
     ElseIf IO.File.Exists(Application.StartupPath & "\INavPortable.exe") Then
@@ -284,13 +284,13 @@ Public Class FormLogin
       End If
 
       optFnStr += "options.db"
-      ' The bundled template is written only when the file is missing, so an existing options file
+      ' The options database is created only when the file is missing, so an existing options file
       ' is never overwritten.
       If Not IO.File.Exists(optFnStr) Then
-        IO.File.WriteAllBytes(optFnStr, My.Resources.options)
+        INavOptions.ExtendedInterface.Default.InitOptionsDB()
       End If
     Catch ex As Exception
-      IxsaLix.Diagnostics.ErrorReporting.ReportError(ex)
+      Common.Diagnostics.ErrorReporting.ReportError(ex)
       MsgBox("InitOptionsDB failed: " & ex.Message)
     End Try
   End Sub
@@ -375,7 +375,7 @@ Public Class FormLogin
 		CancelLogin()
 	End Sub
 
-  Private Sub FormLogin_KeyCombinataionPressed(ByVal k As System.Windows.Forms.Keys) Handles MyBase.KeyCombinataionPressed
+  Private Sub FormLogin_KeyCombinataionPressed(ByVal k As System.Windows.Forms.Keys) Handles MyBase.KeyCombinationPressed
 
     If k = Keys.Escape Then
       CancelLogin()
@@ -390,7 +390,7 @@ Public Class FormLogin
     ' Ctrl+L toggles logging, persists the setting, and refreshes the status text.
     If k = (Keys.L Or Keys.Control) Then
       Glob.Options.LoggingActive = Not Glob.Options.LoggingActive
-      IxsaLix.Diagnostics.Log.Active = Glob.Options.LoggingActive
+      Common.Diagnostics.Log.Active = Glob.Options.LoggingActive
       Invoke(New MethodInvoker(Sub() SetLoggingMsg()))
       Exit Sub
     End If
@@ -399,7 +399,7 @@ Public Class FormLogin
 
   Private Sub SetLoggingMsg()
 
-    If IxsaLix.Diagnostics.Log.Active Then
+    If Common.Diagnostics.Log.Active Then
       lblLoginInfo.Text = "Logging active"
     Else
       lblLoginInfo.Text = ""
@@ -455,7 +455,7 @@ Public Class FormLogin
       ' A positive Id marks success. The placeholder user has Id -99.
       If (usrInfo.Id > 0) Then
         ' Each option set falls back to defaults when its table is missing from the server reply.
-        Dim x As IxsaLix.Data.XML.Manager = New IxsaLix.Data.XML.Manager(proc)
+        Dim x As Common.Data.XML.Manager = New Common.Data.XML.Manager(proc)
         If (x.SetTable("UserOptionList")) Then
           ServerUserOptions.CreateOptions(usrInfo.Id, x, "UserOptionList")
         Else
@@ -473,16 +473,14 @@ Public Class FormLogin
         End If
 
         Log("ReadXml")
-        ' This runs before the 1024 is added, so SearchHistoryManager.Init receives the license
-        ' value as the server sent it.
         InitSharedObjects(usrInfo, x)
 
-        MessageCompClient.SessionExpiredException.SessionExpiredHandler = New SessionExpiredHandler(usrInfo.Name)
+        VelneZa.SessionExpiredException.SessionExpiredHandler = New SessionExpiredHandler(usrInfo.Name)
         ' error files are sent in login windows, to user has no rights on gta
         Try
           SendErrorFiles(usrInfo.Id, usrInfo.Name)
         Catch ex As Exception
-          IxsaLix.Diagnostics.ErrorReporting.ReportError(ex, "Error while reporting error")
+          Common.Diagnostics.ErrorReporting.ReportError(ex, "Error while reporting error")
         End Try
 
         Dim subDays As Integer
@@ -494,18 +492,18 @@ Public Class FormLogin
           ' no dialog if lock group has no expiration because user is assigend to a number of lock groups
           If subDays <= -20 Then
             If usrInfo.SearchValid.Year <> 1970 Then
-              Dim dialogBox As New IxsaLix.Forms.DialogBox
+              Dim dialogBox As New Common.Forms.DialogBox
               dialogBox.OwnerForm = Me
               dialogBox.ShowError("Your search has expired on: " & usrInfo.SearchValid.ToShortDateString, "SIP")
             End If
           Else
-            Dim dialogBox As New IxsaLix.Forms.DialogBox
+            Dim dialogBox As New Common.Forms.DialogBox
             dialogBox.OwnerForm = Me
             dialogBox.ShowOk("Your search has expired on: " & usrInfo.SearchValid.ToShortDateString, "SIP")
           End If
         End If
         If usrInfo.SearchActive AndAlso subDays < 14 Then
-					Dim dialogBox As New IxsaLix.Forms.DialogBox
+					Dim dialogBox As New Common.Forms.DialogBox
 					dialogBox.OwnerForm = Me
 					dialogBox.ShowOk("Your search will expire in " & subDays.ToString & " days.", "SIP")
         End If
@@ -523,7 +521,7 @@ Public Class FormLogin
           ShowDownloadArea(usrInfo)
 
           ' cleanup log file
-          IxsaLix.Diagnostics.ErrorReporting.DeleteLogFile()
+          Common.Diagnostics.ErrorReporting.DeleteLogFile()
           ' Kill ends the process at once. No Finally block, ReleaseForm or mutex release runs
           ' after this point.
           EndProcess()
@@ -545,7 +543,7 @@ Public Class FormLogin
       ReleaseForm()
 
     Catch ex As Exception
-      IxsaLix.Diagnostics.ErrorReporting.ReportError(ex)
+      Common.Diagnostics.ErrorReporting.ReportError(ex)
       meLoginResult = LoginResult.Error
       MsgBox(ex.Message)
       ReleaseForm()
@@ -553,7 +551,7 @@ Public Class FormLogin
 
   End Sub
 
-  Private Sub InitSharedObjects(ByVal usr As IxsaLix.Types.User, ByVal x As IxsaLix.Data.XML.Manager)
+  Private Sub InitSharedObjects(ByVal usr As IxsaLix.Types.User, ByVal x As Common.Data.XML.Manager)
 
     Dim resultString As String
     Shortcuts.ShortcutList.DefaultList.FromXml(VelneZa.ServerUserOptions.UserOptions.ValClob("Shortcuts"))
@@ -568,20 +566,15 @@ Public Class FormLogin
       VelneZa.SegmentModel.DefaultSegment = GetDefaultSgt(usr, VelneZa.ServerUserOptions.UserOptions.DefaultPublicSegment)
     End If
 
-    VelneZa.SipNetworkLogo.Logo.InitFromXml(x)
+    VelneZa.SipNetworkLogo.Instance.InitFromXml(x)
 
-    ' The manager is created and initialised only once per process, so later logins keep the first
-    ' one.
-    If DownloadArea.SearchHistoryManager.Default Is Nothing Then
-      DownloadArea.SearchHistoryManager.Default = DownloadArea.SearchHistoryManager.Create()
-      DownloadArea.SearchHistoryManager.Default.Init(x, usr.License)
-    End If
+    VelneZa.History.Manager.InitOnLogin(x)
 
     VelneZa.InAdditionalField.DefaultList = VelneZa.InAdditionalField.CreateFieldList(x)
 
   End Sub
 
-  Public Shared Function GetDefaultSgt(ByVal x As IxsaLix.Data.XML.Manager, ByRef resXml As String) As VelneZa.SegmentModel
+  Public Shared Function GetDefaultSgt(ByVal x As Common.Data.XML.Manager, ByRef resXml As String) As VelneZa.SegmentModel
 
     GetDefaultSgt = Nothing
 
@@ -592,7 +585,7 @@ Public Class FormLogin
 
         locked = x.ValNum("isMemberBased") <> 0
 
-        GetDefaultSgt = New VelneZa.SegmentModel(x.ValNum("id"), 0, 0, 0, locked)
+        GetDefaultSgt = New VelneZa.SegmentModel(x.ValNum("id"), 0, 0, 0, locked, False)
         GetDefaultSgt.Name = x.ValStr("txt")
         resXml = x.ValStr("result")
       End If
@@ -603,7 +596,7 @@ Public Class FormLogin
 
   Public Shared Function GetDefaultSgt(ByVal usr As IxsaLix.Types.User, ByVal sgtId As Long) As VelneZa.SegmentModel
 
-    Dim sgtModels As Dictionary(Of Long, VelneZa.SegmentModel) = VelneZa.SegmentSelection.GetSegmentList(usr.Id, sgtId, True)
+    Dim sgtModels As Dictionary(Of Long, VelneZa.SegmentModel) = VelneZa.SegmentSelection.GetSegmentList(sgtId, True)
 
     If sgtModels.ContainsKey(sgtId) Then
 
@@ -618,15 +611,14 @@ Public Class FormLogin
 
   Private Sub InitDownloadArea(ByVal usrInfo As IxsaLix.Types.User)
 
-    Glob.StandAloneInav = New DownloadArea.Itf
-    Glob.StandAloneInav.Init(usrInfo)
+    Glob.StandAloneInav = New DownloadArea.DownloadAreaMngr
 
   End Sub
 
   Private Sub ShowDownloadArea(ByVal usrInfo As IxsaLix.Types.User)
 
     HideMe()
-    Glob.StandAloneInav.ShowDialog()
+    Glob.StandAloneInav.Startup()
 
   End Sub
 
@@ -698,7 +690,7 @@ Public Class FormLogin
 
     Try
       Dim ConOptForm As New FormConOptions
-      Dim MapConOpt As MessageCompClient.ConnectionConfig = INavOptions.ProxyConfig.GetConnectionOptions
+      Dim MapConOpt As MessageCompClient.CustomProxyCfg = MessageCompClient.CustomProxyCfg.Default().GetCfg()
       ' befüllen
       If Not MapConOpt Is Nothing Then
         ConOptForm.SetProxyOptions(MapConOpt)
@@ -710,7 +702,7 @@ Public Class FormLogin
         ProxySettings.SaveProxyOptions(ConOptForm.GetProxyOptions)
       End If
     Catch ex As Exception
-      IxsaLix.Diagnostics.ErrorReporting.ReportError(ex, "Setting proxy in login")
+      Common.Diagnostics.ErrorReporting.ReportError(ex, "Setting proxy in login")
       MsgBox(ex.Message)
     End Try
 
@@ -720,7 +712,7 @@ Public Class FormLogin
     ' Confirm is True when the password was typed or set by InitOptions, and False when it came
     ' from the stored list. Only a newly entered password prompts before it is stored.
     If confirm Then
-      Dim DialogBox As New IxsaLix.Forms.DialogBox
+      Dim DialogBox As New Common.Forms.DialogBox
       DialogBox.ShowYesNo("Do you really want to save your passwort?")
       If DialogBox.ClickedButton Is DialogBox.Buttons.Yes Then
         Glob.Options.SetUsrNmePw(UserInfo.Name, UserInfo.PW)
@@ -758,7 +750,7 @@ Public Class FormLogin
       End If
 
     Catch ex As Exception
-      IxsaLix.Diagnostics.ErrorReporting.ReportError(ex)
+      Common.Diagnostics.ErrorReporting.ReportError(ex)
     End Try
 
   End Sub
@@ -796,7 +788,7 @@ Public Class FormLogin
 
   Private Sub Log(ByVal msg As String)
 
-    IxsaLix.Diagnostics.Log.Write("SipServerLogin - " & msg)
+    Common.Diagnostics.Log.Write("SipServerLogin - " & msg)
 
   End Sub
 
@@ -812,7 +804,7 @@ Public Class FormLogin
       If result = MsgBoxResult.Yes Then
         Dim er As New VelneZa.ErrorReport
         For Each fn As String In files
-          If IxsaLix.Diagnostics.ErrorReporting.IsLogFile(fn) Then
+          If Common.Diagnostics.ErrorReporting.IsLogFile(fn) Then
             Continue For
           End If
           Try
@@ -821,13 +813,13 @@ Public Class FormLogin
             ' offered again on the next login.
             System.IO.File.Delete(fn)
           Catch ex As Exception
-            IxsaLix.Diagnostics.ErrorReporting.ReportError(ex)
+            Common.Diagnostics.ErrorReporting.ReportError(ex)
             MsgBox(fn & " could not be sent: " & ex.Message, MsgBoxStyle.Critical, "Report crash to SIP")
           End Try
         Next
       Else
         For Each fn As String In files
-          If IxsaLix.Diagnostics.ErrorReporting.IsLogFile(fn) Then
+          If Common.Diagnostics.ErrorReporting.IsLogFile(fn) Then
             Continue For
           End If
 
@@ -836,7 +828,7 @@ Public Class FormLogin
             ' not offered again.
             System.IO.File.Move(fn, fn.Replace(".log", ".oldlog"))
           Catch ex As Exception
-            IxsaLix.Diagnostics.ErrorReporting.ReportError(ex)
+            Common.Diagnostics.ErrorReporting.ReportError(ex)
           End Try
         Next
       End If

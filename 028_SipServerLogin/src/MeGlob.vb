@@ -12,6 +12,6 @@ Module MeGlob
                 Return INavOptions.ExtendedInterface.Default
             End Get
         End Property
-        Public StandAloneInav As New DownloadArea.Itf
+        Public StandAloneInav As DownloadArea.DownloadAreaMngr
     End Class
 End Module

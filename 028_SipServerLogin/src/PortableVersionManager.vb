@@ -1,5 +1,5 @@
 Public Class PortableVersionManager
-    Private appDeploy As System.Deployment.Application.ApplicationDeployment
+    Private appDeploy As Object
 
     ''' <summary>
     ''' Assigns appDeploy, which UpdateClickOnceVersion needs. Any failure, such as running outside
@@ -16,7 +16,7 @@ Public Class PortableVersionManager
             End If
 
         Catch ex As Exception
-            IxsaLix.Diagnostics.ErrorReporting.ReportError(ex)
+            Common.Diagnostics.ErrorReporting.ReportError(ex)
             Return False
         End Try
     End Function
@@ -38,7 +38,7 @@ Public Class PortableVersionManager
             frm.Close()
             Application.Restart()
         Catch ex As Exception
-            IxsaLix.Diagnostics.ErrorReporting.ReportError(ex)
+            Common.Diagnostics.ErrorReporting.ReportError(ex)
             MsgBox("Update failed: " & ex.Message)
         End Try
     End Sub
@@ -57,7 +57,7 @@ Public Class PortableVersionManager
         url = url & "Application%20Files/INavPortable_"
         Dim vergleichVer As String = GetCurrentVer()
         Dim client As New System.Net.WebClient
-        Dim proxy As MessageCompClient.ConnectionConfig = INavOptions.ProxyConfig.GetConnectionOptions
+        Dim proxy As VelneZa.MessageCompClient.CustomProxyCfg = VelneZa.MessageCompClient.CustomProxyCfg.Default().GetCfg()
         client.Proxy = proxy.GetProxy()
 
         Try
@@ -66,7 +66,7 @@ Public Class PortableVersionManager
             client.OpenRead(url & vergleichVer & "/INavPortable.application")
             Return False
         Catch ex As Exception
-            IxsaLix.Diagnostics.ErrorReporting.ReportError(ex)
+            Common.Diagnostics.ErrorReporting.ReportError(ex)
             ' A 404 means the current version's folder is gone. Other errors are shown to the user
             ' and also return True.
             If ex.Message.Contains("404") Then Return True

@@ -1,4 +1,4 @@
-Imports MessageCompClient.ConnectionConfig
+Imports VelneZa.MessageCompClient
 
 Public Class ProxySettings
 
@@ -9,16 +9,16 @@ Public Class ProxySettings
         Dim CM As New VelneZa.ConfigManager
         ' Config changes are checked first, so the options read next come from the current INI.
         CM.Check4ConfigChanges()
-        Dim connectionConfig As MessageCompClient.ConnectionConfig = INavOptions.ProxyConfig.GetConnectionOptions()
+        Dim connectionConfig As CustomProxyCfg = CustomProxyCfg.Default().GetCfg()
         ' The same options object sets the global proxy and initialises SimpleInterface.
-        MessageCompClient.ConnectionConfig.Default().SetGlobalProxy(connectionConfig)
-        VelneZa.SimpleInterface.Init(connectionConfig)
+        CustomProxyCfg.Default().SetGlobalProxy(connectionConfig)
+        VelneZa.SimpleInterface.InitServer("")
     End Sub
 #End Region
 
 #Region " Save "
-    Public Shared Sub SaveProxyOptions(ByVal proxyoptions As MessageCompClient.ConnectionConfig)
-        INavOptions.ProxyConfig.SaveConnectionOptions(proxyoptions)
+    Public Shared Sub SaveProxyOptions(ByVal proxyoptions As CustomProxyCfg)
+        proxyoptions.SaveCfg()
     End Sub
 #End Region
 

@@ -1,7 +1,7 @@
 Imports System.Threading
 
 Public Class SessionExpiredHandler
-    Implements MessageCompClient.SessionExpiredException.ISessionExpiredHandler
+    Implements VelneZa.SessionExpiredException.ISessionExpiredHandler
 
     Protected m_username As String
     Protected m_rst As Threading.ManualResetEvent
@@ -10,7 +10,7 @@ Public Class SessionExpiredHandler
         m_username = username
     End Sub
 
-    Public Function HandleSessionExpired() As Boolean Implements MessageCompClient.SessionExpiredException.ISessionExpiredHandler.HandleSessionExpired
+    Public Function HandleSessionExpired() As Boolean Implements VelneZa.SessionExpiredException.ISessionExpiredHandler.HandleSessionExpired
         ' The first caller creates the event and shows the dialog. Callers arriving meanwhile wait
         ' and then return True whatever the user chose.
         If (m_rst Is Nothing) Then

@@ -30,7 +30,7 @@ Public Class UnhandledExceptionDialog
     Public Sub SetException(ByVal ex As Exception)
         Try
             Dim sb As New Text.StringBuilder
-            IxsaLix.Diagnostics.ErrorReporting.WriteException(sb, ex)
+            Common.Diagnostics.ErrorReporting.WriteException(sb, ex)
             Me.txtErrorInfo.Text = sb.ToString
         Catch ex2 As Exception
             MsgBox("creating error report failed: " & ex2.Message)

@@ -53,6 +53,7 @@ Public Class SelectUserAssGroupDialog
         ' reports back through Invoke
         Me.CreateHandle()
         Dim loadThread As New Threading.Thread(AddressOf Me.LoadGroupsThread)
+        loadThread.IsBackground = True
         loadThread.Start()
 
 

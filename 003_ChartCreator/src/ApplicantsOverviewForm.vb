@@ -81,16 +81,7 @@ Public Class ApplicantsOverviewForm
     ''' Selects the first row whose applicant (column 2) starts with the typed text.
     ''' </summary>
     Private Sub textBoxSmrt_TextChanged(ByVal sender As Object, ByVal e As EventArgs) Handles textBoxSmrt.TextChanged
-        Dim txt As String = textBoxSmrt.Text.Trim
-        If txt = "" OrElse lstTopApp.Columns.Count < 3 Then Return
-        For Each row As SipViewRow In lstTopApp.Rows
-            If CStr(row.Cells(2).Value).StartsWith(txt, StringComparison.OrdinalIgnoreCase) Then
-                lstTopApp.ClearSelection()
-                row.Selected = True
-                lstTopApp.FirstDisplayedScrollingRowIndex = row.Index
-                Return
-            End If
-        Next
+        TopAppRowSearch.SelectFirstStartingWith(lstTopApp, textBoxSmrt.Text.Trim)
     End Sub
 
 End Class

@@ -144,16 +144,7 @@ Public Class FormTopAppAutoClass
     ''' Selects the first row whose name (column 2) starts with the typed text.
     ''' </summary>
     Private Sub smrtTxtBox_TextChanged(ByVal sender As Object, ByVal e As EventArgs) Handles smrtTxtBox.TextChanged
-        Dim txt As String = smrtTxtBox.Text.Trim
-        If txt = "" OrElse lstTopApp.Columns.Count < 3 Then Return
-        For Each row As SipViewRow In lstTopApp.Rows
-            If CStr(row.Cells(2).Value).StartsWith(txt, StringComparison.OrdinalIgnoreCase) Then
-                lstTopApp.ClearSelection()
-                row.Selected = True
-                lstTopApp.FirstDisplayedScrollingRowIndex = row.Index
-                Return
-            End If
-        Next
+        TopAppRowSearch.SelectFirstStartingWith(lstTopApp, smrtTxtBox.Text.Trim)
     End Sub
 
 End Class

@@ -29,7 +29,16 @@ Public Class SearchAreaTests
             owner = New Form
         End If
         dlg = SearchAreaDialog.Default
+        ' A hidden window loads the result sets (ResultSetList.Default) on a thread of its own
+        ' when shown; the test waits for that server call, so it never runs into a later test.
+        Dim loads As Boolean = Not dlg.Visible
+        If loads Then VelneZa.ResultSet.ResultSetList.Default.IsLoaded = False
         dlg.Show(owner, True, False)
+        Dim deadline As Date = Now.AddSeconds(20)
+        While loads AndAlso Not VelneZa.ResultSet.ResultSetList.Default.IsLoaded AndAlso Now < deadline
+            Application.DoEvents()
+            Threading.Thread.Sleep(10)
+        End While
         itf.SelectAdvSearch()
         ' Showing the window again reopens the search last run; each test starts empty.
         dlg.SearchManager.ClearSearch()

@@ -1,0 +1,27 @@
+''' <summary>
+''' A document comment written in the comment window of the patent view (FormAllCommentHistory,
+''' "new comment" then "save": SetRow) and the history it then reloads, through the 041 calls the
+''' window makes. The window and CommentHistoryDataDownload can't load on Mono: both carry
+''' Evaluation.Status.Model, which holds a WPF BitmapImage. Server data: EP 1120001 A1 is document
+''' 101 of member 11; status 2 is "Checked"; user demo is Dana Demo.
+''' </summary>
+<Collection("SipServer")>
+Public Class CommentHistoryTests
+
+    Public Sub New(ByVal server As SipServerFixture)
+        Assert.True(VelneZa.SimpleInterface.InitServer(""))
+        Assert.True(VelneZa.User.Login.Login("demo", "demo", Nothing, Nothing))
+    End Sub
+
+    <Fact>
+    Public Sub ACommentAddedToADocumentComesBackInItsHistoryWithTextStatusAndAuthor()
+        Dim added As VelneZa.DocumentComment = VelneZa.ServerDocComment.AddComment(101, 11, 2, "rail fits pitched roofs")
+        Assert.True(added.CmtId > 0)
+
+        Dim cmt As VelneZa.DocumentComment = VelneZa.ServerDocComment.GetCommentList(101, 11)(added.CmtId)
+
+        Assert.Equal({"rail fits pitched roofs", "2", "EP 1120001 A1", "Dana Demo"},
+                     {cmt.Comment, cmt.StatId.ToString(), cmt.CC & " " & cmt.DocNo & " " & cmt.KD, cmt.LModUsr.PreName & " " & cmt.LModUsr.SurName})
+        Assert.Equal(VelneZa.User.Login.ActiveUser.Id, cmt.CrUsr.Id)
+    End Sub
+End Class

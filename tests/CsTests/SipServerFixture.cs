@@ -28,7 +28,8 @@ namespace CsTests
             while (line != null && !line.Contains("listening on"))
                 line = server.StandardOutput.ReadLine();
             Assert.NotNull(line);
-            System.Threading.Tasks.Task.Run(() => server.StandardOutput.ReadToEnd());
+            // Drained on a thread of its own, so no pool thread is held for the whole run.
+            new System.Threading.Thread(() => server.StandardOutput.ReadToEnd()) { IsBackground = true }.Start();
             Port = int.Parse(line.Split(':')[1].Split(' ')[0]);
             File.WriteAllText(ConfigPath, string.Join("\n", "[Format]", "Version=2", "", "[Server]", "Host=127.0.0.1",
                 "Port=" + Port, "2ndServerPort=" + (Port + 1), "gototestserver=1", "gotolocalsvrobjhatl=1", ""));

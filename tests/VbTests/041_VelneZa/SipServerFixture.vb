@@ -34,8 +34,7 @@ Public Class SipServerFixture
             line = p.StandardOutput.ReadLine()
         End While
         Assert.NotNull(line)
-        ' The rest of the output is drained on a thread of its own: a pool thread held for the whole
-        ' run would starve the pool that Mono's web service calls wait on.
+        ' The rest of the output is drained on a thread of its own, so no pool thread is held for the whole run.
         Call New Threading.Thread(Sub() p.StandardOutput.ReadToEnd()) With {.IsBackground = True}.Start()
         port = Integer.Parse(line.Split(":"c)(1).Split(" "c)(0))
         Return p

@@ -619,6 +619,7 @@ Partial Public Class FormMainOverView
     End Sub
 
     Public Sub StartWordExport()
+        WordExport.FormWordExport.SelectedDocIds = AddressOf GetSelDocIds
         ' One Word export form is kept in Glob1. A new one is made only when none exists or the
         ' last one was disposed; otherwise the open one is restored from minimized and raised.
         If MeGlob.Glob1.FrmWordExport Is Nothing OrElse MeGlob.Glob1.FrmWordExport.IsDisposed Then

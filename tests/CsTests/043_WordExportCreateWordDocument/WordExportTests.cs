@@ -1,5 +1,7 @@
 using System;
 using System.IO;
+using System.Linq;
+using System.Windows.Forms;
 using DocumentFormat.OpenXml.Packaging;
 using WordExport;
 using WDExport = WordExport.CreateWordDocument.WDExport;
@@ -49,6 +51,38 @@ namespace CsTests.WordExportTests
             Assert.Contains("Sunfix AG", text);
             Assert.DoesNotContain("DE 10001234 A", text); // the priority was not chosen
             Assert.DoesNotContain("Mounting rail according to claim 1", text); // nor the claims
+            File.Delete(file);
+        }
+
+        /// <summary>
+        /// The main window's Word export (005 StartWordExport) opens this dialog and hands it the
+        /// documents selected in its list as SelectedDocIds; exporting writes each of them. The
+        /// message that no program opens the written file here is closed.
+        /// </summary>
+        [Fact]
+        public void DialogExportsEachDocumentSelectedInTheMainWindow()
+        {
+            string file = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") + ".docx");
+            Options.Word.TemplatePath = "";
+            FormWordExport.SelectedDocIds = () => new[] { 101, 103 };
+            using (var frm = new FormWordExport())
+            using (var close = new Timer { Interval = 200 })
+            {
+                close.Tick += (s, e) =>
+                {
+                    foreach (Form f in Application.OpenForms.Cast<Form>().Where(f => f != frm && f.Visible).ToList())
+                        f.Close();
+                };
+                frm.Show();
+                close.Start();
+                frm.Export(file);
+            }
+
+            string text;
+            using (WordprocessingDocument doc = WordprocessingDocument.Open(file, false))
+                text = doc.MainDocumentPart.Document.Body.InnerText;
+            Assert.Contains("EP1120001A1 - Mounting rail for solar modules on pitched roofs", text);
+            Assert.Contains("US6500001B1 - Solar module mounting rail", text);
             File.Delete(file);
         }
     }

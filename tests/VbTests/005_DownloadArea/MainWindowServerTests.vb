@@ -30,4 +30,10 @@ Public Class MainWindowServerTests
         Dim ex = Assert.ThrowsAny(Of Exception)(Sub() Call New ServerCommunicator().GetSvrTabFromSgt(999, False, False))
         Assert.Contains("999", ex.Message)
     End Sub
+
+    ''' <summary>The Help menu's change log: the main window opens ChangeLog.txt beside the program.</summary>
+    <Fact>
+    Public Sub ChangeLogShipsBesideTheProgram()
+        Assert.True(File.Exists(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "bin", "ChangeLog.txt")))
+    End Sub
 End Class

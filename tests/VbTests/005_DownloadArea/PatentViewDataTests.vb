@@ -1,3 +1,4 @@
+Imports System.Reflection
 Imports System.Threading
 Imports DownloadArea
 Imports VelneZa.DocDataDownload
@@ -63,6 +64,47 @@ Public Class PatentViewDataTests
         Assert.True(updates)
         Assert.Equal("DE", asked)
         Assert.Contains("EN", languages(TextType.Title).Select(Function(l) l.ToUpper()))
+    End Sub
+
+    ''' <summary>
+    ''' The translate button of the patent view: its window lists the user's translation languages
+    ''' (option G_Trans_Lng, listed by position as the view's InitLngLst does), OK takes the first with
+    ''' the abstract, and the view's Translation gets the server's machine translation of document 100.
+    ''' </summary>
+    <Fact>
+    Public Sub TranslationWindowOpensWithTheUsersLanguagesAndBringsTheServersTranslation()
+        VelneZa.ServerUserOptions.CreateOptions(VelneZa.User.Login.ActiveUser.Id)
+        Dim languages As New Dictionary(Of Long, String)
+        For Each lng As String In VelneZa.ServerUserOptions.UserOptions.ValStr("G_Trans_Lng").Split(","c)
+            languages.Add(languages.Count, lng.Trim())
+        Next
+        Using frm As New FormTranslation(languages)
+            Using ok As New Windows.Forms.Timer With {.Interval = 100}
+                AddHandler ok.Tick, Sub()
+                                        ok.Stop()
+                                        Dim btnOk As Windows.Forms.Control = frm.Controls.Find("btnOk", True).Single()
+                                        GetType(Windows.Forms.Control).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(btnOk, {New Windows.Forms.MouseEventArgs(Windows.Forms.MouseButtons.Left, 1, 0, 0, 0)})
+                                    End Sub
+                ok.Start()
+                Assert.Equal(Windows.Forms.DialogResult.OK, frm.ShowDialog())
+            End Using
+            Assert.Equal("EN", frm.GetTranslationLanguage())
+            Dim check = Function(name As String) CType(frm.Controls.Find(name, True).Single(), Windows.Forms.CheckBox).Checked
+
+            Dim translation As New Translation
+            Dim done As New ManualResetEventSlim
+            Dim result As VelneZa.DocumentTranslation = Nothing
+            AddHandler translation.GotTranslation, Sub(docTrans, getTitle, getAbst, getClm, getDsc)
+                                                       result = docTrans
+                                                       done.Set()
+                                                   End Sub
+            translation.StartDownloadTranslation(100, frm.GetTranslationLanguage(), check("chkTitle"), check("chkAbst"), check("chkClaim"), check("chkDsc"), "DE 10001234 A1")
+
+            Assert.True(done.Wait(20000))
+            Assert.True(result.Status, result.ErrMsg)
+            Assert.Equal("A mounting rail holds solar modules on a roof. The rail has a groove for clamps.", result.Abstract)
+            Assert.True(result.IsAbstractMt)
+        End Using
     End Sub
 
     <Fact>

@@ -295,6 +295,34 @@ Public Class ImageViewer
     End If
   End Sub
 
+  ''' <summary>
+  ''' Marks the tiles that lie in the visible part of the list, so only they fetch their page
+  ''' (bild). A tile that comes into view reads bild again, as bild raises no change of its own.
+  ''' </summary>
+  Private Sub lstTiles_ScrollChanged(sender As Object, e As ScrollChangedEventArgs)
+    Dim panel = FindChild(Of WrapPanel)(lstTiles)
+    If panel Is Nothing Then Return
+    Dim view As New System.Windows.Rect(0, 0, lstTiles.ActualWidth, lstTiles.ActualHeight)
+    For Each item As System.Windows.FrameworkElement In panel.Children
+      Dim tile = TryCast(item.DataContext, ImageTile)
+      If tile Is Nothing Then Continue For
+      Dim inView = item.IsVisible AndAlso
+        view.IntersectsWith(item.TransformToAncestor(lstTiles).TransformBounds(New System.Windows.Rect(item.RenderSize)))
+      Dim cameIntoView = inView AndAlso Not tile.IsInScrollView
+      tile.IsInScrollView = inView
+      If cameIntoView Then FindChild(Of Image)(item)?.GetBindingExpression(Image.SourceProperty)?.UpdateTarget()
+    Next
+  End Sub
+
+  Private Shared Function FindChild(Of T As System.Windows.DependencyObject)(parent As System.Windows.DependencyObject) As T
+    For i = 0 To System.Windows.Media.VisualTreeHelper.GetChildrenCount(parent) - 1
+      Dim child = System.Windows.Media.VisualTreeHelper.GetChild(parent, i)
+      Dim found = If(TryCast(child, T), FindChild(Of T)(child))
+      If found IsNot Nothing Then Return found
+    Next
+    Return Nothing
+  End Function
+
   Private Sub Image_Click(sender As Object, e As System.Windows.Input.MouseButtonEventArgs)
     If m_bEnablePatentView Then
       Dim selectedImage As ImageTile = CType(CType(e.OriginalSource, System.Windows.FrameworkElement).DataContext, ImageTile)

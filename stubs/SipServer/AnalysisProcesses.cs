@@ -87,7 +87,7 @@ static class AnalysisProcesses
         switch (type)
         {
             case "isPubDat": return Min(docs.Select(d => d["pubdat"]));
-            case "isGranted": return Min(docs.Where(d => d.Int("rs") is 3 or 4).Select(d => d["pubdat"]));
+            case "isGranted": return Min(docs.Where(d => d.Int("rs") == 4).Select(d => d["pubdat"]));
             case "isPrio":
                 var prio = Min(Data["priorities"].Where(p => p.Int("memid") == mem).Select(p => p["prioFiled"]));
                 return prio != "" ? prio : Min(docs.Select(d => d["filed"]));
@@ -324,18 +324,18 @@ static class AnalysisProcesses
     // ---- 145: legal status ----
 
     /// <summary>
-    /// The legal status of a unit from its documents' rs (1, 2 published; 3, 4 granted; 5, 8 dead;
-    /// 7, 16 utility model): a member's latest document, a family's best member (granted, utility
+    /// The legal status of a unit from its documents' rs (LSType: 2 published, 4 granted, 8 dead,
+    /// 16 utility model): a member's latest document, a family's best member (granted, utility
     /// model, published, dead); "" when not specified.
     /// </summary>
     static string Status(List<int> mems)
     {
         var statuses = mems.Select(m => DocsOf(new[] { m }).OrderByDescending(d => d["pubdat"]).FirstOrDefault()?.Int("rs") switch
         {
-            1 or 2 => "Published",
-            3 or 4 => "Granted",
-            5 or 8 => "Dead",
-            7 or 16 => "Utility",
+            2 => "Published",
+            4 => "Granted",
+            8 => "Dead",
+            16 => "Utility",
             _ => "",
         }).ToList();
         return new[] { "Granted", "Utility", "Published", "Dead" }.FirstOrDefault(statuses.Contains) ?? "";

@@ -1,7 +1,7 @@
 // SipServer (stand-in for the program's server): the CSV download of a result list
 // (005_DownloadArea/src/ServerCommunicator.vb DownloadCSV / DownloadDocNoLst, CSVDownloader.vb),
 // from the data file's tables resultMembers, patents, priorities, patentApplicants, applicants,
-// fields and fieldValues; inventors{docid, name} where the data has them.
+// fields and fieldValues; patentInventors{docid, iuid, name}.
 using System.Globalization;
 using static SipServer.Server;
 
@@ -58,7 +58,7 @@ static class CsvProcesses
             var applicants = Data["patentApplicants"].Where(a => a["docid"] == d["docid"])
                 .Select(a => Data["applicants"].FirstOrDefault(n => n["auid"] == a["auid"])?["name"]).OfType<string>().ToList();
             if (applicants.Count == 0 && d["applicant"] != "") applicants.Add(d["applicant"]);
-            var inventors = Data["inventors"].Where(i => i["docid"] == d["docid"]).Select(i => i["name"]);
+            var inventors = Data["patentInventors"].Where(i => i["docid"] == d["docid"]).Select(i => i["name"]);
             string url = $"http://www.imageserver1.example/PDF.aspx?cc={d["cc"]}&docno={d["docno"]}&kd={d["kd"]}";
 
             var cols = new List<string>();

@@ -21,9 +21,7 @@ static class DocCommentProcesses
         switch (info.Int("action"))
         {
             case 5:
-                t.Table("CmtStatusList");
-                foreach (var s in Data["DocCommentStatus"])
-                    t.Row("CmtStatusList", ("statId", s["ID"]), ("txt", s["Description"]), ("val", s["Value"]), ("pms", s["pms"]), ("clr", s["clr"]), ("ico", s["Icon"]));
+                StatusList(t);
                 break;
             case 6:
                 if (!Data["patents"].Any(p => p.Int("docid") == info.Int("docId") && p.Int("memid") == info.Int("memId")))
@@ -40,21 +38,35 @@ static class DocCommentProcesses
                 t.Row("info", ("success", true), ("cmtId", c["cmtid"]));
                 break;
             case 9:
-                t.Table("DocCommentList");
-                foreach (var c9 in Data["docComments"].Where(x => x.Int("docid") == info.Int("docid") && x.Int("memid") == info.Int("memid")))
-                {
-                    var p = Data["patents"].First(x => x.Int("docid") == c9.Int("docid"));
-                    Row cr = User(c9.Int("crUsr")), mod = User(c9.Int("lModUsr"));
-                    t.Row("DocCommentList", ("cmtId", c9["cmtid"]), ("docId", c9["docid"]), ("famid", p["famid"]), ("statid", c9["statid"]),
-                        ("cmtText", c9["cmt"]), ("cc", p["cc"]), ("docNo", p["docno"]), ("kd", p["kd"]), ("crDte", c9["crDte"]), ("lMod", c9["lMod"]),
-                        ("crUsr", c9["crUsr"]), ("crUsrNme", cr["usrnme"]), ("crEmail", cr["email"]), ("crPreName", cr["prename"]), ("crSurName", cr["name"]),
-                        ("lModUsr", c9["lModUsr"]), ("lModUsrNme", mod["usrnme"]), ("lModEmail", mod["email"]), ("lModPreName", mod["prename"]),
-                        ("lModSurName", mod["name"]));
-                }
+                CommentList(t, Data["docComments"].Where(x => x.Int("docid") == info.Int("docid") && x.Int("memid") == info.Int("memid")));
                 break;
             default: return new Reply(-1, "Unknown action " + info["action"]);
         }
         return Reply.Ok(t);
+    }
+
+    /// <summary>CmtStatusList{statId, txt, val, pms, clr, ico}: all statuses (also in 128's reply).</summary>
+    public static void StatusList(Tables t)
+    {
+        t.Table("CmtStatusList");
+        foreach (var s in Data["DocCommentStatus"])
+            t.Row("CmtStatusList", ("statId", s["ID"]), ("txt", s["Description"]), ("val", s["Value"]), ("pms", s["pms"]), ("clr", s["clr"]), ("ico", s["Icon"]));
+    }
+
+    /// <summary>DocCommentList{cmtId, docId, famid, statid, cmtText, cc, docNo, kd, crDte, lMod, crUsr*, lModUsr*} (also in 128's reply).</summary>
+    public static void CommentList(Tables t, IEnumerable<Row> comments)
+    {
+        t.Table("DocCommentList");
+        foreach (var c in comments)
+        {
+            var p = Data["patents"].First(x => x.Int("docid") == c.Int("docid"));
+            Row cr = User(c.Int("crUsr")), mod = User(c.Int("lModUsr"));
+            t.Row("DocCommentList", ("cmtId", c["cmtid"]), ("docId", c["docid"]), ("famid", p["famid"]), ("statid", c["statid"]),
+                ("cmtText", c["cmt"]), ("cc", p["cc"]), ("docNo", p["docno"]), ("kd", p["kd"]), ("crDte", c["crDte"]), ("lMod", c["lMod"]),
+                ("crUsr", c["crUsr"]), ("crUsrNme", cr["usrnme"]), ("crEmail", cr["email"]), ("crPreName", cr["prename"]), ("crSurName", cr["name"]),
+                ("lModUsr", c["lModUsr"]), ("lModUsrNme", mod["usrnme"]), ("lModEmail", mod["email"]), ("lModPreName", mod["prename"]),
+                ("lModSurName", mod["name"]));
+        }
     }
 
     static Row User(int id) => Data["users"].FirstOrDefault(u => u.Int("usrid") == id) ?? new Row();

@@ -1,6 +1,7 @@
 // SipServer (stand-in for the program's server): document texts from the data file's tables patents
 // (title, lg, applicant), fullTexts (docid, lg, mt = machine translation, title, abst, clm, dsc) and
-// citations. 128: document data by flags (041_VelneZa/src/DocDataDownload/DataDownloader.vb);
+// citations; 128 also reads patentInventors, memberClasses, folders and docComments as the other
+// processes keep them. 128: document data by flags (041_VelneZa/src/DocDataDownload/DataDownloader.vb);
 // 130: translation (041_VelneZa/src/ServerDocTranslation.vb), no translation service here;
 // 115: word list (041_VelneZa/src/WordList.vb).
 using System.Text.RegularExpressions;
@@ -44,7 +45,12 @@ static class DocumentProcesses
     /// its first; a document without the text takes that of its family's first member with it
     /// (org* name that member). Applicant{docId, auId, ass}, Family{famId, memId, docId, cc, docNo,
     /// kd, filed, pubDat, rs, appcc, appno, appkd, memStat} of the whole families,
-    /// Biblio{docId, pubDat, filed, rs, prio*, app*, fwdCit (citing members)}, FullTextLG{docId, t, lg}.
+    /// Biblio{docId, pubDat, filed, rs, prio*, app*, fwdCit (citing members)}, FullTextLG{docId, t, lg},
+    /// Inventor{docId, iuId, inv} (patentInventors), IPC/CPC{docId, itId} (the member's
+    /// memberClasses by their catalogue type: 1 IPC, 8 CPC), Segment{docId, sgtId, sgtTxt, sgtPath}
+    /// (Segment or SegmentAssignment: the folders the user may read that hold the member, or its
+    /// family where the folder is not member based; the path from the top folder, joined by "\"),
+    /// and for DocCmtStat CmtStatusList and the DocCommentList of the families' documents (as 127).
     /// </summary>
     static Reply DocData(Request r)
     {
@@ -86,11 +92,39 @@ static class DocumentProcesses
                 ("appCC", d["appcc"]), ("appNo", d["appno"]), ("appKD", d["appkd"]),
                 ("fwdCit", Data["citations"].Count(c => c.Int("citedMemid") == d.Int("memid"))));
         }
+        foreach (var d in With(64))
+            foreach (var i in Data["patentInventors"].Where(i => i.Int("docid") == d.Int("docid")))
+                t.Row("Inventor", ("docId", d["docid"]), ("iuId", i["iuid"]), ("inv", i["name"]));
+        foreach (var d in With(128))
+            foreach (var c in Data["memberClasses"].Where(c => c.Int("memid") == d.Int("memid")))
+            {
+                int type = Data["ipcClasses"].FirstOrDefault(x => x.Int("clsid") == c.Int("clsid"))?.Int("type") ?? 0;
+                if ((type & 1) != 0) t.Row("IPC", ("docId", d["docid"]), ("itId", c["clsid"]));
+                if ((type & 8) != 0) t.Row("CPC", ("docId", d["docid"]), ("itId", c["clsid"]));
+            }
+        foreach (var d in With(2048).Union(With(65536)))
+            foreach (var f in Data["folders"].Where(f => FolderProcesses.Rights(f.Int("id"), r.UserId) > 0 && Data["folderPatents"].Any(p =>
+                         p["sgtid"] == f["id"] && (f.Bool("isMemberBased") ? p.Int("memid") == d.Int("memid") : p.Int("famid") == d.Int("famid")))))
+                t.Row("Segment", ("docId", d["docid"]), ("sgtId", f["id"]), ("sgtTxt", f["txt"]), ("sgtPath", FolderPath(f)));
+        if (With(4096).Any())
+        {
+            var fams = With(4096).Select(d => d.Int("famid")).ToHashSet();
+            var famDocs = Docs.Where(m => fams.Contains(m.Int("famid"))).Select(m => m.Int("docid")).ToHashSet();
+            DocCommentProcesses.StatusList(t);
+            DocCommentProcesses.CommentList(t, Data["docComments"].Where(c => famDocs.Contains(c.Int("docid"))));
+        }
         foreach (var d in With(16384))
             foreach (var (_, type, field, _) in Parts)
                 foreach (var lg in Texts(d.Int("docid"), field).Select(x => x["lg"]).Distinct(StringComparer.OrdinalIgnoreCase))
                     t.Row("FullTextLG", ("docId", d["docid"]), ("t", type), ("lg", lg));
         return Reply.Ok(t);
+    }
+
+    /// <summary>A folder's path: the names from the top folder down to it, joined by "\".</summary>
+    static string FolderPath(Row f)
+    {
+        var parent = Data["folders"].FirstOrDefault(p => p.Int("id") == f.Int("parid"));
+        return parent == null ? f["txt"] : FolderPath(parent) + "\\" + f["txt"];
     }
 
     /// <summary>

@@ -1,7 +1,8 @@
 // SipServer (stand-in for the program's server): patent families and citations from the data file's
 // tables patents, priorities, legalEvents, designatedStates, citations and memberStatus.
 // 164: family data of documents (041_VelneZa/src/SBOGetPatentInfo.vb);
-// 79: citing and cited patents of members (038_SIPCitationTree/src/Server.vb, TreeBuilder.vb).
+// 79: citing and cited patents of members (038_SIPCitationTree/src/Server.vb, TreeBuilder.vb);
+// 184: the documents of members' families (041_VelneZa/src/SipZenvaTec.vb, for 005's PDF export).
 using System.Xml.Linq;
 using static SipServer.Server;
 
@@ -13,9 +14,16 @@ static class PatentProcesses
     {
         Handlers[164] = FamilyData;
         Handlers[79] = Citations;
+        Handlers[184] = Families;
     }
 
     static IEnumerable<Row> Docs => Data["patents"];
+
+    /// <summary>
+    /// A document's legal status as 024 and 038 read it: the data's LSType members, but not
+    /// specified (1, which they take for published) as their 6.
+    /// </summary>
+    static int Rs(Row d) => d.Int("rs") == 1 ? 6 : d.Int("rs");
 
     static IEnumerable<int> FamilyMembers(int famId) =>
         Docs.Where(d => d.Int("famid") == famId).Select(d => d.Int("memid")).Distinct();
@@ -53,7 +61,7 @@ static class PatentProcesses
             t.Row("docrel", ("docId", d["docid"]), ("cc", d["cc"]), ("docNo", d["docno"]), ("kd", d["kd"]));
         foreach (var d in docRows.Where(d => Has(d, 2)))
             t.Row("bib", ("docId", d["docid"]), ("appCc", d["appcc"]), ("appNo", d["appno"]), ("appKd", d["appkd"]),
-                ("filed", d["filed"]), ("pubDat", d["pubdat"]), ("legalStatus", d.Int("rs")));
+                ("filed", d["filed"]), ("pubDat", d["pubdat"]), ("legalStatus", Rs(d)));
         foreach (var d in docRows.Where(d => Has(d, 32)))
             t.Row("title", ("docId", d["docid"]), ("lg", d["lg"]), ("title", d["title"]));
         // Priorities, legal events and designated states belong to members.
@@ -66,6 +74,21 @@ static class PatentProcesses
                 ("prioDocNo", e["prioDocNo"]), ("pTxt", e["pTxt"]), ("desCc", e["desCc"]), ("desCcPos", e.Int("desCcPos")), ("fTxt", e["fTxt"]));
         foreach (var s in Data["designatedStates"].Where(s => memberBits.TryGetValue(s.Int("memid"), out var b) && (b & 16) != 0))
             t.Row("rsDsgCc", ("memId", s["memid"]), ("cc", s["cc"]), ("rs", s.Int("rs")), ("valid", s["valid"]));
+        return Reply.Ok(t);
+    }
+
+    /// <summary>
+    /// 184: info{action 2, usrnme} + memlst{memid} -> Family{cc, docno, kd, memid, docid, famid}:
+    /// every document of the families of the members.
+    /// </summary>
+    static Reply Families(Request r)
+    {
+        var mems = r.Rows("memlst").Select(m => m.Int("memid")).ToHashSet();
+        var fams = Docs.Where(d => mems.Contains(d.Int("memid"))).Select(d => d.Int("famid")).ToHashSet();
+        var t = new Tables();
+        t.Table("Family");
+        foreach (var d in Docs.Where(d => fams.Contains(d.Int("famid"))))
+            t.Row("Family", d, "cc", "docno", "kd", "memid", "docid", "famid");
         return Reply.Ok(t);
     }
 
@@ -127,7 +150,7 @@ static class PatentProcesses
                 new XAttribute("famid", doc["famid"]), new XAttribute("memid", m), new XAttribute("docid", doc["docid"]),
                 new XAttribute("cc", doc["cc"]), new XAttribute("docno", doc["docno"]), new XAttribute("kd", doc["kd"]),
                 new XAttribute("mutitle", doc["title"]), new XAttribute("mufiled", doc["filed"]),
-                new XAttribute("muass", doc["applicant"]), new XAttribute("murs", doc["rs"])));
+                new XAttribute("muass", doc["applicant"]), new XAttribute("murs", Rs(doc))));
             var stat = Data["memberStatus"].FirstOrDefault(s => s.Int("usrid") == userId && s.Int("memid") == m);
             if (stat != null) stats.Add(new XElement("Row", new XElement("memid", m), new XElement("stat", stat["stat"])));
         }

@@ -77,4 +77,17 @@ Public Class FamilyViewTests
         ' A number without kind names all kinds of it; 202 is no longer selected.
         Assert.Equal({101, 102, 103}, ids.OrderBy(Function(i) i))
     End Sub
+
+    ''' <summary>
+    ''' The PDF export of 005 (FormMainOverView.PDFExportToolStripMenuItem_Click) with EP A1 101 (member 11)
+    ''' and FR 202 (member 23) selected: the documents kept in the view are looked up in the families that
+    ''' the server gives for the members. The PDF itself is not made on Mono (Tiff2Pdf calls a Windows DLL).
+    ''' </summary>
+    <Fact>
+    Public Sub PdfExportFindsTheChosenDocumentsInTheFamiliesOfTheMembers()
+        Dim ids = Pick({101, 202}, [Step](Of FamilyView.FormView)(Sub(f) Click(f, "btnOK")))
+        Dim family() As VelneZa.SipPatentMember = New VelneZa.SipZenvaTec().GetZenvaTec(VelneZa.User.Login.ActiveUser, {11, 23})
+        Assert.Equal({"EP 1120001 A1 11 1", "FR 2700000 A1 23 4"},
+                     ids.Select(Function(id) family.First(Function(m) m.DocId = id)).Select(Function(m) m.CC & " " & m.DocNo & " " & m.KD & " " & m.MemId & " " & m.FamId))
+    End Sub
 End Class

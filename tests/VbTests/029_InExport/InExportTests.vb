@@ -84,6 +84,24 @@ Public Class InExportTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' The classes, folders, last document comment and legal status of DE 19750000 A1 (200, dead, in
+    ''' folder Hooks) and US 5800000 A (201, in folder Rails), with those boxes of the dialog ticked.
+    ''' </summary>
+    <Fact>
+    Public Sub ResultListExportHoldsClassesFoldersCommentStatusAndLegalStatusByName()
+        showCol = New ShowColumn.ColumnSelection With {.LegalStatCol = True, .IpcCol = True, .CpcCol = True, .SgtCol = True, .CmtDocCol = True}
+        Dim resList As New ResultListData(ResultListData.ExportType.Excel)
+        resList.Download({200, 201})
+        Call New ExcelExport_v2().CreateExcelWorksheet(resList, resList.ImageList, resList.PatentList, True, file, New List(Of VelneZa.AdditionalField), Nothing)
+
+        Dim rows = ReadSheet()
+        Assert.Equal({"DocNo", "Legal Status", "IPC", "CPC", "Segment", "last Document Comment", "last Document Comment Status"}, rows(0).Take(7))
+        Dim cells = Function(docNo As String) rows.Single(Function(r) r(0) = docNo).Skip(1).Take(6).Select(Function(c) c.Trim().Replace(Environment.NewLine, "|"))
+        Assert.Equal({"Dead", "E", "E", "Demo network\Solar mounting\Hooks", "Hook holds the rail like ours", "Important"}, cells("DE 19750000 A1"))
+        Assert.Equal({"Granted", "H01M 10/00", "H01M 10/00|Y02E", "Demo network\Solar mounting\Rails", "Rack without groove", "Checked"}, cells("US 5800000 A"))
+    End Sub
+
     <Fact>
     Public Sub TopClassificationExportWritesCodeDescriptionAndCounts()
         Dim list As New List(Of IxsaLix.Types.Analyse.ClassificationExport) From {

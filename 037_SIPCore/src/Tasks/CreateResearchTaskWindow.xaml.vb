@@ -6,6 +6,7 @@ Namespace Tasks
         Public Sub New()
             InitializeComponent()
             DataContext = New CreateResearchTaskViewModel()
+            Title = LngSelect.LocalisationDb.GetLng(7300L)
 
         End Sub
 

@@ -105,6 +105,11 @@ Namespace History
 
 #End Region
 
+        ' Control raises MouseDoubleClick even when a cell has handled the click (the grid's
+        ' own selection), which a mouse binding on the grid would not see.
+        Private Sub lstHistory_MouseDoubleClick(sender As Object, e As MouseButtonEventArgs) Handles lstHistory.MouseDoubleClick
+            CType(DataContext, HistoryWindowViewModel).DoubleClickCommand.Execute(Nothing)
+        End Sub
  
         ''' <summary>
         ''' Runs once per entry on every View.Refresh; Task, Project and Process keep only entries

@@ -187,7 +187,9 @@ Namespace History.Entry
     Public Sub Rename(newName As String)
       Dim result As String = ""
       ' The current server state is fetched before the text changes; the update below is built
-      ' from that reply with the new name.
+      ' from that reply with the new name, and with the search, which is loaded first where an
+      ' entry read from the server does not hold it yet.
+      Refresh()
       SimpleInterface.ExecuteProcess(CType(114, ServerObject.Type), XML.Creator.OpenEntry(Me), result, 0, False, False)
       _text = newName
       SimpleInterface.ExecuteProcess(CType(114, ServerObject.Type), XML.Creator.CreateUpdate(Me, result), "", 0, False, False)

@@ -6,6 +6,7 @@ Namespace AdvancedEvaluation
       InitializeComponent()
 
       DataContext = New CreateFieldViewModel()
+      Title = LngSelect.LocalisationDb.GetLng(7309L)
     End Sub
 
 #Region "UI Events"

@@ -247,6 +247,14 @@ Partial Public Class FormSegmentAssign
 
     End Sub
 
+    ''' <summary>
+    ''' A right click on a folder assigns, so the tree's menu opens only beside the folders or by
+    ''' keyboard, for the folder selected by a left click.
+    ''' </summary>
+    Private Sub StackPanel_ContextMenuOpening(sender As Object, e As ContextMenuEventArgs)
+        e.Handled = True
+    End Sub
+
 
     ''' <summary>
     ''' MouseUp: selectiert den gewählten Treeview Node.

@@ -241,7 +241,7 @@ Public Class SimpleInterface
     ''' </summary>
     Public Shared Sub SetFallbackPort()
         m_port = m_2nd_port
-        msgCmp = New WcfMsgCompSymetric(m_host, m_port, True, InavUserIni.Instance.TimeOut)
+        msgCmp = NewMsgComp()
     End Sub
 
     ''' <summary>
@@ -249,8 +249,16 @@ Public Class SimpleInterface
     ''' </summary>
     Public Shared Sub SetDefaultPort()
         m_port = InavConfigIni.Default.SipServerPort
-        msgCmp = New WcfMsgCompSymetric(m_host, m_port, True, InavUserIni.Instance.TimeOut)
+        msgCmp = NewMsgComp()
     End Sub
+
+    ''' <summary>
+    ''' A client on m_port in the transport that InitServer chose from config.ini.
+    ''' </summary>
+    Private Shared Function NewMsgComp() As MessageCompClient.IMessageComp
+        If _gotoTestServer AndAlso _gotoLocalSrvDalrotia Then Return New TcpMessageComp(m_host, m_port, 0, -1, -1)
+        Return New WcfMsgCompSymetric(m_host, m_port, _gotoTestServer = 0, InavUserIni.Instance.TimeOut)
+    End Function
 
     Public Shared Sub GetCfgHost()
         InavConfigIni.Default.CheckFormat()

@@ -1,5 +1,8 @@
 using System;
+using System.Diagnostics;
 using System.IO;
+using System.Net;
+using System.Net.Sockets;
 using INavOptions;
 using VelneZa;
 using Xunit;
@@ -22,8 +25,11 @@ namespace CsTests.WeldaBexTests
             Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", folder);
         }
 
+        private readonly SipServerFixture fx;
+
         public StartSequenceTests(SipServerFixture fx)
         {
+            this.fx = fx;
         }
 
         [Fact]
@@ -69,6 +75,74 @@ namespace CsTests.WeldaBexTests
 
             // The session handler's re-login on the same connection.
             Assert.True(VelneZa.User.Login.Login("demo", "demo", out err, out x), err);
+        }
+
+        /// <summary>
+        /// The login window's connection test (LoginDialog.OnThread, LoginViewModel.FirstServerConnect)
+        /// with the server down: the fallback port fails too and the default port is set again. Once
+        /// the server is back, the next test and the login go through on config.ini's TCP transport.
+        /// </summary>
+        [Fact]
+        public void AfterAFailedConnectionTestTheLoginGoesThroughOnTcp()
+        {
+            string config = File.ReadAllText(fx.ConfigPath);
+            int port = FreePort();
+            File.WriteAllText(fx.ConfigPath, string.Join("\n", "[Format]", "Version=2", "", "[Server]", "Host=127.0.0.1",
+                "Port=" + port, "2ndServerPort=" + FreePort(), "gototestserver=1", "gotolocalsvrobjhatl=1", ""));
+            Process server = null;
+            try
+            {
+                string msg = "";
+                Assert.True(VelneZa.SimpleInterface.InitServer(ref msg), msg);
+                Assert.False(ConnectionTest());
+                VelneZa.SimpleInterface.SetFallbackPort();
+                Assert.False(ConnectionTest());
+                VelneZa.SimpleInterface.SetDefaultPort();
+                Assert.IsType<VelneZa.MessageCompClient.TcpMessageComp>(VelneZa.SimpleInterface.GetMessageCompObject());
+
+                string root = AppDomain.CurrentDomain.BaseDirectory;
+                while (!Directory.Exists(Path.Combine(root, "stubs", "SipServer")))
+                    root = Path.GetDirectoryName(root.TrimEnd('/'));
+                server = Process.Start(new ProcessStartInfo("dotnet", "\"" + Path.Combine(root, "stubs", "SipServer", "bin", "Debug", "net10.0", "SipServer.dll")
+                    + "\" --port " + port) { UseShellExecute = false, RedirectStandardOutput = true });
+                string line = server.StandardOutput.ReadLine();
+                while (line != null && !line.Contains("listening on"))
+                    line = server.StandardOutput.ReadLine();
+
+                Assert.True(ConnectionTest());
+                Assert.True(VelneZa.User.Login.Login("demo", "demo", out string err, out Common.Data.XML.Manager x), err);
+            }
+            finally
+            {
+                if (server != null)
+                {
+                    server.Kill();
+                    server.WaitForExit();
+                }
+                File.WriteAllText(fx.ConfigPath, config);
+            }
+        }
+
+        /// <summary>LoginViewModel.FirstServerConnect without its news list (the view model holds WPF types).</summary>
+        private static bool ConnectionTest()
+        {
+            try
+            {
+                return NetworkComm.GetDownTimeRequest.Send(out string err).DownTimes != null;
+            }
+            catch (Exception)
+            {
+                return false;
+            }
+        }
+
+        private static int FreePort()
+        {
+            var listener = new TcpListener(IPAddress.Loopback, 0);
+            listener.Start();
+            int port = ((IPEndPoint)listener.LocalEndpoint).Port;
+            listener.Stop();
+            return port;
         }
     }
 }

@@ -2,27 +2,45 @@ Imports System.IO
 Imports System.Text
 
 Namespace Diagnostics
+    ''' <summary>
+    ''' Trace log of the program's start and image download: while Active, Write appends a line with
+    ''' the time since the start to Log.txt in LogDirectory.
+    ''' </summary>
     Public Class Log
 
+        Private Shared ReadOnly sh_Start As DateTime = Now
+        Private Shared ReadOnly sh_Lock As New Object
+        Private Shared sh_Directory As String
+        Private Shared sh_Active As Boolean
+
         Public Shared Sub Write(ByVal inMsg As String)
+
+            If Not Active Then Exit Sub
+            Try
+                SyncLock sh_Lock
+                    File.AppendAllText(Path.Combine(LogDirectory, "Log.txt"), GetDuration() & " " & inMsg & Environment.NewLine, Encoding.UTF8)
+                End SyncLock
+            Catch ex As Exception
+                ErrorReporting.ReportError(ex, "Log.Write")
+            End Try
 
         End Sub
 
         Private Shared Function GetDuration() As String
 
-            Return ""
+            Return (Now - sh_Start).ToString("hh\:mm\:ss\.fff")
 
         End Function
 
         Public Shared Property LogDirectory() As String
 
             Get
-                Return ""
+                Return sh_Directory
             End Get
 
 
             Set(ByVal value As String)
-
+                sh_Directory = value
             End Set
 
         End Property
@@ -31,12 +49,12 @@ Namespace Diagnostics
         Public Shared Property Active() As Boolean
 
             Get
-                Return False
+                Return sh_Active
             End Get
 
 
             Set(ByVal value As Boolean)
-
+                sh_Active = value
             End Set
 
         End Property

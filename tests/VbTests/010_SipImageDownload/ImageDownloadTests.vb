@@ -60,4 +60,24 @@ Public Class ImageDownloadTests
         Assert.True(available.TryTake(avail, 20000))
         Assert.False(avail)
     End Sub
+
+    ''' <summary>
+    ''' With logging on as FormLogin sets it, the image server settings that a download reads are
+    ''' written to the log file with the time since the start.
+    ''' </summary>
+    <Fact>
+    Public Sub WithLoggingOnTheImageServerSettingsAreLogged()
+        Dim dir As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
+        Directory.CreateDirectory(dir)
+        Common.Diagnostics.Log.Active = True
+        Common.Diagnostics.Log.LogDirectory = dir
+        Try
+            Start("XX", "1", "A").StartDownloadFigures()
+            Assert.True(available.TryTake(Nothing, 20000))
+            Assert.Matches("(?m)^\d\d:\d\d:\d\d\.\d{3} ImageServer: PatDownloadURL = http://127\.0\.0\.1:\d+/PatDownload", File.ReadAllText(Directory.GetFiles(dir).Single()))
+        Finally
+            Common.Diagnostics.Log.Active = False
+            Directory.Delete(dir, True)
+        End Try
+    End Sub
 End Class

@@ -22,9 +22,9 @@ Public Class FormFilter
 
     Public Sub New()
         lstAllDcmnts = NewGrid("lstAllDcmnts", 12)
-        lstSlctDcmnts = NewGrid("lstSlctDcmnts", 392)
-        btnAdd = New Button With {.Name = "btnAdd", .Text = ">", .Location = New Point(342, 120), .Size = New Size(40, 25)}
-        btnRemove = New Button With {.Name = "btnRemove", .Text = "<", .Location = New Point(342, 155), .Size = New Size(40, 25)}
+        lstSlctDcmnts = NewGrid("lstSlctDcmnts", 447)
+        btnAdd = New Button With {.Name = "btnAdd", .Text = ">", .Location = New Point(372, 120), .Size = New Size(40, 25)}
+        btnRemove = New Button With {.Name = "btnRemove", .Text = "<", .Location = New Point(372, 155), .Size = New Size(40, 25)}
         btnOK = New LngSelect.LocalisedControls.Button With {.Name = "btnOK", .LngId = 122, .Location = New Point(612, 330), .Size = New Size(75, 25)}
         btnCancel = New LngSelect.LocalisedControls.Button With {.Name = "btnCancel", .LngId = 2361, .Location = New Point(697, 330), .Size = New Size(75, 25),
                                                                  .DialogResult = DialogResult.Cancel}
@@ -39,7 +39,7 @@ Public Class FormFilter
     End Sub
 
     Private Shared Function NewGrid(ByVal name As String, ByVal x As Integer) As DataGridView
-        Dim grid As New DataGridView With {.Name = name, .Location = New Point(x, 12), .Size = New Size(380, 305),
+        Dim grid As New DataGridView With {.Name = name, .Location = New Point(x, 12), .Size = New Size(325, 305),
             .AllowUserToAddRows = False, .AllowUserToDeleteRows = False, .ReadOnly = True, .RowHeadersVisible = False,
             .SelectionMode = DataGridViewSelectionMode.FullRowSelect, .AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.Fill}
         grid.Columns.Add("clmKey", "")

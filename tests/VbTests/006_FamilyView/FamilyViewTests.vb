@@ -19,6 +19,12 @@ Public Class FamilyViewTests
         CType(f.Controls.Find(name, True)(0), Button).PerformClick()
     End Sub
 
+    ''' <summary>Clicks the button where it shows: only if no other control covers its centre.</summary>
+    Private Shared Sub ClickShown(ByVal f As Form, ByVal name As String)
+        Dim b As Control = f.Controls.Find(name, True)(0)
+        If b.Parent.GetChildAtPoint(New Drawing.Point(b.Left + b.Width \ 2, b.Top + b.Height \ 2)) Is b Then CType(b, Button).PerformClick()
+    End Sub
+
     ''' <summary>Opens the view for docIds; each step acts on the dialog of its type once that is on top.</summary>
     Private Shared Function Pick(ByVal docIds() As Integer, ParamArray steps() As Tuple(Of Type, Action(Of Form))) As Integer()
         Dim done As Integer = 0
@@ -56,7 +62,7 @@ Public Class FamilyViewTests
                     For Each r As DataGridViewRow In kinds.Rows
                         r.Selected = CStr(r.Cells(2).Value) = "B1"
                     Next
-                    Click(f, "btnAdd")
+                    ClickShown(f, "btnAdd")
                     Click(f, "btnOK")
                 End Sub),
             [Step](Of FamilyView.FormView)(Sub(f) Click(f, "btnOK")))

@@ -102,8 +102,8 @@ namespace DocumentLinkBrowser
 
         private void ListChanged()
         {
-            m_grid.DataSource = null;
-            m_grid.DataSource = m_vm.DocumentLinkList;
+            // A new list each time: the same list would keep its old position, which may lie past its new end.
+            m_grid.DataSource = new System.Collections.Generic.List<DocumentLinkRow>(m_vm.DocumentLinkList);
             LinkListChanged?.Invoke(m_docId, m_vm.DocumentLinkList.Count);
         }
 

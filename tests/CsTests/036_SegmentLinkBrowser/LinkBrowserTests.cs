@@ -47,7 +47,7 @@ namespace CsTests.SegmentLinkBrowserTests
 
         /// <summary>
         /// The window 005 opens lists a document's links with patent number and authors, reports
-        /// the count, and its remove button deletes the selected link.
+        /// the count, and its remove button deletes the selected link, the last row too.
         /// </summary>
         [Fact]
         public void DocumentLinkBrowserListsAndRemovesLinks()
@@ -69,13 +69,16 @@ namespace CsTests.SegmentLinkBrowserTests
                 Assert.Equal("Chris Colleague", product.Cells[4].Value);
                 Assert.Equal("Dana Demo", product.Cells[6].Value);
 
-                DocumentLinkEditor.Default.CreateDocumentLink(102, "Note", "/tmp/note.txt", "");
+                foreach (string title in new[] { "Note 1", "Note 2", "Note 3" })
+                    DocumentLinkEditor.Default.CreateDocumentLink(102, title, "/tmp/note.txt", "");
                 form.ShowLinks(102);
-                Assert.Equal(1, count);
-                grid.CurrentCell = grid.Rows[0].Cells[2];
+                Assert.Equal(3, count);
+                // The last row: the list shrinks below the grid's position.
+                grid.CurrentCell = grid.Rows[2].Cells[2];
                 form.Controls.OfType<ToolStrip>().Single().Items[2].PerformClick();
                 Assert.Equal(102, shownDoc);
-                Assert.Equal(0, count);
+                Assert.Equal(2, count);
+                Assert.Equal(new[] { "Note 1", "Note 2" }, grid.Rows.Cast<DataGridViewRow>().Select(r => (string)r.Cells[2].Value).OrderBy(t => t));
             }
             finally
             {

@@ -76,9 +76,12 @@ Public Class ProxyManager
         If proxy Is Nothing Then Return False
 
         'the file contains an IP address at which the application should connect
-        If CheckTxtFile("http://www.updates-a.example/download/downMsg.txt", proxy) = False Then
-            If CheckTxtFile("http://www.updates-b.example/download/downMsg.txt", proxy) = False Then
-                Dim msgStr As String = "unable to reach:" & Environment.NewLine & "http://www.updates-a.example/download/downMsg.txt" & Environment.NewLine & "http://www.updates-b.example/download/downMsg.txt" & Environment.NewLine & "continue anyway?"
+        Dim tl As New Tools
+        Dim msgUrl As String = tl.GetIniVal("config.ini", "Portable", "downMsg", "http://www.updates-a.example/download/downMsg.txt", tl.GetConfigPath)
+        Dim msgUrl2 As String = tl.GetIniVal("config.ini", "Portable", "downMsg2", "http://www.updates-b.example/download/downMsg.txt", tl.GetConfigPath)
+        If CheckTxtFile(msgUrl, proxy) = False Then
+            If CheckTxtFile(msgUrl2, proxy) = False Then
+                Dim msgStr As String = "unable to reach:" & Environment.NewLine & msgUrl & Environment.NewLine & msgUrl2 & Environment.NewLine & "continue anyway?"
                 Dim result As Microsoft.VisualBasic.MsgBoxResult = MsgBox(msgStr, Microsoft.VisualBasic.MsgBoxStyle.YesNo)
 
                 If result = Microsoft.VisualBasic.MsgBoxResult.Yes Then

@@ -34,7 +34,7 @@ Public Class UpdateManager
         'start updateExecution
         frmUpdate.lblStat.Text = "starting PortableUpdateExecutionV2.exe"
         Application.DoEvents()
-        Shell(Application.StartupPath & "\PortableUpdateExecutionV2.exe", AppWinStyle.NormalFocus)
+        Shell(IO.Path.Combine(Application.StartupPath, "PortableUpdateExecutionV2.exe"), AppWinStyle.NormalFocus)
         frmUpdate.lblStat.Text = "shutting down..."
         Application.DoEvents()
         Application.Exit()

@@ -53,6 +53,9 @@ Public Class ButtonExt
         End If
 
         ' Hack to set correct height for grid row
+        ' The parent's layout gives this height too, so it starts no new layout that undoes it.
+        Me.MinimumSize = New Size(0, nHeight)
+        Me.MaximumSize = New Size(0, nHeight)
         Me.Height = nHeight
     End Sub
 

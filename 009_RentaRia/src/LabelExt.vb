@@ -29,6 +29,9 @@ Public Class LabelExt
 
         ' Hack to set correct height for grid row
         Dim nHeight As Integer = TextRenderer.MeasureText("TEST", Me.Font).Height + 2 * Me.DefaultMargin.Top
+        ' The parent's layout gives this height too, so it starts no new layout that undoes it.
+        Me.MinimumSize = New Size(0, nHeight)
+        Me.MaximumSize = New Size(0, nHeight)
         Me.Height = nHeight
     End Sub
 

@@ -43,6 +43,9 @@ Public Class RadioButtonExt
         Using g As Graphics = CreateGraphics()
             nHeight = CheckBoxRenderer.GetGlyphSize(g, CheckBoxState.CheckedNormal).Height + 2 * Me.DefaultMargin.Top
         End Using
+        ' The parent's layout gives this height too, so it starts no new layout that undoes it.
+        Me.MinimumSize = New Size(0, nHeight)
+        Me.MaximumSize = New Size(0, nHeight)
         Me.Height = nHeight
     End Sub
 

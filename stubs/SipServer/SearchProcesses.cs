@@ -12,7 +12,10 @@
 // ...</result></Search>, one result row per member (its latest hit document).
 // Full-text queries: words (* and ? as wildcards), "phrases", brackets, and/or/not; near/span
 // hold when both sides are in the same text. Class criteria use memberClasses{memid, clsid} and the
-// catalogue tree ipcClasses{clsid, parid}; inventors patentInventors{docid, iuid, name}.
+// catalogue tree ipcClasses{clsid, parid}; inventors patentInventors{docid, iuid, name}. Country
+// and kind columns give the ids of the client's const.xml (cclst, kdlst); a task column
+// (tasksearch) the task or research task and its statuses, answered from the task items and the
+// research tasks' patents as CoreProcesses.cs keeps them.
 using System.Globalization;
 using System.Text.RegularExpressions;
 using System.Xml.Linq;
@@ -95,8 +98,8 @@ static class SearchProcesses
             "invlst" => Inventors(i => Ids(col, "invlst").Contains(i.Int("iuid"))),
             "ipc" => Classes(new[] { "ipclsta", "eclalst", "icolst", "cpclst" }.SelectMany(a => Ids(col, a)).ToHashSet()),
             "pubdat" or "filed" or "first" or "fstgrantdat" or "priodat" => Dates(kind, col),
-            "cc" => Docs.Where(d => List(col, "cclst").Contains(d["cc"], StringComparer.OrdinalIgnoreCase)).Select(d => d.Int("docid")),
-            "kd" => Docs.Where(d => List(col, "kdlst").Contains(d["kd"], StringComparer.OrdinalIgnoreCase)).Select(d => d.Int("docid")),
+            "cc" => WithKey(Consts["CountryCode"].Where(c => Ids(col, "cclst").Contains(c.Int("CcId"))).Select(c => c["Cc"]), d => d["cc"]),
+            "kd" => WithKey(Consts["FkdMat"].Where(k => Ids(col, "kdlst").Contains(k.Int("KdId"))).Select(k => k["Cc"] + " " + k["Kd"]), d => d["cc"] + " " + d["kd"]),
             "rs" or "prs" => Docs.Where(d => Ids(col, "rslst").Any(s => s == d.Int("rs") || (s & d.Int("rs")) != 0)).Select(d => d.Int("docid")),
             "insgt" => MemberDocs(Data["folderPatents"].Where(p => Ids(col, "sgtlst").Contains(p.Int("sgtid"))).Select(p => p.Int("memid"))),
             "resultcomp" => MemberDocs(TableMembers(int.Parse(Attr(col, "rstset")), user)),
@@ -108,11 +111,36 @@ static class SearchProcesses
             "doccmt" => Data["docComments"].Where(c => DocComment(col, c)).Select(c => c.Int("docid")),
             "addfldpub" => Data["fieldValues"].Where(v => (Ids(col, "fldlst").Count == 0 || Ids(col, "fldlst").Contains(v.Int("fldid")))
                 && Contains(v["value"], Attr(col, "txt"))).Select(v => v.Int("docid")),
+            "tasksearch" => TaskDocs(col, user),
             "all" => Docs.Select(d => d.Int("docid")),
             _ => throw new Exception($"The search column {kind} is not supported"),
         };
         var set = docs.ToHashSet();
         return Attr(col, "wholefam") is "true" or "1" ? WithFamilies(set) : set;
+    }
+
+    /// <summary>The client's constant lists, from its const.xml (017) copied beside the server: CountryCode{CcId, Cc}, FkdMat{KdId, Cc, Kd}.</summary>
+    static readonly Store Consts = Store.Load(Path.Combine(AppContext.BaseDirectory, "const.xml"));
+
+    /// <summary>The documents whose key (country, or country and kind) is one of the keys.</summary>
+    static IEnumerable<int> WithKey(IEnumerable<string> keys, Func<Row, string> key)
+    {
+        var set = keys.ToHashSet(StringComparer.OrdinalIgnoreCase);
+        return Docs.Where(d => set.Contains(key(d))).Select(d => d.Int("docid"));
+    }
+
+    /// <summary>
+    /// The documents of a task (searchType 0: its TaskItem rows and the user's UserTaskItem rows) or
+    /// of a research task (1: researchTaskPatents) whose status is in statlst.
+    /// </summary>
+    static IEnumerable<int> TaskDocs(XElement col, int user)
+    {
+        int task = int.Parse(Attr(col, "taskid"));
+        var stats = Ids(col, "statlst");
+        if (Attr(col, "searchType") == "1")
+            return Data["researchTaskPatents"].Where(p => p.Int("resTaskId") == task && stats.Contains(p.Int("statId"))).Select(p => p.Int("docId"));
+        return Data["TaskItem"].Concat(Data["UserTaskItem"].Where(i => i.Int("User") == user))
+            .Where(i => i.Int("Task") == task && stats.Contains(i.Int("Status"))).Select(i => i.Int("Document"));
     }
 
     static string Attr(XElement e, string name) =>

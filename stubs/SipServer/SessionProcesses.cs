@@ -1,6 +1,7 @@
 // SipServer (stand-in for the program's server): the processes of start-up and session: maintenance
 // times, login, logout, password, user and network options, error report, help links, request
-// manager, client address. Formats as read and written by the client (041_VelneZa/src).
+// manager, client address, the network's users (189, UserConfig action 4). Formats as read and
+// written by the client (041_VelneZa/src).
 using System.Globalization;
 using System.Xml.Linq;
 using static SipServer.Server;
@@ -21,6 +22,7 @@ static class SessionProcesses
         Handlers[161] = HelpLink;
         Handlers[117] = RequestManager;
         Handlers[182] = r => { var t = new Tables(); t.Table("ClientIP").Value = r.Client; return Reply.Ok(t); };
+        Handlers[189] = UserConfig;
         BeforeLogin.UnionWith(new[] { 11, 4, 181, 157, 161, 182 });
     }
 
@@ -82,6 +84,15 @@ static class SessionProcesses
         foreach (var g in groups) t.Row("NetworkGroups", g, "usrgrpid", "grpterm");
         foreach (var gu in Data["groupUsers"].Where(gu => groups.Any(g => g["usrgrpid"] == gu["usrgrpid"])))
             t.Row("NetworkGroupRel", gu, "usrgrpid", "usrid");
+    }
+
+    /// <summary>189: info{action 4} -> the users of the caller's network (Usr, as NetworkUsers).</summary>
+    static Reply UserConfig(Request r)
+    {
+        if (r.Info.Int("action") != 4) return new Reply(-1, "Unknown action " + r.Info["action"]);
+        var t = new Tables();
+        NetworkUsers(t, r.TreeId);
+        return Reply.Ok(t);
     }
 
     static Reply Logout(Request r)

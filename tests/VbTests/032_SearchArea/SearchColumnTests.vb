@@ -1,0 +1,177 @@
+Imports System.Reflection
+Imports System.Windows.Forms
+Imports IxsaLix.Types.Search
+Imports SearchArea
+
+''' <summary>
+''' The country, kind, applicant and task columns of a search, as the search window's blocks write
+''' them and SearchProcessor runs them against the stand-in server (opened as SearchAreaTests opens
+''' it), and the users offered for publishing a saved search. Documents of the server's data: DE
+''' 100 (member 10), 200 (21), 301 (32); B1: EP 102 (member 11), US 103 (12); Montage KG: 104 (13),
+''' 200 (21).
+''' </summary>
+<Collection("SipServer")>
+Public Class SearchColumnTests
+    Implements IClassFixture(Of UserAppDataFixture)
+
+    Private Shared owner As Form
+    Private ReadOnly dlg As SearchAreaDialog
+
+    Public Sub New(ByVal fixture As SipServerFixture)
+        Dim x As Common.Data.XML.Manager = Nothing
+        Assert.True(VelneZa.SimpleInterface.InitServer(""))
+        Assert.True(VelneZa.User.Login.Login("demo", "demo", Nothing, x))
+        VelneZa.Processes.ProcessManager.InitOnLogin(x)
+        VelneZa.Tasks.TaskStatusManager.InitOnLogin(x)
+        VelneZa.Tasks.TaskManager.InitOnLogin(x)
+        VelneZa.Tasks.Research.ResearchTaskManager.InitOnLogin(x)
+        If owner Is Nothing Then
+            INavOptions.ExtendedInterface.Default.InitOptionsDB()
+            Call New SearchArea_Itf().Init()
+            owner = New Form
+        End If
+        dlg = SearchAreaDialog.Default
+        ' A hidden window loads the result sets on a thread of its own when shown: the test waits
+        ' for that, so the loader never runs into a later test.
+        Dim loads As Boolean = Not dlg.Visible
+        If loads Then VelneZa.ResultSet.ResultSetList.Default.IsLoaded = False
+        dlg.Show(owner, True, False)
+        Dim deadline As Date = Now.AddSeconds(20)
+        While loads AndAlso Not VelneZa.ResultSet.ResultSetList.Default.IsLoaded AndAlso Now < deadline
+            Application.DoEvents()
+            Threading.Thread.Sleep(10)
+        End While
+        dlg.SearchManager.ClearSearch()
+    End Sub
+
+    Private Function AddBlock(Of T As BaseSearchBlock)(ByVal type As GlobalDeclarations.SearchBlockType) As T
+        dlg.SearchManager.AddSearchBlock(type)
+        Return dlg.SearchManager.TopContainer.Controls.OfType(Of T)().Last()
+    End Function
+
+    ''' <summary>A control of a block by its field name.</summary>
+    Private Shared Function Field(Of T)(ByVal block As BaseSearchBlock, ByVal name As String) As T
+        Return CType(block.GetType().GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(block), T)
+    End Function
+
+    ''' <summary>
+    ''' Presses Find; the members that the criteria of the search the window hands on find (the
+    ''' window ANDs them with the network's folders, which other tests change).
+    ''' </summary>
+    Private Function Find() As Integer()
+        Dim result As SearchResult = Nothing
+        Dim handler As SearchAreaDialog.SearchAdvancedEventHandler =
+            Sub(sObj, search, inResult, terms) result = New SearchProcessor().ExecuteSearch(DirectCast(search, SearchOperator).Search1)
+        AddHandler dlg.SearchAdvanced, handler
+        Try
+            GetType(SearchAreaDialog).GetMethod("StartSearch", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(dlg, {False})
+        Finally
+            RemoveHandler dlg.SearchAdvanced, handler
+            dlg.SearchManager.ClearSearch()
+        End Try
+        Return Members(result)
+    End Function
+
+    ''' <summary>Raises a control's Click as a mouse click on it does.</summary>
+    Private Shared Sub ClickOn(ByVal form As Form, ByVal name As String)
+        Dim c As Control = form.Controls.Find(name, True).Single()
+        GetType(Control).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(c, {New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0)})
+    End Sub
+
+    Private Shared Function Members(ByVal result As SearchResult) As Integer()
+        Return result.MemberList.Keys.OrderBy(Function(m) m).ToArray()
+    End Function
+
+    <Fact>
+    Public Sub CountryBlockFindsThatCountrysPatents()
+        Dim block = AddBlock(Of SBCountry)(GlobalDeclarations.SearchBlockType.CountryCode)
+        block.AddCountry("DE")
+        Assert.Equal({10, 21, 32}, Find())
+    End Sub
+
+    <Fact>
+    Public Sub KindBlockFindsThatKindsPatents()
+        Dim block = AddBlock(Of SBKindOfDoc)(GlobalDeclarations.SearchBlockType.KindOfDoc)
+        Field(Of Control)(block, "txtOrg").Text = "B1"
+        Assert.Equal({11, 12}, Find())
+    End Sub
+
+    <Fact>
+    Public Sub ApplicantBlockFindsThatApplicantsPatents()
+        Dim block = AddBlock(Of SBApplicant)(GlobalDeclarations.SearchBlockType.Applicant)
+        Field(Of Control)(block, "txtAssOrg").Text = "Montage"
+        Assert.Equal({13, 21}, Find())
+    End Sub
+
+    ''' <summary>
+    ''' The task block's search (SBTask's window part is WPF, which Mono lacks): the documents of a
+    ''' task or research task in the chosen statuses.
+    ''' </summary>
+    <Fact>
+    Public Sub TaskSearchFindsTheDocumentsOfATaskInTheChosenStatuses()
+        Dim proc = VelneZa.Processes.ProcessManager.CreateNewProcess("Review " & Guid.NewGuid().ToString(), New List(Of Long) From {1})
+        Dim task = VelneZa.Tasks.TaskManager.AddNewTask(proc.Id, "Screening")
+        VelneZa.Tasks.Items.ItemManager.AddNewSimpleTaskItem(task.Id, {100, 200}, 2)
+        VelneZa.Tasks.Items.ItemManager.AddNewSimpleTaskItem(task.Id, {301}, 3)
+        Dim run = Function(type As SIP.Core.Search.ViewModels.Blocks.Task.TaskSearchType, id As Long, stats As Integer())
+                      Dim search As New TaskSearch With {.SearchType = type, .TaskId = id}
+                      search.StatLst.AddRange(stats)
+                      Return Members(New SearchProcessor().ExecuteSearch(search))
+                  End Function
+        Assert.Equal({10, 21}, run(SIP.Core.Search.ViewModels.Blocks.Task.TaskSearchType.ProcessTask, task.Id, {2}))
+        Assert.Equal({10, 21, 32}, run(SIP.Core.Search.ViewModels.Blocks.Task.TaskSearchType.ProcessTask, task.Id, {2, 3}))
+
+        Dim rt = VelneZa.Tasks.Research.ResearchTaskManager.CreateResearchTask("Prior art " & Guid.NewGuid().ToString(), 0, New List(Of Long) From {5, 6}, "Rails", New List(Of Long) From {1})
+        VelneZa.Tasks.Research.ResearchTaskManager.AddPatent(rt.Id, 102, 5)
+        VelneZa.Tasks.Research.ResearchTaskManager.AddPatent(rt.Id, 300, 6)
+        Assert.Equal({11}, run(SIP.Core.Search.ViewModels.Blocks.Task.TaskSearchType.ResearchTask, rt.Id, {5}))
+    End Sub
+
+    ''' <summary>
+    ''' The publishing window of a saved search, as the open/save window opens it: "Select user"
+    ''' offers the network's users, and the colleague picked there is listed.
+    ''' </summary>
+    <Fact>
+    Public Sub PublishingOffersTheNetworksUsersAndListsThePickedOne()
+        dlg.SearchManager.AddSearchBlock(GlobalDeclarations.SearchBlockType.Phrase)
+        dlg.SearchManager.TopContainer.Controls.OfType(Of SBPhrase)().Last().Phrase = "clamp"
+        Dim sObj As [Object] = dlg.SearchManager.GetSearchObject()
+        dlg.SearchManager.ClearSearch()
+        sObj.name = "Published " & Guid.NewGuid().ToString()
+        sObj.type = Location.globNEW
+        sObj.isNew = True
+        SearchIO.Save(sObj)
+        Dim saved As [Object] = SearchIO.GetSearchList(SearchIO.SearchLocation.serverNew).Values.Cast(Of [Object]).Single(Function(s) s.name = sObj.name)
+
+        Dim offered As String() = Nothing
+        Dim timer As New Timer With {.Interval = 100}
+        AddHandler timer.Tick,
+            Sub()
+                Dim pick As FormUserList = Application.OpenForms.OfType(Of FormUserList)().FirstOrDefault(Function(f) f.Visible)
+                If pick Is Nothing Then Return
+                timer.Stop()
+                Dim users As DataGridView = DirectCast(pick.Controls.Find("lstUsr", True).Single(), DataGridView)
+                offered = users.Rows.Cast(Of DataGridViewRow)().Select(Function(r) CStr(r.Cells(1).Value)).ToArray()
+                Dim colleague = users.Rows.Cast(Of DataGridViewRow)().FirstOrDefault(Function(r) CStr(r.Cells(1).Value) = "colleague")
+                If colleague IsNot Nothing Then colleague.Cells(0).Value = True
+                ClickOn(pick, "btnOk")
+            End Sub
+        Using form As New FormPublishSearch
+            form.Show(owner, saved.id, saved.Pms(CInt(VelneZa.User.Login.ActiveUser.Id)))
+            timer.Start()
+            ClickOn(form, "btnShowUsr")
+            timer.Dispose()
+            ' The window puts its placeholder row back from a thread of its own after the pick.
+            Dim deadline As Date = Now.AddSeconds(1)
+            While Now < deadline
+                Application.DoEvents()
+                Threading.Thread.Sleep(10)
+            End While
+            Dim listed As DataGridView = DirectCast(form.Controls.Find("lstOrgUsrLst", True).Single(), DataGridView)
+            Assert.Equal({"colleague", "demo"}, offered.OrderBy(Function(n) n))
+            Assert.Contains("colleague", listed.Rows.Cast(Of DataGridViewRow)().Select(Function(r) CStr(r.Cells(0).Value)))
+            form.Close()
+        End Using
+        Assert.True(SearchIO.Remove(saved))
+    End Sub
+End Class

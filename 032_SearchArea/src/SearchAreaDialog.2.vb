@@ -109,7 +109,9 @@ Partial Public Class SearchAreaDialog
         Dim showFormDialog As Boolean = True
 
         'Show Form modal
-        If (parForm.OwnedForms.Contains(Me)) Then showFormDialog = False
+        ' No owner is passed when the window is reused (005 passes Nothing once it owns it); it
+        ' is then shown with the owner it has.
+        If parForm Is Nothing OrElse parForm.OwnedForms.Contains(Me) Then showFormDialog = False
         ' A form that is already visible is not shown again, but the steps after this block still
         ' run.
         If Not Me.Visible Then

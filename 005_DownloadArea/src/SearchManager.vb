@@ -94,7 +94,8 @@ Public Class SearchManager
       sM.InitSearchObject()
     End If
 
-    m_frmResearchOverview.Init(FormResearchOverview.EShowType.open, Location.server, FormResearchOverview.EContextType.eDownloadArea)
+    ' The overview's one location is Global (the server's saved searches).
+    m_frmResearchOverview.Init(FormResearchOverview.EShowType.open, Location.global, FormResearchOverview.EContextType.eDownloadArea)
     m_frmResearchOverview.Show()
   End Sub
 

@@ -371,7 +371,7 @@ Public Class FormResearchOverview
     Private Sub btnRemove_Click(sender As Object, e As EventArgs) Handles btnRemove.Click
         If (_actSelLocation <> IxsaLix.Types.Search.Location.quickSearches) Then
             If (ctrlSearchList.SelectedRows.Count > 0) Then
-                Dim iKey As Integer = CType(Me.ctrlSearchList.SelectedRows(0), DataGridViewRowExt).Key
+                Dim iKey As Long = CType(Me.ctrlSearchList.SelectedRows(0), DataGridViewRowExt).Key
                 Dim sObj As IxsaLix.Types.Search.Object = MeGlob.Glob.SearchList(iKey)
 
                 ' When other profiles or searches use this search, they are listed and the user
@@ -539,7 +539,7 @@ Public Class FormResearchOverview
     Private Sub btnRename_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnRename.Click
         If (_actSelLocation <> IxsaLix.Types.Search.Location.quickSearches) Then
             If (ctrlSearchList.SelectedRows.Count > 0) Then
-                Dim iKey As Integer = CType(Me.ctrlSearchList.SelectedRows(0), DataGridViewRowExt).Key
+                Dim iKey As Long = CType(Me.ctrlSearchList.SelectedRows(0), DataGridViewRowExt).Key
                 Dim sObj As IxsaLix.Types.Search.Object = MeGlob.Glob.SearchList(iKey)
 
                 If (sObj IsNot Nothing) Then

@@ -1,19 +1,20 @@
 Namespace Types.Search
 ''' <summary>
 ''' Where a search is kept. Database, global and globNEW are one place (saved on the server);
-''' file, LOC_FILE and ISF_File are one place (a search file on disk).
+''' file, LOC_FILE and ISF_File are one place (a search file on disk). The search window names
+''' them by number: 3 is Global, 5 is File (its open and save menus, the saved-search block).
 ''' </summary>
 Public Enum Location
     NONE = 0
-    Database = 1
+    LoadDb = 1
+    SystemDrive = 2
+    Database = 3
     [global] = Database
     globNEW = Database
-    file = 2
+    Simple = 4
+    file = 5
     LOC_FILE = file
     ISF_File = file
-    LoadDb = 3
-    SystemDrive = 4
-    Simple = 5
     Saved = 6
     Srch = 7
     Result = 8

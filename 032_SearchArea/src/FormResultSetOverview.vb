@@ -653,12 +653,13 @@ Public Class FormResultSetOverview
         Try
             m_Context = EContext.eContext_DownloadArea
             InitButtons(True)
-            InitListAsync(0)
             If Visible Then
                 BringToFront()
             Else
                 Show(owner)
             End If
+            ' The loader invokes onto the list, so it starts once the window has its handle.
+            InitListAsync(0)
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.Critical)
         End Try

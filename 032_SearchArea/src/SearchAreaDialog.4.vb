@@ -247,7 +247,7 @@ Partial Public Class SearchAreaDialog
 
     End Sub
 
-    Private Sub cBxShow_CheckedChanged(sender As Object, e As EventArgs)
+    Private Sub cBxShow_CheckedChanged(sender As Object, e As EventArgs) Handles btnChkStd.Click
         If cBxInit = True Then
             Exit Sub
         End If

@@ -303,6 +303,7 @@ Public Class MainSearchManager
     End Sub
 
     Public Sub MinimizeAll()
+        meTopContainer.MinimizeAll()
     End Sub
 
     Public Function MakeSearchReport() As String

@@ -52,8 +52,9 @@ Public Class ButtonExt
             End If
         End If
 
-        ' Hack to set correct height for grid row
-        Me.Height = nHeight
+        ' Hack to set correct height for grid row. An auto-sized button takes the height its
+        ' layout gives it, so setting one only starts that layout again.
+        If Not Me.AutoSize Then Me.Height = nHeight
     End Sub
 
     Private Sub SetTruncText(ByVal defaultText As String)

@@ -681,6 +681,8 @@ Public Class FormResultSetOverview
         Try
             m_Context = EContext.eContext_SelectAndAppend
             InitButtons(False)
+            ' The loader invokes onto the list, so the window has its handle before ShowDialog.
+            If Not IsHandleCreated Then CreateHandle()
             InitListAsync(selId)
             If Visible Then
                 BringToFront()

@@ -523,4 +523,21 @@ Public Class SearchAreaTests
         Assert.DoesNotContain(list.Rows.Cast(Of DataGridViewRow), Function(r) CStr(r.Cells(0).Value) = "Rails overview")
         overview.Close()
     End Sub
+    <Fact>
+    Public Sub ResultListPickedThroughTheWindowsButtonIsTakenForAppending()
+        Dim key As Integer
+        VelneZa.ResultSet.ResulSet.Instance.Init()
+        Assert.True(VelneZa.ResultSet.ResulSet.Instance.AddNew("Rails append", 1, 4, key, False, VelneZa.User.Login.ActiveUser))
+
+        ' The "..." beside "append to": the overview that SearchArea_Itf made, shown modal for a pick.
+        Answering(Of FormResultSetOverview)(
+            Sub(f)
+                Dim list As DataGridView = Ctl(Of DataGridView)(f, "orgResLst")
+                list.ClearSelection()
+                list.Rows.Cast(Of DataGridViewRow).Single(Function(r) CStr(r.Cells(0).Value) = "Rails append").Selected = True
+                ClickOn(f, "btnOpen")
+            End Sub, Sub() ClickOn(dlg, "btnShowResSetAppend"), Function(f) Ctl(Of DataGridView)(f, "orgResLst").Rows.Count > 0)
+        Assert.Equal(key.ToString(), DirectCast(Member("btnAppendResSet"), Common.Controls.SipDropDownButton).SelectedKey)
+        Answering(Of Form)(Sub(f) f.DialogResult = DialogResult.Yes, Sub() VelneZa.ResultSet.ResulSet.Instance.Remove(key), Function(f) f.Modal)
+    End Sub
 End Class

@@ -463,8 +463,7 @@ static class CoreProcesses
                 break;
             case 4:
                 t.Table("TaskItemOverview");
-                var items = Data["TaskItem"].Select(i => (Task: i["Task"], Prj: "0", Stat: i["Status"]))
-                    .Concat(Data["UserTaskItem"].Select(i => (Task: i["Task"], Prj: i["Project"], Stat: i["Status"])))
+                var items = Data["UserTaskItem"].Select(i => (Task: i["Task"], Prj: i["Project"], Stat: i["Status"]))
                     .Where(i => Data["Task"].Any(x => x["ID"] == i.Task && InTask(x, r.UserId)));
                 foreach (var g in items.GroupBy(i => i))
                     t.Row("TaskItemOverview", ("taskid", g.Key.Task), ("prjid", g.Key.Prj), ("statid", g.Key.Stat), ("cnt", g.Count()));

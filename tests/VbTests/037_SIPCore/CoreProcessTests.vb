@@ -86,16 +86,21 @@ Public Class CoreProcessTests
     End Sub
 
     <Fact>
-    Public Sub TaskItemStatusIsSetForTwoDocumentsAndCounted()
+    Public Sub TaskItemStatusIsSetForTwoDocumentsAndTheUserItemsOfAProjectCounted()
         Dim task = NewTask()
         ItemManager.AddNewSimpleTaskItem(task.Id, {100, 101}, 2)
-        Dim count = ItemManager.GetUserTaskItemsOverview().Single(Function(s) s.TaskId = task.Id)
-        Assert.Equal(2, count.StatId)
-        Assert.Equal(2, count.Count)
-
         ItemManager.ModifySimpleTaskItem(task.Id, {101}, 3)
-        Assert.Equal({1L, 1L}, ItemManager.GetUserTaskItemsOverview().Where(Function(s) s.TaskId = task.Id).Select(Function(s) s.Count))
-        Assert.Equal(3, ItemManager.GetTaskItemResult(101).Single(Function(r) r.TaskId = task.Id).StatId)
+        Assert.Equal({2L, 3L}, {100, 101}.Select(Function(d) ItemManager.GetTaskItemResult(d).Single(Function(r) r.TaskId = task.Id).StatId))
+        Assert.DoesNotContain(ItemManager.GetUserTaskItemsOverview(), Function(s) s.TaskId = task.Id)
+
+        Dim prjId = Projects.ProjectManager.CreateNewProject("Rails " & Guid.NewGuid().ToString(), "", Projects.EvaluationShowOption.Project,
+                                                             New List(Of Projects.Group.Model), New List(Of Long)).Id
+        task.Edit(task.Name, TaskActionType.Evaluate, "", False, 0, New Dictionary(Of Long, List(Of Long)) From {{prjId, New List(Of Long) From {1}}},
+                  New Dictionary(Of Long, List(Of Long)), TaskStatusOption.AnyUser, False, 0, New Dictionary(Of Long, Boolean), New List(Of Long) From {2, 3}, 0, New List(Of Long))
+        ItemManager.SetUserTaskItemStat(task.Id, 100, prjId, 3, "")
+        ItemManager.SetUserTaskItemStat(task.Id, 101, prjId, 3, "")
+        Dim count = ItemManager.GetUserTaskItemsOverview().Single(Function(s) s.TaskId = task.Id)
+        Assert.Equal({prjId, 3L, 2L}, {count.PrjId, count.StatId, count.Count})
     End Sub
 
     <Fact>

@@ -1,8 +1,10 @@
 // SipServer (stand-in for the program's server): process 127, document comments and their
 // statuses in the older form of 041_VelneZa/src/ServerDocComment.vb, as 019's evaluation import
-// reads the statuses and writes the comments. info{action}: 5 the status list, 6 a new comment
-// {docId, memId, statid, cmttext}, 9 the comments of a document {docid, memid}. The comments and
-// statuses are those of process 165 (tables docComments and DocCommentStatus, CoreProcesses.cs).
+// reads the statuses and writes the comments and 005's comment history changes and removes them.
+// info{action}: 5 the status list, 6 a new comment {docId, memId, statid, cmttext}, 7 removes a
+// comment {cmtid}, 8 changes one {cmtid, statid, cmttext}, 9 the comments of a document {docid,
+// memid}. The comments and statuses are those of process 165 (tables docComments and
+// DocCommentStatus, CoreProcesses.cs).
 using static SipServer.Server;
 
 namespace SipServer;
@@ -36,6 +38,14 @@ static class DocCommentProcesses
                 };
                 Data["docComments"].Add(c);
                 t.Row("info", ("success", true), ("cmtId", c["cmtid"]));
+                break;
+            case 7:
+                if (Data["docComments"].RemoveAll(x => x.Int("cmtid") == info.Int("cmtid")) == 0) throw new Exception($"Comment {info["cmtid"]} not found");
+                break;
+            case 8:
+                var e = Data["docComments"].FirstOrDefault(x => x.Int("cmtid") == info.Int("cmtid")) ?? throw new Exception($"Comment {info["cmtid"]} not found");
+                if (!Data["DocCommentStatus"].Any(s => s.Int("ID") == info.Int("statid"))) throw new Exception($"Status {info["statid"]} not found");
+                (e["statid"], e["cmt"], e["lModUsr"], e["lMod"]) = (info["statid"], info["cmttext"], r.UserId.ToString(), DateTime.Now.ToString("yyyyMMddHHmmss"));
                 break;
             case 9:
                 CommentList(t, Data["docComments"].Where(x => x.Int("docid") == info.Int("docid") && x.Int("memid") == info.Int("memid")));

@@ -24,4 +24,21 @@ Public Class CommentHistoryTests
                      {cmt.Comment, cmt.StatId.ToString(), cmt.CC & " " & cmt.DocNo & " " & cmt.KD, cmt.LModUsr.PreName & " " & cmt.LModUsr.SurName})
         Assert.Equal(VelneZa.User.Login.ActiveUser.Id, cmt.CrUsr.Id)
     End Sub
+
+    ''' <summary>
+    ''' The window's change (SetRow with addNew False) and its remove column (CellMouseClick) make
+    ''' these 041 calls; the window can't load here (see above). Statuses 1 and 2 have Pms 3, above
+    ''' the 2 the window asks for before it changes or removes a comment.
+    ''' </summary>
+    <Fact>
+    Public Sub ACommentChangedAndThenRemovedInTheHistoryShowsEachChange()
+        Dim id As Long = VelneZa.ServerDocComment.AddComment(101, 11, 2, "hook too short").CmtId
+
+        Assert.True(VelneZa.ServerDocComment.ModifyComment(id, 1, "hook fits after all"))
+        Dim cmt As VelneZa.DocumentComment = VelneZa.ServerDocComment.GetCommentList(101, 11)(id)
+        Assert.Equal({"hook fits after all", "1"}, {cmt.Comment, cmt.StatId.ToString()})
+
+        Assert.True(VelneZa.ServerDocComment.RemoveComment(id))
+        Assert.False(VelneZa.ServerDocComment.GetCommentList(101, 11).ContainsKey(id))
+    End Sub
 End Class

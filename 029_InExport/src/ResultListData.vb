@@ -234,8 +234,12 @@ Public Class ResultListData
 
         'Datenkopf
         mRowCount = 0
-        ' The table is created here, so with an empty id list Tables has no item 0. Column keys,
-        ' not positions, are used everywhere else through GetColIdx.
+        ' Each download drops the last one's table, texts and row-keyed IPC lists and creates the
+        ' table here, so item 0 is this download's; an empty id list never gets here and leaves
+        ' Tables as it was. Column keys, not positions, are used everywhere else through GetColIdx.
+        Tables.Clear()
+        mFullTextList.Clear()
+        mIpcIdxList.Clear()
         Tables.Add()
         Tables.Item(0).Columns.Add(New ResultListDataColumn(100, "DocNo"))
 

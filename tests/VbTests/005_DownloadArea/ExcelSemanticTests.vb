@@ -94,4 +94,30 @@ Public Class ExcelSemanticTests
             IO.File.Delete(file)
         End Try
     End Sub
+
+    ''' <summary>
+    ''' The dialog keeps its ResultListData for its life and each OK downloads into it again, so a
+    ''' second export of the same dialog writes a workbook of its own documents, as the first does.
+    ''' </summary>
+    <Fact>
+    Public Sub SecondExcelExportOfTheSameDialogWritesItsDocuments()
+        Using dlg As New FormExcelExport
+            Run(dlg, GetType(Form), "OnLoad", EventArgs.Empty)
+            InExport.ShowColumn.showCol = New InExport.ShowColumn.ColumnSelection With {.TitleCol = True, .IpcCol = True}
+            Dim resList = CType(GetType(FormExcelExport).GetField("resList", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(dlg), InExport.ResultListData)
+            For Each docIds As Integer() In {({100, 101}), ({101})}
+                Dim file As String = Path.Combine(Path.GetTempPath(), "ExcelSemantic_" & Guid.NewGuid().ToString("N") & ".xlsx")
+                resList.Download(docIds)
+                Assert.False(resList.HasError)
+                Call New InExport.ExcelExport_v2().CreateExcelWorksheet(resList, resList.ImageList, resList.PatentList, True, file, New List(Of VelneZa.AdditionalField), Nothing)
+                Using doc = DocumentFormat.OpenXml.Packaging.SpreadsheetDocument.Open(file, False)
+                    Dim sst = doc.WorkbookPart.SharedStringTablePart.SharedStringTable.ChildElements
+                    Assert.Equal(If(docIds.Length = 2, {"DE 10001234 A1", "EP 1120001 A1"}, {"EP 1120001 A1"}),
+                        doc.WorkbookPart.WorksheetParts.First().Worksheet.Descendants(Of DocumentFormat.OpenXml.Spreadsheet.Row).Skip(1).Select(
+                            Function(r) sst(CInt(r.Elements(Of DocumentFormat.OpenXml.Spreadsheet.Cell).First().InnerText)).InnerText).OrderBy(Function(t) t))
+                End Using
+                IO.File.Delete(file)
+            Next
+        End Using
+    End Sub
 End Class

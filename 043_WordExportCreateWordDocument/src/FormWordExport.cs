@@ -105,7 +105,11 @@ namespace WordExport
         /// <summary>Writes the selected documents into file with the chosen options.</summary>
         public void Export(string file)
         {
-            int[] docIds = SelectedDocIds?.Invoke() ?? new int[0];
+            int[] docIds;
+            // The main window's list throws while it holds no result (before any search, or after a
+            // failed one): no patent is selected then.
+            try { docIds = SelectedDocIds?.Invoke() ?? new int[0]; }
+            catch (Exception) { docIds = new int[0]; }
             if (docIds.Length == 0)
             {
                 MessageBox.Show(strings.pleaseSelectAPatent, strings.wordExport);

@@ -554,8 +554,11 @@ static class CoreProcesses
             case 4:
                 t.Table("ResTaskItemOverview");
                 foreach (var x in VisibleResearchTasks(r.UserId))
-                    foreach (var g in Data["researchTaskPatents"].Where(p => p["resTaskId"] == x["ID"]).GroupBy(p => p["statId"]))
-                        t.Row("ResTaskItemOverview", ("resTaskId", x["ID"]), ("statId", g.Key), ("pId", x["pId"]), ("cnt", g.Count()));
+                {
+                    var patents = Data["researchTaskPatents"].Where(p => p["resTaskId"] == x["ID"]).ToList();
+                    foreach (var s in Data["researchTaskStatus"].Where(s => s["resTaskId"] == x["ID"]).Select(s => s["statId"]).Union(patents.Select(p => p["statId"])))
+                        t.Row("ResTaskItemOverview", ("resTaskId", x["ID"]), ("statId", s), ("pId", x["pId"]), ("cnt", patents.Count(p => p["statId"] == s)));
+                }
                 break;
             case 5:
                 Data["researchTaskPatents"].RemoveAll(p => p["resTaskId"] == task!["ID"] && p.Int("docId") == info.Int("docId"));

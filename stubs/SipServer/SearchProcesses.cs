@@ -94,7 +94,7 @@ static class SearchProcesses
             "asslstorg" => Applicants(Ids(col, "asslst").ToHashSet()),
             "sipass2" => Applicants(Ids(col, "asslst").SelectMany(TermApplicants).ToHashSet()),
             "uagl" => Applicants(NormalisedApplicants(Data["applicantGroupMembers"].Where(m => Ids(col, "asslst").Contains(m.Int("agid"))).Select(m => m.Int("auid")))),
-            "inv" => Inventors(i => Words(Attr(col, "text")).All(w => Like(i["name"], w))),
+            "inv" => NameQuery(Attr(col, "text")) is { } q ? Inventors(i => q.Matches(i["name"])) : Enumerable.Empty<int>(),
             "invlst" => Inventors(i => Ids(col, "invlst").Contains(i.Int("iuid"))),
             "ipc" => Classes(new[] { "ipclsta", "eclalst", "icolst", "cpclst" }.SelectMany(a => Ids(col, a)).ToHashSet()),
             "pubdat" or "filed" or "first" or "fstgrantdat" or "priodat" => Dates(kind, col),
@@ -222,18 +222,21 @@ static class SearchProcesses
         Data["patentApplicants"].Where(p => auids.Contains(p.Int("auid"))).Select(p => p.Int("docid"));
 
     /// <summary>
-    /// The applicants whose name holds every word of the text (wildcards * ?); normalised: the
-    /// normalised names, with their original applicants.
+    /// The applicants whose name fits the text as a full-text query (operators, brackets, phrases,
+    /// wildcards * ?); normalised: the normalised names, with their original applicants.
     /// </summary>
     static HashSet<int> NameMatch(string text, bool normalised)
     {
-        var words = Words(text);
+        var query = NameQuery(text);
         var names = normalised
             ? Data["applicantTerms"].Select(t => (Id: t.Int("auid"), Name: t["name"]))
             : Data["applicants"].Where(a => !Data["applicantTerms"].Any(t => t.Int("auid") == a.Int("auid"))).Select(a => (Id: a.Int("auid"), Name: a["name"]));
-        var ids = names.Where(n => words.Count > 0 && words.All(w => Like(n.Name, w))).Select(n => n.Id);
+        var ids = names.Where(n => query != null && query.Matches(n.Name)).Select(n => n.Id);
         return normalised ? NormalisedApplicants(ids) : ids.ToHashSet();
     }
+
+    /// <summary>A name column's text as a full-text query; none for a text without words.</summary>
+    static Node? NameQuery(string text) => Words(text).Count > 0 ? QueryParser.Parse(text) : null;
 
     static IEnumerable<int> Inventors(Func<Row, bool> match) =>
         Data["patentInventors"].Where(match).Select(i => i.Int("docid"));

@@ -104,6 +104,18 @@ Public Class SearchColumnTests
     End Sub
 
     ''' <summary>
+    ''' Sunfix AG, SUNFIX AKTIENGESELLSCHAFT or Solartec Inc: documents 100-105 and 300; Miller, John
+    ''' or Wang, Li: 201 and 302.
+    ''' </summary>
+    <Fact>
+    Public Sub ApplicantAndInventorBlocksFindThePatentsOfEachNameOfAnOrText()
+        Field(Of Control)(AddBlock(Of SBApplicant)(GlobalDeclarations.SearchBlockType.Applicant), "txtAssOrg").Text = "Sunfix OR Solartec"
+        Assert.Equal({10, 11, 12, 13, 14, 31}, Find())
+        Field(Of Control)(AddBlock(Of SBInventor)(GlobalDeclarations.SearchBlockType.Inventor), "txtInvOrg").Text = "Miller OR Wang"
+        Assert.Equal({22, 33}, Find())
+    End Sub
+
+    ''' <summary>
     ''' The task block's search (SBTask's window part is WPF, which Mono lacks): the documents of a
     ''' task or research task in the chosen statuses.
     ''' </summary>

@@ -108,10 +108,10 @@ Public Class CoreProcessTests
         Dim rt = ResearchTaskManager.CreateResearchTask("Prior art " & Guid.NewGuid().ToString(), 0, New List(Of Long) From {5, 6}, "Rails", New List(Of Long) From {1})
         Assert.Equal({5L, 6L}, rt.Status)
         ResearchTaskManager.AddPatent(rt.Id, 100, 5)
-        Assert.Equal(1, ResearchTaskManager.GetOverview().Single(Function(s) s.ResTaskId = rt.Id).Count)
+        Assert.Equal(1, ResearchTaskManager.GetOverview().Single(Function(s) s.ResTaskId = rt.Id AndAlso s.StatId = 5).Count)
 
         ResearchTaskManager.RemovePatent(rt.Id, 100)
-        Assert.DoesNotContain(ResearchTaskManager.GetOverview(), Function(s) s.ResTaskId = rt.Id)
+        Assert.Equal(0, ResearchTaskManager.GetOverview().Single(Function(s) s.ResTaskId = rt.Id AndAlso s.StatId = 5).Count)
     End Sub
 
     <Fact>

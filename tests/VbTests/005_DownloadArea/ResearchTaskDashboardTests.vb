@@ -73,8 +73,8 @@ Public Class ResearchTaskDashboardTests
     ''' <summary>A task created as CreateNewResearchTask creates it is in the overview that the loader builds its rows from.</summary>
     <Fact>
     Public Sub ATaskCreatedWithoutPatentsIsInTheOverviewWithItsStatuses()
-        Dim rt = ResearchTaskManager.CreateResearchTask("Prior art " & Guid.NewGuid().ToString(), _projectId, New List(Of Long) From {5, 6}, "", New List(Of Long))
-        Dim rows = ResearchTaskManager.GetOverview().Where(Function(s) s.ResTaskId = rt.Id)
+        Dim id As Long = NewRow().ResTaskId
+        Dim rows = ResearchTaskManager.GetOverview().Where(Function(s) s.ResTaskId = id)
         Assert.Equal({"5 0", "6 0"}, rows.Select(Function(s) s.StatId & " " & s.Count).OrderBy(Function(s) s))
     End Sub
 End Class

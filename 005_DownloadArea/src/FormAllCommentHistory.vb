@@ -754,9 +754,9 @@ Public Class FormAllCommentHistory
                     Dim usrInfoTxt As String = ""
                     If cmt.LModUsr.Email.Length > 0 Then usrInfoTxt = String.Format(" ({0})", cmt.LModUsr.Email)
                     rTxtBxName.Text = cmt.LModUsr.PreName & " " & cmt.LModUsr.SurName & usrInfoTxt
-                    _docCmtIsFromLst = True
                     EnableTextBoxComment(IsModify)
                     EnableComboEvaluationStatus(IsModify)
+                    _docCmtIsFromLst = True
                     rTxtBxCmt.Text = dataGridVwRow.Cells("clmnCmt").Value.ToString
                     _docCmtIsFromLst = False
                     ' Setting the key raises SelectedIndexChanged. That handler exits when the key

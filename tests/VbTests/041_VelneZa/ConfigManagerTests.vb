@@ -19,4 +19,23 @@ Public Class ConfigManagerTests
         If copied Then File.Delete(target)
         Assert.Null(ex)
     End Sub
+    <Fact>
+    Public Sub ANewerConfigKeepsTheSavedProxy()
+        Dim target As String = Path.Combine(Windows.Forms.Application.StartupPath, "config.ini")
+        Dim before As String = If(File.Exists(target), File.ReadAllText(target), Nothing)
+        Dim shipped As String = File.ReadAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "stubs", "config.ini"))
+        File.WriteAllText(target, shipped.Replace("version=1.0.0.0", "version=1.0.0.1"))
+        Dim saved As String = Path.Combine(Windows.Forms.Application.UserAppDataPath, "MsgComp", "configSve.ini")
+        Directory.CreateDirectory(Path.GetDirectoryName(saved))
+        File.WriteAllText(saved, "[Portable]" & vbLf & "version=1.0.0.0" & vbLf & "[Proxy]" & vbLf & "ProxyName=proxy.local" & vbLf &
+                          "ProxyPort=3128" & vbLf & "username=usr" & vbLf & "password=pwd" & vbLf)
+        Try
+            Call New VelneZa.ConfigManager().Check4ConfigChanges()
+            Dim config As IxsaLix.IniFile = IxsaLix.IniFile.Open(target)
+            Assert.Equal({"proxy.local", "3128", "usr", "pwd"},
+                         {config.ValStr("Proxy", "ProxyName"), config.ValStr("Proxy", "ProxyPort"), config.ValStr("Proxy", "username"), config.ValStr("Proxy", "password")})
+        Finally
+            If before Is Nothing Then File.Delete(target) Else File.WriteAllText(target, before)
+        End Try
+    End Sub
 End Class

@@ -4,13 +4,14 @@
 ''' program's folder is the runner's; the shipped config.ini is put there unless one is.
 ''' </summary>
 Public Class ConfigManagerTests
+    Private ReadOnly target As String = Path.Combine(Windows.Forms.Application.StartupPath, "config.ini")
+    Private ReadOnly shipped As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "stubs", "config.ini")
+    Private ReadOnly saved As String = Path.Combine(Windows.Forms.Application.UserAppDataPath, "MsgComp", "configSve.ini")
 
     <Fact>
     Public Sub SecondStartComparesTheShippedConfigWithTheSavedCopy()
-        Dim target As String = Path.Combine(Windows.Forms.Application.StartupPath, "config.ini")
         Dim copied As Boolean = Not File.Exists(target)
-        If copied Then File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "stubs", "config.ini"), target)
-        Dim saved As String = Path.Combine(Windows.Forms.Application.UserAppDataPath, "MsgComp", "configSve.ini")
+        If copied Then File.Copy(shipped, target)
         If File.Exists(saved) Then File.Delete(saved) ' as before the first start
         Dim ex As Exception = Record.Exception(Sub()
                                                    Call New VelneZa.ConfigManager().Check4ConfigChanges()
@@ -19,13 +20,11 @@ Public Class ConfigManagerTests
         If copied Then File.Delete(target)
         Assert.Null(ex)
     End Sub
+
     <Fact>
     Public Sub ANewerConfigKeepsTheSavedProxy()
-        Dim target As String = Path.Combine(Windows.Forms.Application.StartupPath, "config.ini")
         Dim before As String = If(File.Exists(target), File.ReadAllText(target), Nothing)
-        Dim shipped As String = File.ReadAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "stubs", "config.ini"))
-        File.WriteAllText(target, shipped.Replace("version=1.0.0.0", "version=1.0.0.1"))
-        Dim saved As String = Path.Combine(Windows.Forms.Application.UserAppDataPath, "MsgComp", "configSve.ini")
+        File.WriteAllText(target, File.ReadAllText(shipped).Replace("version=1.0.0.0", "version=1.0.0.1"))
         Directory.CreateDirectory(Path.GetDirectoryName(saved))
         File.WriteAllText(saved, "[Portable]" & vbLf & "version=1.0.0.0" & vbLf & "[Proxy]" & vbLf & "ProxyName=proxy.local" & vbLf &
                           "ProxyPort=3128" & vbLf & "username=usr" & vbLf & "password=pwd" & vbLf)

@@ -63,7 +63,7 @@ namespace ActionItems.ViewModels
         {
             get
             {
-                if (Model1.InitialStatus != null)
+                if (Model1.InitialStatus != null && Task != null)
                 {
                     // Reads Task, so a set initial status is only resolved while the model's task
                     // is also found in the parent's task list.

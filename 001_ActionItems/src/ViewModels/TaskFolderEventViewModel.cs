@@ -34,7 +34,7 @@ namespace ActionItems.ViewModels
             AnyStatus = new TaskStatusViewModel(null, this);
 
             InAvailableStatus = new ObservableCollection<TaskStatusViewModel>();
-            if (Model.Task != null)
+            if (Model.Task != null && InTask != null)
             {
                 // Reads InTask, which depends on the parent's task list, so the parent must be set
                 // before this runs.

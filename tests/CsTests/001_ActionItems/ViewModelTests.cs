@@ -37,6 +37,24 @@ namespace CsTests.ActionItemsTests
             Assert.IsType<AppendToResultViewModel>(Assert.Single(listed.Action.Items).Item);
         }
 
+        /// <summary>A rule on a task that no process lists (as a removed one): the window still loads it.</summary>
+        [Fact]
+        public void RuleOnUnlistedTaskIsListed()
+        {
+            var task = new BusinessLogic.Tasks.Task { Text = "Unlisted" };
+            BusinessLogic.Tasks.Task.CreateItem(task);
+            try
+            {
+                BusinessLogic.Tasks.TaskFolderEvent.CreateItem(new BusinessLogic.Tasks.TaskFolderEvent { Task = task, Action = new BusinessLogic.ActionItems.Action { Name = "On unlisted" } });
+                TaskFolderEventViewModel listed = new TaskFolderEventWindowViewModel().AllTaskFolderEvents.Single(e => e.Action.Name == "On unlisted");
+                Assert.Null(listed.InTask);
+            }
+            finally
+            {
+                BusinessLogic.Tasks.Task.DeleteItem(task);
+            }
+        }
+
         [Fact]
         public void MonitoringIsStoredAndListed()
         {

@@ -26,7 +26,7 @@ namespace ActionItems.ViewModels
 
         /// <summary>
         /// Loads all actions with their items and keeps the one with the given ID; throws when none
-        /// matches. This constructor does not call Init_1, so SaveCommand stays null.
+        /// matches. This constructor calls Init_1 to set up SaveCommand.
         /// </summary>
         public EditActionWindowViewModel(int aiid)
         {
@@ -37,6 +37,7 @@ namespace ActionItems.ViewModels
                 if (item.ID == aiid)
                 {
                     Action = new ActionViewModel(item, this);
+                    Init_1();
                     return;
                 }
             }

@@ -52,8 +52,8 @@ namespace ActionItems.ViewModels
                 int sid = int.Parse(node["statid"].InnerText);
 
                 wfvm.Task = GetTask(tid);
-                // GetStatus dereferences the task, so an unknown task id from the server throws
-                // here.
+                // GetStatus returns null for an unknown task id from the server, leaving the status
+                // unset.
                 wfvm.Status = GetStatus(wfvm.Task, sid);
                 wfvm.CreatedUser = ParseUserViewModel(node["crusr"]);
                 wfvm.LastModifiedUser = ParseUserViewModel(node["lmodusr"]);
@@ -97,6 +97,8 @@ namespace ActionItems.ViewModels
 
         private TaskStatusViewModel GetStatus(TaskViewModel task, int statusId)
         {
+            if (task == null)
+                return null;
             foreach (var stat in task.AvailableStatus)
             {
                 if (stat.ID == statusId)

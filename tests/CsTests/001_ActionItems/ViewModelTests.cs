@@ -83,5 +83,27 @@ namespace CsTests.ActionItemsTests
             Assert.Equal("Screening", history.WorkFlows[1].Task.Name);
             Assert.Equal("Relevant", Assert.Single(history.WorkFlows[1].UserItems).Status.Name);
         }
+
+        /// <summary>History of a task that no process lists any more: its steps load without task and status.</summary>
+        [Fact]
+        public void WorkflowHistoryOfUnlistedTaskLoads()
+        {
+            var screening = new BusinessLogic.Tasks.Task.TaskQuery { Task_Process = true }.Execute(1);
+            var process = screening.Process;
+            screening.Process = null;
+            BusinessLogic.Tasks.Task.UpdateItem(screening);
+            try
+            {
+                var history = new WorkFlowHistoryWindowViewModel();
+                history.Load(100, 1);
+                Assert.Equal(new[] { 1, 2 }, history.WorkFlows.Select(w => w.step));
+                Assert.All(history.WorkFlows, w => Assert.Null(w.Status));
+            }
+            finally
+            {
+                screening.Process = process;
+                BusinessLogic.Tasks.Task.UpdateItem(screening);
+            }
+        }
     }
 }

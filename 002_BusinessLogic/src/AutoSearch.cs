@@ -1,5 +1,6 @@
 using System;
 using System.Collections.Generic;
+using System.Globalization;
 using System.IO;
 using System.Xml;
 
@@ -556,7 +557,7 @@ namespace BusinessLogic {
 					// If Period does not parse as a number, the value stays at its default of
 					// TimeSpan.Zero on a new instance, and parsing does not throw.
 					double tmpPeriod;
-					if (Double.TryParse(x["Period"].InnerText, out tmpPeriod)) {
+					if (Double.TryParse(x["Period"].InnerText, NumberStyles.Float | NumberStyles.AllowThousands, CultureInfo.InvariantCulture, out tmpPeriod)) {
 						u.m_Period = TimeSpan.FromSeconds(tmpPeriod);
 					}
 					u.m_Period_changed = false;
@@ -631,7 +632,7 @@ namespace BusinessLogic {
 					double tmpPeriod;
 					// On a parse failure, this overload keeps u's previous Period instead of
 					// resetting it.
-					if (Double.TryParse(x["Period"].InnerText, out tmpPeriod)) {
+					if (Double.TryParse(x["Period"].InnerText, NumberStyles.Float | NumberStyles.AllowThousands, CultureInfo.InvariantCulture, out tmpPeriod)) {
 						u.m_Period = TimeSpan.FromSeconds(tmpPeriod);
 					}
 					u.m_Period_changed = false;

@@ -1,5 +1,7 @@
 using System;
+using System.Globalization;
 using System.Linq;
+using System.Threading;
 using BusinessLogic;
 using BusinessLogic.ActionItems;
 using BusinessLogic.Tasks;
@@ -84,6 +86,25 @@ namespace CsTests.BusinessLogicTests
             template.Subject = "Back";
             var ex = Assert.Throws<Exception>(() => MailTemplate.UpdateItem(template));
             Assert.Equal("MailTemplate " + template.ID + " not found", ex.Message);
+        }
+
+        /// <summary>The period goes over the wire in invariant format; a comma-decimal culture reads it alike.</summary>
+        [Fact]
+        public void FractionalPeriodReadsBackUnderACommaDecimalCulture()
+        {
+            CultureInfo culture = Thread.CurrentThread.CurrentCulture;
+            Thread.CurrentThread.CurrentCulture = new CultureInfo("de-DE");
+            try
+            {
+                var search = new AutoSearch { Name = "Every 2.5 seconds", Comment = "", Period = TimeSpan.FromSeconds(2.5) };
+                AutoSearch.CreateItem(search);
+                Assert.Equal(TimeSpan.FromSeconds(2.5), search.Period);
+                Assert.Equal(TimeSpan.FromSeconds(2.5), new AutoSearch.AutoSearchQuery().Execute(search.ID).Period);
+            }
+            finally
+            {
+                Thread.CurrentThread.CurrentCulture = culture;
+            }
         }
 
         /// <summary>A task's statuses are links of their own: written as references of both ends.</summary>

@@ -1,6 +1,7 @@
 using System;
 using System.Xml;
 using System.IO;
+using System.Globalization;
 using System.Collections.Generic;
 using VelneZa.MessageCompClient;
 
@@ -501,9 +502,9 @@ namespace BusinessLogic
 						u.m_Folder_changed = false;
 						u.m_Search = BusinessLogic.Search.SearchConverter.FromXml(x["Search"].FirstChild);
 						u.m_Search_changed = false;
-						// Double.Parse uses the current culture, so the decimal separator must
-						// match it. For example, "1.5" fails under a culture that uses a comma.
-						u.m_PeriodInDays = Double.Parse(x["PeriodInDays"].InnerText);
+						// The value is parsed with the invariant culture, matching the format the
+						// XML writer uses, so "1.5" reads the same under any culture.
+						u.m_PeriodInDays = Double.Parse(x["PeriodInDays"].InnerText, CultureInfo.InvariantCulture);
 						u.m_PeriodInDays_changed = false;
 						u.m_AfterUpdate = Helper.ParseBool(x["AfterUpdate"].InnerText);
 						u.m_AfterUpdate_changed = false;
@@ -546,7 +547,7 @@ namespace BusinessLogic
 						u.m_Folder_changed = false;
 						u.m_Search = BusinessLogic.Search.SearchConverter.FromXml(u.m_Search, x["Search"].FirstChild);
 						u.m_Search_changed = false;
-						u.m_PeriodInDays = Double.Parse(x["PeriodInDays"].InnerText);
+						u.m_PeriodInDays = Double.Parse(x["PeriodInDays"].InnerText, CultureInfo.InvariantCulture);
 						u.m_PeriodInDays_changed = false;
 						u.m_AfterUpdate = Helper.ParseBool(x["AfterUpdate"].InnerText);
 						u.m_AfterUpdate_changed = false;

@@ -413,7 +413,7 @@ namespace BusinessLogic
                     return new AutoSearchLog
                     {
                         Run = Int32.Parse(x["Run"].InnerText),
-                        Search = AutoSearch.AutoSearchConverter.FromXml(x["Search"]),
+                        Search = AutoSearch.AutoSearchConverter.FromXml(x["Search"].FirstChild),
 
                         isReference = true
                     };
@@ -436,7 +436,7 @@ namespace BusinessLogic
                     u.Run = Int32.Parse(x["Run"].InnerText);
 				    // The existing Search object is updated in place rather than replaced, so a
 				    // null u.Search here is passed on as is.
-				    AutoSearch.AutoSearchConverter.FromXml(u.Search, x["Search"]);
+				    AutoSearch.AutoSearchConverter.FromXml(u.Search, x["Search"].FirstChild);
 
 					u.m_Started = Helper.ParseDateTime(x["Started"].InnerText);
 					u.m_Started_changed = false;
@@ -462,7 +462,7 @@ namespace BusinessLogic
                 else if (x.Name.Equals("AutoSearchLogReference"))
                 {
                     u.Run = Int32.Parse(x["Run"].InnerText);
-                    u.Search = AutoSearch.AutoSearchConverter.FromXml(x["Search"]);
+                    u.Search = AutoSearch.AutoSearchConverter.FromXml(x["Search"].FirstChild);
 
                     u.isReference = true;
                     return u;

@@ -152,8 +152,8 @@ return m_IsSuperAdmin_changed;
 
             /// <summary>
             /// For a full node, the wrapper's first child is parsed, which is the inner reference
-            /// element. The reference branch instead passes the User and Network wrappers
-            /// themselves, whose names match neither branch in the matching converters.
+            /// element. The reference branch likewise parses the first child of the User and
+            /// Network wrappers.
             /// </summary>
             public static NetworkUserRel FromXml(XmlNode x)
             {
@@ -180,7 +180,7 @@ return m_IsSuperAdmin_changed;
                 else
                 if (x.Name.Equals("NetworkUserRelReference"))
                 {
-                    return new NetworkUserRel { User = User.UserConverter.FromXml(x["User"]), Network = Network.NetworkConverter.FromXml(x["Network"]), isReference = true };
+                    return new NetworkUserRel { User = User.UserConverter.FromXml(x["User"].FirstChild), Network = Network.NetworkConverter.FromXml(x["Network"].FirstChild), isReference = true };
                 }
 
                 throw new Exception("XML Error");
@@ -204,8 +204,8 @@ return m_IsSuperAdmin_changed;
 
                 if (x.Name.Equals("NetworkUserRel"))
                 {
-    				User.UserConverter.FromXml(u.User, x["User"]);
-					Network.NetworkConverter.FromXml(u.Network, x["Network"]);
+    				User.UserConverter.FromXml(u.User, x["User"].FirstChild);
+					Network.NetworkConverter.FromXml(u.Network, x["Network"].FirstChild);
 					u.m_IsSuperAdmin = Helper.ParseBool(x["IsSuperAdmin"].InnerText);
 					u.m_IsSuperAdmin_changed = false;
 					u.isReference = false;
@@ -215,8 +215,8 @@ return m_IsSuperAdmin_changed;
                 else
                 if (x.Name.Equals("NetworkUserRelReference"))
                 {
-                    u.User = User.UserConverter.FromXml(x["User"]);
-                    u.Network = Network.NetworkConverter.FromXml(x["Network"]);
+                    u.User = User.UserConverter.FromXml(x["User"].FirstChild);
+                    u.Network = Network.NetworkConverter.FromXml(x["Network"].FirstChild);
                     u.isReference = true;
                     return u;
                 }

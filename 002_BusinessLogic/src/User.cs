@@ -177,6 +177,7 @@ namespace BusinessLogic
 					|| m_Fax_changed
 					|| m_EMail_changed
 					|| m_Company_changed
+					|| (m_Company != null && m_Company.Changed)
 					|| m_IsMale_changed
 					|| Network.ListChanged(Networks);
 			}

@@ -186,14 +186,12 @@ namespace BusinessLogic
 				}
 				if (x.Name.Equals("UserGroupRelationReference"))
 				{
-					// In the reference form, the Group and User elements themselves are passed,
-					// not their first children. Their names then match neither accepted element
-					// name of those converters, so this throws unless the server uses different
-					// wrappers.
+					// In the reference form, Group and User also each wrap a reference node, so
+					// their first child is parsed.
 					return new UserGroupRelation()
 					{
-						Group =  UserGroup.UserGroupConverter.FromXml(x["Group"]),
-						User =  User.UserConverter.FromXml(x["User"]),
+						Group =  UserGroup.UserGroupConverter.FromXml(x["Group"].FirstChild),
+						User =  User.UserConverter.FromXml(x["User"].FirstChild),
 						isReference = true
 					};
 				}
@@ -214,15 +212,15 @@ namespace BusinessLogic
 				{
 					// The group and user objects are updated in place, which keeps existing
 					// references to them shared.
-					UserGroup.UserGroupConverter.FromXml(u.Group, x["Group"]);
-					User.UserConverter.FromXml(u.User, x["User"]);
+					UserGroup.UserGroupConverter.FromXml(u.Group, x["Group"].FirstChild);
+					User.UserConverter.FromXml(u.User, x["User"].FirstChild);
 					u.isReference = false;
 					return u;
 				}
 				else if (x.Name.Equals("UserGroupRelationReference"))
 				{
-					u.Group =  UserGroup.UserGroupConverter.FromXml(x["Group"]);
-					u.User =  User.UserConverter.FromXml(x["User"]);
+					u.Group =  UserGroup.UserGroupConverter.FromXml(x["Group"].FirstChild);
+					u.User =  User.UserConverter.FromXml(x["User"].FirstChild);
 					u.isReference = true;
 					return u;
 				}

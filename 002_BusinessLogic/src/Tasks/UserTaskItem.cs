@@ -291,8 +291,7 @@ public class UserTaskItem {
 		}
 	
 		/// <summary>
-		/// The full form reads each key through its FirstChild, but the reference form passes the
-		/// wrapper element itself. Both forms clear every change flag.
+		/// Both forms read each key through its FirstChild and clear every change flag.
 		/// </summary>
 		public static UserTaskItem FromXml(XmlNode x) {
 			if (x == null) {
@@ -324,10 +323,10 @@ public class UserTaskItem {
 			}
 			else if (x.Name.Equals("UserTaskItemReference")) {
 				return new UserTaskItem() {
-				Task = BusinessLogic.Tasks.Task.TaskConverter.FromXml(x["Task"]), 
-				Project = BusinessLogic.Project.Project.ProjectConverter.FromXml(x["Project"]), 
-				User = BusinessLogic.User.UserConverter.FromXml(x["User"]), 
-				Document = BusinessLogic.Document.DocumentConverter.FromXml(x["Document"]), 
+				Task = BusinessLogic.Tasks.Task.TaskConverter.FromXml(x["Task"].FirstChild), 
+				Project = BusinessLogic.Project.Project.ProjectConverter.FromXml(x["Project"].FirstChild), 
+				User = BusinessLogic.User.UserConverter.FromXml(x["User"].FirstChild), 
+				Document = BusinessLogic.Document.DocumentConverter.FromXml(x["Document"].FirstChild), 
 				isReference = true
 				};
 			}
@@ -348,10 +347,10 @@ public class UserTaskItem {
 			}
 	
 			if (x.Name.Equals("UserTaskItem")) {
-				BusinessLogic.Tasks.Task.TaskConverter.FromXml(u.Task, x["Task"]);
-				BusinessLogic.Project.Project.ProjectConverter.FromXml(u.Project, x["Project"]);
-				BusinessLogic.User.UserConverter.FromXml(u.User, x["User"]);
-				BusinessLogic.Document.DocumentConverter.FromXml(u.Document, x["Document"]);
+				BusinessLogic.Tasks.Task.TaskConverter.FromXml(u.Task, x["Task"].FirstChild);
+				BusinessLogic.Project.Project.ProjectConverter.FromXml(u.Project, x["Project"].FirstChild);
+				BusinessLogic.User.UserConverter.FromXml(u.User, x["User"].FirstChild);
+				BusinessLogic.Document.DocumentConverter.FromXml(u.Document, x["Document"].FirstChild);
 				// The existing nested user is passed in so the converter can refill it rather than
 				// replace it.
 				u.m_CreationUser = BusinessLogic.User.UserConverter.FromXml(u.m_CreationUser, x["CreationUser"].FirstChild);
@@ -369,10 +368,10 @@ public class UserTaskItem {
 				u.isReference = false;
 				return u;
 			}else if (x.Name.Equals("UserTaskItemReference")) {
-				u.Task = BusinessLogic.Tasks.Task.TaskConverter.FromXml(x["Task"]);
-				u.Project = BusinessLogic.Project.Project.ProjectConverter.FromXml(x["Project"]);
-				u.User = BusinessLogic.User.UserConverter.FromXml(x["User"]);
-				u.Document = BusinessLogic.Document.DocumentConverter.FromXml(x["Document"]);
+				u.Task = BusinessLogic.Tasks.Task.TaskConverter.FromXml(x["Task"].FirstChild);
+				u.Project = BusinessLogic.Project.Project.ProjectConverter.FromXml(x["Project"].FirstChild);
+				u.User = BusinessLogic.User.UserConverter.FromXml(x["User"].FirstChild);
+				u.Document = BusinessLogic.Document.DocumentConverter.FromXml(x["Document"].FirstChild);
 				u.isReference = true;
 				return u;
 			}

@@ -58,10 +58,9 @@ namespace WPFCommon
                 }
                 else if (r.Location.X < s.Bounds.X & checked(r.Location.X + r.Size.Width) <= s.Bounds.Right)   //-- 左側に途中まで表示そして右側も表示される不可
                 {
-                    // The negative-X branch subtracts the overhang from 0 rather than from the
-                    // screen's left edge. The two only match for a screen that starts at 0.
+                    // Both branches measure the overhang from the screen's left edge.
                     if (r.Location.X < 0)
-                        width = checked(r.Size.Width + r.Location.X);
+                        width = checked(r.Size.Width + r.Location.X - s.Bounds.X);
                     else
                         width = checked(r.Size.Width - (s.Bounds.X - r.Location.X));
                 }
@@ -84,7 +83,7 @@ namespace WPFCommon
                 else if (r.Location.Y < s.Bounds.Y & checked(r.Location.Y + r.Size.Height) <= s.Bounds.Bottom)   //-- 下側途中まで表示そして上側も表示される不可
                 {
                     if (r.Location.Y < 0)
-                        height = checked(r.Size.Height + r.Location.Y);
+                        height = checked(r.Size.Height + r.Location.Y - s.Bounds.Y);
                     else
                         height = checked(r.Size.Height - (s.Bounds.Y - r.Location.Y));
                 }

@@ -28,8 +28,8 @@ namespace WPFCommon
             InitializeComponent();
 
             this.Icon = ImageConverter.ConvertImgToImageSource(WPFCommon.My.Resources.Resources.SIP.ToBitmap());
-            this.DataContext = this;
             this._text = message;
+            this.DataContext = this;
 
 
             // The work starts in the constructor, before ShowDialog. If it ends very quickly,
@@ -56,7 +56,15 @@ namespace WPFCommon
         private void DoAction(Action method)
         {
             //重たい処理を行う
-            method();
+            try
+            {
+                method();
+            }
+            catch (Exception ex)
+            {
+                ProjectData.SetProjectError(ex);
+                ProjectData.ClearProjectError();
+            }
             //ダイアログを終了
             this.Dispatcher.Invoke(new Action(() => {
                 // Setting DialogResult closes a modal window; Close then covers a window shown

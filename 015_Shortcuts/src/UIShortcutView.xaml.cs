@@ -106,13 +106,18 @@ namespace Shortcuts
             }
         }
 
+        private static bool IsSegmentAssign(Shortcut sc)
+        {
+            return sc.ShortCutType == ShortcutType.SEGMENT_ASSIGN1 | sc.ShortCutType == ShortcutType.SEGMENT_ASSIGN2 | sc.ShortCutType == ShortcutType.SEGMENT_ASSIGN3 | sc.ShortCutType == ShortcutType.SEGMENT_ASSIGN4 | sc.ShortCutType == ShortcutType.SEGMENT_ASSIGN5;
+        }
+
         // Binding Drop
         private void TextBlock_DragEnter(object sender, DragEventArgs e)
         {
             Shortcut sc = (Shortcut)((Border)sender).DataContext;
             // Only SEGMENT_ASSIGN shortcuts accept a segment drop. For the other types, and when
             // no "publicSegment" data is present, Effects keep their default.
-            if (sc.ShortCutType == ShortcutType.SEGMENT_ASSIGN1 | sc.ShortCutType == ShortcutType.SEGMENT_ASSIGN2 | sc.ShortCutType == ShortcutType.SEGMENT_ASSIGN3 | sc.ShortCutType == ShortcutType.SEGMENT_ASSIGN4 | sc.ShortCutType == ShortcutType.SEGMENT_ASSIGN5)
+            if (IsSegmentAssign(sc))
             {
                 if (e.Data.GetDataPresent("publicSegment"))
                 {
@@ -123,7 +128,7 @@ namespace Shortcuts
         private void TextBlock_Drop(object sender, DragEventArgs e)
         {
             // Both formats must be present. A drop that carries only the id is ignored.
-            if (e.Data.GetDataPresent("publicSegment") & e.Data.GetDataPresent("publicSegmentName"))
+            if (e.Data.GetDataPresent("publicSegment") & e.Data.GetDataPresent("publicSegmentName") & IsSegmentAssign((Shortcut)((Border)sender).DataContext))
             {
                 long sgId = Microsoft.VisualBasic.CompilerServices.Conversions.ToLong(e.Data.GetData("publicSegment"));
                 string sgName = e.Data.GetData("publicSegmentName").ToString();

@@ -161,11 +161,16 @@ namespace cSearchConverter
                 // a null parameter becomes an empty string.
                 rec = dbCon.GetRecordSet("select * from init where Par = '" + (par ?? "").Replace("'", "''") + "'");
                 
-                if (rec == null) { return ""; }
+                if (rec == null) { dbCon.Close(); return ""; }
                 if (rec.HasRows) {
                     rec.ReadNext();
-                    return rec.get_ValStr("value");
+                    string val = rec.get_ValStr("value");
+                    rec.Close();
+                    dbCon.Close();
+                    return val;
                 } else {
+                    rec.Close();
+                    dbCon.Close();
                     return "";
                 }
             }

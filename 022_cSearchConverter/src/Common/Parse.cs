@@ -168,7 +168,8 @@ namespace cSearchConverter.Common
 				// All single ' or replaced with '', to work in sql 
 				cond = Strings.Replace(cond, "'", "''", 1, -1, Microsoft.VisualBasic.CompareMethod.Binary);
 				// ReplaceWildcard also turns the special characters into spaces and "?" into "_".
-				cond = ReplaceWildcard(ref cond);
+				if (Operators.CompareString(cond, ",", false) != 0)
+					cond = ReplaceWildcard(ref cond);
 
 				if (cond == null)
 				{
@@ -209,10 +210,9 @@ namespace cSearchConverter.Common
 								if (fctLvl == 0)
 								{
 									xmlSrch.CloseFct();
+									// isFct is cleared only when the function's brackets are balanced.
+									isFct = false;
 								}
-								// isFct is cleared at every ")" inside a function, even when the
-								// function is still nested and left open.
-								isFct = false;
 							}
 							break;
 						case "and":

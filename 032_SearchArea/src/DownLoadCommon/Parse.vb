@@ -242,7 +242,7 @@ Public Class Parse
             brackWasClosed = False
             val = GetStr(txt, pos)
             val = Replace(val, "'", "''")
-            val = ReplaceWildcard(val)
+            If val <> "," Then val = ReplaceWildcard(val)
 
             If val Is Nothing Then Continue While
             ' The first token may not be an operator.
@@ -270,8 +270,8 @@ Public Class Parse
                         bracCnt -= 1
                         If bracCnt = 0 Then
                             xmlSrch.CloseFct()
+                            inbrack = False
                         End If
-                        inbrack = False
                     End If
                     Continue While
                 Case "and", "not", "or", ","

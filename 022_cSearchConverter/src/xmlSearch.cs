@@ -79,6 +79,7 @@ namespace cSearchConverter
 		public XmlNode CloseCol()
 		{
 			actNde = actNde.ParentNode;
+			lastNde = actNde;
             return actNde;
 		}
 		
@@ -97,6 +98,7 @@ namespace cSearchConverter
 		public XmlNode CloseBrk()
 		{
 			actNde = actNde.ParentNode;
+			lastNde = actNde;
 			return actNde;
 		}
 		
@@ -169,6 +171,7 @@ namespace cSearchConverter
 		public XmlNode CloseFct()
 		{
 			actNde = actNde.ParentNode;
+			lastNde = actNde;
 			return actNde;
 		}
 		
@@ -324,7 +327,7 @@ namespace cSearchConverter
 		/// </summary>
 		public void Clear()
 		{
-			xDoc.RemoveChild(rootNde);
+			xDoc.RemoveChild(xDoc.DocumentElement);
 			rootNde = xDoc.CreateNode(XmlNodeType.Element, "cnd", "");
 			xDoc.AppendChild(rootNde);
 			actNde = rootNde;

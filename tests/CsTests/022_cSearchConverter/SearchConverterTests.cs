@@ -96,6 +96,15 @@ namespace CsTests.cSearchConverterTests
             Assert.Equal("<search><cnd><col val=\"text\" idx=\"1\" pos=\"0\" cmp=\"0\"><fct val=\"near\" idx=\"2\" pos=\"5\" cmp=\"0\"><brk val=\"\" idx=\"3\" pos=\"6\" cmp=\"0\"><brk val=\"\" idx=\"4\" pos=\"7\" cmp=\"0\"><val val=\"pump\" idx=\"5\" pos=\"12\" cmp=\"7\" /><op val=\"or\" idx=\"6\" pos=\"15\" cmp=\"0\" /><val val=\"valve\" idx=\"7\" pos=\"20\" cmp=\"7\" /></brk><op val=\",\" idx=\"8\" pos=\"22\" cmp=\"0\" /><val val=\"engine\" idx=\"9\" pos=\"29\" cmp=\"7\" /></brk></fct></col><col val=\"title\" idx=\"10\" pos=\"0\" cmp=\"0\"><val val=\"steam\" idx=\"11\" pos=\"7\" cmp=\"7\" /></col></cnd></search>", prs.GetSource());
         }
 
+        [Fact]
+        public void WordAfterABracketIsNotJoinedToTheBracketsLastWord()
+        {
+            var prs = new Parse();
+            prs.CreateXmlEty("Cnd");
+            prs.CreateSrchXml("(pump or valve) engine or steam", "text", Parse.SearchType.srchBool);
+            Assert.Equal("<search><cnd><col val=\"text\" idx=\"1\" pos=\"0\" cmp=\"0\"><brk val=\"\" idx=\"2\" pos=\"2\" cmp=\"0\"><val val=\"pump\" idx=\"3\" pos=\"7\" cmp=\"7\" /><op val=\"or\" idx=\"4\" pos=\"10\" cmp=\"0\" /><val val=\"valve\" idx=\"5\" pos=\"15\" cmp=\"7\" /></brk><val val=\"engine\" idx=\"6\" pos=\"24\" cmp=\"7\" /><op val=\"or\" idx=\"7\" pos=\"27\" cmp=\"0\" /><val val=\"steam\" idx=\"8\" pos=\"33\" cmp=\"7\" /></col></cnd></search>", prs.GetSource());
+        }
+
         [Theory]
         [InlineData("pump and", 1798L)]
         [InlineData("\"pump valve", 1799L)]

@@ -87,6 +87,7 @@ namespace WeldaBex
 
             // When the update preparator raises AppClose, this dialog is closed.
             CUpdatePreparator.AppClose +=new CUpdatePreparator.AppCloseEventHandler(AppClose);
+            this.Closed += (s, e) => CUpdatePreparator.AppClose -= new CUpdatePreparator.AppCloseEventHandler(AppClose);
         }
 
 

@@ -83,24 +83,38 @@ namespace WeldaBex
 		/// </summary>
 		public bool HandleSessionExpired()
 		{
-			if (m_rst == null)
+			ManualResetEvent rst;
+			lock (this)
 			{
-				m_rst = new ManualResetEvent(false);
+				rst = m_rst;
+				if (m_rst == null)
+				{
+					m_rst = new ManualResetEvent(false);
+				}
 			}
-			else
+			if (rst != null)
 			{
-				m_rst.WaitOne();
+				rst.WaitOne();
 				return true;
 			}
 			object[] objArray = new object[0];
 			SessionExpiredHandler.DelegateToinvoke method = new SessionExpiredHandler.DelegateToinvoke(createSessionExpiredDialog);
 			// Dispatcher.Invoke shows the dialog on the UI thread and blocks this thread until it
 			// closes.
-			Application.Current.Dispatcher.Invoke((Delegate)method, objArray);
-			// Set releases the waiting callers. Resetting the field lets the next expiry show the
-			// dialog again.
-			m_rst.Set();
-			m_rst = (ManualResetEvent)null;
+			try
+			{
+				Application.Current.Dispatcher.Invoke((Delegate)method, objArray);
+			}
+			finally
+			{
+				// Set releases the waiting callers. Resetting the field lets the next expiry show the
+				// dialog again.
+				lock (this)
+				{
+					m_rst.Set();
+					m_rst = (ManualResetEvent)null;
+				}
+			}
 			return m_loginSuccess;
 		}
 

@@ -144,6 +144,11 @@ namespace LngSelect
                 {
                     m_lngList = new LanguageListSimple();
                     m_lngList.Load(INavOptions.ExtendedInterface.Default.LanguageDbPath, INavOptions.InavUserIni.Instance.Language);
+                    if (m_lngList.Lng == null)
+                    {
+                        m_lngList = null;
+                        return "Error";        // not localised yet
+                    }
                 }
                 catch (Exception)
                 {

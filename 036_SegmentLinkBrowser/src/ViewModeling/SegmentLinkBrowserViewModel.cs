@@ -276,6 +276,7 @@ namespace SegmentLinkBrowser.ViewModeling
             {
                 SipDialog.Show(LocalisationDb.GetLng("1144:Keine Rechte vorhanden"));
                 _isDenied = true;
+                EnableButtons(false);
             }
             else if (pms < 4)
             {

@@ -317,11 +317,10 @@ namespace WordExport.CreateWordDocument
                             string imageFileFolder = dsRead.SaveImageAsTempFileAndReturnFilename(dsRead.FigureCount);
                             if (!string.IsNullOrEmpty(imageFileFolder))
                             {
-                                // Without the abstract option the image stands alone with no text.
+                                // Without the abstract option or an abstract the image stands alone with no text.
                                 // With the option, the abstract header and text are written here
-                                // with the image attached to the first non-empty line. Abstract is
-                                // not checked for null on this path.
-                                if (!Options.Word.ExportAbstract)
+                                // with the image attached to the first non-empty line.
+                                if (!Options.Word.ExportAbstract || dsRead.Abstract == null)
                                     body1.Append(ImageSettings(imageFileFolder, mdp, "", true));
                                 else
                                 {

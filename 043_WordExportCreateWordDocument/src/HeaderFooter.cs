@@ -15,6 +15,7 @@ namespace WordExport.CreateWordDocument
     class HeaderFooter
     {
         int m_headId=0;
+        int m_footId=0;
         public SectionProperties newSectionProps;
         /// <summary>
         /// Delete the Header and Footer references from the template document if present
@@ -23,9 +24,7 @@ namespace WordExport.CreateWordDocument
         {
             if (mdp.Document.Body.Descendants<SectionProperties>().FirstOrDefault() != null)
             {
-                // Only sections that are direct children of the body have references removed. The
-                // check above looks at all descendants.
-                var headers = mdp.Document.Body.Elements<SectionProperties>();
+                var headers = mdp.Document.Body.Descendants<SectionProperties>();
                 if (Options.Word.CreateHeader)
                 {
                     mdp.DeleteParts(mdp.HeaderParts);
@@ -48,6 +47,7 @@ namespace WordExport.CreateWordDocument
                 newSectionProps = mdp.Document.Body.Descendants<SectionProperties>().FirstOrDefault();
                 // The section properties are detached from the body here. SectionHeaderFooter
                 // later re-appends them with new references.
+                newSectionProps.Remove();
                 mdp.Document.Body.RemoveAllChildren<SectionProperties>();
             }
         }
@@ -78,13 +78,13 @@ namespace WordExport.CreateWordDocument
             if (Options.Word.CreateHeader || Options.Word.TemplatePath == "")
             {
                 HeaderReference headerReference1 = new HeaderReference() { Type = Wordprocessing.HeaderFooterValues.Default, Id = SetHeaderId(txtHead, mdp) };
-                sectPr.Append(headerReference1);
+                sectPr.PrependChild(headerReference1);
             }
             // Without a template, a footer is added only for non-empty text.
             if (Options.Word.CreateFooter || ((Options.Word.TemplatePath == "") && (txtFoot != "")))
             {
                 FooterReference footerReference1 = new FooterReference() { Type = Wordprocessing.HeaderFooterValues.Default, Id = SetFooterId(txtFoot, mdp) };
-                sectPr.Append(footerReference1);
+                sectPr.PrependChild(footerReference1);
             }
             return sectPr;
         }
@@ -117,9 +117,10 @@ namespace WordExport.CreateWordDocument
         {
             try
             {
-                FooterPart footerPart1 = mdp.AddNewPart<FooterPart>("FoId1");
+                m_footId++;
+                FooterPart footerPart1 = mdp.AddNewPart<FooterPart>("FoId" + m_footId.ToString());
                 GenerateFooter(footerPart1, txt);
-                return "FoId1";
+                return "FoId" + m_footId.ToString();
             }
             catch(Exception e)
             {
@@ -192,7 +193,7 @@ namespace WordExport.CreateWordDocument
             paragraph.Append(run6);
             paragraph.Append(run7);
             paragraph.Append(run8);
-            paragraph.Append(paragraphProperties);
+            paragraph.PrependChild(paragraphProperties);
 
             header.Append(paragraph);
 
@@ -236,7 +237,7 @@ namespace WordExport.CreateWordDocument
 
             paragraph1.Append(run1);
             paragraph1.Append(run2);
-            paragraph1.Append(paragraphProperties1);
+            paragraph1.PrependChild(paragraphProperties1);
 
             paragraph2.Append(paragraphProperties2);
 
@@ -256,8 +257,8 @@ namespace WordExport.CreateWordDocument
             // The size is in half-points, so 18 gives 9 pt text.
             var fontSize1 = new Wordprocessing.FontSize() { Val = "18" };
 
-            runProperties1.Append(fontSize1);
             runProperties1.Append(runFonts2);
+            runProperties1.Append(fontSize1);
             return runProperties1;
         }
     }

@@ -2,7 +2,10 @@ using System;
 using System.IO;
 using System.Linq;
 using System.Windows.Forms;
+using DocumentFormat.OpenXml;
 using DocumentFormat.OpenXml.Packaging;
+using DocumentFormat.OpenXml.Validation;
+using DocumentFormat.OpenXml.Wordprocessing;
 using WordExport;
 using WDExport = WordExport.CreateWordDocument.WDExport;
 using Xunit;
@@ -52,6 +55,71 @@ namespace CsTests.WordExportTests
             Assert.DoesNotContain("DE 10001234 A", text); // the priority was not chosen
             Assert.DoesNotContain("Mounting rail according to claim 1", text); // nor the claims
             File.Delete(file);
+        }
+
+        /// <summary>
+        /// Without a template each patent's section ends with its own footer (the creation date):
+        /// two patents give two valid footer parts.
+        /// </summary>
+        [Fact]
+        public void ExportOfTwoPatentsGivesEachItsOwnFooter()
+        {
+            string file = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") + ".docx");
+            Options.Word.TemplatePath = "";
+            Options.Word.ExportDirectory = false;
+            Exception open = Record.Exception(() => new WDExport().CreateWordDocument(file, new DataDownload(new[] { 101, 103 })));
+            Assert.True(open == null || open.Message.StartsWith("Error in function OpenWord"), open?.Message);
+
+            using (WordprocessingDocument doc = WordprocessingDocument.Open(file, false))
+            {
+                Assert.Equal(2, doc.MainDocumentPart.FooterParts.Count());
+                Assert.Empty(new OpenXmlValidator().Validate(doc).Where(e => e.Part is FooterPart).Select(e => e.Description));
+            }
+            File.Delete(file);
+        }
+
+        /// <summary>
+        /// A template of three sections, each with its header and footer, filled with a table of
+        /// contents and the export's own header and footer: the template's headers and footers go,
+        /// and no section is left referring to one of them.
+        /// </summary>
+        [Fact]
+        public void ExportIntoATemplateOfThreeSectionsReplacesItsHeadersAndFooters()
+        {
+            string template = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") + ".docx");
+            using (WordprocessingDocument t = WordprocessingDocument.Create(template, WordprocessingDocumentType.Document))
+            {
+                MainDocumentPart m = t.AddMainDocumentPart();
+                m.Document = new Document(new Body());
+                for (int i = 1; i <= 3; i++)
+                {
+                    HeaderPart h = m.AddNewPart<HeaderPart>();
+                    h.Header = new Header(new Paragraph(new Run(new Text("Template header " + i))));
+                    FooterPart f = m.AddNewPart<FooterPart>();
+                    f.Footer = new Footer(new Paragraph(new Run(new Text("Template footer " + i))));
+                    var sect = new SectionProperties(new HeaderReference { Type = HeaderFooterValues.Default, Id = m.GetIdOfPart(h) },
+                        new FooterReference { Type = HeaderFooterValues.Default, Id = m.GetIdOfPart(f) });
+                    m.Document.Body.Append(i < 3 ? new Paragraph(new ParagraphProperties(sect)) : (OpenXmlElement)sect);
+                }
+            }
+            string file = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") + ".docx");
+            WordOptions o = Options.Word;
+            o.TemplatePath = template;
+            o.ExportDirectory = o.CreateDirectory = o.CreateHeader = o.CreateFooter = true;
+            Exception open = Record.Exception(() => new WDExport().CreateWordDocument(file, new DataDownload(new[] { 101, 103 })));
+            o.TemplatePath = "";
+            o.ExportDirectory = o.CreateDirectory = o.CreateHeader = o.CreateFooter = false;
+            Assert.True(open == null || open.Message.StartsWith("Error in function OpenWord"), open?.Message);
+
+            using (WordprocessingDocument doc = WordprocessingDocument.Open(file, false))
+            {
+                MainDocumentPart mdp = doc.MainDocumentPart;
+                Assert.DoesNotContain("Template header", string.Concat(mdp.HeaderParts.Select(h => h.Header.InnerText)));
+                foreach (HeaderFooterReferenceType r in mdp.Document.Body.Descendants<HeaderFooterReferenceType>())
+                    Assert.Contains(r.Id.Value, mdp.Parts.Select(p => p.RelationshipId));
+            }
+            File.Delete(file);
+            File.Delete(template);
         }
 
         /// <summary>

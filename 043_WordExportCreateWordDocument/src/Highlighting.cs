@@ -197,10 +197,10 @@ namespace WordExport.CreateWordDocument
                 }
             }
 
-            // Colours are written as hex from the colour's integer value; the result carries no
-            // leading zero padding.
-            var foreColor = new Color() { Val = Convert.ToString(style.ForeColor.ToInt32(), 16)};
-            var backColor = new Shading() { Val = ShadingPatternValues.Clear, Color = "auto", Fill = Convert.ToString(style.BackColor.ToInt32(), 16) };
+            // Colours are written as hex from the colour's integer value; the result is padded to
+            // six digits.
+            var foreColor = new Color() { Val = style.ForeColor.ToInt32().ToString("X6")};
+            var backColor = new Shading() { Val = ShadingPatternValues.Clear, Color = "auto", Fill = style.BackColor.ToInt32().ToString("X6") };
 
             run.Append(foreColor);
             run.Append(backColor);

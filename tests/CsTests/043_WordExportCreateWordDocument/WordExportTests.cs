@@ -2,6 +2,7 @@ using System;
 using System.IO;
 using System.Linq;
 using System.Windows.Forms;
+using BELTETO.TextHighlighting;
 using DocumentFormat.OpenXml;
 using DocumentFormat.OpenXml.Packaging;
 using DocumentFormat.OpenXml.Validation;
@@ -120,6 +121,37 @@ namespace CsTests.WordExportTests
             }
             File.Delete(file);
             File.Delete(template);
+        }
+
+        /// <summary>
+        /// With highlighting on, a word of a synonym group is written in the group's colours as six
+        /// hex digits: black text (the default) and a blue background.
+        /// </summary>
+        [Fact]
+        public void HighlightedWordIsWrittenInTheGroupsColours()
+        {
+            var schema = new Schema();
+            var group = new SynonymGroup(schema, "rails");
+            group.Style.BackColor = new SIP.TextFormatting.FormatColor(System.Drawing.Color.Blue);
+            group.AddSynonym("rail");
+            string file = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") + ".docx");
+            WordOptions o = Options.Word;
+            o.TemplatePath = "";
+            o.ExportShortForm = false;
+            o.ExportAbstract = o.EnableHighlighting = true;
+            o.TextHighlightingSchema = schema;
+            Exception open = Record.Exception(() => new WDExport().CreateWordDocument(file, new DataDownload(new[] { 101 })));
+            o.EnableHighlighting = false;
+            o.TextHighlightingSchema = null;
+            Assert.True(open == null || open.Message.StartsWith("Error in function OpenWord"), open?.Message);
+
+            using (WordprocessingDocument doc = WordprocessingDocument.Open(file, false))
+            {
+                RunProperties rail = doc.MainDocumentPart.Document.Body.Descendants<Run>().First(r => r.InnerText == "rail").RunProperties;
+                Assert.Equal("000000", rail.Color.Val.Value);
+                Assert.Equal("0000FF", rail.Shading.Fill.Value);
+            }
+            File.Delete(file);
         }
 
         /// <summary>

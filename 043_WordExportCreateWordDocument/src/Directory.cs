@@ -181,8 +181,8 @@ namespace WordExport.CreateWordDocument
             // The size is in half-points, so "18" gives 9 pt text.
             FontSize fontsize = new FontSize() { Val = "18" } ;
 
-            runProps.Append(fontsize);
             runProps.Append(runFonts);
+            runProps.Append(fontsize);
 
             return runProps;
         }

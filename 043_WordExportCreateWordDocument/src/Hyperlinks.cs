@@ -39,17 +39,21 @@ namespace WordExport.CreateWordDocument
             // character style.
             Color color = new Color() { Val = "0563C1", ThemeColor = ThemeColorValues.Hyperlink };
 
+            runProperties.Append(runStyle);
+
             if (Options.Word.TemplatePath == "")
             {
                 RunFonts runfont = new RunFonts() { Ascii = "Verdana", HighAnsi = "Verdana" };
                 FontSize runfsize = new FontSize() { Val = "18" };
 
                 runProperties.Append(runfont);
+                runProperties.Append(color);
                 runProperties.Append(runfsize);
             }
-
-            runProperties.Append(runStyle);
-            runProperties.Append(color);
+            else
+            {
+                runProperties.Append(color);
+            }
 
             Text text = new Text();
             text.Text = txt;

@@ -6,8 +6,8 @@ using ActionItems.ViewModels;
 using ActionItems.Windows;
 
 using WPFCommon;
-using BusinessLogic;
 using System.Collections.ObjectModel;
+using BusinessLogic;
 using VelneZa;
 using SIP.Core.NetworkTree;
 using System.Windows;
@@ -16,50 +16,57 @@ using LngSelect;
 namespace ActionItems.ViewModels.AutoSearch
 {
     /// <summary>
-    /// One schedule choice for a folder auto-search, with its period in days; AfterUpdate entries
-    /// use a period of 0.
+    /// Edits one AutoSearch record: name, comment, search, result set to extend, schedule, active
+    /// flag and follow-up action, with save, delete and history.
     /// </summary>
-    public class ScheduleViewModelOld
-    {
-        public ScheduleViewModelOld(string infoStr, bool isAfterUpdate, double pInDays)
-        {
-            AfterUpdate = isAfterUpdate;
-            Info = infoStr;
-            PeriodInDays = pInDays;
-        }
-
-        public bool AfterUpdate { get; private set; }
-        public string Info { get; private set; }
-        public double PeriodInDays { get; private set; }
-    }
-
-    /// <summary>
-    /// Edits one AutoSearchFolder record: linked search, target folder and schedule, with save and
-    /// delete.
-    /// </summary>
-    public class AutoSearchFolderViewModel : AutoSearchViewModel
+    public class AutoSearch2ViewModel : AutoSearchViewModel
     {
 
 
 
         // offentliche Eigenschaften
-        public AutoSearchFolder Model { get; private set; }
+        public BusinessLogic.AutoSearch Model { get; private set; }
 
 
-        // offentliche Eigenschaften
-        public RelayCommand SaveCommand { get; protected set; }
-        public RelayCommand DeleteCommand { get; protected set; }
 
-        // offentliche Eigenschaften
-        public DateTime LastRun
+        public AutoSearch2ViewModel(BusinessLogic.AutoSearch m, BaseViewModel p)
+            : base(p)
         {
-            get { return Model.lastrun; }
+            Model = m;
+
+            // A missing action is replaced with an empty one so the action view model always has a
+            // model to wrap.
+            if (Model.Action == null) Model.Action = new BusinessLogic.ActionItems.Action();
+            m_Action = new ActionViewModel(Model.Action, this);
+
+
+            SaveCommand = new RelayCommand(Save);
+            DeleteCommand = new RelayCommand(Delete);
+            ShowHistoryCommand = new RelayCommand(ShowHistory);
+
+            AvailableSchedule = new ObservableCollection<ScheduleViewModel>();
+            AvailableSchedule.Add(new ScheduleViewModel(LngSelect.My.Resources.strings.autosearch_afterupdate, true, 0));
+            // Intervals are in seconds, e.g. 3 * 60 * 60 = 10800 for three hours and 7 * 24 * 60 *
+            // 60 = 604800 for weekly.
+            AvailableSchedule.Add(new ScheduleViewModel(LngSelect.My.Resources.strings.autosearch_hourly, false, 1 * 60 * 60));
+            AvailableSchedule.Add(new ScheduleViewModel(LngSelect.My.Resources.strings.autosearch_3h, false, 3 * 60 * 60));
+            AvailableSchedule.Add(new ScheduleViewModel(LngSelect.My.Resources.strings.autosearch_12h, false, 12 * 60 * 60));
+            AvailableSchedule.Add(new ScheduleViewModel(LngSelect.My.Resources.strings.autosearch_daily, false, 24 * 60 * 60));
+            AvailableSchedule.Add(new ScheduleViewModel(LngSelect.My.Resources.strings.autosearch_weekly, false, 7 * 24 * 60 * 60));
+            AvailableSchedule.Add(new ScheduleViewModel(LngSelect.My.Resources.strings.autosearch_2weekly, false, 2 * 7 * 24 * 60 * 60));
         }
 
-        /// <summary>
-        /// Resolves the model's search against the parent's list by ID, so the returned instance is
-        /// one the list holds; null when unset or not listed.
-        /// </summary>
+        public string Name
+        {
+            get { return this.Model.Name; }
+            set { this.Model.Name = value; this.OnPropertyChanged("Name"); }
+        }
+        public string Comment
+        {
+            get { return this.Model.Comment; }
+            set { this.Model.Comment = value; this.OnPropertyChanged("Comment"); }
+        }
+
         public SearchViewModel Search
         {
             get
@@ -75,7 +82,7 @@ namespace ActionItems.ViewModels.AutoSearch
             }
             set
             {
-                // Throws if value is null, so clearing the selection is not supported here.
+                // Throws if value is null; the selection cannot be cleared through this setter.
                 Model.Search = value.Model;
                 OnPropertyChanged("Search");
 
@@ -83,39 +90,147 @@ namespace ActionItems.ViewModels.AutoSearch
         }
 
 
-        /// <summary>
-        /// Needs an ancestor implementing IAvailableSearch; it is looked up on each read.
-        /// </summary>
         public ObservableCollection<SearchViewModel> AvailableSearch { get { return GetParent<IAvailableSearch>().Search; } }
 
-        // valekte Konstruktoren
-
-        public AutoSearchFolderViewModel(AutoSearchFolder m, BaseViewModel p)
-            : base(p)
+        public ResultSetViewModel ResultSet
         {
-            Model = m;
+            get
+            {
+                if (Model.AppendAfterResult != null)
+                {
+                    var s = (from x in AvailableResultSets where x.Model.ID == Model.AppendAfterResult.ID select x).FirstOrDefault();
+                    if (s != null) return s;
 
-            // Only "after update" and daily are offered up front; other stored periods are added
-            // on demand by SelectedSchedule.
-            AvailableSchedule = new ObservableCollection<ScheduleViewModelOld>();
-            AvailableSchedule.Add(new ScheduleViewModelOld(LngSelect.My.Resources.strings.autosearch_afterupdate, true, 0));
-            AvailableSchedule.Add(new ScheduleViewModelOld(LngSelect.My.Resources.strings.autosearch_daily, false, 1));
+                }
 
-            SaveCommand = new RelayCommand(Save);
-            DeleteCommand = new RelayCommand(Delete);
+                return null;
+            }
+            set
+            {
+                // Throws if value is null, so an existing result set cannot be unset here.
+                Model.AppendAfterResult = value.Model;
+                OnPropertyChanged("ResultSet");
+            }
         }
 
-        // offentliche Methoden
+        public bool ResultSetWholeFam
+        {
+            get
+            {
+                return Model.AppendAfterResult_wholefam;
+            }
+            set
+            {
+                Model.AppendAfterResult_wholefam = value;
+                OnPropertyChanged("ResultSetWholeFam");
+            }
+
+        }
+
+        /// <summary>
+        /// Needs an ancestor implementing IAvailableResultSets.
+        /// </summary>
+        public ObservableCollection<ResultSetViewModel> AvailableResultSets { get { return GetParent<IAvailableResultSets>().ResultSets; } }
+
+
+        public DateTime MinDate
+        {
+            get { return this.Model.MinDate; }
+            set { this.Model.MinDate = value; this.OnPropertyChanged("MinDate"); }
+        }
+        public DateTime LastRun
+        {
+            get { return Model.lastrun; }
+        }
+        public DateTime NextRun
+        {
+            get { return Model.nextrun; }
+        }
+
+        /// <summary>
+        /// Shares Model.AfterUpdate with SelectedSchedule, but neither raises a change notice for
+        /// the other.
+        /// </summary>
+        public bool IsAfterUpdate
+        {
+            get { return Model.AfterUpdate; }
+            set { Model.AfterUpdate = value; OnPropertyChanged("IsAfterUpdate"); }
+        }
+
+        public ObservableCollection<ScheduleViewModel> AvailableSchedule { get; private set; }
+
+        public ScheduleViewModel SelectedSchedule
+        {
+            get
+            {
+                // The period is compared with exact double equality; any stored period that is not
+                // one of the listed intervals falls through to a new entry.
+                foreach (var item in AvailableSchedule)
+                {
+                    if (item.AfterUpdate && Model.AfterUpdate)
+                    {
+                        return item;
+                    }
+                    else if (Model.Period.TotalSeconds == item.IntervalInSecs) return item;
+                }
+
+                // add new one
+                var newitem = new ScheduleViewModel(Model.Period.TotalSeconds.ToString() + " secs", false, Model.Period.TotalSeconds);
+                AvailableSchedule.Add(newitem);
+                return newitem;
+            }
+
+            set
+            {
+                if (value.AfterUpdate == true)
+                {
+                    // Model.Period is left unchanged here, so the last interval stays stored
+                    // alongside AfterUpdate.
+                    Model.AfterUpdate = true;
+                }
+                else
+                {
+                    Model.AfterUpdate = false;
+                    Model.Period = TimeSpan.FromSeconds(value.IntervalInSecs);
+                }
+            }
+        }
+
+        public bool IsActive
+        {
+            get { return Model.IsActive; }
+            set { Model.IsActive = value; OnPropertyChanged("IsActive"); }
+        }
+
+        private ActionViewModel m_Action;
+        public ActionViewModel Action
+        {
+            get { return m_Action; }
+            // Keeps the view model and Model.Action pointing at the same action; a null value
+            // throws.
+            set { m_Action = value; this.Model.Action = value.Model; OnPropertyChanged("Action"); }
+        }
+
+        // offentliche Eigenschaften
+        public RelayCommand SaveCommand { get; protected set; }
+        public RelayCommand DeleteCommand { get; protected set; }
+        public RelayCommand ShowHistoryCommand { get; protected set; }
+
+
+        public void ShowHistory()
+        {
+            // Opens a modeless window, so several history windows may be open at once.
+            var win = new AutoSearchHistoryWindow(Model);
+            win.Show();
+        }
+
         public void Delete()
         {
             bool delete__1 = false;
-            // A record that was never saved (ID 0) is removed without asking, since nothing exists
-            // in storage yet.
             if (Model.ID != 0)
             {
-                // The placeholder is replaced with an empty string because this record has no name
-                // to show.
-                if (System.Windows.MessageBox.Show(LngSelect.My.Resources.strings.autosearch_confirmDelete.Replace("%monitoringname%", ""), "", MessageBoxButton.YesNo) == MessageBoxResult.Yes)
+                // The confirmation text names this search by replacing its placeholder with Name.
+                if (System.Windows.MessageBox.Show(LngSelect.My.Resources.strings.autosearch_confirmDelete.Replace("%monitoringname%", this.Name), "", MessageBoxButton.YesNo) == MessageBoxResult.Yes)
                 {
                     delete__1 = true;
                 }
@@ -128,102 +243,26 @@ namespace ActionItems.ViewModels.AutoSearch
             {
                 if (Model.ID != 0)
                 {
-                    AutoSearchFolder.DeleteItem(Model);
+                    BusinessLogic.AutoSearch.DeleteItem(Model);
                 }
 
-                // Removal from the parent list happens for both saved and unsaved records, after
-                // any storage delete.
+                // The entry leaves the parent list whether or not it was ever stored.
                 GetParent<AutoSearchWindowViewModel>().AutoSearchItems.Remove(this);
             }
         }
 
-
         public override void Save()
         {
-            // ID 0 marks a record not yet stored, so it is created rather than updated.
+            // ID 0 means not yet stored, so the record is created; otherwise it is updated.
             if (Model.ID == 0)
             {
-                AutoSearchFolder.CreateItem(Model);
+                BusinessLogic.AutoSearch.CreateItem(Model);
             }
             else
             {
-                AutoSearchFolder.UpdateItem(Model);
+                BusinessLogic.AutoSearch.UpdateItem(Model);
             }
         }
 
-        private FolderViewModel m_Folder;
-        /// <summary>
-        /// Caches the folder view model and rebuilds it only when the model's folder ID differs
-        /// from the cached one.
-        /// </summary>
-        public FolderViewModel Folder
-        {
-            get
-            {
-                if (Model.Folder != null)
-                {
-                    if ((m_Folder == null || m_Folder.Id != Model.Folder.ID))
-                    {
-                        var f = new SegmentModel(Model.Folder.ID);
-                        m_Folder = new FolderViewModel(f);
-                    }
-                }
-                return m_Folder;
-            }
-            set
-            {
-                if (value != null)
-                {
-                    Model.Folder = BusinessLogic.Folder.ReferenceFromID(value.Id);
-                }
-                else
-                {
-                    Model.Folder = null;
-                }
-                m_Folder = value;
-                OnPropertyChanged("Folder");
-            }
-        }
-
-        public ObservableCollection<ScheduleViewModelOld> AvailableSchedule { get; private set; }
-
-        public ScheduleViewModelOld SelectedSchedule
-        {
-            get {
-                // Matches on AfterUpdate first, then on an exact period; a period of 0 also
-                // matches the "after update" entry, whichever flag the model has.
-                foreach (var item in AvailableSchedule)
-                {
-                    if (item.AfterUpdate && Model.AfterUpdate)
-                    {
-                        return item;
-                    }
-                    else if (item.PeriodInDays == Model.PeriodInDays) return item;
-                }
-
-                // add new one
-                var hrs = Model.PeriodInDays * 24.0;
-                // An unlisted period is shown as hours, e.g. 0.5 days becomes "12 hours", and is
-                // added to the list so later reads find it.
-                var newitem = new ScheduleViewModelOld(hrs.ToString() + " hours", false, Model.PeriodInDays);
-                AvailableSchedule.Add(newitem);
-                return newitem;
-            }
-
-            set {
-                // Choosing "after update" resets the period to 0 so the daily entry no longer
-                // matches.
-                if (value.AfterUpdate == true)
-                {
-                    Model.AfterUpdate = true;
-                    Model.PeriodInDays = 0;
-                }
-                else
-                {
-                    Model.AfterUpdate = false;
-                    Model.PeriodInDays = value.PeriodInDays;
-                }
-            }
-        }
     }
 }

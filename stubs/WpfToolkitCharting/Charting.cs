@@ -1,5 +1,5 @@
 // Plain stand-in for the WPF toolkit's charting controls (Chart, PieSeries), outside code that 005's
-// user dashboard (AdminDashboardControl.2.xaml, code-behind AdminDashboardControl.xaml.vb) uses;
+// user dashboard (UserDashboardControl.xaml, code-behind AdminDashboardControl.xaml.vb) uses;
 // written from those files, with only the members they name. A Chart holds its series on one area;
 // a PieSeries draws one slice per item of its ItemsSource, sized by the item's DependentValuePath
 // member and named (tooltip) by its IndependentValuePath member, and with IsSelectionEnabled raises

@@ -14,19 +14,19 @@ namespace ActionItems.ViewModels
         public EditActionWindowViewModel()
         {
             m_Action = new ActionViewModel(this);
-            Init_1();
+            InitSaveCommand();
         }
 
         public EditActionWindowViewModel(ActionViewModel action)
         {
             m_Action = action;
             m_Action.Parent = this;
-            Init_1();
+            InitSaveCommand();
         }
 
         /// <summary>
         /// Loads all actions with their items and keeps the one with the given ID; throws when none
-        /// matches. This constructor calls Init_1 to set up SaveCommand.
+        /// matches. This constructor calls InitSaveCommand to set up SaveCommand.
         /// </summary>
         public EditActionWindowViewModel(int aiid)
         {
@@ -37,7 +37,7 @@ namespace ActionItems.ViewModels
                 if (item.ID == aiid)
                 {
                     Action = new ActionViewModel(item, this);
-                    Init_1();
+                    InitSaveCommand();
                     return;
                 }
             }
@@ -59,7 +59,7 @@ namespace ActionItems.ViewModels
             }
         }
 
-        void Init_1()
+        void InitSaveCommand()
         {
             SaveCommand = new RelayCommand(Save);
         }

@@ -97,13 +97,11 @@ namespace WeldaBex
 				rst.WaitOne();
 				return true;
 			}
-			object[] objArray = new object[0];
-			SessionExpiredHandler.DelegateToinvoke method = new SessionExpiredHandler.DelegateToinvoke(createSessionExpiredDialog);
 			// Dispatcher.Invoke shows the dialog on the UI thread and blocks this thread until it
 			// closes.
 			try
 			{
-				Application.Current.Dispatcher.Invoke((Delegate)method, objArray);
+				Application.Current.Dispatcher.Invoke(new DelegateToinvoke(createSessionExpiredDialog));
 			}
 			finally
 			{
@@ -112,7 +110,7 @@ namespace WeldaBex
 				lock (this)
 				{
 					m_rst.Set();
-					m_rst = (ManualResetEvent)null;
+					m_rst = null;
 				}
 			}
 			return m_loginSuccess;

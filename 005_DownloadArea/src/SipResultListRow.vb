@@ -127,9 +127,9 @@ Public Class SipResultListRow
         If meImage.Image IsNot Nothing AndAlso m_disposeImageAfterUse Then
             meImage.Image.Dispose()
         End If
-        meImage.Image = CType(Nothing, System.Drawing.Image)
+        meImage.Image = Nothing
         meImage = Nothing
-        meZoom.Image = CType(Nothing, System.Drawing.Image)
+        meZoom.Image = Nothing
         meZoom = Nothing
         MyBase.KillSubText()
     End Sub

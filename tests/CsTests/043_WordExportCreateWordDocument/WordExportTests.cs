@@ -25,23 +25,32 @@ namespace CsTests.WordExportTests
         }
 
         /// <summary>
+        /// Exports the documents into a new file and gives its path. The written file is then
+        /// opened with the system's program for .docx files, which Mono finds none of here: only
+        /// that last step may fail.
+        /// </summary>
+        private static string Export(params int[] docIds)
+        {
+            string file = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") + ".docx");
+            Exception open = Record.Exception(() => new WDExport().CreateWordDocument(file, new DataDownload(docIds)));
+            Assert.True(open == null || open.Message.StartsWith("Error in function OpenWord"), open?.Message);
+            return file;
+        }
+
+        /// <summary>
         /// Two patents with the chosen parts: each gets its heading (number and title), abstract,
         /// publication, application and applicant; parts not chosen are left out.
         /// </summary>
         [Fact]
         public void ExportOfTwoPatentsWritesTheirTitlesAbstractsAndChosenFields()
         {
-            string file = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") + ".docx");
             WordOptions o = Options.Word;
             o.TemplatePath = "";
             o.ExportDirectory = o.ExportShortForm = o.ExportLink = o.PDFLink = false;
             o.ExportDocNo = o.ExportApplNo = o.ExportApplicants = o.ExportAbstract = true;
             o.ExportPriority = o.ExportLegalStatus = o.ExportInventors = o.ExportIpc = o.ExportCpc = o.ExportFamily = false;
             o.ExportImage = o.ExportClaims = o.ExportDescription = o.ExportFigures = o.ExportDocumentComment = false;
-            // The written file is then opened with the system's program for .docx files, which
-            // Mono finds none of here: only that last step may fail.
-            Exception open = Record.Exception(() => new WDExport().CreateWordDocument(file, new DataDownload(new[] { 101, 103 })));
-            Assert.True(open == null || open.Message.StartsWith("Error in function OpenWord"), open?.Message);
+            string file = Export(101, 103);
 
             string text;
             using (WordprocessingDocument doc = WordprocessingDocument.Open(file, false))
@@ -65,11 +74,9 @@ namespace CsTests.WordExportTests
         [Fact]
         public void ExportOfTwoPatentsGivesEachItsOwnFooter()
         {
-            string file = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") + ".docx");
             Options.Word.TemplatePath = "";
             Options.Word.ExportDirectory = false;
-            Exception open = Record.Exception(() => new WDExport().CreateWordDocument(file, new DataDownload(new[] { 101, 103 })));
-            Assert.True(open == null || open.Message.StartsWith("Error in function OpenWord"), open?.Message);
+            string file = Export(101, 103);
 
             using (WordprocessingDocument doc = WordprocessingDocument.Open(file, false))
             {
@@ -103,14 +110,19 @@ namespace CsTests.WordExportTests
                     m.Document.Body.Append(i < 3 ? new Paragraph(new ParagraphProperties(sect)) : (OpenXmlElement)sect);
                 }
             }
-            string file = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") + ".docx");
             WordOptions o = Options.Word;
             o.TemplatePath = template;
             o.ExportDirectory = o.CreateDirectory = o.CreateHeader = o.CreateFooter = true;
-            Exception open = Record.Exception(() => new WDExport().CreateWordDocument(file, new DataDownload(new[] { 101, 103 })));
-            o.TemplatePath = "";
-            o.ExportDirectory = o.CreateDirectory = o.CreateHeader = o.CreateFooter = false;
-            Assert.True(open == null || open.Message.StartsWith("Error in function OpenWord"), open?.Message);
+            string file;
+            try
+            {
+                file = Export(101, 103);
+            }
+            finally
+            {
+                o.TemplatePath = "";
+                o.ExportDirectory = o.CreateDirectory = o.CreateHeader = o.CreateFooter = false;
+            }
 
             using (WordprocessingDocument doc = WordprocessingDocument.Open(file, false))
             {
@@ -134,16 +146,21 @@ namespace CsTests.WordExportTests
             var group = new SynonymGroup(schema, "rails");
             group.Style.BackColor = new SIP.TextFormatting.FormatColor(System.Drawing.Color.Blue);
             group.AddSynonym("rail");
-            string file = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") + ".docx");
             WordOptions o = Options.Word;
             o.TemplatePath = "";
             o.ExportShortForm = false;
             o.ExportAbstract = o.EnableHighlighting = true;
             o.TextHighlightingSchema = schema;
-            Exception open = Record.Exception(() => new WDExport().CreateWordDocument(file, new DataDownload(new[] { 101 })));
-            o.EnableHighlighting = false;
-            o.TextHighlightingSchema = null;
-            Assert.True(open == null || open.Message.StartsWith("Error in function OpenWord"), open?.Message);
+            string file;
+            try
+            {
+                file = Export(101);
+            }
+            finally
+            {
+                o.EnableHighlighting = false;
+                o.TextHighlightingSchema = null;
+            }
 
             using (WordprocessingDocument doc = WordprocessingDocument.Open(file, false))
             {

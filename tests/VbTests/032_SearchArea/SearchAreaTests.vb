@@ -101,7 +101,7 @@ Public Class SearchAreaTests
         Return GetType(SearchAreaDialog).GetProperty(name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(dlg)
     End Function
 
-    Private Shared Function Members(ByVal result As SearchResult) As Integer()
+    Friend Shared Function Members(ByVal result As SearchResult) As Integer()
         Return result.MemberList.Keys.OrderBy(Function(m) m).ToArray()
     End Function
 
@@ -240,7 +240,7 @@ Public Class SearchAreaTests
         GetType(Control).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(c, {New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0)})
     End Sub
 
-    Private Shared Sub ClickOn(ByVal window As Control, ByVal name As String)
+    Friend Shared Sub ClickOn(ByVal window As Control, ByVal name As String)
         ClickOn(Ctl(Of Control)(window, name))
     End Sub
 

@@ -69,17 +69,7 @@ Public Class SearchColumnTests
             RemoveHandler dlg.SearchAdvanced, handler
             dlg.SearchManager.ClearSearch()
         End Try
-        Return Members(result)
-    End Function
-
-    ''' <summary>Raises a control's Click as a mouse click on it does.</summary>
-    Private Shared Sub ClickOn(ByVal form As Form, ByVal name As String)
-        Dim c As Control = form.Controls.Find(name, True).Single()
-        GetType(Control).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(c, {New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0)})
-    End Sub
-
-    Private Shared Function Members(ByVal result As SearchResult) As Integer()
-        Return result.MemberList.Keys.OrderBy(Function(m) m).ToArray()
+        Return SearchAreaTests.Members(result)
     End Function
 
     <Fact>
@@ -128,7 +118,7 @@ Public Class SearchColumnTests
         Dim run = Function(type As SIP.Core.Search.ViewModels.Blocks.Task.TaskSearchType, id As Long, stats As Integer())
                       Dim search As New TaskSearch With {.SearchType = type, .TaskId = id}
                       search.StatLst.AddRange(stats)
-                      Return Members(New SearchProcessor().ExecuteSearch(search))
+                      Return SearchAreaTests.Members(New SearchProcessor().ExecuteSearch(search))
                   End Function
         Assert.Equal({10, 21}, run(SIP.Core.Search.ViewModels.Blocks.Task.TaskSearchType.ProcessTask, task.Id, {2}))
         Assert.Equal({10, 21, 32}, run(SIP.Core.Search.ViewModels.Blocks.Task.TaskSearchType.ProcessTask, task.Id, {2, 3}))
@@ -166,12 +156,12 @@ Public Class SearchColumnTests
                 offered = users.Rows.Cast(Of DataGridViewRow)().Select(Function(r) CStr(r.Cells(1).Value)).ToArray()
                 Dim colleague = users.Rows.Cast(Of DataGridViewRow)().FirstOrDefault(Function(r) CStr(r.Cells(1).Value) = "colleague")
                 If colleague IsNot Nothing Then colleague.Cells(0).Value = True
-                ClickOn(pick, "btnOk")
+                SearchAreaTests.ClickOn(pick, "btnOk")
             End Sub
         Using form As New FormPublishSearch
             form.Show(owner, saved.id, saved.Pms(CInt(VelneZa.User.Login.ActiveUser.Id)))
             timer.Start()
-            ClickOn(form, "btnShowUsr")
+            SearchAreaTests.ClickOn(form, "btnShowUsr")
             timer.Dispose()
             ' The window puts its placeholder row back from a thread of its own after the pick.
             Dim deadline As Date = Now.AddSeconds(1)

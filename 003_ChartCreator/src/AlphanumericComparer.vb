@@ -28,9 +28,9 @@ Public Class AlphanumericComparer
         Dim xChar As Char
         Dim yChar As Char
 
-        ' An empty string throws here, as there is no first character.
-        xChar = x.ToString()(xIndex)
-        yChar = y.ToString()(yIndex)
+        ' An empty string has no first character, so it is skipped.
+        If xLen > 0 Then xChar = x.ToString()(xIndex)
+        If yLen > 0 Then yChar = y.ToString()(yIndex)
 
         ' We'll collect the digits in each string
         ' in these arrays.
@@ -66,10 +66,13 @@ Public Class AlphanumericComparer
         If Char.IsDigit(xStr(0)) And Char.IsDigit(yStr(0)) Then
             Dim xInt, yInt As Int32
 
-            ' Digit runs above 2147483647 make Integer.Parse throw an OverflowException.
-            xInt = Integer.Parse(strXTemp)
-            yInt = Integer.Parse(strYTemp)
-            count = xInt.CompareTo(yInt)
+            ' Digit runs of any length are compared by length, then digit by digit.
+            Dim xDigits As String = New String(xStr, 0, xIndex).TrimStart("0"c)
+            Dim yDigits As String = New String(yStr, 0, yIndex).TrimStart("0"c)
+            count = xDigits.Length.CompareTo(yDigits.Length)
+            If count = 0 Then count = String.CompareOrdinal(xDigits, yDigits)
+        ElseIf xIndex = 0 And yIndex = 0 Then
+            count = x.ToString().CompareTo(y.ToString())
         Else
             count = strXTemp.CompareTo(strYTemp)
         End If

@@ -200,7 +200,7 @@ Public Class ChartCreator
             If cnt > intv Then intv = cnt
         Next
         'attributes for showing line in tooltips
-        For Each serie As DataVisualization.Charting.Series In m_Chart.Series
+        For Each serie As DataVisualization.Charting.Series In chrtFrm.Chart.Series
             For Each point As DataPoint In serie.Points
                 point("LineTension") = "0.0"
             Next
@@ -495,9 +495,15 @@ Public Class ChartCreator
 
         'find max
         For Each ety As VelneZa.Analyse.ClassPerYearEty In lst.Values
-            ' Both modes scale the axis by GetAllYearsCummulated. Entries whose use flag is off
-            ' are included as well.
-            If ety.GetAllYearsCummulated > intv Then intv = ety.GetAllYearsCummulated
+            ' Cumulated mode scales the axis by GetAllYearsCummulated, including entries whose use
+            ' flag is off. Column mode uses the highest single year of the used classes.
+            If isCummulated Then
+                If ety.GetAllYearsCummulated > intv Then intv = ety.GetAllYearsCummulated
+            ElseIf ety.use Then
+                For Each year As VelneZa.Analyse.ClassPerYearEty.IpcYearEty In ety.years
+                    If year.cnt > intv Then intv = CInt(year.cnt)
+                Next
+            End If
         Next
         'change interval
         ChangeInterval(intv)
@@ -621,8 +627,12 @@ Public Class ChartCreator
         'clear area
         chrtFrm.Chart.ChartAreas.Clear()
         'add images for axis label checkboxes
-        chrtFrm.Chart.Images.Add(New NamedImage("CheckBoxChecked", My.Resources.check_box_checked))
-        chrtFrm.Chart.Images.Add(New NamedImage("CheckBoxUnchecked", My.Resources.check_box_unchecked))
+        If chrtFrm.Chart.Images.IndexOf("CheckBoxChecked") < 0 Then
+            chrtFrm.Chart.Images.Add(New NamedImage("CheckBoxChecked", My.Resources.check_box_checked))
+        End If
+        If chrtFrm.Chart.Images.IndexOf("CheckBoxUnchecked") < 0 Then
+            chrtFrm.Chart.Images.Add(New NamedImage("CheckBoxUnchecked", My.Resources.check_box_unchecked))
+        End If
         'set background color to area
         chrtFrm.Chart.BackColor = Color.WhiteSmoke
         area.Area3DStyle.Enable3D = True
@@ -916,8 +926,8 @@ Public Class ChartCreator
         SetColors(True)
 
         'customproperty
-        For Each srs2 As DataVisualization.Charting.Series In m_Chart.Series
-            srs.CustomProperties = "3DLabelLineSize=30"
+        For Each srs2 As DataVisualization.Charting.Series In chrtFrm.Chart.Series
+            srs2.CustomProperties = "3DLabelLineSize=30"
         Next
 
     End Sub
@@ -970,8 +980,8 @@ Public Class ChartCreator
         SetColors(True)
 
         'customproperty
-        For Each srs2 As DataVisualization.Charting.Series In m_Chart.Series
-            srs("3DLabelLineSize") = "30"
+        For Each srs2 As DataVisualization.Charting.Series In chrtFrm.Chart.Series
+            srs2("3DLabelLineSize") = "30"
         Next
 
     End Sub
@@ -1130,7 +1140,7 @@ Public Class ChartCreator
         SetColors(True)
 
         'customproperty
-        For Each srs As DataVisualization.Charting.Series In m_Chart.Series
+        For Each srs As DataVisualization.Charting.Series In chrtFrm.Chart.Series
             srs("3DLabelLineSize") = "30"
             srs("CollectedThresholdUsePercent") = "True"
             srs("CollectedThreshold") = "90"
@@ -1198,7 +1208,7 @@ Public Class ChartCreator
         SetColors(True)
 
         'customproperty
-        For Each srs2 As DataVisualization.Charting.Series In m_Chart.Series
+        For Each srs2 As DataVisualization.Charting.Series In chrtFrm.Chart.Series
             srs2("3DLabelLineSize") = "30"
             srs2("CollectedThresholdUsePercent") = "True"
             srs2("CollectedThreshold") = "90"

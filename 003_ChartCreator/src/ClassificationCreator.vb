@@ -133,10 +133,10 @@ Public MustInherit Class ClassificationCreator
 
     Protected Sub BuildColumns(ByVal inFrm As FormTopIpc)
         'Creating the 5 necessary columns
-        Dim clmRank As New DataGridViewColumn
-        Dim clmClass As New DataGridViewColumn
-        Dim clmClassTxt As New DataGridViewColumn
-        Dim clmCount As New DataGridViewColumn
+        Dim clmRank As New DataGridViewColumn(New DataGridViewTextBoxCell)
+        Dim clmClass As New DataGridViewColumn(New DataGridViewTextBoxCell)
+        Dim clmClassTxt As New DataGridViewColumn(New DataGridViewTextBoxCell)
+        Dim clmCount As New DataGridViewColumn(New DataGridViewTextBoxCell)
         Dim clmPrgr As New Common.Controls.SipProgressColumn
         clmRank.HeaderCell = New Common.Controls.SipSortArrowColumnHeaderCell
         clmRank.Width = 55

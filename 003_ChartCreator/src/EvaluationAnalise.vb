@@ -15,6 +15,7 @@ Public Class EvaluationAnalise
 
 
     Public Sub Start(ByVal xml As String, ByVal yearChart As Boolean, ByVal dteType As AnalyseDate, ByVal svrTabId As Long)
+        lst = New List(Of AnalyseEntry)
         If crtr Is Nothing Then
             crtr = New ChartCreator
         End If

@@ -204,12 +204,20 @@ Public Class FormTopIpc
 
     Private Sub LoadNodeToCache(ByVal id As Integer, ByVal level As Integer)
         Dim tree As Dictionary(Of Integer, IPCItem) = IPCList.GetTree(id, level)
-        For Each it As KeyValuePair(Of Integer, IPCItem) In tree
-            ' The first cached item for an id is kept, and later fetches never replace it.
-            If Not m_nodeCache.ContainsKey(it.Key) Then
-                m_nodeCache.Add(it.Key, it.Value)
-            End If
-        Next
+        ' The cache is written on the UI thread; a loader thread hands the fetched items over.
+        Dim addToCache As MethodInvoker = Sub()
+            For Each it As KeyValuePair(Of Integer, IPCItem) In tree
+                ' The first cached item for an id is kept, and later fetches never replace it.
+                If Not m_nodeCache.ContainsKey(it.Key) Then
+                    m_nodeCache.Add(it.Key, it.Value)
+                End If
+            Next
+        End Sub
+        If ipcTree.InvokeRequired Then
+            ipcTree.Invoke(addToCache)
+        Else
+            addToCache()
+        End If
     End Sub
     ''' <summary>
     ''' Returns the ancestor ids of the selected classes, without the root. A shared ancestor
@@ -422,6 +430,7 @@ Public Class FormTopIpc
         ' Clears the node itself as well as every ancestor up to the root.
         While nde IsNot Nothing
             nde.Checked = False
+            UpdateNodeChecked(nde, False)
             nde = nde.Parent
         End While
     End Sub
@@ -530,6 +539,7 @@ Public Class FormTopIpc
         End While
 
         ipcTree.EndUpdate()
+        If tNde Is Nothing Then Return
         ' Suppresses AfterCheck so the class is added to the selection exactly once, below, and
         ' smart select does not cascade to its children.
         doNotCheck = True
@@ -799,9 +809,9 @@ Public Class FormTopIpc
         Next
     End Sub
     Private Function ParentInList(ByVal x As IPCItem, ByVal list As Dictionary(Of Integer, IPCItem))
-        ' The parent of x must be cached, or the indexer throws. The walk returns False once an
-        ' ancestor is missing from the cache.
-        Dim it As IPCItem = m_nodeCache(x.ParId)
+        ' The walk returns False once the parent of x or an ancestor is missing from the cache.
+        Dim it As IPCItem = Nothing
+        m_nodeCache.TryGetValue(x.ParId, it)
         While it IsNot Nothing
             If list.ContainsKey(it.Id) Then
                 Return True

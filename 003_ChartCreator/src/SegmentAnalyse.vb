@@ -22,6 +22,7 @@ Public Class SegmentAnalyse
         failed = Not serverTopSegments.GetTopSegments(segmentId, startYear, endYear, withoutYears, dateType, res)
         If failed Then
             MsgBox("Server Error in Analyse")
+            Exit Sub
         End If
         ' Assigning a WithEvents field re-attaches the Handles clauses below.
         If crtr Is Nothing Then

@@ -196,15 +196,10 @@ Partial Public Class TopApplicantsPerYear
 
         For Each r As SipViewRow In myAppOverview.lstTopApp.Rows
 
-            ' Cell 0 is the checkbox column and cell 2 the name column.
+            ' Cell 0 is the checkbox column and cell 1 the rank column.
             If CBool(r.Cells(0).Value) Then
-                For Each Ae As AnalyseEntry In m_OverviewAppLst
-                    ' Rows are matched back to entries by display name, so if two entries share a
-                    ' name, ticking either row adds both ids.
-                    If Ae.Name = CStr(r.Cells(2).Value) Then
-                        appLst.Add(Ae.Id)
-                    End If
-                Next
+                ' Rows are matched back to entries by rank, which is the 1-based position in the list.
+                appLst.Add(m_OverviewAppLst(CInt(r.Cells(1).Value) - 1).Id)
             End If
         Next
 
@@ -233,11 +228,7 @@ Partial Public Class TopApplicantsPerYear
         For Each r As SipViewRow In myAppOverview.lstTopApp.Rows
 
             If CBool(r.Cells(0).Value) Then
-                For Each Ae As AnalyseEntry In m_OverviewAppLst
-                    If Ae.Name = CStr(r.Cells(2).Value) Then
-                        appLst.Add(Ae.Id)
-                    End If
-                Next
+                appLst.Add(m_OverviewAppLst(CInt(r.Cells(1).Value) - 1).Id)
             End If
         Next
 

@@ -33,8 +33,7 @@ Public Class DataDownloader
             stopWatchDownload = Date.Now - Start
             Start = Date.Now
             Dim x As New IxsaLix.Data.XML.Manager(msg)
-            ' Returns True whenever the reply parses as valid XML, even if filling a single
-            ' parameter threw.
+            ' Returns False when the reply is not valid XML or filling a parameter threw.
             retVal = DataDownloader.ParseDownloadResult(x, dd, inUsr.Id)
             stopWatchParse = Date.Now - Start
             outXML = msg
@@ -139,6 +138,7 @@ Public Class DataDownloader
         Dim tab As String
         Dim hasData As Boolean
         Dim useIntPrxCmt As Boolean
+        Dim parsedAll As Boolean = True
         If Not x.IsValid Then
             Return False
         End If
@@ -189,10 +189,11 @@ Public Class DataDownloader
             Loop
         Catch ex As Exception
             IxsaLix.Diagnostics.ErrorReporting.ReportError(ex)
+            parsedAll = False
         End Try
         x.Clear()
         x = Nothing
-        Return True
+        Return parsedAll
     End Function
 
     Private Shared Sub SetEmptyValues(ByVal dd() As Document, ByVal p As DownloadParameter)
@@ -437,10 +438,12 @@ Public Class DataDownloader
                 f = du.Values(DownloadParameter.Family)
                 If f.List.ContainsKey(x.ValNum("docId")) Then
                     m = f.List(x.ValNum("docId"))
-                    ' An unset (default) date converts to 0, so the first row always sets the
-                    ' priority. Later rows replace it only with an earlier filing date.
-                    If m.PrioFiled.ToOADate = 0 Or _
-                       m.PrioFiled > x.ValDate("priofiled") Then
+                    ' An unset (default) date converts to 0, so the first row with a priority
+                    ' filing date sets the priority. Later rows replace it only with an earlier
+                    ' filing date; rows without one are skipped.
+                    If x.ValDate("priofiled").ToOADate <> 0 AndAlso _
+                       (m.PrioFiled.ToOADate = 0 Or _
+                       m.PrioFiled > x.ValDate("priofiled")) Then
                         m.PrioFiled = x.ValDate("priofiled")
                         m.PrioCC = x.ValStr("Priocc")
                         m.PrioAppNo = x.ValStr("Priono")

@@ -265,9 +265,8 @@ Public Class AddFldTable
                 ' Entered values split on ';' or ',' are added as suggestions right away. For
                 ' example, "a;b,c" gives a, b and c.
                 tlpChild.AddAutoCompleteItems(sText.Replace(";", ",").Split(","c))
-                ' The changed flag is cleared before the server answers, so a refused or failed
-                ' field no longer counts as changed afterwards.
-                tlpChild.SetChanged(False)
+                ' The changed flag is cleared only once the server has accepted the field, so a
+                ' refused or failed field still counts as changed afterwards.
                 reqMan.AddRequest(116, sXML, fldId)
                 myAddFldList.Add(New VelneZa.AdditionalFieldData(fldId, sText, docId, memId,
                                                                          New VelneZa.User.Model(-99, ""),
@@ -301,6 +300,8 @@ Public Class AddFldTable
                             bOK = False
                             sNoPerm = sNoPerm & "'" & tlpChild.Header & "',"
                             myAddFldList.RemoveByFldId(CLng(tlpChild.Name))
+                        Else
+                            tlpChild.SetChanged(False)
                         End If
                     End If
                 Next

@@ -57,6 +57,10 @@ Public Class CSVDownloader
         Catch ex As Exception
             MsgBox(ex.Message)
         End Try
+        If m_CSVDownloadDlg IsNot Nothing Then
+            m_CSVDownloadDlg.Dispose()
+            m_CSVDownloadDlg = Nothing
+        End If
         Return ok
     End Function
 

@@ -108,7 +108,7 @@ Partial Public Class DAMenuHandler
       sDA.SearchObject.resbase = actRstBunch
       ' The search window is set up by the DAwinSetup constructor, and the reference is only
       ' held locally.
-      winSetup = New DAwinSetup(sDA, DirectCast(InfoWinOwnSearch, InfoWindowType), actRstBunch, CType(BaseForm, InsightScopePatFamDialog))
+      winSetup = New DAwinSetup(sDA, DirectCast(InfoWinOwnSearch, InfoWindowType), actRstBunch, TryCast(BaseForm, InsightScopePatFamDialog))
       Exit Sub
   End Select
 

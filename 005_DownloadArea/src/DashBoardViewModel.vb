@@ -35,6 +35,7 @@ Public Class DashBoardViewModel
                     MeGlob.Glob1.Process.StartInav(VelneZa.Projects.ProjectManager.GetProject(lResTask.ProjectId), lResTask, Nothing, VelneZa.User.InavStartType.ResearchTask)
                 Else
                     lUserOptions.ValNum("defaultResearchTaskId") = 0
+                    lUserOptions.Upload()
                 End If
             End If
         End If

@@ -207,7 +207,7 @@ Public Class Parse
       stpWrd = False
       newItm = GetStr(txt, itPos)
       newItm = Replace(newItm, "'", "''")
-      newItm = ReplaceWildcard(newItm)
+      If newItm <> "," Then newItm = ReplaceWildcard(newItm)
       If newItm IsNot Nothing Then
         ' A search may not start with an operator.
         If nbrWrd = 0 And (newItm = "and" Or newItm = "or" Or newItm = "not") Then
@@ -237,8 +237,8 @@ Public Class Parse
               nbrBrk = nbrBrk - 1
               If nbrBrk = 0 Then
                 xmlSrch.CloseFct()
+                isInFct = False
               End If
-              isInFct = False
             End If
           Case "and", "not", "or", ","
             If newItm = "not" Then usingNot = True

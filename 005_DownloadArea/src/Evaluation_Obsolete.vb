@@ -108,14 +108,15 @@ Public Class Evaluation_Obsolete
                     ' Data loading starts before the window is shown, so the window opens on the
                     ' requested document.
                     _evaluationVm.Update_Async(docId, memId, famId, cc, docNo, kd)
-                    ElementHost.EnableModelessKeyboardInterop(Evaluation)
-                    Dim helper = New WindowInteropHelper(Evaluation)
+                    Dim wnd = Evaluation
+                    ElementHost.EnableModelessKeyboardInterop(wnd)
+                    Dim helper = New WindowInteropHelper(wnd)
                     If parWnd Is Nothing Then
                         helper.Owner = IntPtr.Zero
                     Else
                         helper.Owner = parWnd.Handle
                     End If
-                    Evaluation.Show()
+                    wnd.Show()
                 Else
                     'do not show
                 End If

@@ -65,9 +65,9 @@ Public Class FamilyRTFTable
 
         For i As Integer = 0 To arr.Length - 1
             AddBodyRow(actDocId, rtfDoc, rtfTab, arr(i), showIcon)
-            ' Rows are added for indexes 0 through 300, so at most 301 members are shown. The flag
-            ' then makes CreateTableText append a closing "..." line.
-            If i = 300 Then
+            ' Rows are added for indexes 0 through 300, so at most 301 members are shown. When more
+            ' members remain, the flag makes CreateTableText append a closing "..." line.
+            If i = 300 AndAlso i < arr.Length - 1 Then
                 familyTooBig = True
                 Exit For
             End If
@@ -501,11 +501,13 @@ Public Class FamilyRTFTable
         Dim maxTabSizeLst As Dictionary(Of Integer, Integer) = GetMaxCellsSize(rtfTab)
 
         Dim sb As New System.Text.StringBuilder
-        Dim g As Drawing.Graphics = Drawing.Graphics.FromImage(New Bitmap(1, 1))
+        Dim tmpBmp As New Bitmap(1, 1)
+        Dim g As Drawing.Graphics = Drawing.Graphics.FromImage(tmpBmp)
         Dim dpiX As Integer = Convert.ToInt32(g.DpiX)
         ' Twips per screen pixel, e.g. 1440 / 96 dpi = 15. It scales the tab stops below.
         Dim f As Integer = Convert.ToInt32(1440 / dpiX)
         g.Dispose()
+        tmpBmp.Dispose()
 
         sb.Append("{\rtf1\ansi\ansicpg1252\deff0{\fonttbl{\f0\fnil\fcharset0 Verdana;}}" & _
                   rtfDoc.ColorTable.RTF & "\fs18\sl300")

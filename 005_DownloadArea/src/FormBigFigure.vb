@@ -102,12 +102,15 @@ Public Class FormBigFigure
         ' Numbering starts at the current page count, so pages are appended. LoadImages clears
         ' first, but the SetAllImages path does not.
         Dim i As Integer = picImage.Images.Count
+        Dim firstPos As Integer = i
         Dim pdfActive As Integer
         Dim ms As MemoryStream = Nothing
         For Each ip As ImagePage In result.Pages
             Dim img As Image
             ms = New MemoryStream(ip.ImageData)
-            img = Image.FromStream(ms).Clone()
+            Using src As Image = Image.FromStream(ms)
+                img = src.Clone()
+            End Using
 
             If Me.InvokeRequired Then
                 Me.Invoke(New InvokeDelegate(Sub()
@@ -122,8 +125,9 @@ Public Class FormBigFigure
 
         Next
 
-        ' The same 0/1 value sets the start page and the PDF button. For example, 5 pages give
-        ' position 1 and the flag 1, while no pages give 0 and 0.
+        ' The 0/1 value sets the PDF button, and the window opens on the first page added here
+        ' (after a first page already shown). For example, 5 pages give the flag 1, while no pages
+        ' give 0.
         pdfActive = 0
         If (i > 0) Then
             pdfActive = 1
@@ -132,7 +136,7 @@ Public Class FormBigFigure
         ' This is an unconditional Invoke, so the window handle must already exist, even when the
         ' call comes from the UI thread.
         Me.Invoke(New InvokeDelegate(Sub()
-                                         picImage.SetActImagePosition(pdfActive, True)
+                                         picImage.SetActImagePosition(firstPos, True)
                                      End Sub))
 
         ImageControlHandler.SetPDFEnabled(picImage.PDFButton, pdfActive)
@@ -158,7 +162,7 @@ Public Class FormBigFigure
         Next
         Me.Invoke(New InvokeDelegate(Sub() picImage.SetActImagePosition(actPos, True)))
 
-        ImageControlHandler.SetPDFEnabled(picImage.PDFButton, actPos)
+        ImageControlHandler.SetPDFEnabled(picImage.PDFButton, If(picImage.Images.Count > 0, 1, 0))
         ImageControlHandler.SetProg(picImage.ProgressBar, picImage.Images.Count, picImage.Images.Count, False)
 
     End Sub
@@ -277,10 +281,11 @@ Public Class FormBigFigure
             ' only the newest download restores the cursor.
             m_pdfDownload = New ImageDownload(pm.CC, pm.DocNo, pm.KD)
 #Enable Warning BC42016 ' Implizite Konvertierung von "Boolean" in "Integer".
-            ' The cursor is restored only when PDFDownloadReadyOrFailed is raised.
+            ' The cursor is restored when PDFDownloadReadyOrFailed is raised or the start fails.
             Me.Cursor = Cursors.WaitCursor
             m_pdfDownload.StartDownloadSinglePDF(pm.DocId, True)
         Catch ex As Exception
+            Me.Cursor = Cursors.Default
             MsgBox(ex.Message)
         End Try
     End Sub

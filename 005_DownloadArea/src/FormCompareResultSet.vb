@@ -51,13 +51,22 @@ Public Class FormCompareResultSet
         SetImage(btnOR)
     End Sub
 
+    Private mOriginals As New System.Collections.Generic.Dictionary(Of Object, System.Drawing.Image)
+    Private mThumbs As New System.Collections.Generic.Dictionary(Of Object, System.Drawing.Image)
+
     ''' <summary>
-    ''' Scales the image to the button's full width and height, ignoring aspect ratio; a button
-    ''' without an image is left unchanged.
+    ''' Scales the button's original image to the button's full width and height, ignoring aspect
+    ''' ratio; the thumbnail it replaces is disposed. A button without an image is left unchanged.
     ''' </summary>
     Private Sub SetImage(ByVal inButton As LngSelect.LocalisedControls.SipSimpleButton)
         If Not inButton.Image Is Nothing Then
-            inButton.Image = inButton.Image.GetThumbnailImage(inButton.Width, inButton.Height, Nothing, IntPtr.Zero)
+            Dim previous As System.Drawing.Image = inButton.Image
+            If Not (mThumbs.ContainsKey(inButton) AndAlso mThumbs(inButton) Is previous) Then mOriginals(inButton) = previous
+            Dim original As System.Drawing.Image = mOriginals(inButton)
+            Dim thumb As System.Drawing.Image = original.GetThumbnailImage(inButton.Width, inButton.Height, Nothing, IntPtr.Zero)
+            inButton.Image = thumb
+            mThumbs(inButton) = thumb
+            If previous IsNot original Then previous.Dispose()
         End If
     End Sub
 

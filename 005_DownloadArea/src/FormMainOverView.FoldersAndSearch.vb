@@ -100,19 +100,23 @@ Partial Public Class FormMainOverView
     End Sub
 
     Private Sub TH_AssignMemToSgt(ByVal sgtId As Long, ByVal memIds As Integer())
-        SegmentAssign.AssignMemIds(VelneZa.User.Login.ActiveUser.Id, sgtId, memIds, "")
+        Try
+            SegmentAssign.AssignMemIds(VelneZa.User.Login.ActiveUser.Id, sgtId, memIds, "")
+        Catch ex As Exception
+            MsgBox(ex.Message)
+        End Try
     End Sub
 
     Private Sub InitStartPage(ByVal inFirstRun As Boolean)
+        If Not Me.IsHandleCreated Then Me.CreateHandle()
         Dim myThread As New System.Threading.Thread(Sub() THREAD_InitStartPage(inFirstRun))
         myThread.Name = "InitStartPage"
         myThread.Start()
     End Sub
 
     Private Sub THREAD_InitStartPage(ByVal inFirstRun As Boolean)
-        ' Invoke needs a window handle, so one is created first. The worker then blocks until the
-        ' UI thread has run the setup.
-        Me.CreateHandle()
+        ' Invoke needs a window handle, which InitStartPage creates on the calling thread. The
+        ' worker then blocks until the UI thread has run the setup.
         Me.Invoke(New System.Windows.Forms.MethodInvoker(Sub() INVOKE_InitStartPage(inFirstRun)))
     End Sub
 
@@ -397,7 +401,7 @@ Partial Public Class FormMainOverView
         If SegmentModel.DefaultSegmentResult IsNot Nothing Then
             Dim result As SearchArea.SearchResult = SearchArea.SearchResult.Parse(SegmentModel.DefaultSegmentResult)
             MeGlob.Glob1.Search.ReadSearchResult(result, True, False, False)
-        Else
+        ElseIf pubSgt IsNot Nothing Then
             LoadPublicSegmentPatents(pubSgt)
         End If
         UpdateTitle()

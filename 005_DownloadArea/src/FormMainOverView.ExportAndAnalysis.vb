@@ -286,7 +286,7 @@ Partial Public Class FormMainOverView
                     ' Only the default amount decides the switch button. Once the default amount
                     ' would overflow the tile limit, the switch button is disabled too.
                     If eMoreAmount = SearchManager.EnumSearchMoreIndex.eSearchMoreIndex_Default Then bLimitMoreButtonDisabled = False
-                Else
+                ElseIf tsmi IsNot Nothing AndAlso tsmi.Text = reference Then
                     tsmi.Enabled = True
                 End If
                 eMoreAmount += 1

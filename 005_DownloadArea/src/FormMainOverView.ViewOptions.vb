@@ -291,12 +291,13 @@ Partial Public Class FormMainOverView
     Private Sub SetToTopToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs) Handles SetToTopToolStripMenuItem.Click
 
         Try
-            Dim frm As New FormSetToTop
-            frm.ShowDialog()
-            ' The list is reshown only when the dialog reports isOk.
-            If frm.isOk Then
-                Me.ReShowList()
-            End If
+            Using frm As New FormSetToTop
+                frm.ShowDialog()
+                ' The list is reshown only when the dialog reports isOk.
+                If frm.isOk Then
+                    Me.ReShowList()
+                End If
+            End Using
         Catch ex As Exception
             MsgBox(ex.Message)
         End Try

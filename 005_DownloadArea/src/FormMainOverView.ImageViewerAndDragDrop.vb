@@ -218,15 +218,21 @@ Partial Public Class FormMainOverView
 
 #End Region
 
+    Private Declare Function DeleteGdiObject Lib "gdi32.dll" Alias "DeleteObject" (ByVal hObject As IntPtr) As Boolean
+
     Public Function ConvertBitmap(ByVal source As Bitmap) As System.Windows.Media.Imaging.BitmapSource
         ' The BitmapSource is built from a GDI handle of source. Int32Rect.Empty takes the whole
         ' bitmap, and IntPtr.Zero means no palette.
         Dim hBitmap As IntPtr = source.GetHbitmap()
 
-        Dim wpfBitmap = System.Windows.Interop.Imaging.CreateBitmapSourceFromHBitmap( _
-           hBitmap, IntPtr.Zero, Windows.Int32Rect.Empty, _
-           System.Windows.Media.Imaging.BitmapSizeOptions.FromEmptyOptions())
-        Return wpfBitmap
+        Try
+            Dim wpfBitmap = System.Windows.Interop.Imaging.CreateBitmapSourceFromHBitmap( _
+               hBitmap, IntPtr.Zero, Windows.Int32Rect.Empty, _
+               System.Windows.Media.Imaging.BitmapSizeOptions.FromEmptyOptions())
+            Return wpfBitmap
+        Finally
+            DeleteGdiObject(hBitmap)
+        End Try
     End Function
 
     ''' <summary>
@@ -376,9 +382,10 @@ Partial Public Class FormMainOverView
                 End If
             End While
         Catch ex As Exception
+            MsgBox(ex.Message)
         Finally
             ' Cleared in Finally so the zoom buttons work again even after an exception, which is
-            ' otherwise dropped silently.
+            ' shown to the user.
             _bIsKeyDetectBusy = False
         End Try
     End Sub
@@ -775,10 +782,11 @@ Partial Public Class FormMainOverView
     Private Sub playTimer_Elapsed(sender As Object, e As ElapsedEventArgs) _
         Handles playTimer.Elapsed
 
-        ' Elapsed arrives on a pool thread, so the selection change is marshalled to the form's
+        ' Elapsed arrives on a pool thread, so the whole handler is marshalled to the form's
         ' thread.
         If Me.InvokeRequired Then
-            Me.Invoke(Sub() MeGlob.Glob1.SelectNextPatent())
+            Me.Invoke(Sub() playTimer_Elapsed(sender, e))
+            Return
         Else
             MeGlob.Glob1.SelectNextPatent()
         End If

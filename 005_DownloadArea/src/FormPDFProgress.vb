@@ -38,7 +38,7 @@ Public Class FormPDFProgress
 
         StartDownload()
 
-        If _openFolder Then
+        If _openFolder AndAlso Directory.Exists(_exportpath) Then
             System.Diagnostics.Process.Start("explorer.exe", _exportpath)
         End If
 

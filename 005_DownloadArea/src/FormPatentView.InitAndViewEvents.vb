@@ -321,8 +321,9 @@ Partial Public Class FormPatentView
                 Using g = Graphics.FromImage(img)
                     ' A white pen with alpha 40 of 255, as wide as the image, lays a faint band
                     ' over the image along its diagonal.
-                    Dim pn As New Pen(Color.FromArgb(40, 255, 255, 255), img.Width)
-                    g.DrawLine(pn, -1, -1, img.Width, img.Height)
+                    Using pn As New Pen(Color.FromArgb(40, 255, 255, 255), img.Width)
+                        g.DrawLine(pn, -1, -1, img.Width, img.Height)
+                    End Using
                     g.Save()
                 End Using
                 btnTaskCmtInfo.Image = img
@@ -367,12 +368,14 @@ Partial Public Class FormPatentView
     Private Sub FormPatentView_FormClosing(sender As Object, e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         Try
             SaveSplitSettings()
-            ' Closing is cancelled and the window is only hidden, so the same instance and its
-            ' event subscriptions stay alive. The split layout is saved first, and
-            ' OnVisibleChanged reads it back when the window is shown again.
-            e.Cancel = True
-            HostLoadingCircle.Visible = False
-            Me.Visible = False
+            ' When the user closes the window, closing is cancelled and the window is only hidden,
+            ' so the same instance and its event subscriptions stay alive. The split layout is
+            ' saved first, and OnVisibleChanged reads it back when the window is shown again.
+            If e.CloseReason = CloseReason.UserClosing Then
+                e.Cancel = True
+                HostLoadingCircle.Visible = False
+                Me.Visible = False
+            End If
 
         Catch ex As Exception
             System.Windows.MessageBox.Show(ex.Message, "Error", System.Windows.MessageBoxButton.OK, System.Windows.MessageBoxImage.Error)
@@ -576,7 +579,7 @@ Partial Public Class FormPatentView
                 ' so it is not disposed here.
                 Dim ms As MemoryStream = New MemoryStream(i.Image)
                 picImage.Images.Add(i.Page, Image.FromStream(ms))
-                picMosaic.Images.Add(i.Page, Image.FromStream(ms))
+                picMosaic.Images.Add(i.Page, Image.FromStream(New MemoryStream(i.Image)))
                 Invoke(New MethodInvoker(Sub() pnlBottomBar.Refresh()))
             End If
 

@@ -342,8 +342,8 @@ Partial Public Class FormPatentView
     End Sub
 
     ''' <summary>
-    ''' Only the drop-down width grows, never shrinks, and the box itself keeps its width. Every
-    ''' item must be a KeyValuePair(Of Long, String). Text is measured with the form's font.
+    ''' Only the drop-down width grows, never shrinks, and the box itself keeps its width. Items
+    ''' that are not a KeyValuePair(Of Long, String) are skipped. Text is measured with the form's font.
     ''' </summary>
     Public Sub AdaptWidthToText(ByVal cbo As ComboBox)
         Using g As System.Drawing.Graphics = CreateGraphics()
@@ -351,9 +351,11 @@ Partial Public Class FormPatentView
             Dim MaxWidth As Integer
 
             For Each o As Object In cbo.Items
-                Dim Kvp As KeyValuePair(Of Long, String) = CType(o, KeyValuePair(Of Long, String))
-                Dim tmpWidth = TextRenderer.MeasureText(Kvp.Value, Me.Font).Width
-                If (tmpWidth > MaxWidth) Then MaxWidth = tmpWidth
+                If (TypeOf o Is KeyValuePair(Of Long, String)) Then
+                    Dim Kvp As KeyValuePair(Of Long, String) = CType(o, KeyValuePair(Of Long, String))
+                    Dim tmpWidth = TextRenderer.MeasureText(Kvp.Value, Me.Font).Width
+                    If (tmpWidth > MaxWidth) Then MaxWidth = tmpWidth
+                End If
             Next
             If (cbo.DropDownWidth < MaxWidth) Then cbo.DropDownWidth = MaxWidth
 
@@ -539,7 +541,7 @@ Partial Public Class FormPatentView
             ' markers ending in "[-]" when expanded or "[+]" when collapsed.
             If (meFamily.ContainsKey(meDocId)) Then
                 Dim addMarker As New SipFlatTextBox.AddMarker(meFamily(meDocId).FullName, Color.Blue)
-                txtPatentInfo.AdditionalMarker.Add(addMarker)
+                fb.AdditionalMarker.Add(addMarker)
             End If
             Dim secCount As Integer = meFullText.Count
             ' Sections are numbered from 1, and numbers with no section are skipped.
@@ -553,7 +555,7 @@ Partial Public Class FormPatentView
                             secMarker = meFullText.GetSection(i).Caption & "[+]"
                         End If
                         Dim addMarker As New SipFlatTextBox.AddMarker(secMarker, Color.Black)
-                        txtPatentInfo.AdditionalMarker.Add(addMarker)
+                        fb.AdditionalMarker.Add(addMarker)
                     End If
                 End If
             Next
@@ -593,7 +595,7 @@ Partial Public Class FormPatentView
                         Me.Invoke(New clrList(Sub() cbo.SelectedIndex = -1))
                     ElseIf (p Is picDocNoIco) Then
                         Me.Invoke(New clrList(Sub() picDocNoIco.Image = Nothing))
-                        pnlDocNo.Width = 2
+                        Me.Invoke(New clrList(Sub() pnlDocNo.Width = 2))
                     ElseIf (TypeOf p Is SipFlatTextBox) Then
                         Dim sftb As SipFlatTextBox = p
                         ' Only txtPatentInfo has its zoom reset before clearing.

@@ -578,6 +578,10 @@ Partial Public Class FormPatentView
         btnWorkFlowHistory.Visible = False
         btnSep5.Visible = False
 
+        For Each c As Control In pnlTaskItemCtrls.Controls.Cast(Of Control)().ToList()
+            c.Dispose()
+        Next
+
         If TaskManager.ActiveTask Is Nothing Then
             Exit Sub
         End If

@@ -529,9 +529,9 @@ Partial Public Class FormPatentView
 
   Private Sub btnShowAllImgBtn_Click() Handles btnShowAllImgBtn.Click
     Try
-      ' For example, width 1000, splitter 4 and minimum 400 give 604. Negative results are clamped
+      ' For example, width 1000, splitter 4 and minimum 400 give 596. Negative results are clamped
       ' to 0.
-      Dim newSpDist As Integer = splitMain.Width + splitMain.SplitterWidth - _Min_SplitMainWidth
+      Dim newSpDist As Integer = splitMain.Width - splitMain.SplitterWidth - _Min_SplitMainWidth
       If newSpDist < 0 Then newSpDist = 0
       splitMain.SplitterDistance = newSpDist
     Catch ex As Exception

@@ -69,7 +69,7 @@ Partial Public Class FormPatentView
             If User.Login.StartMode <> InavStartType.Regular Then
                 menuButtonData.Add(New TaskEditInfoModel(Nothing, "Aufgaben", TaskEditInfoModelType.Header))
                 For Each stat In TaskStatusManager.GetTaskStatus().Values
-                    If TaskManager.ActiveTask.Status.Contains(stat.ID) Then
+                    If TaskManager.ActiveTask IsNot Nothing AndAlso TaskManager.ActiveTask.Status.Contains(stat.ID) Then
                         menuButtonData.Add(New TaskEditInfoModel(stat.Icon, stat.Text, TaskEditInfoModelType.TaskStat))
                     End If
                 Next
@@ -137,7 +137,7 @@ Partial Public Class FormPatentView
                     patMem.TaskStatId = taskStats(cur + 1).ID
                 End If
             Else
-                patMem.TaskStatId = taskStats(0).ID
+                If taskStats.Count > 0 Then patMem.TaskStatId = taskStats(0).ID
             End If
 
             ' Only a positive status keeps the patent in the research task. Clearing it removes
@@ -292,8 +292,8 @@ Partial Public Class FormPatentView
 
                 ' Shows the first page once loading ends, also when breakup stopped it early.
                 If imgCount > 0 Then
-                    picMosaic.SetActImagePosition(1)
-                    picImage.SetActImagePosition(1)
+                    Invoke(Sub() picMosaic.SetActImagePosition(1))
+                    Invoke(Sub() picImage.SetActImagePosition(1))
                 End If
             End SyncLock
             picImage.EnableSaveButton()

@@ -39,10 +39,12 @@ Partial Public Class FormPublicSegmentSearch_Unused
     End Sub
 
     Private Sub Me_FormClosing(ByVal sender As Object, ByVal e As FormClosingEventArgs) Handles Me.FormClosing
-        ' Closing is turned into hiding so the instance stays usable and its result fields stay
+        ' A user close is turned into hiding so the instance stays usable and its result fields stay
         ' readable.
-        e.Cancel = True
-        Me.Hide()
+        If e.CloseReason = CloseReason.UserClosing Then
+            e.Cancel = True
+            Me.Hide()
+        End If
     End Sub
 
 End Class

@@ -28,6 +28,14 @@ Public Class FormSearchPatentNumber
 		InitializeComponent()
 		'Add any initialization after the InitializeComponent() call.
 		Translate()
+
+		Dim dummy As Integer = INavOptions.SimpleInterface.Default.OptionInt("PatentNumberSearchOptions")
+		' Zero means no option has been stored yet; key 3 searches both number types.
+		If dummy = 0 Then
+			cboSearchSelect.SelectedKey = 3
+		Else
+			cboSearchSelect.SelectedKey = dummy
+		End If
 	End Sub
 
     Private initDone As Boolean = False
@@ -35,14 +43,6 @@ Public Class FormSearchPatentNumber
         If Not initDone Then
             initDone = True
             Icon = Icon.FromHandle(My.Resources.patNo.GetHicon)
-
-            Dim dummy As Integer = INavOptions.SimpleInterface.Default.OptionInt("PatentNumberSearchOptions")
-            ' Zero means no option has been stored yet; key 3 searches both number types.
-            If dummy = 0 Then
-                cboSearchSelect.SelectedKey = 3
-            Else
-                cboSearchSelect.SelectedKey = dummy
-            End If
         End If
         Translate()
     End Sub
@@ -63,6 +63,7 @@ Public Class FormSearchPatentNumber
 
         ' Translate runs in the constructor and again on Load, so items are cleared first to avoid
         ' duplicates.
+        Dim selIndex As Integer = cboSearchSelect.SelectedIndex
         cboSearchSelect.Items.Clear()
         ' Keys 1 to 3 are the values cast to PatSearchOption and stored as
         ' PatentNumberSearchOptions.
@@ -74,7 +75,11 @@ Public Class FormSearchPatentNumber
         cboSearchSelect.Items.Add(it2)
         cboSearchSelect.Items.Add(it3)
 
-        cboSearchSelect.Text = strings.patentnumberAndApplicationNumber
+        If selIndex >= 0 Then
+            cboSearchSelect.SelectedIndex = selIndex
+        Else
+            cboSearchSelect.Text = strings.patentnumberAndApplicationNumber
+        End If
     End Sub
 
     Private Sub btnOk_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnOk.Click

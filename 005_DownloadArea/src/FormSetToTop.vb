@@ -469,6 +469,9 @@ Public Class FormSetToTop
 
     Private Sub ctrlCCList_DragDrop(sender As Object, e As System.Windows.Forms.DragEventArgs) Handles ctrlCCList.DragDrop
         Try
+            If e.Data.GetDataPresent("sender") AndAlso e.Data.GetData("sender").ToString.ToLower.Equals("ctrlcclist") Then
+                Return
+            End If
             SetRowsVisible(ctrlCCList.Rows, GetSelRowList(ctrlTopList.SelectedRows), True)
 
             RemoveRows(ctrlTopList.Rows, GetSelRowList(ctrlTopList.SelectedRows))
@@ -499,6 +502,7 @@ Public Class FormSetToTop
     End Sub
 
     Private Sub frmSetToTop_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
+        If Me.Visible Then isOk = False
         ' The instance and isOk stay usable after the user closes the window.
         e.Cancel = True 'don't close, only hide 
         Me.Hide()

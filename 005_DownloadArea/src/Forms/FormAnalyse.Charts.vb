@@ -39,6 +39,7 @@ Partial Public Class FormAnalyse
             ' below stored there.
             If Not Glob1.Analyse Is Nothing Then
                 Glob1.Analyse.Dispose()
+                Glob1.Analyse = Nothing
             End If
 
         Catch ex As Exception
@@ -78,7 +79,7 @@ Partial Public Class FormAnalyse
 
         ' Members
         Me.mem_lblCntrYear.Text = LngSelect.LocalisationDb.GetLng(2790)
-        Me._tooltip.SetToolTip(Me.mem_imgCntrYear, LngSelect.LocalisationDb.GetLng(2709))
+        Me._tooltip.SetToolTip(Me.mem_imgCntrYear, LngSelect.LocalisationDb.GetLng(2790))
         Me.mem_lblCtrPie.Text = LngSelect.LocalisationDb.GetLng(2791)
         Me._tooltip.SetToolTip(Me.mem_imgCntrCake, LngSelect.LocalisationDb.GetLng(2791))
         Me.mem_lblPatYear.Text = LngSelect.LocalisationDb.GetLng(2660)

@@ -85,7 +85,10 @@ Public Class TaskItemStatButton : Inherits LngSelect.LocalisedControls.SipToolSt
         Me.Font = New Font(ButtonFont, ButtonFont.Style)
         ' The width is twice the measured text width to leave room for the icon, so 45 px of text
         ' gives a 90 px button. The text is measured before its first letter is capitalized.
-        Dim s_Width As Single = Me.CreateGraphics().MeasureString(s.Text, Me.Font).Width
+        Dim s_Width As Single
+        Using g As System.Drawing.Graphics = Me.CreateGraphics()
+            s_Width = g.MeasureString(s.Text, Me.Font).Width
+        End Using
         Me.Size = New Size(System.Convert.ToInt32(2 * s_Width), 22)
         Me.TextAlign = Common.Controls.SipSimpleButton.SipButtonTextAlign.rigthOfImage
         Me.Text = SetFirstCharUp(s.Text)

@@ -112,9 +112,8 @@ Public Class GlobalDeclarations1
                         mLsImgLst.Add(ls, My.Resources.RS_NotSpec_20)
                 End Select
             End If
+            Return mLsImgLst(ls)
         End SyncLock
-
-        Return mLsImgLst(ls)
     End Function
     ''' <summary>
     ''' Transparent areas are painted white. The result has the size of the source image and belongs

@@ -263,12 +263,13 @@ Public Class ImageTile
     End Property
 
     ''' <summary>
-    ''' a must be an ImageTile. The direction comes from this tile's m_SortOrder. 0 is never
-    ''' returned, so tiles with equal compare values end up in no defined order.
+    ''' a must be an ImageTile. The direction comes from this tile's m_SortOrder. 0 is returned
+    ''' for tiles with equal compare values.
     ''' </summary>
     Public Function CompareTo(ByVal a As Object) As Integer Implements System.IComparable.CompareTo
 
         Dim itm As ImageTile = TryCast(a, ImageTile)
+        If m_CompareValue.CompareTo(itm.m_CompareValue) = 0 Then Return 0
         If m_CompareValue.m_SortOrder = System.Windows.Forms.SortOrder.Ascending Then
             If m_CompareValue.CompareTo(itm.m_CompareValue) > 0 Then
                 Return +1

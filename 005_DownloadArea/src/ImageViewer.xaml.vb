@@ -288,10 +288,11 @@ Public Class ImageViewer
 
   Private Sub ListBox_MouseDoubleClick(sender As Object, e As System.Windows.Input.MouseButtonEventArgs)
     If m_bEnablePatentView Then
-      ' OriginalSource is the element actually clicked. Its DataContext must be an ImageTile for
-      ' the cast to succeed.
-      Dim selectedImage As ImageTile = CType(CType(e.OriginalSource, System.Windows.FrameworkElement).DataContext, ImageTile)
-      Me.DataContextVM.OpenPatent(selectedImage)
+      ' OriginalSource is the element actually clicked. Only an element whose DataContext is an
+      ' ImageTile opens a patent.
+      Dim clickedElement As System.Windows.FrameworkElement = TryCast(e.OriginalSource, System.Windows.FrameworkElement)
+      Dim selectedImage As ImageTile = If(clickedElement Is Nothing, Nothing, TryCast(clickedElement.DataContext, ImageTile))
+      If selectedImage IsNot Nothing Then Me.DataContextVM.OpenPatent(selectedImage)
     End If
   End Sub
 

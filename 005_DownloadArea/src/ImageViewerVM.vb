@@ -191,6 +191,7 @@ Public Class ImageViewerVM
     Public Sub ImagesVerkleinern()
         If Me.ImageWidth > cMinTileDimension Then
             Me.ImageWidth -= cTileSizingStep
+            RefreshTileSize()
         End If
     End Sub
     ''' <summary>
@@ -370,7 +371,16 @@ Public Class ImageViewerVM
     ''' Copies a GDI+ bitmap into a WPF BitmapSource at the source size.
     ''' </summary>
     Public Shared Function ConvertBitmap(source As System.Drawing.Bitmap) As System.Windows.Media.Imaging.BitmapSource
-        Return System.Windows.Interop.Imaging.CreateBitmapSourceFromHBitmap(source.GetHbitmap(), IntPtr.Zero, Int32Rect.Empty, System.Windows.Media.Imaging.BitmapSizeOptions.FromEmptyOptions())
+        Dim hBitmap As IntPtr = source.GetHbitmap()
+        Try
+            Return System.Windows.Interop.Imaging.CreateBitmapSourceFromHBitmap(hBitmap, IntPtr.Zero, Int32Rect.Empty, System.Windows.Media.Imaging.BitmapSizeOptions.FromEmptyOptions())
+        Finally
+            DeleteObject(hBitmap)
+        End Try
+    End Function
+
+    <System.Runtime.InteropServices.DllImport("gdi32.dll")>
+    Private Shared Function DeleteObject(hObject As IntPtr) As Boolean
     End Function
 
 

@@ -114,12 +114,12 @@ Public Class InsightScopePatFamDialog
     InsightScopeTreeCtrl1.TabIndex = 4
     InsightScopeTreeCtrl1.TreeHandler = inForm.InsightScopeTree
 
-    ' The branches are added to Me.InsightScopeTree in a fixed order: session, family cluster,
-    ' LPN, classification. This is the tree created above only when inForm is Me.
-    InsightScopeTree.TreeNodeRoot.Nodes.Add(InsightScope.CreateSessionBranch)
-    InsightScopeTree.TreeNodeRoot.Nodes.Add(InsightScope.CreateFamilyClusterBranch)
-    InsightScopeTree.TreeNodeRoot.Nodes.Add(InsightScope.CreateLPNBranch)
-    InsightScopeTree.TreeNodeRoot.Nodes.Add(InsightScope.CreateClassificationBranch)
+    ' The branches are added to inForm.InsightScopeTree in a fixed order: session, family cluster,
+    ' LPN, classification. This is the tree created above.
+    inForm.InsightScopeTree.TreeNodeRoot.Nodes.Add(InsightScope.CreateSessionBranch)
+    inForm.InsightScopeTree.TreeNodeRoot.Nodes.Add(InsightScope.CreateFamilyClusterBranch)
+    inForm.InsightScopeTree.TreeNodeRoot.Nodes.Add(InsightScope.CreateLPNBranch)
+    inForm.InsightScopeTree.TreeNodeRoot.Nodes.Add(InsightScope.CreateClassificationBranch)
 
     ' Handlers are added on every call and never removed here, so calling this twice makes each
     ' event run its handler twice.

@@ -155,10 +155,10 @@ Public Class PDFCreator
     Shared Sub GetFileInfo_FromImageServer2(cc As String, docNo As String, kd As String, _
                                             ByRef SectionsArr() As Integer)
 
+        Dim client As IPatDownload = Nothing
         Try
             Dim Service2URI As String = SimpleInterface.ImageServer2_RemoteAddress
 
-            Dim client As IPatDownload
             client = ChannelFactory(Of IPatDownload).CreateChannel(GetHTTPBinding(), New EndpointAddress(Service2URI))
 
             Dim iPatID As Integer = client.CreatePatent(cc, docNo, kd)
@@ -194,6 +194,8 @@ Public Class PDFCreator
 
         Catch ex As Exception
             Throw New Exception("Error getting document information: " & ex.Message)
+        Finally
+            CloseChannel(client)
         End Try
     End Sub
 
@@ -213,6 +215,20 @@ Public Class PDFCreator
         Return binding
     End Function
 
+    Private Shared Sub CloseChannel(client As IPatDownload)
+        Dim channel As ICommunicationObject = TryCast(client, ICommunicationObject)
+        If channel Is Nothing Then Return
+        Try
+            If channel.State = CommunicationState.Faulted Then
+                channel.Abort()
+            Else
+                channel.Close()
+            End If
+        Catch
+            channel.Abort()
+        End Try
+    End Sub
+
 
     Private Shared Sub CreateTiffs(docId As Integer, doc As Document, ByRef l As List(Of String))
         Dim tmpDir As New INavOptions.TempDirectory
@@ -230,9 +246,9 @@ Public Class PDFCreator
                 l.Add(fName)
             Next
         Else
+            Dim client As IPatDownload = Nothing
             Try
                 Dim Service2URI As String = SimpleInterface.ImageServer2_RemoteAddress
-                Dim client As IPatDownload
                 client = ChannelFactory(Of IPatDownload).CreateChannel(GetHTTPBinding(), New EndpointAddress(Service2URI))
 
                 Dim iPatID As Integer = client.CreatePatent(doc.CC, doc.DocNo, doc.KD)
@@ -263,18 +279,20 @@ Public Class PDFCreator
             Catch
                 Throw New Exception(String.Format("Document data not available: {0} {1} {2}", _
                     doc.CC, doc.DocNo, doc.KD))
+            Finally
+                CloseChannel(client)
             End Try
         End If
     End Sub
 
     Private Shared Sub DeleteTiffs(ByRef l As List(Of String))
-        Try
-            For Each f In l
+        For Each f In l
+            Try
                 File.Delete(f)
-            Next
-        Catch eX As Exception
-            'do nothing
-        End Try
+            Catch eX As Exception
+                'do nothing
+            End Try
+        Next
     End Sub
 
 End Class

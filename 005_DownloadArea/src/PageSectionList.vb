@@ -141,7 +141,7 @@ Public Class PageSectionList
     ''' Rebuilds the list as contiguous runs per type. Each pass takes the first remaining type of
     ''' the lowest page that still carries one. It removes that type from the following pages until
     ''' it reaches a page that carries types but not this one. Pages without types stay inside the
-    ''' run. The loop stops after a pass reaches the last page.
+    ''' run. The loop stops after a pass finds no page that still carries a type.
     ''' </summary>
     Public Sub CreateNewSections()
         Dim pgLst As PageList = Me.GetPages(0)
@@ -152,9 +152,8 @@ Public Class PageSectionList
             Dim start As Page = Nothing
             newSection = False
             For i As Integer = 1 To pgLst.Count
-                ' Real positions are looked up as 1..pgLst.Count, so the covered pages must start
-                ' at 1 with no gaps.
-                Dim page As Page = pgLst.GetFromRealPosition(i)
+                ' Pages are taken in list order, which follows ascending real position.
+                Dim page As Page = pgLst(i - 1)
                 If page.Types.Count > 0 Then
                     If pgType = 0 Then
                         pgType = page.Types(0)
@@ -170,7 +169,8 @@ Public Class PageSectionList
                 End If
             Next
             If pgType > 0 And newSection = False Then
-                Me.Add(New PageSection(start.RealPosition, pgLst.Count, pgType))
+                Me.Add(New PageSection(start.RealPosition, pgLst(pgLst.Count - 1).RealPosition, pgType))
+                newSection = True
             End If
         End While
     End Sub

@@ -15,8 +15,8 @@ Public Class PdfExportStarter
         Try
             DownloadArea.PdfExportStarter.isRunning = True
             Start(pat, usrId)
-            DownloadArea.PdfExportStarter.isRunning = False
         Catch ex As Exception
+            DownloadArea.PdfExportStarter.isRunning = False
             MsgBox(ex.Message, MsgBoxStyle.Critical)
         End Try
 
@@ -24,6 +24,7 @@ Public Class PdfExportStarter
 
     Public Sub Start(pat() As SipPatentMember, usrId As Long)
         Dim progress As FormPDFProgress = New FormPDFProgress(pat)
+        AddHandler progress.FormClosed, Sub(s, e) DownloadArea.PdfExportStarter.isRunning = False
         progress.Show()
     End Sub
 

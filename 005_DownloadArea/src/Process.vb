@@ -12,6 +12,8 @@ Public Class Process
 
     Private _taskAssignWindowViewModel As SIP.Core.Tasks.TaskAssignWindowViewModel
 
+    Private _uiContext As System.Threading.SynchronizationContext
+
     Public Sub ShowTaskAssign()
 
         If _taskAssignWindow Is Nothing Then
@@ -71,6 +73,7 @@ Public Class Process
     Public Sub SetPatentTaskStat(ByVal m As SearchArea.PatentMember, ByVal statId As Long, ByVal statCmt As String, bAsync As Boolean)
 
         If bAsync Then
+            _uiContext = System.Threading.SynchronizationContext.Current
             Dim assignPatentThread As New System.Threading.Thread(Sub() TH_AssignPatent(m, statId, statCmt))
             assignPatentThread.Name = "TaskAssign::SetPatentTaskStat"
             assignPatentThread.Start()
@@ -94,7 +97,12 @@ Public Class Process
                 VelneZa.Tasks.Research.ResearchTaskManager.AddPatent(VelneZa.Tasks.TaskManager.ActiveTask.Id, m.DocId, statId)
             End If
         End If
-        UpdateSelPatent()
+        Dim uiContext = _uiContext
+        If uiContext IsNot Nothing AndAlso System.Threading.SynchronizationContext.Current IsNot uiContext Then
+            uiContext.Send(Sub(state) UpdateSelPatent(), Nothing)
+        Else
+            UpdateSelPatent()
+        End If
 
     End Sub
 

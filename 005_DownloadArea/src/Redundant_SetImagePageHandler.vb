@@ -38,9 +38,10 @@ Public Class Redundant_SetImagePageHandler
   ''' </summary>
   Private Shared Function ImageFromByte(ByVal img As Byte(), ByVal page As Integer, ByVal vh As ViewHandler) As Image
     Try
-      Using ms As New IO.MemoryStream(img)
-        Return Image.FromStream(ms)
-      End Using
+      ' The stream stays open for the lifetime of the image, which reads from it when drawn
+      ' or when another frame is selected.
+      Dim ms As New IO.MemoryStream(img)
+      Return Image.FromStream(ms)
     Catch ex As Exception
       Return CreateEmptyPage()
     End Try

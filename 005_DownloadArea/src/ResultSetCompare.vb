@@ -27,6 +27,8 @@ Public Class ResultSetCompare
             MsgBox(pex.Message)
             Throw pex
         Catch ex As Exception
+            ErrorReporting.ReportError(ex)
+            MsgBox(ex.Message)
 
         End Try
     End Sub

@@ -51,7 +51,7 @@ Public Class RowComparer
                     iRet = pat1.Rank.CompareTo(pat2.Rank)
                 Case m_resultList.idxReadStat
                     iRet = pat1.ReadStat.CompareTo(pat2.ReadStat)
-                Case Convert.ToInt32(m_resultList.IsDocCmtColumn(colIdx))
+                Case If(m_resultList.IsDocCmtColumn(colIdx), colIdx, Not colIdx)
                     iRet = CompareDocCmt(colIdx, row1, row2)
                 Case m_resultList.idxFiled
                     iRet = pat1.Filed.CompareTo(pat2.Filed)

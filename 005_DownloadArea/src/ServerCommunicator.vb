@@ -101,6 +101,7 @@ Public Class ServerCommunicator
     xMgr.ValStr("excellink") = excelLinkStr
     xMgr.ValBool("appendexcellink") = excelLink
     xMgr.ValBool("onlyDocnoLst") = onlyDocnoLst
+    xMgr.ValBool("asTxtFormat") = asTxtFormat
     xMgr.AddTable("memlist")
     ' Each Integer id is widened to Long for ValNum.
     For Each i As Long In mIds

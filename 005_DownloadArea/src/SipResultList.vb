@@ -1104,8 +1104,11 @@ Public Class SipResultList
           cmpValue = New PatentMemberCompareValue(CInt(PatMem.ReadStat), sortDir)
         Case Me.idxDocCmt
           Dim ds As Evaluation.Status.Model = Nothing
-          Me.GetDocCmtStat(PatMem.MemId, True, ds)
-          cmpValue = New PatentMemberCompareValue(ds.Value, sortDir)
+          If Me.GetDocCmtStat(PatMem.MemId, True, ds) Then
+            cmpValue = New PatentMemberCompareValue(ds.Value, sortDir)
+          Else
+            cmpValue = New PatentMemberCompareValue(0, sortDir)
+          End If
         Case Me.idxDocNo
           cmp = PatMem.CC & " " & PatMem.DocNo & " " & PatMem.KD
           cmpValue = New PatentMemberCompareValue(cmp, sortDir)
@@ -1271,10 +1274,16 @@ Public Class SipResultList
     Dim oldMember As PatentMember = MemberList(oldRow.Key)
     oldRow.Key = selMember.MemId
 
+    oldRow.Cells(idxDocNo).Value = selMember.CC & " " & selMember.DocNo & " " & selMember.KD
     oldRow.Cells(idxApp).Value = selMember.Applicant
     oldRow.Cells(idxInv).Value = selMember.Inventor
     oldRow.Cells(idxFiled).Value = selMember.Filed.ToString("yyyy-MM-dd")
     oldRow.Cells(idxDocLnk).Value = IIf(selMember.HasDocLinks, 1, 0)
+    If selMember.HasDocLinks Then
+      CType(oldRow.Cells(idxDocLnk), Common.Controls.SipImageCell).Image = MeGlob.Glob1.DocLnkImage
+    Else
+      CType(oldRow.Cells(idxDocLnk), Common.Controls.SipImageCell).Image = MeGlob.Glob1.DocLnkImageLight
+    End If
     oldRow.Cells(idxAppNo).Value = selMember.AppNo
     If selMember.SgtLmod.ToOADate <> 0 Then
       oldRow.Cells(idxFamSgtUsr).Value = selMember.SgtLmodUsr.Name
@@ -1288,6 +1297,10 @@ Public Class SipResultList
     Else
       oldRow.Cells(idxLs).Value = VelneZa.SipPatentMember.GetLsName(selMember.LegalStatus)
     End If
+    oldRow.Cells(idxLs).Style.ForeColor = VelneZa.SipPatentMember.GetLsColor(selMember.LegalStatus)
+    oldRow.Cells(idxLs).Style.SelectionForeColor = oldRow.Cells(idxLs).Style.ForeColor
+    oldRow.Cells(idxLs).ToolTipText = oldRow.Cells(idxLs).Value.ToString
+    CType(oldRow.Cells(idxLs), Common.Controls.SipImageCell).Image = MeGlob.Glob1.GetLSImage(selMember.LegalStatus)
     If selMember.Rank > -1 Then
       oldRow.Cells(idxRank).Value = selMember.Rank.ToString
     Else
@@ -1824,7 +1837,7 @@ Public Class SipResultList
   Private Sub Me_CellClick(ByVal rowIdx As Integer, ByVal colIdx As Integer)
 
     If rowIdx = -1 Then 'Sort unsorted columns
-      If Me.Columns(colIdx).SortMode <> DataGridViewColumnSortMode.NotSortable Then 'Sort when clicking on columnheader
+      If colIdx >= 0 AndAlso Me.Columns(colIdx).SortMode <> DataGridViewColumnSortMode.NotSortable Then 'Sort when clicking on columnheader
 
         Dim sf As SortField = Me.GetSortFields.FromColIdx(colIdx)
         If Not sf Is Nothing Then Me.m_ColKey = sf.Key

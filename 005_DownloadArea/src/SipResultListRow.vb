@@ -46,7 +46,9 @@ Public Class SipResultListRow
     End Sub
     Public Sub SetShowImage(inVal As Boolean)
         meShowImage = inVal
-        meImage.Visible = meShowImage
+        If meImage IsNot Nothing Then
+            meImage.Visible = meShowImage
+        End If
     End Sub
 
     Public Property ImageLoaded As Boolean

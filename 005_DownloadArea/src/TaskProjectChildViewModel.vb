@@ -165,13 +165,14 @@ Public Class TaskProjectChildViewModel
     End Sub
 
     ''' <summary>
-    ''' Names are compared upper-cased. Equal names return 1, so this never reports two items as
-    ''' equal.
+    ''' Names are compared upper-cased. Equal names return 0.
     ''' </summary>
     Public Function CompareTo(ByVal obj As Object) As Integer Implements IComparable.CompareTo
         Dim lTaskAct = TryCast(obj, TaskProjectChildViewModel)
         If lTaskAct.TaskName.ToUpper() > Me.TaskName.ToUpper Then
             Return -1
+        ElseIf lTaskAct.TaskName.ToUpper() = Me.TaskName.ToUpper Then
+            Return 0
         Else
             Return 1
         End If

@@ -223,9 +223,13 @@ Public Class ViewHandler
 
         meImageDownloadReady = False
         meImageCount = 0
-        Dim t As New System.Threading.Thread(Sub() LoadImages(vp.Patent))
-        t.Start()
         meImageDownloadInProgress = True
+        Dim t As New System.Threading.Thread(Sub()
+                                                 LoadImages(vp.Patent)
+                                                 meImageDownloadInProgress = False
+                                                 meImageDownloadReady = True
+                                             End Sub)
+        t.Start()
     End Sub
     Private Sub CheckPDFInfo(ByVal pat As VelneZa.SipPatentMember)
         Dim t As New Threading.Thread(Sub() Thread_CheckPDFInfo(pat))

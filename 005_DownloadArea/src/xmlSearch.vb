@@ -99,6 +99,7 @@ Public Class xmlSearch
   ''' </summary>
   Public Function CloseCol() As XmlNode
     actNde = actNde.ParentNode
+    lastNde = actNde
     Return actNde
   End Function
 
@@ -111,6 +112,7 @@ Public Class xmlSearch
 
   Public Function CloseBrk() As XmlNode
     actNde = actNde.ParentNode
+    lastNde = actNde
     Return actNde
   End Function
 
@@ -169,6 +171,7 @@ Public Class xmlSearch
 
   Public Function CloseFct() As XmlNode
     actNde = actNde.ParentNode
+    lastNde = actNde
     Return actNde
   End Function
 

@@ -30,7 +30,7 @@ Public Class FamVwMngr
         If frmVw.DialogResult = Windows.Forms.DialogResult.OK Then
             GetDocIds = m_docIds
         Else
-            GetDocIds = Nothing
+            Return Nothing
         End If
 
         Return m_docIds

@@ -236,7 +236,7 @@ Partial Class FormView
         Me.TableLayoutPanel3.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle())
         Me.TableLayoutPanel3.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle())
         Me.TableLayoutPanel3.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
-        Me.TableLayoutPanel3.Controls.Add(Me.cmdPatNoSelect, 1, 0)
+        Me.TableLayoutPanel3.Controls.Add(Me.cmdPatNoSelect, 2, 0)
         Me.TableLayoutPanel3.Controls.Add(Me.Button1, 1, 0)
         Me.TableLayoutPanel3.Controls.Add(Me.btnFamMem, 3, 0)
         Me.TableLayoutPanel3.Dock = System.Windows.Forms.DockStyle.Fill

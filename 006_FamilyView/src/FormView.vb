@@ -109,8 +109,6 @@ Public Class FormView
         Dim seldoc As New SelectedDocuments(FamilyViewCtrl1)
         Dim aryint() As Integer = Nothing
 
-        DialogResult = DialogResult.OK
-
         aryint = seldoc.GetSelectedDocIds
 
         ' Nothing means no document is selected; the event is not raised and the form is not
@@ -119,6 +117,8 @@ Public Class FormView
             MsgBox(LocalisationDb.GetLng(623))
             Exit Sub
         End If
+
+        DialogResult = DialogResult.OK
 
         ' Listeners receive the IDs before Close, while the form still exists.
         RaiseEvent senddocids(aryint)

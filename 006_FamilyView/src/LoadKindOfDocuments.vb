@@ -130,6 +130,7 @@ Public Class LoadKindOfDocuments
                     For Each doc In mem.Documents
                         If kdNr = des.type And doc.Kd = des.kd And doc.CC = des.cc Then
                             docIds.Add(doc.DocId)
+                            contains = True
                         End If
                     Next
                 Next

@@ -154,6 +154,7 @@ Public Class SetToTopForm
       ' Reselecting the country rebuilds lstType so the restored kind is listed.
       Me.lstCC.SelectedIndex = 0
       Me.lstCC.SelectedItem = strCC
+      lstCC_SelectedIndexChanged(lstCC, EventArgs.Empty)
     End If
   End Sub
 

@@ -133,11 +133,11 @@ Partial Public Class FormSegmentAssign
     ''' <remarks></remarks>
     Private Sub StackPanel_PreviewMouseMove(ByVal sender As Object, ByVal e As MouseEventArgs)
         Dim mousePos As Point = e.GetPosition(Nothing)
-        ' Only the horizontal offset is compared, so a purely vertical drag never starts a drag
-        ' operation.
+        ' Both the horizontal and the vertical offset are compared, so a move in either direction
+        ' starts a drag operation.
         Dim diff As Vector = m_startPoint - mousePos
 
-        If e.LeftButton = MouseButtonState.Pressed AndAlso Math.Abs(diff.X) > SystemParameters.MinimumHorizontalDragDistance Then
+        If e.LeftButton = MouseButtonState.Pressed AndAlso (Math.Abs(diff.X) > SystemParameters.MinimumHorizontalDragDistance OrElse Math.Abs(diff.Y) > SystemParameters.MinimumVerticalDragDistance) Then
             ' Festlegen, dass die Drag-Aktion mit ausgewählten Elementen durchgeführt wird
             Dim stackPanel As StackPanel = TryCast(sender, StackPanel)
             If (stackPanel Is Nothing) OrElse (Not TypeOf stackPanel.DataContext Is SegmentViewModel) Then

@@ -475,7 +475,7 @@ Public Class FormSegmentDetailsViewModel
         Try
             Me.GetSearchList()
 
-            Me.UpdateDropDownSearch()
+            System.Windows.Application.Current.Dispatcher.Invoke(New Action(AddressOf Me.UpdateDropDownSearch))
         Catch ex As Exception
             ErrorReporting.ReportError(ex)
         End Try
@@ -654,7 +654,7 @@ Public Class FormSegmentDetailsViewModel
         ' sent here, {"filter","famObs"} is not, and {"tit","famObs"} is.
         If (tit Or txt Or src Or flt) AndAlso Not (_changeList.Contains("famObs") And Not tit And Not txt And Not src) Then
 
-            If GlobSegmentTree.SetSegmentDetails(_sgt.Id, False, tit, txt, True, src, False, _sgt.Name, False, _sgt.Comment, _sgt.Description, Me.GetActFilterId(), Me.ActualSearch.SearchId, Me.Segment.IsCriticalSearch, 0, err) Then
+            If GlobSegmentTree.SetSegmentDetails(_sgt.Id, False, tit, txt, True, src, False, _sgt.Name, False, _sgt.Comment, _sgt.Description, Me.GetActFilterId(), If(Me.ActualSearch Is Nothing, _sgt.SearchId, Me.ActualSearch.SearchId), Me.Segment.IsCriticalSearch, 0, err) Then
                 ' A successful details upload clears IsObservated; the observation block below
                 ' may set it again.
                 _sgt.IsObservated = False
@@ -681,7 +681,7 @@ Public Class FormSegmentDetailsViewModel
                         ' One call is made per changed user. A failure shows the server error
                         ' and moves on to the next user, and the user's change flag is cleared
                         ' either way.
-                        If Not GlobSegmentTree.SetSegmentDetails(_sgt.Id, True, tit, txt, False, src, usr.FamObsActive, _sgt.Name, usr.FamObsMailActive, _sgt.Comment, _sgt.Description, Me.GetActFilterId(), Me.ActualSearch.SearchId, Me.Segment.IsCriticalSearch, usr.Id, err) Then
+                        If Not GlobSegmentTree.SetSegmentDetails(_sgt.Id, True, tit, txt, False, src, usr.FamObsActive, _sgt.Name, usr.FamObsMailActive, _sgt.Comment, _sgt.Description, Me.GetActFilterId(), If(Me.ActualSearch Is Nothing, _sgt.SearchId, Me.ActualSearch.SearchId), Me.Segment.IsCriticalSearch, usr.Id, err) Then
                             Dim inDia = New Common.Forms.DialogBox()
                             Dim but = New Windows.Forms.Control() {inDia.Buttons.OK}
                             inDia.ShowDialog(vbCrLf & "failed to create observation" & vbCrLf & "user: " & usr.Name & vbCrLf & "error: " & err, "", but)

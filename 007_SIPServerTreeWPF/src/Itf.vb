@@ -98,6 +98,9 @@ Public Class Itf
 
         'add to pool
         m_FormAssignPool.Add(inKey, myAssWindow)
+        AddHandler myAssWindow.Closed, Sub(sender As Object, e As EventArgs)
+                                           If m_FormAssignPool.ContainsKey(inKey) AndAlso m_FormAssignPool(inKey) Is myAssWindow Then m_FormAssignPool.Remove(inKey)
+                                       End Sub
 
         myAssWindow.Show()
 
@@ -155,7 +158,7 @@ Public Class Itf
         End If
 
         'close assign windows
-        For Each frm As FormSegmentAssign In m_FormAssignPool.Values
+        For Each frm As FormSegmentAssign In New List(Of FormSegmentAssign)(m_FormAssignPool.Values)
 
             'cross thread operations prevention!!!
             frm.Dispatcher.Invoke(New m_CloseAssignFormHandler(AddressOf DISPATCHER_CloseAssignForm), New Object() {frm})

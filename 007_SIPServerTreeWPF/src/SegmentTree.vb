@@ -201,10 +201,9 @@ Public Class SegmentTree
             Dim _obj As SegmentViewModel = GetSegment(sgtId)
             Dim sgt As SegmentModel
             If Not _obj Is Nothing Then sgt = _obj.SegmentModel Else Return False
-            ' Stays False unless the server call below runs, which happens only for ids of
-            ' 100000000 or more. For lower ids the function returns False and the local model is
-            ' left unchanged.
-            Dim isAllSuccessfully As Boolean = False
+            ' Holds the server result for ids of 100000000 or more. Lower ids skip the server
+            ' call and only the local model is updated.
+            Dim isAllSuccessfully As Boolean = True
 
             'If I start(change) a local segment I do not call the server (which will fail because the local segm. do not exist at the server side).
             If sgtId >= 100000000 Then
@@ -376,6 +375,7 @@ Public Class SegmentTree
         ' An empty id array does nothing: no loading indicator and no server call.
         If ids.Length > 0 Then
             sgt.LoadingVisibility = Visibility.Visible
+            Try
 
             Dim isAllSuccessfully As Boolean = False
             If isAssign Then
@@ -409,7 +409,9 @@ Public Class SegmentTree
                 UpdateSegment(sgt, strError)
             End If
 
-            sgt.LoadingVisibility = Visibility.Collapsed
+            Finally
+                sgt.LoadingVisibility = Visibility.Collapsed
+            End Try
         End If
     End Sub
 #End Region
@@ -420,12 +422,15 @@ Public Class SegmentTree
     ''' Adds a segment to the serversegment list and the tree
     ''' </summary>
     Public Sub AddSegment(ByVal sgt As SegmentViewModel, ByVal sgtName As String, ByVal isMemberbased As Boolean)
+        m_AddDispatcher = System.Windows.Threading.Dispatcher.CurrentDispatcher
         Dim _tske1 As New ThreadStart(Sub() THREAD_AddServerSegment(sgt, sgtName, isMemberbased))
         Dim _thread As New Thread(_tske1)
         _thread.Name = "AddServerSegment"
         _thread.Start()
 
     End Sub
+
+    Private m_AddDispatcher As System.Windows.Threading.Dispatcher
 
     Private Sub THREAD_AddServerSegment(ByVal inSgt As SegmentViewModel, ByVal newName As String, ByVal isMemberbased As Boolean)
         Try
@@ -435,7 +440,7 @@ Public Class SegmentTree
                 Dim newSgtVm As New SegmentViewModel
                 newSgtVm.FromSipServerSegment(newSgt)
                 Try
-                    System.Windows.Threading.Dispatcher.CurrentDispatcher.Invoke(New Forms.MethodInvoker(Sub() AddSegmentToTree(newSgtVm, inSgt.Id)), New Object() {})
+                    m_AddDispatcher.Invoke(New Forms.MethodInvoker(Sub() AddSegmentToTree(newSgtVm, inSgt.Id)), New Object() {})
                 Catch ex As Exception
                     Common.Diagnostics.ErrorReporting.ReportError(ex)
                 End Try
@@ -629,6 +634,8 @@ Public Class SegmentTree
             'Thread will be aborted
         Catch ex As SipNoPermissionException
             SipDialog.Show(ex.Message, "Error", Forms.MessageBoxButtons.OK, Forms.MessageBoxIcon.Error)
+        Catch ex As Exception
+            Common.Diagnostics.ErrorReporting.ReportError(ex)
         Finally
             ' Runs whether the delete succeeded, failed or was cancelled.
             sgtToDel.SelectBorderBrush = Brushes.Transparent
@@ -923,7 +930,7 @@ Public Class SegmentTree
             If SipDialog.Show(LngSelect.My.Resources.strings.doYouReallyWantToCopy & vbNewLine & Me.SegmentStructToCopy.SegmentModel.Name & " in " & pasteSegment.SegmentModel.Name, "", Forms.MessageBoxButtons.YesNo, Forms.MessageBoxIcon.Question) = Forms.DialogResult.Yes Then
                 ' True copies the structure; PasteSegment passes False.
                 Dim newSgt As SegmentModel = SegmentFunctions.CopyServerSegment(Me.SegmentStructToCopy.Id, pasteSegment.Id, True, Me.SegmentStructToCopy.SegmentModel)
-                Me.RebuildLocalTree()
+                Me.THREAD_RebuildLocalTree()
                 Me.SegmentStructToCopy = Nothing
                 SetPasteStructEnabled(Me.SegmentList)
                 'Auto-expand folder where segment has been pasted into
@@ -962,7 +969,7 @@ Public Class SegmentTree
             Forms.MessageBoxButtons.YesNo, Forms.MessageBoxIcon.Question) = Forms.DialogResult.Yes Then
 
                 Dim newSgt As SegmentModel = SegmentFunctions.CopyServerSegment(Me.SegmentToCopy.Id, targetSegment.Id, False, Me.SegmentToCopy.SegmentModel)
-                Me.RebuildLocalTree()
+                Me.THREAD_RebuildLocalTree()
                 Me.SegmentToCopy = Nothing
                 SetPasteEnabled(Me.SegmentList)
 
@@ -1002,8 +1009,8 @@ Public Class SegmentTree
     End Function
 
     ''' <summary>
-    ''' Blocks the caller, polling every 500 ms, and returns only once the builder's SgtList has
-    ''' entries.
+    ''' Blocks the caller, polling every 500 ms, and returns once the builder's SgtList has
+    ''' entries or the rebuild has finished.
     ''' </summary>
     Public Sub GetTopSgtId(ByVal usrId As Int64, ByRef outPubTopSgt As Int64, ByRef outUserDefSgt As Int64, ByRef outLclTopSgt As Int64, ByRef outMemBasedSgt As Int64)
 
@@ -1011,7 +1018,7 @@ Public Class SegmentTree
             Me.RebuildLocalTree()
         End If
 
-        While m_SgtTreeBuilder.SgtList.Count = 0
+        While m_SgtTreeBuilder.SgtList.Count = 0 AndAlso Not m_SegmentTreeReady
             Thread.Sleep(500)
         End While
 
@@ -1044,7 +1051,7 @@ Public Class SegmentTree
             Me.RebuildLocalTree()
         End If
 
-        While Me.SegmentList.Count = 0
+        While Not m_SegmentTreeReady
             Thread.Sleep(500)
         End While
 

@@ -251,10 +251,12 @@ Public Class SegmentTreeBuilder
         Dim StdSgtId As Long = UserOptions.DefaultPublicSegment
 
         For Each Node As SegmentViewModel In lst
-            ' This is the same as Node.Id = StdSgtId. Only the top nodes in lst are compared. When
-            ' one matches, its ancestors are expanded, not the node itself.
+            ' This is the same as Node.Id = StdSgtId. This loop compares the top nodes in lst; the
+            ' line after it expands the ancestors of a default segment at any depth. The node itself
+            ' is not expanded.
             If Not Node.Id <> StdSgtId Then ExpandAllPar(Node)
         Next
+        If _sgtViewList.ContainsKey(StdSgtId) Then ExpandAllPar(_sgtViewList(StdSgtId))
     End Sub
 
     Private Sub ExpandAllPar(s As SegmentViewModel)
@@ -402,7 +404,7 @@ Public Class SegmentTreeBuilder
         MyTop = GetTopMyFolder()
 
         ' Kept entries whose parent was filtered out are moved under the top network folder,
-        ' except the top folders. Both top folders must exist here, because their Id is read
+        ' except the top folders. The top network folder must exist here, because its Id is read
         ' without a Nothing check.
         For Each Sgt In RetDic.Values
             If Not RetDic.ContainsKey(Sgt.ParId) AndAlso (Not Sgt.IsTopNtwFolder And Not Sgt.IsTopMyFolder And Not Sgt.IsTopProjectFolder) Then
@@ -411,7 +413,7 @@ Public Class SegmentTreeBuilder
         Next
 
         'MyFolder entfernen
-        If RetDic.ContainsKey(MyTop.Id) Then RetDic.Remove(MyTop.Id)
+        If MyTop IsNot Nothing AndAlso RetDic.ContainsKey(MyTop.Id) Then RetDic.Remove(MyTop.Id)
 
         ' MyFolder is removed only after re-parenting, so its direct children keep their parent id
         ' pointing to it instead of moving to the network folder.

@@ -72,6 +72,7 @@ Public Class ServerTree_Itf
         ' Dictionary.Add throws on a key that is already present, and the dialog has already been
         ' created by then. Callers can check ContainsTree first.
         _formAssignPool.Add(inKey, _dialog)
+        AddHandler _dialog.Closed, Sub(sender As Object, e As EventArgs) _formAssignPool.Remove(inKey)
         _dialog.Show()
         Return _dialog
 
@@ -123,7 +124,7 @@ Public Class ServerTree_Itf
                 End If
             End If
         End If
-        For Each v As FormSegmentAssign In _formAssignPool.Values
+        For Each v As FormSegmentAssign In New List(Of FormSegmentAssign)(_formAssignPool.Values)
             v.Dispatcher.Invoke(New CloseAssignFormHandler(AddressOf DISPATCHER_CloseAssignForm), New Object() {v})
         Next
     End Sub

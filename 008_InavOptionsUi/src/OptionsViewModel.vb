@@ -482,14 +482,17 @@ Public Class OptionsViewModel
         Dim serviceList As String = ""
         If isLcl Then
             Dim opt As Integer = ServerUserOptions.UserOptions.InternServerOption()
+            InitOptionsFromString(opt.ToString())
             serviceList = ServerUserOptions.UserOptions.GetValStr("InternServerServices", "81,58,134,127,144", True)
         Else
             If (ServerNetworkOptions.NetworkOptions IsNot Nothing) Then
                 Dim opt As Integer = ServerNetworkOptions.NetworkOptions.InternServerOption()
+                InitOptionsFromString(opt.ToString())
                 serviceList = ServerUserOptions.UserOptions.GetValStr("InternServerServices", "81,58,134,127,144", True)
 
             ElseIf (ServerNetworkOptions.NetworkOptions IsNot Nothing) Then
                 Dim opt As Integer = ServerNetworkOptions.NetworkOptions.InternServerOption
+                InitOptionsFromString(opt.ToString())
                 serviceList = ServerNetworkOptions.NetworkOptions.GetValStr("InternServerServices", "81,58,134,127,144", True)
 
             End If

@@ -31,6 +31,9 @@ Public Class DataGridViewColumnFilter
         ' Needs the columns to exist already. Each column gets one text box named by its
         ' index, and the filter looks the boxes up by that name.
         mList = lst
+        Do While Controls.Count > 0
+            Controls(0).Dispose()
+        Loop
         Controls.Clear()
         For Each col As DataGridViewColumn In mList.Columns
             Dim ctrl As Control = CreateCtrl(col)
@@ -172,7 +175,7 @@ Public Class DataGridViewColumnFilter
                     Dim ctrl As Control = Controls.Item(col.Index.ToString)
                     Dim bContained As Boolean = True
                     If ctrl.Text.Length > 0 Then
-                        bContained = (Row.Cells(col.Index).Value.ToString.ToLower.Contains(ctrl.Text.Trim.ToLower))
+                        bContained = (Convert.ToString(Row.Cells(col.Index).Value).ToLower.Contains(ctrl.Text.Trim.ToLower))
                     End If
 
                     ' If it fails for any column, don't show the row and skip next columns
@@ -183,6 +186,7 @@ Public Class DataGridViewColumnFilter
                 Next
                 ' A row stays visible only if it matches every non-empty box, so with all
                 ' boxes empty every row is shown.
+                If Not bShowRow AndAlso Row Is mList.CurrentRow Then mList.CurrentCell = Nothing
                 Row.Visible = bShowRow
                 If Row.Visible Then
                     visibleCount += 1

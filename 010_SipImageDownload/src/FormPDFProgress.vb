@@ -18,9 +18,9 @@ Partial Public Class FormPDFProgress
     End Sub
     Public Function IsVisble() As Boolean
         If Me.IsHandleCreated = False Then
-            ' Invoke needs a window handle, so one is created first. The Visible result is then
-            ' read on the UI thread.
-            Me.CreateHandle()
+            ' Invoke needs a window handle; without one the form has never been shown, so it
+            ' is not visible. Otherwise the Visible result is read on the UI thread.
+            Return False
         End If
         Return Me.Invoke(New IsVisbleHandler(AddressOf INVOKE_IsVisble))
     End Function

@@ -147,7 +147,9 @@ Public Class ImageDownload
                 If mImageLoader.ImageInfo.GetFigureCount > 0 Then
                     Dim figureSections() As PageSection = mImageLoader.ImageInfo.GetFigureSections
                     For Each sec As PageSection In figureSections
-                        DownloadPages(sec.Start, sec.End, GetStep(True), mImageLoader.ImageInfo.GetFigureCount)
+                        If Not DownloadPages(sec.Start, sec.End, GetStep(True), mImageLoader.ImageInfo.GetFigureCount) Then
+                            Exit For
+                        End If
                     Next
                 End If
             Else
@@ -164,6 +166,7 @@ Public Class ImageDownload
     End Sub
 
     Private Sub DownloadPage(ByVal page As Integer)
+        isCancelled = False
         DownloadPages(page, page, 1, 1)
     End Sub
 
@@ -173,7 +176,6 @@ Public Class ImageDownload
     ''' the window handlers.
     ''' </summary>
     Private Function DownloadPages(ByVal pgStart As Integer, ByVal pgEnd As Integer, ByVal iStep As Integer, ByVal totalCountToLoad As Integer) As Boolean
-        isCancelled = False
         Dim failMessage As String = ""
 
         Dim ret As Boolean = True
@@ -499,6 +501,7 @@ Public Class PageSectionList
         For Each s As PageSection In l
             Remove(s)
         Next
+        UpdateEndOfSecions()
     End Sub
 
     Public Function GetPageCount(ByVal t As PageType) As Integer
@@ -620,6 +623,7 @@ Public Class PageSectionList
             If lastType > 0 And Not done Then
                 ' A run that no other type closes extends to the last page.
                 Me.Add(New PageSection(lastPage.RealPosition, pgLst.Count, lastType))
+                done = True
             End If
         End While
     End Sub

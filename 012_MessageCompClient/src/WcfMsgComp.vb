@@ -109,6 +109,7 @@ Public Class WcfMsgComp
     Private m_sess As Session
     Private m_proxyObj As WcfProxy.Itf
     Private m_userid As Integer
+    Private m_keyRetry As Boolean
 
 
     Public Sub New(ByVal hostname As String, ByVal port As Integer)
@@ -167,9 +168,14 @@ Public Class WcfMsgComp
         llSts = m_proxyObj.SyncEncRequest(lsMsg, inputStr, procNo, llPrcs, m_sess.pubKeySvrTme, oUserStr, m_sess.snStr, "")
 
         If llSts <> 1 Or Not String.IsNullOrEmpty(oUserStr) Then
-            If llSts = -1 Or llSts = -4 Then
+            If (llSts = -1 Or llSts = -4) And Not m_keyRetry Then
                 m_sess.GetServerKey(m_proxyObj)
-                Return ExecuteProcess(procNo, inXML)
+                m_keyRetry = True
+                Try
+                    Return ExecuteProcess(procNo, inXML)
+                Finally
+                    m_keyRetry = False
+                End Try
             End If
 
             If llSts = -2 Then Throw New Exception("Process not found")
@@ -218,8 +224,10 @@ Public Class WcfMsgComp
             pgpwrtr.Timestamp = Date.Now
             pgpwrtr.UseNewFeatures = False
             pgpwrtr.UseOldPackets = False
-            pgpwrtr.EncryptingKeys = m_sess.GetPubKeyring()
-            pgpwrtr.Encrypt(memStreamInp, memStreamOut, 0)
+            Using encKeys As TElPGPKeyring = m_sess.GetPubKeyring()
+                pgpwrtr.EncryptingKeys = encKeys
+                pgpwrtr.Encrypt(memStreamInp, memStreamOut, 0)
+            End Using
             memStreamOut.Seek(0, SeekOrigin.Begin)
             encrText = memStreamOut.ToArray
             memStreamInp.Close()

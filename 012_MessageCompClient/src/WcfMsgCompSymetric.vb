@@ -304,6 +304,8 @@ Public Class WcfMsgCompSymetric
                     Else
                         Return DoRequest(procNo, inXML)
                     End If
+                Else
+                    Throw New SessionExpiredException("Your Session was terminated. Please login again.")
                 End If
 
             Case Else

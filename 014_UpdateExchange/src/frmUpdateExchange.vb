@@ -320,8 +320,8 @@ ERROR_START_APP:
     Private Function ReadCommandfileList(ByRef UpdateFileList As List(Of SUpdateFileInfo), ByRef strErr As String) As Boolean
 
         Dim bRes As Boolean = False
+        Dim nFile As Integer = FreeFile()
         Try
-            Dim nFile As Integer = FreeFile()
 
             FileOpen(nFile, m_strCommandFile, OpenMode.Input)
 
@@ -338,10 +338,11 @@ ERROR_START_APP:
                 updateFile.eFileType = CInt(strSplit(1))
                 UpdateFileList.Add(updateFile)
             Loop
-            FileClose(nFile)
             bRes = True
         Catch ex As Exception
             strErr = "Error in function ReadCommandfileList: " + ex.Message
+        Finally
+            FileClose(nFile)
         End Try
         Return bRes
     End Function

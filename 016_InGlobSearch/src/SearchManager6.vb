@@ -156,7 +156,7 @@ Public Class SearchManager6
             If Not SvrComm.ExecuteSearchAction6(xmlMngr.Source, pmsStr) Then pmsStr = ""
         Catch ex As Exception
             ReportError(ex)
-            pmsStr = False
+            pmsStr = ""
         End Try
         Return pmsStr
     End Function
@@ -226,7 +226,9 @@ Public Class SearchManager6
             xmlMngr.ValNum("usrid") = usrId
             xmlMngr.ValNum("action") = inAction
             xmlMngr.ValNum("srchId") = srchId
-            SvrComm.ExecuteSearchAction6(xmlMngr.Source, resStr)
+            srchCol = New List(Of IxsaLix.Types.Search.Object)
+            relCol = New ArrayList
+            If Not SvrComm.ExecuteSearchAction6(xmlMngr.Source, resStr) Then Return res
             ' Only a single open reads SearchRel; every other action yields flat searches without
             ' sub-searches.
             If inAction = InGlobSearchGlob.GlobSearchAction.openSingle Then
@@ -480,7 +482,6 @@ Public Class SearchManager6
         srchCol.Add(inSObj)
         For Each fld In inSObj.fields.Values
             If fld.isSubSearch Then
-                SetFreeId(fld.subSearchObj)
                 ' The parent's id is final here because SetFreeId ran on it when this call began.
                 fld.parId = inSObj.id
                 relCol.Add(fld)
@@ -494,7 +495,7 @@ Public Class SearchManager6
     Private Sub SetFreeId(ByRef inSObj As IxsaLix.Types.Search.Object)
         ' An id below 1, or one already handed out in this pass, is replaced by the lowest
         ' positive id not yet handed out; for example with 1, 2 and 4 taken, an id of 0 becomes 3.
-        ' Only replaced ids are recorded in newSrchIds.
+        ' Every id handed out or kept is recorded in newSrchIds.
         Dim nId As Long = 1
         If newSrchIds.Contains(inSObj.id) Or inSObj.id < 1 Then
             While newSrchIds.Contains(nId)
@@ -502,6 +503,8 @@ Public Class SearchManager6
             End While
             inSObj.id = nId
             newSrchIds.Add(nId)
+        Else
+            newSrchIds.Add(inSObj.id)
         End If
     End Sub
     'La información de la búsqueda contemplada en la colección se almacenan en el

@@ -23,10 +23,10 @@ Public Class SvrComm
             If VelneZa.SimpleInterface.ExecuteProcess(VelneZa.ServerObject.Type.Search, xmlStr, resStr) Then
                 Return 0
             End If
-            Return 0
+            Return -1
         Catch ex As Exception
             ReportError(ex)
-            Return 0
+            Return -1
         End Try
     End Function
 

@@ -128,8 +128,8 @@ Public Class IPCItem
             ' FillWithZeros throws if C4 exceeds 4 digits or C5 exceeds 6 characters.
             str.Append(FillWithZeros(C2.ToString, 2, True))
             str.Append(C3)
-            str.Append(FillWithZeros(C4, 4, True))
-            str.Append(FillWithZeros(C5, 6, False))
+            If C4 <> -1 Then str.Append(FillWithZeros(C4, 4, True))
+            If C5 <> "-" Then str.Append(FillWithZeros(C5, 6, False))
 
             Dim link As String = IPCSelect.IPCItem.depatisLink
 
@@ -146,7 +146,7 @@ Public Class IPCItem
             str.Append(C3)
             ' The helpers drop absent parts, so only present parts appear in the ECLA number.
             str.Append(ReturnEmptyIfminusOne(C4))
-            If C5 <> -1 Then
+            If C5 <> "-" Then
                 str.Append("/")
                 str.Append(ReturnEmptyIfminusOne(CType(C5, Integer)))
                 str.Append(ReturnEmptyIfNull(C6))

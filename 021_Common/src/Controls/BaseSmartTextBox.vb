@@ -357,8 +357,8 @@ Public Class BaseSmartTextBox
         Try
             Dim dropDownArg As ItemTemplate() = GetDropDownItems(i.Text)
             If i.IDX = dropDownThreadIdx Then
-                If dropDownList.InvokeRequired Then
-                    dropDownList.Invoke(New OneParameterHandler(AddressOf ShowDropDown), New Object() {dropDownArg})
+                If Me.InvokeRequired Then
+                    Me.Invoke(New OneParameterHandler(AddressOf ShowDropDown), New Object() {dropDownArg})
                 Else
                     ShowDropDown(dropDownArg)
                 End If

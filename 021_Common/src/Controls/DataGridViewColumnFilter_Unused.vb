@@ -28,7 +28,13 @@ Public Class DataGridViewColumnFilter_Unused
     ''' </summary>
     Public Sub Init(ByVal lst As DataGridView)
         mList = lst
+        Dim oldCtrls(Me.Controls.Count - 1) As Control
+        Me.Controls.CopyTo(oldCtrls, 0)
         Me.Controls.Clear()
+        For Each oldCtrl As Control In oldCtrls
+            RemoveHandler oldCtrl.TextChanged, AddressOf Ctrl_TextChanged
+            oldCtrl.Dispose()
+        Next
         For Each col As DataGridViewColumn In mList.Columns
             Dim cctrl As Control = CreateCtrl(col)
             AddHandler cctrl.TextChanged, AddressOf Ctrl_TextChanged
@@ -125,9 +131,9 @@ Public Class DataGridViewColumnFilter_Unused
                     Dim contained As Boolean = True
                     ' An empty box matches everything. A box holding only spaces has Length > 0
                     ' but trims to "", which every value contains. A cell whose Value is Nothing
-                    ' throws here, and the whole pass stops at the Catch.
+                    ' is compared as an empty string.
                     If (ctrl.Text.Length > 0) Then
-                        contained = r.Cells(c.Index).Value.ToString.ToLower.Contains(ctrl.Text.Trim.ToLower)
+                        contained = Convert.ToString(r.Cells(c.Index).Value).ToLower.Contains(ctrl.Text.Trim.ToLower)
                     End If
                     If Not contained Then
                         allContained = False
@@ -153,14 +159,14 @@ Public Class DataGridViewColumnFilter_Unused
                     Dim ctrl As Control = Me.Controls(c.Index.ToString)
                     Dim contained As Boolean = True
                     If (ctrl.Text.Length > 0) Then
-                        contained = r.Cells(c.Index).Value.ToString.ToLower.Contains(ctrl.Text.Trim.ToLower)
+                        contained = Convert.ToString(r.Cells(c.Index).Value).ToLower.Contains(ctrl.Text.Trim.ToLower)
                     End If
                     If Not contained Then
                         allContained = False
                         Exit For
                     End If
                 Next
-                r.Visible = allContained
+                r.Visible = allContained OrElse r.IsNewRow
                 If r.Visible Then
                     visibleCount += 1
                 End If

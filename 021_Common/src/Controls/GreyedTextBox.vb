@@ -48,6 +48,9 @@ Public Class GreyedTextBox
             Return mGreyedText
         End Get
         Set(ByVal Value As String)
+            If mGreyedTextIsShown Then
+                DisableGrayText()
+            End If
             mGreyedText = Value
             ' A new hint shows straight away only while the box holds no real text.
             If Me.Text.Length = 0 Then

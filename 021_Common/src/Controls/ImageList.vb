@@ -8,7 +8,7 @@ Public Class ImageList
 
 #Region "Base functionality"
     Public Sub Add(ByVal pos As Integer, ByVal img As Image)
-        SyncLock mList
+        SyncLock Me
             ' Every missing page from 0 up to pos is filled with a blank page, so keys stay
             ' contiguous and Count equals the highest page plus one.
             For rowIdx As Integer = 0 To pos
@@ -31,7 +31,9 @@ Public Class ImageList
     End Sub
 
     Public Sub Clear()
-        mList.Clear()
+        SyncLock Me
+            mList.Clear()
+        End SyncLock
         RaiseEvent Cleared()
     End Sub
 

@@ -48,7 +48,7 @@ Public Class MosaicView
             pnlMosaic.Controls.Add(CreatePictureBox(pos))
         End If
 
-        Dim pic As PictureBox = pnlMosaic.Controls(pos)
+        Dim pic As PictureBox = pnlMosaic.Controls(pos.ToString)
         pic.Image = Nothing
         pic.Image = mImageList.GetPage(pos, meMosaicImageSize)
     End Sub
@@ -104,6 +104,8 @@ Public Class MosaicView
         UnselectAll()
 
         If pnlMosaic.Controls.ContainsKey(pos.ToString) Then pnlMosaic.Controls(pos.ToString).BackColor = mosImageActiveBackColor
+        ' A position with no page raises nothing, as in MultipageImage (GetPage would throw).
+        If bRaiseEvent AndAlso mImageList.ContainsKey(pos) Then RaiseEvent ActiveImageChanged(mImageList.GetPage(pos), pos)
     End Sub
 
     Private Sub MosaicImage_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
@@ -242,6 +244,8 @@ Public Class MosaicView
 
         While (mMosImgQThAlive)
             System.Threading.Thread.Sleep(100)
+            ' On the UI thread, pending Invoke calls of the worker must be processed so it can see the stop flag.
+            If Not pnlMosaic.InvokeRequired Then Application.DoEvents()
             If msLimit > 0 Then
                 If (DateTime.Now - st).TotalMilliseconds >= msLimit Then Exit While
             End If

@@ -159,10 +159,10 @@ Public Class MultipageImage
     End Sub
 
     Public Sub RotateImage(ByVal pos As Integer, ByVal rotation As RotateFlipType, Optional ByVal bRaiseEvent As Boolean = True)
-        mImageList.Rotate(mSelectedImage, rotation)
+        mImageList.Rotate(pos, rotation)
         picImage.SetPicture(mImageList.GetPage(pos))
         If bRaiseEvent Then
-            RaiseEvent ImageRotationChanged(mImageList.GetPage(mSelectedImage), pos, rotation)
+            RaiseEvent ImageRotationChanged(mImageList.GetPage(pos), pos, rotation)
         End If
 
     End Sub
@@ -201,12 +201,10 @@ Public Class MultipageImage
         Try
             Dim list As New List(Of Image)
             ' The loop runs to Count inclusive, so a list keyed 1 to Count is saved in full.
-            ' Position 0 is skipped whenever a position 1 exists.
+            ' Position 0 is included whenever it exists.
             For i = 0 To mImageList.Count
-                If Not (i = 0 And mImageList.ContainsKey(1)) Then
-                    If mImageList.ContainsKey(i) Then
-                        list.Add(mImageList.GetPage(i))
-                    End If
+                If mImageList.ContainsKey(i) Then
+                    list.Add(mImageList.GetPage(i))
                 End If
             Next
             Imaging.SipMultipageTiffCreator.SaveToFile(list.ToArray(), filePath)

@@ -32,6 +32,7 @@ Public Class RectangleFiller
             rectThisSide, c1, c2, Drawing2D.LinearGradientMode.Vertical)
 
             g.FillRectangle(gradientBrush, rectThisSide)
+            gradientBrush.Dispose()
         Catch ex As Exception
             ErrorReporting.ReportError(ex)
         End Try
@@ -40,14 +41,15 @@ Public Class RectangleFiller
     Private Shared Sub FillSecondHalf(ByVal g As Graphics, ByVal rect As Rectangle, ByVal c1 As Color, ByVal c2 As Color)
         ' fill the second half of the rectangle in a gradient
         Try
-            ' This half starts one row above the midpoint and is one row taller. For a height of
+            ' This half starts one row above the midpoint and runs to the bottom edge. For a height of
             ' 22 the upper half covers rows 0 to 10 and this one covers rows 10 to 21.
-            Dim rectThisSide As New Rectangle(rect.X, rect.Y + CInt(rect.Height / 2) - 1, rect.Width, CInt(rect.Height / 2) + 1)
+            Dim rectThisSide As New Rectangle(rect.X, rect.Y + CInt(rect.Height / 2) - 1, rect.Width, rect.Height - CInt(rect.Height / 2) + 1)
 
             Dim gradientBrush As Brush = New System.Drawing.Drawing2D.LinearGradientBrush( _
             rectThisSide, c1, c2, Drawing2D.LinearGradientMode.Vertical)
 
             g.FillRectangle(gradientBrush, rectThisSide)
+            gradientBrush.Dispose()
         Catch ex As Exception
             ErrorReporting.ReportError(ex)
         End Try
@@ -223,12 +225,14 @@ Public Class SipRibbonMenu
     End Sub
 
     ''' <summary>
-    ''' Only menus with at least one item have a panel; any other name throws KeyNotFoundException
-    ''' here. Clear only detaches the old panel, which stays in mItemPanelList for reuse.
+    ''' Only menus with at least one item have a panel; for any other name the item row is left
+    ''' empty. Clear only detaches the old panel, which stays in mItemPanelList for reuse.
     ''' </summary>
     Private Sub AddMenuItems(ByVal inMenuName As String)
         mItemPanel.Controls.Clear()
-        mItemPanel.Controls.Add(mItemPanelList(inMenuName))
+        If mItemPanelList.ContainsKey(inMenuName) Then
+            mItemPanel.Controls.Add(mItemPanelList(inMenuName))
+        End If
     End Sub
 
 End Class

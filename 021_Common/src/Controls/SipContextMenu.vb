@@ -55,8 +55,9 @@ Public Class SipContextMenu
         If (e.KeyCode = Keys.Space) Then
             'Toggle checked state when pressing space
             For Each itm As ToolStripItem In Me.Items
-                If (TypeOf (itm) Is ToolStripMenuItem) AndAlso (itm.Selected) Then
+                If (TypeOf (itm) Is ToolStripMenuItem) AndAlso (itm.Selected) AndAlso (GetItemCheckStyle(itm) <> CheckType.NoCheck) Then
                     CType(itm, ToolStripMenuItem).Checked = Not (CType(itm, ToolStripMenuItem).Checked)
+                    SetRadioChecks(CType(itm, ToolStripMenuItem))
                     RaiseEvent CheckClicked(itm, New ToolStripItemClickedEventArgs(itm))
                 End If
             Next
@@ -140,7 +141,7 @@ Public Class SipContextMenu
     '==========================================================================
     Private Sub SetRadioChecks(ByVal inItm As ToolStripMenuItem)
         Try
-            If (Me.CheckStyle = CheckType.Radio) Then
+            If (GetItemCheckStyle(inItm) = CheckType.Radio) Then
                 ' Top-level items clear the other entries of this menu. Nested items clear the
                 ' other entries of their owner's drop-down only.
                 If (inItm.OwnerItem Is Nothing) Then
@@ -172,9 +173,9 @@ Public Class SipContextMenu
 
     '==========================================================================
     Private Function IsRadioItem(ByVal itm As ToolStripItem) As Boolean
-        ' An item with no per-item entry counts as a radio item, because here the menu-wide style
-        ' is already Radio.
-        Dim retVal As Boolean = True
+        ' An item with no per-item entry counts as a radio item only when the menu-wide style
+        ' is Radio.
+        Dim retVal As Boolean = (GetItemCheckStyle(itm) = CheckType.Radio)
 
         If Me.SpecificItemCheckStyle.ContainsKey(itm) Then
             If (Me.SpecificItemCheckStyle(itm) <> CheckType.Radio) Then
@@ -222,7 +223,9 @@ Public Class SipContextMenu
 
         ' The clip area is filled light gray first, so all later drawing replaces the default
         ' look. Separators get only this fill and a line.
-        e.Graphics.FillRectangle(New SolidBrush(Color.FromArgb(255, 240, 240, 240)), e.ClipRectangle)
+        Using bgBrush As New SolidBrush(Color.FromArgb(255, 240, 240, 240))
+            e.Graphics.FillRectangle(bgBrush, e.ClipRectangle)
+        End Using
 
         If (Me.IsSepItem(itm)) Then
             DrawSeparatror(e.Graphics, CType(itm, ToolStripSeparator))
@@ -277,7 +280,9 @@ Public Class SipContextMenu
         Dim col As Color
 
         ' The label width is measured on MaxValue, so the layout does not shift as Value changes.
-        fSz = g.MeasureString(itm.MaxValue.ToString, itm.Font, Me.Size, New StringFormat(StringFormatFlags.NoWrap), itm.MaxValue.ToString.Length, 1)
+        Using noWrap As New StringFormat(StringFormatFlags.NoWrap)
+            fSz = g.MeasureString(itm.MaxValue.ToString, itm.Font, Me.Size, noWrap, itm.MaxValue.ToString.Length, 1)
+        End Using
         col = Color.Black
         If (itm.Enabled) Then
             col = Color.Black
@@ -305,9 +310,11 @@ Public Class SipContextMenu
         w_value = CInt((w_track - 2) / itm.MaxValue * itm.Value)
         rct.Location = New Point(leftIndent + w_value, CInt(itm.Height / 2 - 5))
         rct.Size = New Size(3, 10)
-        g.DrawRectangle(New Pen(col), leftIndent, y_track, w_track, 4)
-        g.DrawString(itm.Value.ToString, itm.Font, New SolidBrush(col), l, y)
-        g.FillRectangle(New SolidBrush(col), rct)
+        Using trackPen As New Pen(col), trackBrush As New SolidBrush(col)
+            g.DrawRectangle(trackPen, leftIndent, y_track, w_track, 4)
+            g.DrawString(itm.Value.ToString, itm.Font, trackBrush, l, y)
+            g.FillRectangle(trackBrush, rct)
+        End Using
     End Sub
 
     '==========================================================================
@@ -415,7 +422,8 @@ Public Class SipContextMenu
         Dim txt As String = ConvertText(itm.Text)
         Const leftIndent As Integer = 8
         Dim l As Integer = leftIndent
-        Dim fSz As SizeF = g.MeasureString(txt, itm.Font, Me.Size, New StringFormat(StringFormatFlags.NoWrap), txt.Length, 1)
+        Dim noWrap As New StringFormat(StringFormatFlags.NoWrap)
+        Dim fSz As SizeF = g.MeasureString(txt, itm.Font, Me.Size, noWrap, txt.Length, 1)
         Dim y As Integer = CInt(itm.Height / 2 - fSz.Height / 2)
         Dim fPen As Pen
         Dim fBrush As Brush
@@ -438,9 +446,9 @@ Public Class SipContextMenu
         ' figure of five lines to its right.
         If (txt.Equals("#rbrckt#")) Then
             txt = ")"
-            fSz = g.MeasureString(txt, itm.Font, Me.Size, New StringFormat(StringFormatFlags.NoWrap), txt.Length, 1)
+            fSz = g.MeasureString(txt, itm.Font, Me.Size, noWrap, txt.Length, 1)
             y = CInt(itm.Height / 2 - fSz.Height / 2)
-            g.DrawString(txt, itm.Font, New SolidBrush(itm.ForeColor), New Point(l, y - 1))
+            g.DrawString(txt, itm.Font, fBrush, New Point(l, y - 1))
             g.DrawLine(fPen, l + fSz.Width - 3, y + 1 + fSz.Height / 3, l + fSz.Width, y + 1 + fSz.Height / 3)
             g.DrawLine(fPen, l + fSz.Width, y + 1 + fSz.Height / 3, l + fSz.Width, y + 10 + fSz.Height / 3)
             g.DrawLine(fPen, l + fSz.Width - 6, y + 10 + fSz.Height / 3, l + fSz.Width, y + 10 + fSz.Height / 3)
@@ -448,6 +456,11 @@ Public Class SipContextMenu
             g.DrawLine(fPen, l + fSz.Width - 6, y + 10 + fSz.Height / 3, l + fSz.Width - 4, y + 12 + fSz.Height / 3)
         Else
             g.DrawString(txt, itm.Font, fBrush, New Point(l, y))
+        End If
+        noWrap.Dispose()
+        If (itm.Enabled) Then
+            fPen.Dispose()
+            fBrush.Dispose()
         End If
     End Sub
 
@@ -474,10 +487,11 @@ Public Class SipContextMenu
     '==========================================================================
     Private Sub DrawRowBorder(ByVal g As System.Drawing.Graphics, ByVal r As System.Drawing.Rectangle)
         '------------------ Draw rectangle for border ------------------
-        Dim p As New Pen(Color.FromArgb(244, 225, 100))
-        ' A selected row gets only top and bottom border lines.
-        g.DrawLine(p, 0, 0, r.Width, 0)
-        g.DrawLine(p, 0, r.Height - 1, r.Width, r.Height - 1)
+        Using p As New Pen(Color.FromArgb(244, 225, 100))
+            ' A selected row gets only top and bottom border lines.
+            g.DrawLine(p, 0, 0, r.Width, 0)
+            g.DrawLine(p, 0, r.Height - 1, r.Width, r.Height - 1)
+        End Using
     End Sub
 #End Region
 

@@ -76,7 +76,9 @@ Public Class SipDropDownButton
         End Get
         Set(ByVal Value As SipDropDownButtonStyle)
             meDropDownStyle = Value
-            PaintButton(Me.CreateGraphics)
+            Using g As Graphics = Me.CreateGraphics
+                PaintButton(g)
+            End Using
         End Set
     End Property
 
@@ -206,12 +208,12 @@ Public Class SipDropDownButton
         If itm.Text Is Nothing Then Return 0
         Dim pad As Integer = 17
         ' Needs itm.Owner, so the item must already belong to a strip.
-        Dim g As Graphics = itm.Owner.CreateGraphics()
         Dim size As New SizeF(10000, 40)
         Dim result As SizeF
-        result = g.MeasureString(itm.Text, itm.Font, size, New _
-                StringFormat(StringFormatFlags.NoWrap), _
-                itm.Text.Length, 1)
+        Using g As Graphics = itm.Owner.CreateGraphics(), sf As New StringFormat(StringFormatFlags.NoWrap)
+            result = g.MeasureString(itm.Text, itm.Font, size, sf, _
+                    itm.Text.Length, 1)
+        End Using
         If ShowImage Then pad += 25
         If ShowCheck Then pad += 25
         ' The fractional measured width is rounded when added to the Integer pad. For example,
@@ -229,7 +231,9 @@ Public Class SipDropDownButton
         End Get
         Set(ByVal Value As Boolean)
             dropDownList.ShowImageMargin = Value
-            PaintButton(Me.CreateGraphics)
+            Using g As Graphics = Me.CreateGraphics
+                PaintButton(g)
+            End Using
         End Set
     End Property
 
@@ -239,7 +243,9 @@ Public Class SipDropDownButton
         End Get
         Set(ByVal Value As Boolean)
             dropDownList.ShowCheckMargin = Value
-            PaintButton(Me.CreateGraphics)
+            Using g As Graphics = Me.CreateGraphics
+                PaintButton(g)
+            End Using
         End Set
     End Property
 
@@ -259,7 +265,9 @@ Public Class SipDropDownButton
         End Get
         Set(ByVal Value As Boolean)
             meShowArrow = Value
-            PaintButton(Me.CreateGraphics)
+            Using g As Graphics = Me.CreateGraphics
+                PaintButton(g)
+            End Using
         End Set
     End Property
 
@@ -371,7 +379,7 @@ Public Class SipDropDownButton
     End Sub
 
     Public Sub SelectItem(ByVal itm As ToolStripItem, ByVal doRaiseEvent As Boolean)
-        ' Stays -1 for Nothing or a non-numeric name, and ItemSelected receives that -1.
+        ' Stays -1 for Nothing or a name that is not an Int32, and ItemSelected receives that -1.
         Dim itmKey As Long = -1
         Try
             If itm Is Nothing Then
@@ -385,10 +393,10 @@ Public Class SipDropDownButton
                 End If
                 ' FixedText keeps the button's text and image, but meKey is still updated below.
                 If Not meFixedText Then Me.Text = itm.Text
-                ' IsNumeric accepts text that Convert.ToInt32 rejects, such as a fraction or a
-                ' number beyond Int32. The catch then reports it, meKey keeps its old value and
-                ' neither event is raised.
-                If IsNumeric(itm.Name) Then itmKey = Convert.ToInt32(itm.Name)
+                ' A name that does not parse as an Int32, such as a fraction or a number beyond
+                ' Int32, leaves the key at -1 while meKey and both events still follow.
+                Dim intKey As Integer
+                If Integer.TryParse(itm.Name, intKey) Then itmKey = intKey
                 meKey = itm.Name
             End If
             If doRaiseEvent Then
@@ -420,8 +428,10 @@ Public Class SipDropDownButton
                 ' The divider is drawn only in split mode with ShowArrow on and the mouse over the
                 ' arrow zone.
                 If mouseOverArrow And Me.DropDownStyle = SipDropDownButtonStyle.SplitButton Then
-                    g.DrawLine(New Pen((Color.FromArgb(132, 163, 187))), Me.Width - 16, 1, Me.Width - 16, Me.Height - 2)
-                    g.DrawLine(New Pen((Color.FromArgb(170, 206, 225))), Me.Width - 17, 1, Me.Width - 17, Me.Height - 2)
+                    Using darkPen As New Pen(Color.FromArgb(132, 163, 187)), lightPen As New Pen(Color.FromArgb(170, 206, 225))
+                        g.DrawLine(darkPen, Me.Width - 16, 1, Me.Width - 16, Me.Height - 2)
+                        g.DrawLine(lightPen, Me.Width - 17, 1, Me.Width - 17, Me.Height - 2)
+                    End Using
                 End If
             End If
         Catch ex As Exception
@@ -431,7 +441,9 @@ Public Class SipDropDownButton
 
     Private Sub SipDropDownButton_MouseLeave(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.MouseLeave
         mouseOverArrow = False
-        PaintButton(Me.CreateGraphics)
+        Using g As Graphics = Me.CreateGraphics
+            PaintButton(g)
+        End Using
     End Sub
 
     Private Sub SipDropDownButton_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MyBase.MouseMove

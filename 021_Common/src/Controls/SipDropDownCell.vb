@@ -162,13 +162,14 @@ Public Class SipDropDownCell
 
    Protected Function GetMaxItemWidth(ByVal itm As ToolStripItem) As Integer
       Const adder As Integer = 17
-      Dim g As Graphics = itm.Owner.CreateGraphics
+      Using g As Graphics = itm.Owner.CreateGraphics, sf As New StringFormat(StringFormatFlags.NoWrap)
 
       ' The very wide layout box together with NoWrap measures the whole text on one line.
       Dim prefferedSize As SizeF = New SizeF(10000, 40)
 
-      Dim measuredStringSize = g.MeasureString(itm.Text, itm.Font, prefferedSize, New StringFormat(StringFormatFlags.NoWrap), itm.Text.Length, 1)
+      Dim measuredStringSize = g.MeasureString(itm.Text, itm.Font, prefferedSize, sf, itm.Text.Length, 1)
       Return CInt(adder + measuredStringSize.Width)
+      End Using
    End Function
 
    Public Property SelectedItem() As ToolStripItem
@@ -232,7 +233,9 @@ Public Class SipDropDownCell
       meTop = cellBounds.Top
 
       If Not isSel Then
-         graphics.FillRectangle(New SolidBrush(backColor), cellBounds)
+         Using backBrush As New SolidBrush(backColor)
+            graphics.FillRectangle(backBrush, cellBounds)
+         End Using
       End If
 
       ' DrawText must run during painting because it sets the menu position.
@@ -242,8 +245,11 @@ Public Class SipDropDownCell
 
    Private Sub DrawText(ByVal g As Graphics, ByVal isSel As Boolean)
       Dim fnt As Font = GetFont()
-      Dim str As String = Value.ToString()
-      Dim strSz As SizeF = g.MeasureString(str, fnt, Size, New StringFormat(StringFormatFlags.NoWrap), str.Length, 1)
+      Dim str As String = Convert.ToString(Value)
+      Dim strSz As SizeF
+      Using sf As New StringFormat(StringFormatFlags.NoWrap)
+         strSz = g.MeasureString(str, fnt, Size, sf, str.Length, 1)
+      End Using
       Dim textTop As Integer = meTop
       Dim textLeft As Integer = meLeft
       Dim textColor As Color = Color.Black
@@ -283,7 +289,9 @@ Public Class SipDropDownCell
          textLeft = meLeft + 4
       End If
 
-      g.DrawString(str, fnt, New SolidBrush(textColor), textLeft, textTop)
+      Using textBrush As New SolidBrush(textColor)
+         g.DrawString(str, fnt, textBrush, textLeft, textTop)
+      End Using
    End Sub
 
    Private Function GetFont() As Font
@@ -343,12 +351,14 @@ Public Class SipDropDownCell
 
       gradientBrush = New System.Drawing.Drawing2D.LinearGradientBrush(gradientRectangle, color1, color2, System.Drawing.Drawing2D.LinearGradientMode.Vertical)
       g.FillRectangle(gradientBrush, gradientRectangle)
+      gradientBrush.Dispose()
 
       'the border
       g.DrawLine(oPen, bx, bt - 1, bw - 1, bt - 1)
       g.DrawLine(oPen, bx, bb, bw - 1, bb)
       g.DrawLine(oPen, bx - 1, bt, bx - 1, bb - 1)
       g.DrawLine(oPen, bw, bt, bw, bb - 1)
+      oPen.Dispose()
    End Sub
 
    Protected Overrides Sub OnMouseEnter(ByVal rowIndex As Integer)

@@ -446,17 +446,23 @@ Namespace Controls
         If meColorGradientSelection Then
           MyBase.DrawRowBackGround(g, rowBounds, rowIndex, isSel)
         Else
-          g.FillRectangle(New SolidBrush(selectionColor), rowBounds)
+          Using selBrush As New SolidBrush(selectionColor)
+            g.FillRectangle(selBrush, rowBounds)
+          End Using
         End If
       Else
         Dim tmpRow As SipViewRow = Rows.ItemByIndex(rowIndex)
 
         If tmpRow.BackColor.A = 0 Then
           If meVariantRowMarking Then
-            g.FillRectangle(New SolidBrush(RowBackColor(rowIndex)), rowBounds)
+            Using shadeBrush As New SolidBrush(RowBackColor(rowIndex))
+              g.FillRectangle(shadeBrush, rowBounds)
+            End Using
           End If
         Else
-          g.FillRectangle(New SolidBrush(tmpRow.BackColor), rowBounds)
+          Using rowBrush As New SolidBrush(tmpRow.BackColor)
+            g.FillRectangle(rowBrush, rowBounds)
+          End Using
         End If
       End If
 

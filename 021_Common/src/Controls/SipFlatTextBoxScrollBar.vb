@@ -19,7 +19,9 @@ Public Class SipFlatTextBoxScrollBar
     ''' </summary>
     Protected Overrides Sub OnScrollPanelPaint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs)
         For Each p In MarkerList
-            e.Graphics.DrawLine(New Pen(p.Value), 0, p.Key, mScrollPanel.Width, p.Key)
+            Using markerPen As New Pen(p.Value)
+                e.Graphics.DrawLine(markerPen, 0, p.Key, mScrollPanel.Width, p.Key)
+            End Using
         Next
     End Sub
     ''' <summary>

@@ -51,7 +51,7 @@ Public Class SipImageCell
 	End Property
 
 	Public Sub Refresh()
-		DataGridView.InvalidateCell(Me)
+		If DataGridView IsNot Nothing Then DataGridView.InvalidateCell(Me)
 	End Sub
 
 	Protected Overrides Sub Paint(ByVal graphics As System.Drawing.Graphics, ByVal clipBounds As System.Drawing.Rectangle, ByVal cellBounds As System.Drawing.Rectangle, ByVal rowIndex As Integer, ByVal cellState As System.Windows.Forms.DataGridViewElementStates, ByVal value As Object, ByVal formattedValue As Object, ByVal errorText As String, ByVal cellStyle As System.Windows.Forms.DataGridViewCellStyle, ByVal advancedBorderStyle As System.Windows.Forms.DataGridViewAdvancedBorderStyle, ByVal paintParts As System.Windows.Forms.DataGridViewPaintParts)

@@ -17,7 +17,7 @@ Public Class SipImageColumn
 		Set(ByVal value As DataGridViewCell)
 			' Ensure that the cell used for the template is a SipImageCell.
 			If (value IsNot Nothing) AndAlso _
-				Not value.GetType().IsAssignableFrom(GetType(SipImageCell)) Then
+				Not GetType(SipImageCell).IsAssignableFrom(value.GetType()) Then
 				Throw New InvalidCastException("Must be a SipImageCell")
 			End If
 			MyBase.CellTemplate = value

@@ -92,12 +92,15 @@ Namespace Controls
         End Sub
 
         ''' <summary>
-        ''' Disposes the displayed rows and empties the pool, so the next GetRowPanel creates new
-        ''' rows.
+        ''' Disposes the displayed and pooled rows and empties the pool, so the next GetRowPanel
+        ''' creates new rows.
         ''' </summary>
         Private Sub ClearRowPanel()
             Dim row As SipListRow
             Dim rows() As SipListRow = GetRowList()
+            For Each row In mRowPanelList
+                If Not row.IsUsed Then row.Dispose()
+            Next
             mRowPanelList.Clear()
             For Each row In rows
                 row.Dispose()
@@ -195,7 +198,7 @@ Namespace Controls
                 addedPos += ifo.Height
                 If addedPos > newpos Then
                     ClearRowPanel()
-                    mRowPanel.Controls.Add(GetRowPanel(idx, newpos - addedPos))
+                    mRowPanel.Controls.Add(GetRowPanel(idx, addedPos - ifo.Height - newpos))
                     Exit Sub
                 End If
             Next
@@ -375,7 +378,7 @@ Namespace Controls
         Private Sub SetRowSelected(ByVal idx As Long, ByVal selType As Integer)
             Dim rows() As SipListRow = GetRowList()
             If selType = 2 Then
-                If GetLastSelectedRow() > idx Then
+                If mSelectedRow > idx Then
                     For Each dr As KeyValuePair(Of Long, SipRowInfo) In RowValues
                         If dr.Key <= mSelectedRow And dr.Key >= idx Then
                             dr.Value.Selected = True
@@ -456,6 +459,7 @@ Namespace Controls
                 ' of rows on a 200 px panel gives max 800 and Maximum 20. The Double quotient is
                 ' rounded when assigned.
                 mScrollBar.Maximum = max / 40
+                mScrollBar.LargeChange = Math.Min(10, mScrollBar.Maximum)
                 mScrollBar.Value = act / 40
                 If Not mScrollBar.Visible Then mScrollBar.Visible = True
             Else
@@ -679,10 +683,9 @@ Namespace Controls
 
         Private Sub mScrollBar_Scroll(ByVal sender As Object, ByVal e As System.Windows.Forms.ScrollEventArgs) Handles mScrollBar.Scroll
             Dim newVal As Integer = e.NewValue
-            ' A scroll bar can only reach Maximum - LargeChange + 1 by user input, and LargeChange
-            ' defaults to 10, so the top reachable value is Maximum - 9; it is snapped to Maximum
-            ' so the last rows can be reached.
-            If mScrollBar.Maximum - newVal = 9 Then newVal = mScrollBar.Maximum
+            ' A scroll bar can only reach Maximum - LargeChange + 1 by user input, so the top
+            ' reachable value is snapped to Maximum so the last rows can be reached.
+            If mScrollBar.Maximum - newVal = mScrollBar.LargeChange - 1 Then newVal = mScrollBar.Maximum
             ' Target pixel offset is newVal * 40; a positive difference scrolls content down.
             ' Example: current offset 400, newVal 5 gives 400 - 200 = 200.
             Dim offset As Double = GetActRowPos() - (newVal * 40)
@@ -802,12 +805,17 @@ Namespace Controls
                 AddHandler e.Control.MouseDown, AddressOf Ctrl_MouseDown
                 AddHandler e.Control.KeyDown, AddressOf Ctrl_KeyDown
                 AddHandler e.Control.KeyUp, AddressOf Ctrl_KeyUp
+                AddHandler e.Control.Disposed, AddressOf Ctrl_Disposed
                 If TypeOf (e.Control) Is SipListRow Then
                     AddHandler CType(e.Control, SipListRow).RowMouseDown, AddressOf Row_MouseDown
                     AddHandler CType(e.Control, SipListRow).RowKeyDown, AddressOf Row_KeyDown
                     AddHandler CType(e.Control, SipListRow).RowKeyUp, AddressOf Row_KeyUp
                 End If
             End If
+        End Sub
+
+        Private Sub Ctrl_Disposed(ByVal sender As Object, ByVal e As EventArgs)
+            mRowEventSetList.Remove(CType(sender, Control))
         End Sub
 
         Private Sub mColumnPanel_ColumnResize(ByVal ci() As SipColumnInfo) Handles mColumnPanel.ColumnResize

@@ -67,8 +67,9 @@ Public Class SipListRow
         ' Returns Nothing when no cell carries that index as its name.
         Return mCellPanel.Controls.Item(idx.ToString)
     End Function
+    Private Shared ReadOnly mCellFont As New Font("Verdana", 9, FontStyle.Regular)
     Protected Overridable Function CreateCellControl(ci As SipColumnInfo)
-        Return New Label With {.Width = ci.Width, .Dock = DockStyle.Left, .Name = ci.Index.ToString, .TextAlign = ContentAlignment.MiddleCenter, .Font = New Font("Verdana", 9, FontStyle.Regular)}
+        Return New Label With {.Width = ci.Width, .Dock = DockStyle.Left, .Name = ci.Index.ToString, .TextAlign = ContentAlignment.MiddleCenter, .Font = mCellFont}
     End Function
 
     ''' <summary>

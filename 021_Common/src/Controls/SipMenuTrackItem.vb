@@ -72,7 +72,7 @@ Public Class SipMenuTrackItem
                 meValue = newVal
             End If
             ' Only this item's area is repainted.
-            Me.Owner.Invalidate(New Region(Me.Bounds))
+            Me.Owner.Invalidate(Me.Bounds)
         End If
     End Sub
 
@@ -96,6 +96,8 @@ Public Class SipMenuTrackItem
         t = itm.MaxValue.ToString.Length
         Dim a As Integer = 1
         mf = g.MeasureString(m, f, s, sf, t, a)
+        sf.Dispose()
+        g.Dispose()
 
         ' The owner must be a ToolStripDropDownMenu, or this cast throws.
         If CType(itm.Owner, ToolStripDropDownMenu).ShowImageMargin Then
@@ -158,6 +160,7 @@ Public Class SipMenuTrackItem
         t = itm.MaxValue.ToString.Length
         Dim a As Integer = 1
         mf = g.MeasureString(m, f, s, sf, t, a)
+        g.Dispose()
 
         If CType(itm.Owner, ToolStripDropDownMenu).ShowImageMargin Then
             xStart += marginImg

@@ -13,6 +13,7 @@ Public Class SipProgressBar
     Private meGrayPercent As Integer = 0
     Private meText As String = ""
     Private meOneStepTimeMS As Integer = 0
+    Private ReadOnly meDrawLock As New Object()
 
     Public Property OneStepTimeMS() As Integer
         Get
@@ -58,7 +59,8 @@ Public Class SipProgressBar
         End Get
         Set(ByVal value As Integer)
             If meOneStepTimeMS > 0 Then
-                StartDynamicDrawing(value)
+                meGreenPercent = value
+                Me.Refresh()
             Else
                 If (meGreenPercent <> value) Then
                     meGreenPercent = value
@@ -74,7 +76,8 @@ Public Class SipProgressBar
         End Get
         Set(ByVal value As Integer)
             If meOneStepTimeMS > 0 Then
-                StartDynamicDrawing(value)
+                meRedPercent = value
+                Me.Refresh()
             Else
                 If (meRedPercent <> value) Then
                     meRedPercent = value
@@ -103,6 +106,7 @@ Public Class SipProgressBar
 
     Private Sub TH_StartDynamicDrawing(ByVal newVal As Integer)
         Try
+            SyncLock meDrawLock
             Dim timeInterval As Integer = 500   'ms
             ' Step size per 500 ms tick, e.g. 0 to 60 with OneStepTimeMS 1000 gives 30, so two
             ' ticks; rounded on assignment and at least 1.
@@ -117,6 +121,7 @@ Public Class SipProgressBar
             If GrayPercent < newVal Then
                 SetGrayPercent(newVal)
             End If
+            End SyncLock
         Catch ex As Exception
             ' An exception left unhandled on this worker thread would end the process.
             Diagnostics.ErrorReporting.ReportError(ex)

@@ -35,6 +35,8 @@ Public Class SipProgressBarDesigner
         g.DrawLine(pen1, ctrlRight, y + 1, ctrlRight, ctrlBottom - 1)
         g.DrawLine(pen1, x, y + 1, x, ctrlBottom - 1)
         g.DrawLine(pen1, x + 1, ctrlBottom, ctrlRight - 1, ctrlBottom)
+        pen1.Dispose()
+        br.Dispose()
     End Sub
 
     Private Shared Sub DrawProgressBackground(g As Graphics, inRect As Rectangle, greenPercent As Integer, redPercent As Integer, grayPercent As Integer)
@@ -91,7 +93,9 @@ Public Class SipProgressBarDesigner
 
     Private Shared Sub DrawText(g As Graphics, inRect As Rectangle, inForeColor As Color, inFont As Font, inText As String)
         ' Measured as a single unwrapped line.
-        Dim size As SizeF = g.MeasureString(inText, inFont, New SizeF(inRect.Width, inRect.Height), New StringFormat(StringFormatFlags.NoWrap), inText.Length, 1)
+        Dim fmt As New StringFormat(StringFormatFlags.NoWrap)
+        Dim size As SizeF = g.MeasureString(inText, inFont, New SizeF(inRect.Width, inRect.Height), fmt, inText.Length, 1)
+        fmt.Dispose()
         Dim w As Integer = inRect.Width
         Dim h As Integer = inRect.Height
 
@@ -103,6 +107,7 @@ Public Class SipProgressBarDesigner
         Dim brush = New SolidBrush(inForeColor)
 
         g.DrawString(inText, inFont, brush, textX, textY)
+        brush.Dispose()
     End Sub
 
     Private Shared Sub DrawProgressBackground(g As Graphics, inRect As Rectangle, clr1 As Colors.ButtonColor, clr2 As Colors.ButtonColor)

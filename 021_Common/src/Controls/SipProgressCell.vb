@@ -83,7 +83,9 @@ Public Class SipProgressCell
 		meLeft = cellBounds.Left
 		meTop = cellBounds.Top
 
-		graphics.FillRectangle(New SolidBrush(clr), cellBounds)
+		Using backBrush As New SolidBrush(clr)
+			graphics.FillRectangle(backBrush, cellBounds)
+		End Using
 		' The bar is inset 3 px from the top and 2 px from the bottom and right. A 100x22 cell at
 		' (0,0) gives (0,3,98,17).
 		DrawProgress(graphics, New Rectangle(meLeft, meTop + 3, meWidth - 2, meHeight - 5))
@@ -95,7 +97,10 @@ Public Class SipProgressCell
 		If DataGridView Is Nothing Then Exit Sub
 		If meText Is Nothing OrElse meText.Length = 0 Then Exit Sub
 
-		Dim sizeText As System.Drawing.SizeF = g.MeasureString(meText, DataGridView.Font, CType(Size, SizeF), New StringFormat(StringFormatFlags.NoWrap), meText.Length, 1)
+		Dim sizeText As System.Drawing.SizeF
+		Using noWrapFormat As New StringFormat(StringFormatFlags.NoWrap)
+			sizeText = g.MeasureString(meText, DataGridView.Font, CType(Size, SizeF), noWrapFormat, meText.Length, 1)
+		End Using
 		Dim w As Integer = inRect.Width
 		Dim h As Integer = inRect.Height
 		' With a width of 98 and a text width of 40, x = left + 49 - 20.
@@ -105,15 +110,17 @@ Public Class SipProgressCell
 		Dim coloredBrush As SolidBrush = New SolidBrush(OwningColumn.DefaultCellStyle.ForeColor)
 		' An unset column ForeColor has alpha 0, so the text falls back to the grid's ForeColor.
 		If OwningColumn.DefaultCellStyle.ForeColor.A = 0 Then
+			coloredBrush.Dispose()
 			coloredBrush = New SolidBrush(DataGridView.ForeColor)
 		End If
 
 		g.DrawString(meText, DataGridView.Font, coloredBrush, x, y)
+		coloredBrush.Dispose()
 
 	End Sub
 
 	Private Sub DrawProgress(ByVal g As Graphics, ByVal inRect As Rectangle)
-		DrawProgressBackground(g, New Rectangle(inRect.X + 1, inRect.Y + 1, inRect.Width, inRect.Height), Convert.ToInt32(MyBase.Value))
+		DrawProgressBackground(g, New Rectangle(inRect.X + 1, inRect.Y + 1, inRect.Width, inRect.Height), Me.Value)
 		DrawProgressBorder(g, inRect)
 	End Sub
 
@@ -130,6 +137,8 @@ Public Class SipProgressCell
 		g.DrawLine(borderPenColor, R, T + 1, R, B - 1)
 		g.DrawLine(borderPenColor, L, T + 1, L, B - 1)
 		g.DrawLine(borderPenColor, L + 1, B, R - 1, B)
+		borderPenColor.Dispose()
+		borderBrushColor.Dispose()
 
 	End Sub
 

@@ -112,7 +112,9 @@ Public Class SipProgressCellSimple
         meLeft = cellBounds.Left
         meTop = cellBounds.Top
 
-        graphics.FillRectangle(New SolidBrush(backClr), cellBounds)
+        Using bg As New SolidBrush(backClr)
+            graphics.FillRectangle(bg, cellBounds)
+        End Using
 
         ' Bar and text share one inset area: 3 px down, 2 px narrower, 5 px shorter. A 100x20 cell
         ' at (0,0) gives (0,3,98,15).
@@ -127,7 +129,10 @@ Public Class SipProgressCellSimple
 
         If meText Is Nothing OrElse meText.Length = 0 Then Exit Sub
 
-        Dim s As SizeF = g.MeasureString(meText, DataGridView.Font, CType(Size, SizeF), New StringFormat(StringFormatFlags.NoWrap), meText.Length, 1)
+        Dim s As SizeF
+        Using sf As New StringFormat(StringFormatFlags.NoWrap)
+            s = g.MeasureString(meText, DataGridView.Font, CType(Size, SizeF), sf, meText.Length, 1)
+        End Using
         Dim w As Int32 = inRect.Width
         Dim h As Int32 = inRect.Height
         Dim x As Int32 = inRect.Left + CInt((w / 2)) - CInt(s.Width / 2)
@@ -138,6 +143,7 @@ Public Class SipProgressCellSimple
         ' A column ForeColor with alpha 0, such as an unset colour, would draw invisibly, so the
         ' grid ForeColor is used instead.
         If OwningColumn.DefaultCellStyle.ForeColor.A = 0 Then
+            b.Dispose()
             b = New SolidBrush(DataGridView.ForeColor)
         End If
 
@@ -148,6 +154,7 @@ Public Class SipProgressCellSimple
         End If
 
         g.DrawString(meText, DataGridView.Font, b, x, y)
+        b.Dispose()
 
     End Sub
 
@@ -156,7 +163,7 @@ Public Class SipProgressCellSimple
 #Region "Private Methods"
 
     Private Sub DrawProgress(ByVal g As Graphics, ByVal inRect As Rectangle)
-        DrawProgressBackground(g, New Rectangle(inRect.X + 1, inRect.Y + 1, inRect.Width, inRect.Height), Convert.ToInt32(MyBase.Value))
+        DrawProgressBackground(g, New Rectangle(inRect.X + 1, inRect.Y + 1, inRect.Width, inRect.Height), Me.Value)
     End Sub
 
     Private Sub DrawProgressBackground(ByVal g As Graphics, ByVal inRect As Rectangle, ByVal perCent As Integer)
@@ -170,8 +177,9 @@ Public Class SipProgressCellSimple
         If w > inRect.Width Then w = inRect.Width
 
         r = New Rectangle(inRect.X, inRect.Y, w - 2, inRect.Height - 1)
-        Dim b As New SolidBrush(prgrClr)
-        If r.Width > 0 Then g.FillRectangle(b, r)
+        Using b As New SolidBrush(prgrClr)
+            If r.Width > 0 Then g.FillRectangle(b, r)
+        End Using
 
     End Sub
 

@@ -42,9 +42,9 @@ Public Class SipRTFColumn
             Return MyBase.CellTemplate
         End Get
         Set(ByVal value As DataGridViewCell)
-            ' Accepts Nothing, a SipRTFCell, or a type SipRTFCell derives from. A type derived
-            ' from SipRTFCell fails this check and throws.
-            If Not value Is Nothing AndAlso Not value.GetType.IsAssignableFrom(GetType(SipRTFCell)) Then
+            ' Accepts Nothing, a SipRTFCell, or a type derived from SipRTFCell. Any other
+            ' cell type fails this check and throws.
+            If Not value Is Nothing AndAlso Not GetType(SipRTFCell).IsAssignableFrom(value.GetType) Then
                 Throw New System.InvalidCastException("Must be a SipRTFCell")
             End If
             MyBase.CellTemplate = value

@@ -33,7 +33,7 @@ Public Class SipScrollBar
 
     ''' <summary>
     ''' Raises a fixed step every 100 ms on its own thread while the track is held. Each instance
-    ''' owns one thread, which its constructor starts, so every press needs a new instance.
+    ''' owns one thread, which Start starts, so every press needs a new instance.
     ''' </summary>
     Private Class ScrollHandler
         Public Event Scroll(ByVal plusValue As Integer)
@@ -45,6 +45,9 @@ Public Class SipScrollBar
         Public Sub New(ByVal inPlusValue As Integer)
 
             mPlusValue = inPlusValue
+        End Sub
+
+        Public Sub Start()
             mThread.Start()
         End Sub
 
@@ -179,11 +182,11 @@ Public Class SipScrollBar
                     End If
                 End If
                 ' Position is Value / Maximum of the free travel, measured with the thumb's
-                ' current length. With Maximum 0 or less, the thumb stays 15 px long at the start.
+                ' new length. With Maximum 0 or less, the thumb stays 15 px long at the start.
                 If height < 15 Then height = 15
 
                 ' Calculate top
-                top = (mValue / (mMaximum)) * (mScrollPanel.Height - mScroll.Height)
+                top = (mValue / (mMaximum)) * (mScrollPanel.Height - height)
             End If
 
             ' A thumb longer than the track fills the whole track and cannot move.
@@ -191,8 +194,8 @@ Public Class SipScrollBar
                 height = mScrollPanel.Height
                 top = 0
             End If
-            If top + mScroll.Height > mScrollPanel.Height Then
-                top = mScrollPanel.Height - mScroll.Height
+            If top + height > mScrollPanel.Height Then
+                top = mScrollPanel.Height - height
             End If
 
             ' Set the scroll button
@@ -209,15 +212,15 @@ Public Class SipScrollBar
                 If height < 15 Then height = 15
 
                 ' Calculate top
-                top = (mValue / (mMaximum)) * (mScrollPanel.Width - mScroll.Width)
+                top = (mValue / (mMaximum)) * (mScrollPanel.Width - height)
             End If
 
             If height > mScrollPanel.Width Then
                 height = mScrollPanel.Width
                 top = 0
             End If
-            If top + mScroll.Width > mScrollPanel.Width Then
-                top = mScrollPanel.Width - mScroll.Width
+            If top + height > mScrollPanel.Width Then
+                top = mScrollPanel.Width - height
             End If
 
             ' Set the scroll button
@@ -392,6 +395,7 @@ Public Class SipScrollBar
 
         ' Create a new scroll handler
         mScrollHandler = New SipScrollBar.ScrollHandler(plusValue)
+        mScrollHandler.Start()
     End Sub
 
     ''' <summary>

@@ -110,7 +110,7 @@ Public Class SipSimpleButton
         If Not cancel Then
             Me.meChecked = inChecked
         End If
-        PaintButton(Me.GetGraphicsObject())
+        PaintNow()
     End Sub
 
     Public Property AllowDrag() As Boolean
@@ -164,7 +164,7 @@ Public Class SipSimpleButton
         End Get
         Set(ByVal value As MouseState)
             meFixedMState = value
-            PaintButton(Me.GetGraphicsObject)
+            PaintNow()
         End Set
     End Property
 
@@ -218,7 +218,7 @@ Public Class SipSimpleButton
             If value = SipSimpleButtonStyle.close Then
                 ColorStyle = Constants.Colors.ColorStyle.red
             End If
-            PaintButton(Me.GetGraphicsObject)
+            PaintNow()
         End Set
     End Property
 
@@ -228,7 +228,7 @@ Public Class SipSimpleButton
         End Get
         Set(ByVal value As SipButtonTextAlign)
             meTextAlign = value
-            PaintButton(Me.GetGraphicsObject)
+            PaintNow()
         End Set
     End Property
 
@@ -238,7 +238,7 @@ Public Class SipSimpleButton
         End Get
         Set(ByVal value As SipButtonImageAlign)
             meImageAlign = value
-            PaintButton(Me.GetGraphicsObject)
+            PaintNow()
         End Set
     End Property
 
@@ -248,7 +248,7 @@ Public Class SipSimpleButton
         End Get
         Set(ByVal value As Constants.Colors.ColorStyle)
             meColorStyle = value
-            PaintButton(Me.GetGraphicsObject)
+            PaintNow()
         End Set
     End Property
 
@@ -299,7 +299,7 @@ Public Class SipSimpleButton
             If value Is Nothing Then value = ""
             meText = value
 
-            PaintButton(Me.GetGraphicsObject)
+            PaintNow()
         End Set
     End Property
 
@@ -312,7 +312,7 @@ Public Class SipSimpleButton
             If Not value Is Nothing Then
                 MyBase.Font = value
             End If
-            PaintButton(Me.GetGraphicsObject)
+            PaintNow()
         End Set
     End Property
 
@@ -359,25 +359,25 @@ Public Class SipSimpleButton
     Private Sub Me_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseDown
         mDown = True
         mDownPos = New Point(e.X, e.Y)
-        PaintButton(Me.GetGraphicsObject)
+        PaintNow()
     End Sub
     Private Sub Me_MouseLeave(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.MouseLeave
         mHover = False
         ' While the button is pressed, leaving keeps the pressed look; MouseUp repaints.
         If Not mDown Then
-            PaintButton(Me.GetGraphicsObject)
+            PaintNow()
         End If
         Me.MouseLeft()
     End Sub
     Private Sub Me_MouseEnter(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.MouseEnter
         mHover = True
         If Not mDown Then
-            PaintButton(Me.GetGraphicsObject)
+            PaintNow()
         End If
     End Sub
     Private Sub Me_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseUp
         mDown = False
-        PaintButton(Me.GetGraphicsObject)
+        PaintNow()
     End Sub
     Private Sub SipSimpleButton_MouseMove(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseMove
         Try
@@ -404,7 +404,7 @@ Public Class SipSimpleButton
         End Try
     End Sub
     Private Sub Me_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Resize
-        PaintButton(Me.GetGraphicsObject)
+        PaintNow()
     End Sub
     Protected Overrides Sub OnPaint(ByVal pevent As System.Windows.Forms.PaintEventArgs)
         ' MyBase.OnPaint is not called, so Paint event handlers are not raised. calledFromPaint
@@ -412,10 +412,10 @@ Public Class SipSimpleButton
         PaintButton(pevent.Graphics, True)
     End Sub
     Private Sub Me_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.GotFocus
-        PaintButton(Me.GetGraphicsObject)
+        PaintNow()
     End Sub
     Private Sub Me_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.LostFocus
-        PaintButton(Me.GetGraphicsObject)
+        PaintNow()
     End Sub
     Private Sub SipSimpleButton_KeyDown(sender As Object, e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
         If e.KeyCode = Keys.Space Then
@@ -435,11 +435,12 @@ Public Class SipSimpleButton
         If e.KeyCode = Keys.Space Then
             ' Space and Return both raise Click on key release, which drives the check and toggle
             ' logic in Me_Click.
+            mDown = False
             MyBase.OnClick(New System.Windows.Forms.MouseEventArgs(Windows.Forms.MouseButtons.Left, 1, 0, 0, 0))
         ElseIf e.KeyCode = Keys.Return Then
             MyBase.OnClick(New System.Windows.Forms.MouseEventArgs(Windows.Forms.MouseButtons.Left, 1, 0, 0, 0))
         End If
-        PaintButton(Me.GetGraphicsObject)
+        PaintNow()
     End Sub
 
     Protected Overridable Sub MouseLeft()
@@ -458,6 +459,12 @@ Public Class SipSimpleButton
             Return Nothing
         End Try
     End Function
+
+    Private Sub PaintNow()
+        Using g As Graphics = Me.GetGraphicsObject()
+            PaintButton(g)
+        End Using
+    End Sub
 
     Public Sub SetRepaintEnabled(ByVal isEnabled As Boolean)
         mRepaintEnabled = isEnabled
@@ -614,6 +621,7 @@ Public Class SipSimpleButton
         If back.Width > 0 And back.Height > 0 Then
             gBrush = New Drawing2D.LinearGradientBrush(back, color1, color2, Me.meBackgroundGradientStyle)
             g.FillRectangle(gBrush, back)
+            gBrush.Dispose()
         End If
         ' calculate gradient1
         If Me.meBackgroundGradientStyle = Drawing2D.LinearGradientMode.Vertical Then
@@ -630,6 +638,7 @@ Public Class SipSimpleButton
         If back.Width > 0 And back.Height > 0 Then
             gBrush = New Drawing2D.LinearGradientBrush(back, color1, color2, Me.meBackgroundGradientStyle)
             g.FillRectangle(gBrush, back)
+            gBrush.Dispose()
         End If
         ' draw bottomglow
         If Me.MState = MouseState.hover And Not doNoGlowPaint AndAlso Me.GlowEnabled Then
@@ -1123,6 +1132,8 @@ Public Class SipSimpleButton
 
         ' With ShowFocus on, focus colours override the pressed and hover colours.
         If Me.Focused And meShowFocus Then
+            If borderPen IsNot Nothing Then borderPen.Dispose()
+            If borderBrush IsNot Nothing Then borderBrush.Dispose()
             borderPen = Me.FocusBorderPen(Me.meColorStyle)
             borderBrush = Me.FocusBorderBrush(Me.meColorStyle)
         End If
@@ -1157,6 +1168,8 @@ Public Class SipSimpleButton
                 g.FillRectangle(borderBrush, 1, height - 1, 1, 1)
             End If
         End If
+        If borderPen IsNot Pens.Transparent Then borderPen.Dispose()
+        If borderBrush IsNot Brushes.Transparent Then borderBrush.Dispose()
     End Sub
 
     Public Sub BeginInit() Implements System.ComponentModel.ISupportInitialize.BeginInit

@@ -181,18 +181,22 @@ Public Class SipTabControl
     Private Sub Tab_Closing(ByVal tab As SipTabHeaderButton)
         Dim cancel As Boolean = False
         RaiseEvent TabClosing(tab, cancel)
-        RemoveFromHistory(tab)
         If cancel = False Then
+            RemoveFromHistory(tab)
+            Dim content As Control = mContentList.Item(tab.Name)
             mHeaderPanel.Controls.Remove(tab)
-            mBodyPanel.Controls.Remove(mContentList.Item(tab.Name))
+            mBodyPanel.Controls.Remove(content)
             mContentList.Remove(tab.Name)
             ' The tab was already taken out of the history above, so the tab reactivated here is a
             ' different one. If the history is empty, no tab becomes active.
             If tab.Active Then
                 mActTab = Nothing
+                mActContent = Nothing
                 SetLastTabActive()
             End If
             RaiseEvent TabClosed(tab)
+            content.Dispose()
+            tab.Dispose()
         End If
         CheckTabHeaderWidth()
     End Sub

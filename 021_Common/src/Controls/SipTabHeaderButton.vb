@@ -83,17 +83,18 @@ Public Class SipTabHeaderButton
 
         If mActive Then
             Me.Controls.Add(mActPanel)
-            mActPanel.Controls.Add(mCloseButton)
-            ' Index 0 puts the close button in front of the Fill-docked label so it is drawn over
-            ' it and receives clicks.
-            mActPanel.Controls.SetChildIndex(mCloseButton, 0)
+            If IsPlusButton = False Then
+                mActPanel.Controls.Add(mCloseButton)
+                ' Index 0 puts the close button in front of the Fill-docked label so it is drawn over
+                ' it and receives clicks.
+                mActPanel.Controls.SetChildIndex(mCloseButton, 0)
+            End If
             mCloseButton.FixedBackColor = Color.White
             mCloseButton.UseFixedBackColor = True
             Me.BackColor = Color.White
         Else
             Me.Controls.Add(mButton)
-            ' The plus button gets no close button in the inactive look. In the active look it
-            ' still gets one.
+            ' The plus button gets no close button in the inactive look, nor in the active look.
             If IsPlusButton = False Then
                 mButton.Controls.Add(mCloseButton)
                 mCloseButton.UseFixedBackColor = False

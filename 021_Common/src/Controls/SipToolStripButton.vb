@@ -53,6 +53,9 @@ Public Class SipToolStripButton
 
     Protected Overrides Sub OnParentChanged(ByVal oldParent As System.Windows.Forms.ToolStrip, ByVal newParent As System.Windows.Forms.ToolStrip)
         MyBase.OnParentChanged(oldParent, newParent)
+        If oldParent IsNot Nothing Then
+            RemoveHandler oldParent.Paint, AddressOf MeParent_Paint
+        End If
         If newParent IsNot Nothing Then
             ' The hosted control repaints whenever the strip paints.
             AddHandler newParent.Paint, AddressOf MeParent_Paint

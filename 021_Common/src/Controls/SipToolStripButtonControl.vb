@@ -56,7 +56,11 @@ Public Class SipToolStripButtonControl
 
             ' A FixedBackColor other than Transparent overrides the parent colour.
             If FixedBackColor <> Color.Transparent Then tmpbrush = FixedBackColor
-            If Not MyBase.DesignMode Then g.FillRectangle(New SolidBrush(tmpbrush), MyBase.ClientRectangle)
+            If Not MyBase.DesignMode Then
+                Using b As New SolidBrush(tmpbrush)
+                    g.FillRectangle(b, MyBase.ClientRectangle)
+                End Using
+            End If
 
         Else
 
@@ -87,32 +91,39 @@ Public Class SipToolStripButtonControl
                                  ByVal isDown As Boolean, ByVal isHover As Boolean, ByVal isForToolStrip As Boolean)
         If isDown Then
             If ctrl.ColorStyle = Constants.Colors.ColorStyle.blue Then
-                g.DrawRectangle(New Pen(Color.FromArgb(132, 163, 187)), 0, 0, ctrl.Width - 1, ctrl.Height - 1)
-                g.DrawRectangle(New Pen(Color.FromArgb(170, 206, 225)), 1, 1, ctrl.Width - 3, ctrl.Height - 3)
+                DrawOutline(g, Color.FromArgb(132, 163, 187), 0, 0, ctrl.Width - 1, ctrl.Height - 1)
+                DrawOutline(g, Color.FromArgb(170, 206, 225), 1, 1, ctrl.Width - 3, ctrl.Height - 3)
                 Return
             ElseIf ctrl.ColorStyle = Constants.Colors.ColorStyle.red Then
-                g.DrawRectangle(New Pen(Color.FromArgb(255, 140, 80)), 0, 0, ctrl.Width - 1, ctrl.Height - 1)
-                g.DrawRectangle(New Pen(Color.FromArgb(255, 157, 120)), 1, 1, ctrl.Width - 3, ctrl.Height - 3)
+                DrawOutline(g, Color.FromArgb(255, 140, 80), 0, 0, ctrl.Width - 1, ctrl.Height - 1)
+                DrawOutline(g, Color.FromArgb(255, 157, 120), 1, 1, ctrl.Width - 3, ctrl.Height - 3)
                 Return
             ElseIf ctrl.ColorStyle = Constants.Colors.ColorStyle.green Then
-                g.DrawRectangle(New Pen(Color.FromArgb(0, 191, 20)), 0, 0, ctrl.Width - 1, ctrl.Height - 1)
-                g.DrawRectangle(New Pen(Color.FromArgb(0, 255, 60)), 1, 1, ctrl.Width - 3, ctrl.Height - 3)
+                DrawOutline(g, Color.FromArgb(0, 191, 20), 0, 0, ctrl.Width - 1, ctrl.Height - 1)
+                DrawOutline(g, Color.FromArgb(0, 255, 60), 1, 1, ctrl.Width - 3, ctrl.Height - 3)
                 Return
             End If
         ElseIf isHover Then
             If ctrl.ColorStyle = Constants.Colors.ColorStyle.blue Then
-                g.DrawRectangle(New Pen(Color.FromArgb(72, 215, 251)), 0, 0, ctrl.Width - 1, ctrl.Height - 1)
+                DrawOutline(g, Color.FromArgb(72, 215, 251), 0, 0, ctrl.Width - 1, ctrl.Height - 1)
                 Return
             ElseIf ctrl.ColorStyle = Constants.Colors.ColorStyle.red Then
-                g.DrawRectangle(New Pen(Color.FromArgb(255, 140, 80)), 0, 0, ctrl.Width - 1, ctrl.Height - 1)
+                DrawOutline(g, Color.FromArgb(255, 140, 80), 0, 0, ctrl.Width - 1, ctrl.Height - 1)
                 Return
             ElseIf ctrl.ColorStyle = Constants.Colors.ColorStyle.green Then
-                g.DrawRectangle(New Pen(Color.FromArgb(0, 191, 20)), 0, 0, ctrl.Width - 1, ctrl.Height - 1)
+                DrawOutline(g, Color.FromArgb(0, 191, 20), 0, 0, ctrl.Width - 1, ctrl.Height - 1)
                 Return
             End If
         ElseIf Not isForToolStrip Then
-            g.DrawRectangle(New Pen(Color.Gray), 0, 0, ctrl.Width - 1, ctrl.Height - 1)
+            DrawOutline(g, Color.Gray, 0, 0, ctrl.Width - 1, ctrl.Height - 1)
         End If
+    End Sub
+
+    Private Shared Sub DrawOutline(ByVal g As System.Drawing.Graphics, ByVal c As Color, ByVal x As Integer, _
+                                   ByVal y As Integer, ByVal w As Integer, ByVal h As Integer)
+        Using p As New Pen(c)
+            g.DrawRectangle(p, x, y, w, h)
+        End Using
     End Sub
 
     Protected Overrides Sub DrawForeground(ByVal g As Graphics)

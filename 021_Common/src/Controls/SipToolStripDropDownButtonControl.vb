@@ -68,16 +68,24 @@ Public Class SipToolStripDropDownButtonControl
             Dim bhover As Boolean = mHover Or MyBase.FixedMStat = Constants.MouseState.hover
 
             If bdown Then
-                g.FillRectangle(New SolidBrush(Constants.Colors.Menu.MDOWN), MyBase.ClientRectangle)
+                Using br As New SolidBrush(Constants.Colors.Menu.MDOWN)
+                    g.FillRectangle(br, MyBase.ClientRectangle)
+                End Using
             ElseIf bhover Then
-                g.FillRectangle(New SolidBrush(Constants.Colors.Menu.MHOVER), MyBase.ClientRectangle)
+                Using br As New SolidBrush(Constants.Colors.Menu.MHOVER)
+                    g.FillRectangle(br, MyBase.ClientRectangle)
+                End Using
 
             Else
                 Dim tmpbrush As Color = Color.Transparent
                 If MyBase.Parent IsNot Nothing Then tmpbrush = MyBase.Parent.BackColor
 
                 If FixedBackColor <> Color.Transparent Then tmpbrush = FixedBackColor
-                If Not MyBase.DesignMode Then g.FillRectangle(New SolidBrush(tmpbrush), MyBase.ClientRectangle)
+                If Not MyBase.DesignMode Then
+                    Using br As New SolidBrush(tmpbrush)
+                        g.FillRectangle(br, MyBase.ClientRectangle)
+                    End Using
+                End If
 
             End If
         End If

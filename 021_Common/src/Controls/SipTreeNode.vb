@@ -288,6 +288,7 @@ Public Class SipTreeNode
         End If
 
         DrawParentLines(g, blackColor)
+        p.Dispose()
     End Sub
     ''' <summary>
     ''' For each ancestor with a later sibling, a full-height line is drawn at the X that ancestor
@@ -305,6 +306,7 @@ Public Class SipTreeNode
             End If
             pnt = CType(pnt.Parent, SipTreeNode)
         End While
+        p.Dispose()
     End Sub
     Private Function HasParent(ByVal nde As SipTreeNode) As Boolean
         Return nde.Parent IsNot Nothing
@@ -347,7 +349,9 @@ Public Class SipTreeNode
         If drwPlusMinus Then
             ' The box spans left+7..left+15 and top+4..top+12. Its right, top and bottom edges are
             ' stored for DrawLines and IsPlusMinusClick.
-            g.FillRectangle(New SolidBrush(TreeView.BackColor), left + 7, top + 4, 8, 8)
+            Using br As New SolidBrush(TreeView.BackColor)
+                g.FillRectangle(br, left + 7, top + 4, 8, 8)
+            End Using
             g.DrawLine(Pens.Gray, left + 8, top + 4, left + 14, top + 4)
             g.DrawLine(Pens.Gray, left + 7, top + 5, left + 7, top + 11)
             g.DrawLine(Pens.Gray, left + 15, top + 5, left + 15, top + 11)
@@ -363,6 +367,7 @@ Public Class SipTreeNode
             If Not IsExpanded Then
                 g.DrawLine(p1, left + 11, top + 6, left + 11, top + 10)
             End If
+            p1.Dispose()
         ElseIf meDrawSmallPoint Then
             ' Leaves get a 3x3 dot. Border fields are only filled where the box left them at 0.
             g.FillRectangle(Brushes.Black, left + 10, top + 7, 3, 3)
@@ -384,9 +389,13 @@ Public Class SipTreeNode
             Dim bcl As Color = Color.FromArgb(255, 252, 254, 160)
             Dim rct As Rectangle = GetSelBounds()
             RectangleFiller.FillRectangle(g, rct, tcl, tcr, bcr, bcl)
-            g.DrawRectangle(New Pen(Color.FromArgb(244, 225, 155)), rct)
+            Using selPen As New Pen(Color.FromArgb(244, 225, 155))
+                g.DrawRectangle(selPen, rct)
+            End Using
         Else
-            g.FillRectangle(New SolidBrush(TreeView.BackColor), meBounds)
+            Using br As New SolidBrush(TreeView.BackColor)
+                g.FillRectangle(br, meBounds)
+            End Using
         End If
     End Sub
     Protected Overridable Function GetSelBounds() As Rectangle
@@ -399,7 +408,9 @@ Public Class SipTreeNode
         ' Any fully transparent colour, including Color.Empty, falls back to black.
         If brClr.A = 0 Then brClr = Color.Black
 
-        g.DrawString(Me.Text, Font, New SolidBrush(brClr), meTextBounds, New StringFormat(StringFormatFlags.NoWrap))
+        Using br As New SolidBrush(brClr), sf As New StringFormat(StringFormatFlags.NoWrap)
+            g.DrawString(Me.Text, Font, br, meTextBounds, sf)
+        End Using
     End Sub
     Public Function IsPlusMinusClick(ByVal e As TreeNodeMouseClickEventArgs) As Boolean
         ' Any click left of the expander's right edge counts, including the indentation. Before

@@ -33,6 +33,7 @@ Public Class SipTreeView
         Dim nde As SipTreeNode = Me.GetNodeAt(New Point(e.X, e.Y))
         ' The intended action is decided from the expanded state before the base handler runs.
         ' Mouse up applies it only if the node is still in the opposite state.
+        mNodeAct = NodeAction.None
         If nde IsNot Nothing AndAlso e.Button = Windows.Forms.MouseButtons.Left Then
             If nde.IsPlusMinusClick(Me.GetTreeNodeMouseClickEventArgs(nde, e)) Then
                 If nde.IsExpanded Then

@@ -79,6 +79,7 @@ Namespace Controls
 		Private Sub INVOKE_SetImage()
 			SyncLock Me
 				Try
+					Dim oldImage As Image = imgFigure.Image
 					If mImage Is Nothing Then
 						imgFigure.Image = Nothing
 					ElseIf imgFigure.Width <= mImage.Width And imgFigure.Height <= mImage.Height Then
@@ -87,7 +88,7 @@ Namespace Controls
 						Dim height As Integer = 1
 						Dim newsize As Integer = 1
 
-						If imgFigure.ClientSize.Width < imgFigure.ClientSize.Height Then
+						If mImage.Width > mImage.Height Then
 							newsize = imgFigure.ClientSize.Width
 
 							If newsize > mImage.Width Then
@@ -115,6 +116,7 @@ Namespace Controls
 					Else
 						imgFigure.Image = mImage.Clone
 					End If
+					If oldImage IsNot Nothing Then oldImage.Dispose()
 				Catch ex As Exception
 					ErrorReporting.ReportError(ex)
 					MsgBox("ZoomableImage::SetImage" & Environment.NewLine & ex.Message)

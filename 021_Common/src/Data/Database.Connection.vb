@@ -79,12 +79,20 @@ Namespace Data
                 Dim databasePath As String = inDatabasePath.Trim.ToLower
 
                 If Me.UseOpenedConnections Then
+                    ' Moving to another path first gives up this Connector's share of the old one; the
+                    ' entry holds the path trimmed and lowercased, like databasePath.
+                    If GlobMain.Glob2.DbConnections.ContainsKey(meUniqueKey) AndAlso Not meConnection Is Nothing AndAlso GlobMain.Glob2.DbConnections(meUniqueKey).Path <> databasePath Then
+                        Me.Close()
+                    End If
                     'bereits offen?
                     If GlobMain.Glob2.DbConnections.ContainsPath(databasePath) Then
                         ' A reused connection keeps the password and read-only mode it was opened
-                        ' with; inPw and bReadOnly are ignored. This Connector adds no list entry
+                        ' with; inPw and bReadOnly are ignored. This Connector adds a list entry
                         ' of its own.
                         meConnection = GlobMain.Glob2.DbConnections.GetByPath(databasePath).Connection
+                        If Not GlobMain.Glob2.DbConnections.ContainsKey(meUniqueKey) Then
+                            GlobMain.Glob2.DbConnections.Add(meUniqueKey, New ConnectionListType(meConnection, databasePath))
+                        End If
                         Return True
                     End If
                     meConnection = New SipConnection
@@ -335,7 +343,7 @@ Namespace Data
                         tmpCmd = Replace(tmpCmd, vbLf, " ")
                         tmpCmd = Replace(tmpCmd, vbCr, " ")
                         selStr = Mid(tmpCmd, InStr(1, LCase(tmpCmd), " as ") + 4)
-                        fromPos = tmpCmd.IndexOf("create table ") + _
+                        fromPos = tmpCmd.ToLower.IndexOf("create table ") + _
                                   Convert.ToString("create table ").Length
                         tabNmePos = tmpCmd.ToLower.IndexOf(" ", Convert.ToInt32(fromPos))
                         tabNme = sqlCmd.Substring(fromPos, tabNmePos - fromPos)
@@ -524,7 +532,7 @@ Namespace Data
             ''' <summary>
             ''' Only a Connector whose key is registered removes its entry. It closes the connection
             ''' when no other entry holds the same path. A Connector that reused another's
-            ''' connection has no entry, so its connection stays open.
+            ''' connection has its own entry, so the connection stays open until the last closes.
             ''' </summary>
             Public Sub Close()
                 Try

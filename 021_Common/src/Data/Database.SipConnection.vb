@@ -59,10 +59,11 @@ Namespace Data
             ''' </summary>
             Public Shared Function SetPassword(ByVal inDatabasePath As String, ByVal oldPw As String, ByVal newPw As String) As Boolean
                 Try
-                    Dim tmpConn As New System.Data.SQLite.SQLiteConnection(New SipConnection().GetSQLiteConnection(inDatabasePath, oldPw, False))
-                    tmpConn.Open()
-                    tmpConn.ChangePassword(newPw)
-                    tmpConn.Close()
+                    Using tmpConn As New System.Data.SQLite.SQLiteConnection(New SipConnection().GetSQLiteConnection(inDatabasePath, oldPw, False))
+                        tmpConn.Open()
+                        tmpConn.ChangePassword(newPw)
+                        tmpConn.Close()
+                    End Using
                     Return True
                 Catch ex As Exception
                     ErrorReporting.ReportError(ex)
@@ -96,7 +97,7 @@ Namespace Data
                     meConnection = New SQLiteConnection(GetSQLiteConnection(inDatabasePath, "", False))
                     meDatabaseType = ConnectionType.sqLite
                     meConnection.Open()
-                    SetPassword(pw)
+                    If Not SetPassword(pw) AndAlso pw <> "" Then Return False
 
                     meDatabasePath = inDatabasePath
                     Return True
@@ -292,9 +293,11 @@ Namespace Data
                     If pt2 > -1 Then
                         instance = db.Substring(pt1, pt2 - pt1).Trim("."c)
                         db = db.Substring(pt2).Trim(".")
+                    Else
+                        db = db.Substring(pt1).Trim("."c)
                     End If
                 End If
-                Return "Provider=SQLOLEDB;OLEDB.NET=True;Data Source=" & server & "\" & instance & ";Initial Catalog=" & db & ";User ID=" & usr & ";Password=" & pw
+                Return "Provider=SQLOLEDB;OLEDB.NET=True;Data Source=" & server & If(instance.Length > 0, "\" & instance, "") & ";Initial Catalog=" & db & ";User ID=" & usr & ";Password=" & pw
             End Function
             Private Function GetOraConnectionString(ByVal inCnnStr As String) As String
                 Dim pw As String = ""

@@ -81,11 +81,11 @@ Namespace Data
                 End If
             End Sub
             ''' <summary>
-            ''' IsNumeric also accepts numeric strings such as "12", which then select Int64 keys.
+            ''' Only integral values select Int64 keys; strings and fractional numbers select string keys.
             ''' </summary>
             Private Sub SetCollectionType(ByVal inVal As Object)
                 If meKeyType = -1 Then
-                    If IsNumeric(inVal) Then
+                    If TypeOf inVal Is Byte OrElse TypeOf inVal Is SByte OrElse TypeOf inVal Is Int16 OrElse TypeOf inVal Is UInt16 OrElse TypeOf inVal Is Int32 OrElse TypeOf inVal Is UInt32 OrElse TypeOf inVal Is Int64 OrElse TypeOf inVal Is UInt64 Then
                         meKeyType = 1
                     Else : meKeyType = 2
                     End If

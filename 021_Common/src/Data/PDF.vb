@@ -72,13 +72,34 @@ Public Class PDF
         End Sub
 
         Public Shared Function Trim(inByte() As Byte) As Byte()
-            If (inByte(0) = 10 And inByte(1) = 13) Or (inByte(0) = 13 And inByte(1) = 10) Then
+            If inByte.Length >= 2 AndAlso ((inByte(0) = 10 AndAlso inByte(1) = 13) OrElse (inByte(0) = 13 AndAlso inByte(1) = 10)) Then
                 Dim bytes(inByte.Length - 3) As Byte
                 Array.Copy(inByte, 2, bytes, 0, inByte.Length - 2)
+                Return bytes
+            ElseIf inByte.Length >= 1 AndAlso inByte(0) = 10 Then
+                Dim bytes(inByte.Length - 2) As Byte
+                Array.Copy(inByte, 1, bytes, 0, inByte.Length - 1)
                 Return bytes
             Else
                 Return inByte
             End If
+        End Function
+
+        Private Shared Function FindDictEnd(inBytes() As Byte) As Integer
+            Dim depth As Integer = 0
+            Dim i As Integer = 0
+            Do While i < inBytes.Length - 1
+                If inBytes(i) = 60 AndAlso inBytes(i + 1) = 60 Then
+                    depth += 1
+                    i += 1
+                ElseIf inBytes(i) = 62 AndAlso inBytes(i + 1) = 62 Then
+                    depth -= 1
+                    If depth <= 0 Then Return i
+                    i += 1
+                End If
+                i += 1
+            Loop
+            Return -1
         End Function
 
         Private Shared Sub AddOptions(obj As [Object])
@@ -88,7 +109,7 @@ Public Class PDF
             Dim endDict As Integer = 0
             Dim byteList() As Byte = {}
             Dim q As Boolean = True
-            endDict = ByteTools.IndexOf(objectBytes, ByteTools.StoBA(">>"), 0)
+            endDict = FindDictEnd(objectBytes)
             Do Until q = False
                 startPos = ByteTools.IndexOf(objectBytes, ByteTools.StoBA("/"), endPos)
                 If startPos > -1 And startPos < endDict Then
@@ -180,7 +201,7 @@ Public Class PDF
             Dim fn As String = ""
             For i As Integer = 1 To obj.Options.Count
                 opt = obj.Options.Item(i)
-                If opt.Name.ToLower.Equals("filter") Then
+                If opt.Name.ToLower.Equals("filter") AndAlso obj.Options.ContainsKey(i + 1) Then
                     opt = obj.Options.Item(i + 1)
                     If FilterKnownNames.IsKnown(opt.Name) Then
                         fn = opt.Name
@@ -208,13 +229,16 @@ Public Class PDF
                 If tmpStartPos = -1 Then Exit Do
                 nextStartPos = ByteTools.IndexOf(inBytes, ByteTools.StoBA(" obj"), tmpStartPos + 1)
                 endPos = ByteTools.IndexOf(inBytes, ByteTools.StoBA("endobj"), tmpStartPos)
+                If endPos = -1 Then Exit Do
                 'check if nextStartPos <> endPos  (obj-kommt vor dem kommenden endpos auf -> endobj
                 If Not (Not nextStartPos = -1 And nextStartPos < endPos) Then
                     endPos += "endobj".Length
-                    Dim Bytes(endPos - tmpStartPos) As Byte
+                    Dim Bytes(endPos - tmpStartPos - 1) As Byte
                     Array.Copy(inBytes, tmpStartPos, Bytes, 0, Bytes.Length)
                     inLst.Add(New [Object](Bytes))
                     startPos = endPos
+                Else
+                    startPos = nextStartPos
                 End If
             Loop
         End Sub
@@ -364,7 +388,7 @@ Public Class PDF
             Dim pattern() As Byte = {120, 156}
             Dim pos As Integer = ByteTools.IndexOf(inByte, pattern, 0)
             Dim bOut() As Byte = inByte
-            If pos > -1 AndAlso pos = 0 Then
+            If (pos > -1 AndAlso pos = 0) OrElse (inByte.Length >= 2 AndAlso (inByte(0) And &HF) = 8 AndAlso ((CInt(inByte(0)) * 256 + inByte(1)) Mod 31) = 0) Then
                 Array.Resize(bOut, bOut.Length - 2)
                 Array.Copy(inByte, 2, bOut, 0, bOut.Length)
             End If

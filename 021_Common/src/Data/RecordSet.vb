@@ -606,6 +606,7 @@ Namespace Data
                                        "ConnectionString:" & meConnection.DatabasePath & System.Environment.NewLine & _
                                        "TabName:" & inTabName & System.Environment.NewLine
 
+                    Me.ReleasePrimKeys()
                     Throw ex
                 End Try
                 Me.ReleasePrimKeys()

@@ -22,7 +22,7 @@ Namespace Data
 
             Sub New(ByVal inVersion As XML.Version)
                 meXDoc = New System.Xml.XmlDocument()
-                Init(XML.Version.AttributeValue)
+                Init(inVersion)
             End Sub
 
             ''' <summary>
@@ -681,7 +681,7 @@ Namespace Data
 
                 meXDoc = oDoc
 
-                meRootNode = meXDoc.FirstChild
+                meRootNode = meXDoc.DocumentElement
 
                 CheckXMLVersion()
 
@@ -744,7 +744,9 @@ Namespace Data
                     xDoc.XmlResolver = Nothing
 
                     ' Turns markup characters into entity text before parsing, so the input cannot
-                    ' add elements under the wrapper root.
+                    ' add elements under the wrapper root. "<" and ">" are escaped before "&", so they
+                    ' come out as the entity text "&lt;" and "&gt;", which Objects.ToXML needs to put
+                    ' the result inside an element.
                     inXML = inXML.Replace("<", "&lt;")
                     inXML = inXML.Replace(">", "&gt;")
                     inXML = inXML.Replace("&", "&amp;")
@@ -839,8 +841,8 @@ Namespace Data
 
                     xCode = GetEntityAscCode(tmpEntity)
 
-                    If xCode > 0 Then
-                        Dim xChar As Char = System.Convert.ToChar(xCode)
+                    If xCode > 0 AndAlso xCode <= &H10FFFF Then
+                        Dim xChar As String = If(xCode > &HFFFF, Char.ConvertFromUtf32(xCode), System.Convert.ToChar(xCode).ToString)
                         ' String.Replace swaps every copy of this entity at once. For example,
                         ' "&#65;&#65;" becomes "AA" in a single pass.
                         inStr = inStr.Replace(tmpEntity, xChar.ToString)

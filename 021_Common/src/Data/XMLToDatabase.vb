@@ -69,7 +69,7 @@ Namespace Data
                 Dim updCnt As Int64 = 0
                 Dim colList As System.Data.DataColumnCollection = rs.Columns
 
-                Do While x.Next
+                Do
                     If updCnt = 1000 Then
                         rs.Update()
                         updCnt = 0
@@ -87,7 +87,7 @@ Namespace Data
                             rs.Value(attNode.Name) = val
                         End If
                     Next
-                Loop
+                Loop While x.Next
                 If updCnt > 0 Then
                     rs.Update()
                 End If

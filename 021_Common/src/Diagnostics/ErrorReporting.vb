@@ -140,7 +140,7 @@ Namespace Diagnostics
                 sb.AppendLine("")
                 sb.AppendLine(Now.ToString & ex.GetType.ToString)
                 sb.AppendLine(ex.Message.ToString)
-                sb.AppendLine(ex.StackTrace.ToString)
+                sb.AppendLine(ex.StackTrace)
 
                 ' Follows InnerException recursively down to the innermost exception.
                 If ex.InnerException IsNot Nothing Then
@@ -155,7 +155,7 @@ Namespace Diagnostics
             sb.AppendLine("Inner Exception: ")
             sb.AppendLine(Now.ToString & ex.GetType.ToString)
             sb.AppendLine(ex.Message.ToString)
-            sb.AppendLine(ex.StackTrace.ToString)
+            sb.AppendLine(ex.StackTrace)
             If ex.InnerException IsNot Nothing Then
                 WriteInnerException(sb, ex.InnerException)
             End If

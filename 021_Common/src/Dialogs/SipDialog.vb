@@ -21,7 +21,7 @@ Public Class SipDialog
 
         ' Every Show overload passes through to the private constructor. Omitted arguments default
         ' to no icon, no form icon (which gives a FixedDialog border) and Button1 as the default.
-        Return (New SipDialog(text, Nothing, MessageBoxButtons.OK, MessageBoxIcon.None, Nothing, MessageBoxDefaultButton.Button1)).ShowDialog()
+        Return ShowAndDispose(New SipDialog(text, Nothing, MessageBoxButtons.OK, MessageBoxIcon.None, Nothing, MessageBoxDefaultButton.Button1))
 
     End Function
 
@@ -34,7 +34,7 @@ Public Class SipDialog
 
     Public Shared Function Show(ByVal text As String, ByVal heading As String) As DialogResult
 
-        Return (New SipDialog(text, heading, MessageBoxButtons.OK, MessageBoxIcon.None, Nothing, MessageBoxDefaultButton.Button1)).ShowDialog()
+        Return ShowAndDispose(New SipDialog(text, heading, MessageBoxButtons.OK, MessageBoxIcon.None, Nothing, MessageBoxDefaultButton.Button1))
 
     End Function
 
@@ -48,7 +48,7 @@ Public Class SipDialog
 
     Public Shared Function Show(ByVal text As String, ByVal heading As String, ByVal buttons As MessageBoxButtons) As DialogResult
 
-        Return (New SipDialog(text, heading, buttons, MessageBoxIcon.None, Nothing, MessageBoxDefaultButton.Button1)).ShowDialog()
+        Return ShowAndDispose(New SipDialog(text, heading, buttons, MessageBoxIcon.None, Nothing, MessageBoxDefaultButton.Button1))
 
     End Function
 
@@ -64,7 +64,7 @@ Public Class SipDialog
 
     Public Shared Function Show(ByVal text As String, ByVal heading As String, ByVal buttons As MessageBoxButtons, ByVal icon As MessageBoxIcon) As DialogResult
 
-        Return (New SipDialog(text, heading, buttons, icon, Nothing, MessageBoxDefaultButton.Button1)).ShowDialog()
+        Return ShowAndDispose(New SipDialog(text, heading, buttons, icon, Nothing, MessageBoxDefaultButton.Button1))
 
     End Function
 
@@ -80,7 +80,7 @@ Public Class SipDialog
 
     Public Shared Function Show(ByVal text As String, ByVal heading As String, ByVal buttons As MessageBoxButtons, ByVal icon As MessageBoxIcon, ByVal formIcon As Image) As DialogResult
 
-        Return (New SipDialog(text, heading, buttons, icon, formIcon, MessageBoxDefaultButton.Button1)).ShowDialog()
+        Return ShowAndDispose(New SipDialog(text, heading, buttons, icon, formIcon, MessageBoxDefaultButton.Button1))
 
     End Function
 
@@ -97,8 +97,18 @@ Public Class SipDialog
 
     Public Shared Function Show(ByVal text As String, ByVal heading As String, ByVal buttons As MessageBoxButtons, ByVal icon As MessageBoxIcon, ByVal formIcon As Image, ByVal defaultButton As MessageBoxDefaultButton) As DialogResult
 
-        Return (New SipDialog(text, heading, buttons, icon, formIcon, defaultButton)).ShowDialog()
+        Return ShowAndDispose(New SipDialog(text, heading, buttons, icon, formIcon, defaultButton))
 
+    End Function
+
+    Private Shared Function ShowAndDispose(ByVal dialog As SipDialog) As DialogResult
+        Using dialog
+            Return dialog.ShowDialog()
+        End Using
+    End Function
+
+    <System.Runtime.InteropServices.DllImport("user32.dll")>
+    Private Shared Function DestroyIcon(ByVal hIcon As IntPtr) As Boolean
     End Function
 
 #End Region
@@ -135,7 +145,14 @@ Public Class SipDialog
             ' Catch below falls back to FixedDialog.
             If formIcon IsNot Nothing Then
                 ' Create the form icon from the bitmap's handle
-                Me.Icon = System.Drawing.Icon.FromHandle(TryCast(formIcon, Bitmap).GetHicon())
+                Dim hIcon As IntPtr = TryCast(formIcon, Bitmap).GetHicon()
+                Try
+                    Using handleIcon As System.Drawing.Icon = System.Drawing.Icon.FromHandle(hIcon)
+                        Me.Icon = CType(handleIcon.Clone(), System.Drawing.Icon)
+                    End Using
+                Finally
+                    DestroyIcon(hIcon)
+                End Try
             Else
                 ' Without a form icon, use a dialog border so no default icon is shown
                 Me.FormBorderStyle = FormBorderStyle.FixedDialog

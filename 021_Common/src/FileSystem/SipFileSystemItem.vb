@@ -51,6 +51,14 @@ Public Class SipFileSystemItem
         Computer = 15
     End Enum
 
+    <DllImport("user32.dll")> _
+    Private Shared Function DestroyIcon(ByVal hIcon As IntPtr) As Boolean
+    End Function
+
+    <DllImport("gdi32.dll")> _
+    Private Shared Function DeleteObject(ByVal hObject As IntPtr) As Boolean
+    End Function
+
     Protected Sub SetIconFromShell32(ByVal icon As SystemIcons)
         Dim tmpIconHandle As IntPtr = IntPtr.Zero
         Dim tmpUnused As IntPtr = IntPtr.Zero
@@ -59,6 +67,8 @@ Public Class SipFileSystemItem
         ' Only the handle from the fourth argument is used.
         Common.WindowsAPI.Shell32.ExtractIconEx(shell32Path, CInt(icon), tmpUnused, tmpIconHandle, 1)
         SetIcon(tmpIconHandle)
+        If tmpIconHandle <> IntPtr.Zero Then DestroyIcon(tmpIconHandle)
+        If tmpUnused <> IntPtr.Zero Then DestroyIcon(tmpUnused)
     End Sub
 
     ''' <summary>
@@ -78,6 +88,7 @@ Public Class SipFileSystemItem
             CUInt(Marshal.SizeOf(shFileInfo)), FileInformationFlags.SHGFI_ICON Or FileInformationFlags.SHGFI_SMALLICON)
 
         SetIcon(shFileInfo.hIcon)
+        If shFileInfo.hIcon <> IntPtr.Zero Then DestroyIcon(shFileInfo.hIcon)
     End Sub
 
     ''' <summary>
@@ -97,7 +108,11 @@ Public Class SipFileSystemItem
             gr.DrawImage(iconBitmap, New Point(0, 0))
             gr.Dispose()
 
-            Me.Icon = Image.FromHbitmap(bm.GetHbitmap)
+            Dim hBitmap As IntPtr = bm.GetHbitmap
+            Me.Icon = Image.FromHbitmap(hBitmap)
+            DeleteObject(hBitmap)
+            bm.Dispose()
+            iconBitmap.Dispose()
         End If
     End Sub
 

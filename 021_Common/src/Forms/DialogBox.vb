@@ -302,12 +302,15 @@ Public Class DialogBox
     End Sub
 
     Private Sub DialogBox_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
-        ' Closing is always cancelled and turned into Hide, so the instance survives for reuse.
-        e.Cancel = True
-        Me.Hide()
+        ' A user close is cancelled and turned into Hide, so the instance survives for reuse.
+        If e.CloseReason = CloseReason.UserClosing Then
+            e.Cancel = True
+            Me.Hide()
+        End If
     End Sub
 
-    Private Sub DialogBox_Load(sender As Object, e As EventArgs) Handles Me.Load
+    Private Sub DialogBox_Load(sender As Object, e As EventArgs) Handles Me.VisibleChanged
+        If Not Me.Visible Then Return
         Me.SetTopLevel(True)
         SetFirstControlFocus()
     End Sub

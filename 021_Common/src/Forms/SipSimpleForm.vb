@@ -64,10 +64,15 @@ Public Class SipSimpleForm
             Return Me.meKeyInput
         End Get
         Set(value As SipFormKeyInput)
-            ' A new input set here gets this form's relay handlers only on the next InitKeyInput
-            ' call.
+            ' A new input set here gets this form's relay handlers at once, and the previous input
+            ' loses them.
+            If meKeyInput IsNot Nothing Then
+                RemoveHandler meKeyInput.KeyCombinationPressed, AddressOf keyInput_KeyCombinationPressed
+                RemoveHandler meKeyInput.KeyPressed, AddressOf keyInput_KeyPressed
+            End If
             Me.meKeyInput = value
             meKeyInput.AddForm(Me)
+            InitKeyInput()
         End Set
     End Property
 
@@ -90,10 +95,13 @@ Public Class SipSimpleForm
     End Property
 
     Public Sub SetEnabled(isEnabled As Boolean)
-        ' Invoke needs a window handle, so one is created first. The call then runs on the UI
-        ' thread and waits for it to finish.
-        Me.CreateHandle()
-        Invoke(New MethodInvoker(Sub() INVOKE_SetEnabled(isEnabled)))
+        ' Invoke needs a window handle. Without one the children are set directly; otherwise the
+        ' call runs on the UI thread and waits for it to finish.
+        If IsHandleCreated Then
+            Invoke(New MethodInvoker(Sub() INVOKE_SetEnabled(isEnabled)))
+        Else
+            INVOKE_SetEnabled(isEnabled)
+        End If
     End Sub
 
     Private Sub INVOKE_SetEnabled(isEnabled As Boolean)
@@ -113,7 +121,7 @@ Public Class SipSimpleForm
         meIsDisplayed = False
 
         ' Cancelling keeps the instance alive for the next ShowForm.
-        If DoNotUnloadOnClose Then
+        If DoNotUnloadOnClose AndAlso e.CloseReason <> CloseReason.ApplicationExitCall AndAlso e.CloseReason <> CloseReason.WindowsShutDown Then
             e.Cancel = True
             Hide()
         End If
@@ -308,8 +316,9 @@ Public Class SipSimpleForm
         If meRememberPosition Then
             If Not WindowState = FormWindowState.Minimized Then 'Do not remember Minimized Size/Location of form
                 If Not PositionSaver Is Nothing Then
-                    ' When the form is maximized, the stored size and location are the maximized
+                    ' When the form is maximized, the stored size and location are the restore
                     ' bounds, saved together with the flag.
+                    If WindowState = FormWindowState.Maximized Then rect = New FormRectangle(RestoreBounds.Size, RestoreBounds.Location)
                     PositionSaver.Save(WindowRectName, rect.Size.Width, rect.Size.Height, rect.Location.X, rect.Location.Y, Me.WindowState = FormWindowState.Maximized)
                 End If
             End If

@@ -107,9 +107,9 @@ Namespace Imaging
                 Dim G As Integer = b(i - 2)
                 Dim Blue As Integer = b(i - 3)
 
-                ' Every near-white pixel is replaced, for example (240, 240, 240) but not (240,
-                ' 229, 240).
-                If R > 230 And G > 230 And Blue > 230 Then
+                ' Every pixel whose red, green and blue equal those of the source colour is
+                ' replaced.
+                If R = src.R And G = src.G And Blue = src.B Then
                     R = newClr.R
                     G = newClr.G
                     Blue = newClr.B

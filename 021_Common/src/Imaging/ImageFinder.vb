@@ -34,7 +34,7 @@ Public Class ImageFinder
                 If ((rectL > tL) Or (rectL = -1)) Then rectL = tL
                 If (rectR < tR) Then rectR = tR
             ElseIf (rectT > -1) Then
-                allRects.Add(New Rectangle(rectL, rectT, rectR - rectL, rectB - rectT))
+                allRects.Add(New Rectangle(rectL, rectT, rectR - rectL + 1, rectB - rectT + 1))
                 rectT = -1
                 rectB = -1
 
@@ -42,6 +42,10 @@ Public Class ImageFinder
                 rectR = -1
             End If 'If (tL > -1 And tR > -1) Then
         Next 'For i As Integer = 0 To h - 1
+
+        If (rectT > -1) Then
+            allRects.Add(New Rectangle(rectL, rectT, rectR - rectL + 1, rectB - rectT + 1))
+        End If
 
         Return allRects.ToArray()
     End Function

@@ -170,7 +170,9 @@ Public Class IniFile_Obsolete : Implements IIniFile_Obsolete
     ''' Creates an ini file in the file system
     ''' </summary>
     Protected Sub Create()
-        Save()
+        If Not Save() Then
+            Throw New IOException("The ini file could not be created: " & m_fileName)
+        End If
     End Sub
 
     ''' <summary>

@@ -57,10 +57,8 @@ Public Class IniSection_Obsolete
       ' not separated.
       If klv.Value.IsComment And Not lastLineWasComment Then
         sw.WriteLine("")
-        lastLineWasComment = True
-      Else
-        lastLineWasComment = False
       End If
+      lastLineWasComment = klv.Value.IsComment
 
       sw.WriteLine(klv.Value.ToLine)
     Next
@@ -124,11 +122,16 @@ Public Class IniSection_Obsolete
   ''' </summary>
   Public Sub RenameValue(ByVal oldname As String)
     If Not oldname Is Nothing Then
+      oldname = oldname.ToLower
       If m_values.ContainsKey(oldname) Then
         Dim val As IniValue_Obsolete = m_values(oldname)
+        Dim newname As String = val.Name.ToLower
+        If newname <> oldname AndAlso m_values.ContainsKey(newname) Then
+          Throw New ArgumentException("A value named " & newname & " already exists in the section.")
+        End If
         m_values.Remove(oldname)
         SetDirty()
-        m_values.Add(val.Name, val)
+        m_values.Add(newname, val)
       End If
     End If
   End Sub
@@ -136,7 +139,7 @@ Public Class IniSection_Obsolete
   Public Sub DeleteValue(ByVal valueName As String)
     If ValueExists(valueName) Then
       SetDirty()
-      m_values.Remove(valueName)
+      m_values.Remove(valueName.ToLower)
     End If
   End Sub
 

@@ -31,8 +31,9 @@ Public Class IniValueString_Obsolete
       Return Long.Parse(m_value)
     End Get
     Set(ByVal value As Long)
-      ' This setter stores the text without calling SetDirty.
+      ' This setter stores the text and calls SetDirty.
       m_value = value.ToString
+      SetDirty()
     End Set
   End Property
 

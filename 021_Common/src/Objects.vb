@@ -205,7 +205,7 @@ Public Class Objects
             ' The target type comes from the member's current value. If that value is Nothing,
             ' ConvertValue returns Nothing and the member is left unchanged.
             newValue = ConvertValue(xon.InnerText, propType.GetProperty(xon.Name, bFlags).GetValue(inObject, Nothing))
-            If newValue IsNot Nothing Then
+            If newValue IsNot Nothing AndAlso propType.GetProperty(xon.Name, bFlags).CanWrite Then
               propType.GetProperty(xon.Name, bFlags).SetValue(inObject, newValue, Nothing)
             End If
 

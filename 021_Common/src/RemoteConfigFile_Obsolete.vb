@@ -43,7 +43,10 @@ Public Class RemoteConfigFile_Obsolete
         If iniReader Is Nothing Then Throw New Exception("Connect error")
 
         ' Load runs on the server, so fileName is a path on that host.
-        If Not iniReader.Load(fileName) Then Throw New Exception("File cannot be opened.")
+        If Not iniReader.Load(fileName) Then
+          cfgMgr.CloseIniFileReader(url)
+          Throw New Exception("File cannot be opened.")
+        End If
 
         ret = New RemoteConfigFile_Obsolete(iniReader, hostname, port, url)
         Return ret

@@ -21,6 +21,7 @@ Public Class DiagramBuilder
 
     Private WithEvents _formFamilyChart As FormFamilyChart
     Private _abortThread As Boolean = False
+    Private _buildThread As Thread
     Private _flags As Constants.E_flags
     ''' <summary>
     ''' This is the border of every box. BuildLinks turns it gray on link targets, so red marks
@@ -35,6 +36,8 @@ Public Class DiagramBuilder
 
         Dim style As Short
         _abortThread = False
+        ' A worker of an earlier Build stops at its next check, also while the style dialog is open.
+        _buildThread = Nothing
         ' A closed form is disposed, so a new one is made. An open form is reused and cleared.
         If _formFamilyChart Is Nothing Then
             _formFamilyChart = New FormFamilyChart
@@ -48,13 +51,14 @@ Public Class DiagramBuilder
         ' the style.
         If INavOptions.SimpleInterface.Default.OptionNum("stndFamChartLayt") = 0 Then
 
-            Dim frmStyle As New FormChartStyle
-            If frmStyle.ShowDialog() <> DialogResult.OK Then
-                ' Cancelling closes the chart form, and nothing is loaded.
-                _formFamilyChart.Close()
-                Exit Sub
-            End If
-            style = frmStyle.getDiagStyle
+            Using frmStyle As New FormChartStyle
+                If frmStyle.ShowDialog() <> DialogResult.OK Then
+                    ' Cancelling closes the chart form, and nothing is loaded.
+                    _formFamilyChart.Close()
+                    Exit Sub
+                End If
+                style = frmStyle.getDiagStyle
+            End Using
         Else
             style = CShort(INavOptions.SimpleInterface.Default.OptionNum("stndFamChartLayt"))
         End If
@@ -66,6 +70,7 @@ Public Class DiagramBuilder
         _formFamilyChart.famDiagView.Visible = False
         Dim tStarter As ThreadStart = Sub() THREAD_BuildDiagramm(docId, style)
         Dim newThread As New Thread(tStarter)
+        _buildThread = newThread
         newThread.Start()
 
 
@@ -141,7 +146,7 @@ Public Class DiagramBuilder
             ErrorReporting.ReportError(ex)
         Finally
             ' Resetting the flag lets the next Build run. Build also resets it.
-            _abortThread = False
+            If Thread.CurrentThread Is _buildThread Then _abortThread = False
         End Try
     End Sub
 
@@ -160,6 +165,9 @@ Public Class DiagramBuilder
                     _formFamilyChart.famDiag.ClearAll()
                 End If
             End If
+            Return True
+        ElseIf _formFamilyChart IsNot Nothing AndAlso _formFamilyChart.InvokeRequired AndAlso Thread.CurrentThread IsNot _buildThread Then
+            ' A worker from an earlier Build stops without touching the current diagram.
             Return True
         Else
             Return False

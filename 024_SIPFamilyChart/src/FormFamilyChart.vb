@@ -128,11 +128,14 @@ Public Class FormFamilyChart
             saveFile.Filter = "JPEG Files (*.jpg)|*.jpg"
             If saveFile.ShowDialog() = Windows.Forms.DialogResult.OK Then
                 Dim fileName As String = saveFile.FileName
-                Dim img As Bitmap = famDiag.CreateImage()
-                img.Save(fileName, Imaging.ImageFormat.Jpeg)
+                Using img As Bitmap = famDiag.CreateImage()
+                    img.Save(fileName, Imaging.ImageFormat.Jpeg)
+                End Using
             End If
-        Catch ex As Exception
+        Catch ex As Exception When TypeOf ex Is OutOfMemoryException OrElse TypeOf ex Is ArgumentException
             MsgBox("The Family chart is too big to be exported!")
+        Catch ex As Exception
+            MsgBox(ex.Message)
         End Try
     End Sub
 
@@ -149,12 +152,13 @@ Public Class FormFamilyChart
     End Sub
 
     Private Sub sipBtnCreateNew_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles sipBtnCreateNew.Click
-        Dim frm As FormChartStyle = New FormChartStyle
-        Dim Fam As New DiagramBuilder
-        ' The style is read and Rebuild is raised however the style dialog was closed.
-        frm.ShowDialog()
-        Dim style As Short = frm.getDiagStyle
-        RaiseEvent Rebuild(style)
+        Using frm As FormChartStyle = New FormChartStyle
+            Dim Fam As New DiagramBuilder
+            ' The style is read and Rebuild is raised however the style dialog was closed.
+            frm.ShowDialog()
+            Dim style As Short = frm.getDiagStyle
+            RaiseEvent Rebuild(style)
+        End Using
     End Sub
 
     Private Sub chkShowLinks_CheckedChanged(ByVal sender As Object, ByVal newCheckState As Boolean, ByRef cancel As Boolean) Handles chkShowLinks.CheckedChanged
@@ -310,7 +314,7 @@ Public Class FormFamilyChart
         End If
 
         g1.DrawImage(bmp, Padding, Padding, iWidth, iHeight)
-        g1.Dispose()
+        bmp.Dispose()
 
         ' The whole chart goes on a single page, so there is never a second page.
         e.HasMorePages = False

@@ -134,7 +134,7 @@ Public Class FlowChartManager
             titlebox.Brush = New MindFusion.Drawing.LinearGradientBrush(System.Drawing.Color.Gray, System.Drawing.Color.White, 90)
         End If
         If Not fcolor.IsEmpty Then
-            titlebox.TextBrush = New MindFusion.Drawing.SolidBrush(System.Drawing.Color.Black)
+            titlebox.TextBrush = New MindFusion.Drawing.SolidBrush(fcolor)
         End If
         If Not bdcolor Is Nothing Then
             titlebox.Pen = bdcolor
@@ -142,7 +142,7 @@ Public Class FlowChartManager
             titlebox.Pen = New MindFusion.Drawing.Pen(New MindFusion.Drawing.SolidBrush(System.Drawing.Color.Gray), 0.3)
         End If
 
-        _formFamilyChart.Invoke(New MethodInvoker(Sub() _formFamilyChart.famDiag.Nodes.Add(titlebox)))
+        _formFamilyChart.Invoke(New MethodInvoker(Sub() If Not _formFamilyChart.famDiag.Nodes.Contains(titlebox) Then _formFamilyChart.famDiag.Nodes.Add(titlebox)))
 
         Return titlebox
     End Function

@@ -68,9 +68,9 @@ Public Class ExecutionTools
     ''' <param name="sourceFile">portable zip file.</param>
     ''' <param name="destPath">the current path.</param>
     Public Function ExtractingFiles(ByVal sourceFile As String, ByVal destPath As String, ByRef errMsg As String) As Boolean
-        Dim zipInStream As ZipInputStream
+        Dim zipInStream As ZipInputStream = Nothing
         Dim zBuffer As Byte()
-        Dim outStream As System.IO.FileStream
+        Dim outStream As System.IO.FileStream = Nothing
         Dim size As Integer
         Dim curFile As String
         Dim curFileCount As Integer
@@ -139,9 +139,8 @@ Public Class ExecutionTools
                             Throw New System.IO.IOException("Entry '" & entry.Name & "' lies outside of '" & destPath & "'.")
                         End If
 
-                        ' Directory entries end with a separator. A file entry needs its folder to
-                        ' exist already, otherwise Create throws and the entry is reported and
-                        ' skipped.
+                        ' Directory entries end with a separator. A file entry's folder is created
+                        ' when it does not exist yet.
                         If curFile.EndsWith("\") Then
                             'this entry is for directory
                             If System.IO.Directory.Exists(newFilePath) = False Then
@@ -149,6 +148,7 @@ Public Class ExecutionTools
                             End If
                         Else
                             'this entry is for file
+                            System.IO.Directory.CreateDirectory(System.IO.Path.GetDirectoryName(newFilePath))
                             outStream = System.IO.File.Create(newFilePath, 2048)
                             While (True)
                                 ' Read returns 0 at the end of the current entry, not of the
@@ -164,6 +164,7 @@ Public Class ExecutionTools
                         End If
 
                     Catch ex As Exception
+                        If outStream IsNot Nothing Then outStream.Close()
                         MsgBox(ex.Message)
                     End Try
                 End If
@@ -182,6 +183,7 @@ Public Class ExecutionTools
             Return True
 
         Catch ex As Exception
+            If zipInStream IsNot Nothing Then zipInStream.Close()
             errMsg = "ExtractingFiles failed: " & ex.Message
             Return False
         End Try

@@ -43,7 +43,7 @@ Public Class CheckBoxCellDesign
                 CheckBoxRenderer.DrawCheckBox(g, New Point(rectangle.X + 2, rectangle.Y + 2), CheckBoxState.UncheckedDisabled)
             End If
         Else
-            If status = CellStatus.mouseover Then
+            If (status And CellStatus.mouseover) = CellStatus.mouseover Then
                 If checked Then
                     CheckBoxRenderer.DrawCheckBox(g, New Point(rectangle.X + 2, rectangle.Y + 2), CheckBoxState.CheckedHot)
                 Else

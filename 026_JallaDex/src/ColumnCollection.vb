@@ -123,12 +123,17 @@ Public Class ColumnCollection
 
     ''' <summary>
     ''' Within 10 pixels of the left edge this returns the column to the left, which is -1 for
-    ''' column 0. Within 10 pixels of the right edge it returns this column.
+    ''' the leftmost column. Within 10 pixels of the right edge it returns this column.
     ''' </summary>
     Public Function GetColResizeIdx(ByVal x As Integer, ByVal colIdx As Integer) As Integer
         Dim col As Column = m_columns(colIdx)
         If col.X1 + 10 > x Then
-            Return colIdx - 1
+            For Each kvp As KeyValuePair(Of Integer, Column) In m_columns
+                If kvp.Key <> colIdx AndAlso kvp.Value.X2 = col.X1 Then
+                    Return kvp.Key
+                End If
+            Next
+            Return -1
         ElseIf col.X2 - 10 < x Then
             Return colIdx
         End If

@@ -66,7 +66,7 @@ Public Class ColumnHeader
             ' A resize starts only when the press lands on a column's resize edge. The start X is
             ' in column space.
             idx = m_container.Columns.GetColResizeIdx(e.Location.X - m_ScrollOffsetx, mouseClickColIdx)
-            If idx > -1 Then
+            If idx > -1 AndAlso Not MouseActionInProgress Then
                 StartMouseAction(New ResizeColumnMouseAction(m_container, idx, e.Location.X - m_ScrollOffsetx))
             End If
         End If
@@ -99,9 +99,12 @@ Public Class ColumnHeader
             Else
                 If IsMouseButtonPressed(Windows.Forms.MouseButtons.Left) Then
                     ' A reorder starts once the left-button drag passes 10 px on either axis. It
-                    ' takes the column under the current pointer.
+                    ' takes the column under the press position.
                     If HasLeftDragRectange(e.Location) Then
-                        StartMouseAction(New ReorderColumnMouseAction(Me, mouseOverColumn))
+                        Dim pressedColumn As Integer = m_container.Columns.GetColumnIndexFromX(m_mousedownPos.X - m_ScrollOffsetx)
+                        If pressedColumn > -1 Then
+                            StartMouseAction(New ReorderColumnMouseAction(Me, pressedColumn))
+                        End If
                     End If
                 End If
             End If
@@ -286,6 +289,7 @@ Public Class SimpleHeaderCellDesign
         sf.LineAlignment = StringAlignment.Center
         sf.Alignment = StringAlignment.Near
         g.DrawString(listColumn.Text, Font, Brushes.Black, rectf, sf)
+        sf.Dispose()
         ' The arrow follows the column's own SortDirection. The sorting argument is not read here.
         DrawDirection(g, listColumn.SortDirection, rectangle)
     End Sub
@@ -315,7 +319,9 @@ Public Class SimpleHeaderCellDesign
         FillSecondHalf(g, rect, c3, c4)
         FillFirstHalf(g, rect, c1, c2)
 
-        g.DrawRectangle(New Pen(New SolidBrush(lineColor)), rect.X, rect.Y, rect.Width - 2, rect.Height - 2)
+        Using lineBrush As New SolidBrush(lineColor), linePen As New Pen(lineBrush)
+            g.DrawRectangle(linePen, rect.X, rect.Y, rect.Width - 2, rect.Height - 2)
+        End Using
     End Sub
 
     Private Sub FillFirstHalf(ByVal g As Graphics, ByVal rect As System.Drawing.Rectangle, ByVal c1 As Color, ByVal c2 As Color)
@@ -324,6 +330,7 @@ Public Class SimpleHeaderCellDesign
         Dim recttop As New Rectangle(rect.X, rect.Y, rect.Width, rect.Height / 2)
         Dim bhead As Brush = New Drawing2D.LinearGradientBrush(recttop, c1, c2, System.Drawing.Drawing2D.LinearGradientMode.Vertical)
         g.FillRectangle(bhead, recttop)
+        bhead.Dispose()
     End Sub
 
     Private Shared Sub FillSecondHalf(ByVal g As Graphics, ByVal rect As System.Drawing.Rectangle, ByVal c1 As Color, ByVal c2 As Color)
@@ -332,6 +339,7 @@ Public Class SimpleHeaderCellDesign
         Dim rectbottom As New Rectangle(rect.X, rect.Y + rect.Height / 2 - 1, rect.Width, rect.Height / 2 + 1)
         Dim bbody As Brush = New Drawing2D.LinearGradientBrush(rectbottom, c1, c2, System.Drawing.Drawing2D.LinearGradientMode.Vertical)
         g.FillRectangle(bbody, rectbottom)
+        bbody.Dispose()
     End Sub
 
     Private Sub DrawDirection(ByVal g As Graphics, ByVal sortingDirection As SortingDirection, ByVal r As Rectangle)

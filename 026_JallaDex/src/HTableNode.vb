@@ -56,13 +56,15 @@ Public Class HTableNode
             Return
         End If
 
-        ' With zero rows this becomes -1, so the paint loops run zero times.
-        m_lastVisibleRowIdx = Math.Min(RowCount() - 1, m_lastVisibleRowIdx)
         ' The first call builds the skip list from m_view. Later calls only fill missing entries
         ' for the visible range.
-        If m_currentSkipList Is Nothing Then
+        Dim justBuilt As Boolean = m_currentSkipList Is Nothing
+        If justBuilt Then
             RebuildSkipList()
-        ElseIf RowCount() > 0 Then
+        End If
+        ' With zero rows this becomes -1, so the paint loops run zero times.
+        m_lastVisibleRowIdx = Math.Min(RowCount() - 1, m_lastVisibleRowIdx)
+        If Not justBuilt AndAlso RowCount() > 0 Then
             m_currentSkipList.FillHoles(m_firstVisibleRowIdx, m_lastVisibleRowIdx)
         End If
     End Sub
@@ -190,7 +192,7 @@ Public Class HTableNode
                         ' search next sibling
                         Dim nextSiblingIdx As Integer = m_currentSkipList.GetLastSiblingRowIdx(parentRowIdx, rowIdx)
                         m_nodeDrawer.DrawNodeLine(g, GetCellRectFull(rowIdx, m_treeColumnIndex), GetCellRectFull(nextSiblingIdx, m_treeColumnIndex), lvl)
-                        parentRowIdx = m_currentSkipList.GetParentRowIdx(rowIdx)
+                        parentRowIdx = m_currentSkipList.GetParentRowIdx(parentRowIdx)
 
                     Next
                 End If

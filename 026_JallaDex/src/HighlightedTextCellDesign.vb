@@ -37,7 +37,7 @@ Public Class HighlightedTextCellDesign
         Dim brush As Brush = m_brush
         ' DirectCast throws if the value at index 16 is present but is not a Boolean.
         If DirectCast(valueObj.GetValue(16), Boolean) Then
-            brush = New SolidBrush(System.Drawing.Color.Blue)
+            brush = Brushes.Blue
         End If
         ' This runs after the blue choice, so disabled rows are always light gray, even
         ' highlighted ones.
@@ -47,7 +47,9 @@ Public Class HighlightedTextCellDesign
         ' The text area is inset 6 pixels on each side, so its width is 12 less than the cell's.
         Dim drawingRect As New RectangleF(rectangle.X + 6, rectangle.Y, rectangle.Width - 12, rectangle.Height)
         If Font Is Nothing Then
-            g.DrawString(value.ToString, Font, brush, drawingRect, m_format)
+            Using fallbackFont As Font = SystemFonts.DefaultFont
+                g.DrawString(value.ToString, fallbackFont, brush, drawingRect, m_format)
+            End Using
         Else
             g.DrawString(value.ToString, Font, brush, drawingRect, m_format)
         End If

@@ -46,10 +46,10 @@ Public Class ReorderColumnMouseAction
         If m_insertbefore Then
             Dim col As Column = m_colhc.GetColumn(m_insertIdx)
             ' Marker is 6 px wide, centred on the column's left edge, with a fixed height of 25.
-            g.DrawRectangle(Pens.Blue, New Rectangle(col.X1 - 3, m_colhc.Padding.Top, 6, 25))
+            g.DrawRectangle(p, New Rectangle(col.X1 - 3, m_colhc.Padding.Top, 6, 25))
         Else
             Dim col As Column = m_colhc.GetColumn(m_insertIdx)
-            g.DrawRectangle(Pens.Blue, New Rectangle(col.X2 - 3, m_colhc.Padding.Top, 6, 25))
+            g.DrawRectangle(p, New Rectangle(col.X2 - 3, m_colhc.Padding.Top, 6, 25))
         End If
     End Sub
 
@@ -242,6 +242,7 @@ Public Class DragRectangleMouseAction
     Public Sub New(ByVal c As ColumnControl, ByVal startpos As Point)
         m_colCtrl = c
         m_startpos = startpos
+        m_mousePos = startpos
         m_color = Color.FromArgb(51, 153, 255)
         m_pen = New Pen(m_color, 1)
         ' Alpha 180 makes the fill translucent over the rows.

@@ -12,7 +12,7 @@ Public Class NodePainterElegant
     ''' left open.
     ''' </summary>
     Public Sub PaintNodeBorder(ByVal g As Graphics, ByVal r As Rectangle)
-        g.FillRectangle(New SolidBrush(Color.White), r.X + 4, r.Y + 4, 8, 8)
+        g.FillRectangle(Brushes.White, r.X + 4, r.Y + 4, 8, 8)
         g.DrawLine(Pens.Gray, r.X + 5, r.Y + 4, r.X + 11, r.Y + 4)
         g.DrawLine(Pens.Gray, r.X + 4, r.Y + 5, r.X + 4, r.Y + 11)
         g.DrawLine(Pens.Gray, r.X + 12, r.Y + 5, r.X + 12, r.Y + 11)
@@ -22,17 +22,19 @@ Public Class NodePainterElegant
 
     Protected Overrides Sub DrawExpandableNode(ByVal g As Graphics, ByVal r As Rectangle)
         PaintNodeBorder(g, r)
-        Dim pen As New Pen(Color.FromArgb(255, 41, 66, 114))
-        ' Horizontal bar through the box centre at y+8.
-        g.DrawLine(pen, r.X + 6, r.Y + 8, r.X + 10, r.Y + 8)
-        ' The added vertical bar turns the minus into a plus.
-        g.DrawLine(pen, r.X + 8, r.Y + 6, r.X + 8, r.Y + 10)
+        Using pen As New Pen(Color.FromArgb(255, 41, 66, 114))
+            ' Horizontal bar through the box centre at y+8.
+            g.DrawLine(pen, r.X + 6, r.Y + 8, r.X + 10, r.Y + 8)
+            ' The added vertical bar turns the minus into a plus.
+            g.DrawLine(pen, r.X + 8, r.Y + 6, r.X + 8, r.Y + 10)
+        End Using
     End Sub
 
     Protected Overrides Sub DrawExpandedNode(ByVal g As Graphics, ByVal r As Rectangle)
         PaintNodeBorder(g, r)
-        Dim pen As New Pen(Color.FromArgb(255, 41, 66, 114))
-        g.DrawLine(pen, r.X + 6, r.Y + 8, r.X + 10, r.Y + 8)
+        Using pen As New Pen(Color.FromArgb(255, 41, 66, 114))
+            g.DrawLine(pen, r.X + 6, r.Y + 8, r.X + 10, r.Y + 8)
+        End Using
     End Sub
 
     ''' <summary>

@@ -41,12 +41,15 @@ Public Class NumberCellDesign
         Dim drawingRect As New RectangleF(rectangle.X + 6, rectangle.Y, rectangle.Width - 12, rectangle.Height)
         Dim brush As Brush
         If isenabled Then
+            If Not Color.IsEmpty Then m_brush.Color = Color
             brush = m_brush
         Else
             brush = m_brushDisabled
         End If
         If Font Is Nothing Then
-            g.DrawString(value.ToString, Font, brush, drawingRect, m_format)
+            Using fallbackFont As Drawing.Font = SystemFonts.DefaultFont
+                g.DrawString(value.ToString, fallbackFont, brush, drawingRect, m_format)
+            End Using
         Else
             g.DrawString(value.ToString, Font, brush, drawingRect, m_format)
         End If

@@ -46,7 +46,9 @@ Public Class TextCellDesign
             brush = m_brushDisabled
         End If
         If Font Is Nothing Then
-            g.DrawString(value.ToString, Font, brush, drawingRect, m_format)
+            Using fallbackFont As Drawing.Font = SystemFonts.DefaultFont
+                g.DrawString(value.ToString, fallbackFont, brush, drawingRect, m_format)
+            End Using
         Else
             g.DrawString(value.ToString, Font, brush, drawingRect, m_format)
         End If

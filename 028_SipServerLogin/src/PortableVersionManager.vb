@@ -25,8 +25,9 @@ Public Class PortableVersionManager
     ''' Call NewClickOnceVersionAvailable first, because appDeploy is only assigned there.
     ''' </summary>
     Public Sub UpdateClickOnceVersion()
+        Dim frm As FormClickOnceUpdate = Nothing
         Try
-            Dim frm As New FormClickOnceUpdate
+            frm = New FormClickOnceUpdate
             frm.Show()
             ' Lets the form paint before Update blocks the UI thread.
             Application.DoEvents()
@@ -39,6 +40,7 @@ Public Class PortableVersionManager
             Application.Restart()
         Catch ex As Exception
             Common.Diagnostics.ErrorReporting.ReportError(ex)
+            If frm IsNot Nothing Then frm.Close()
             MsgBox("Update failed: " & ex.Message)
         End Try
     End Sub
@@ -63,7 +65,7 @@ Public Class PortableVersionManager
         Try
             ' With version "1.2.3" this opens
             ' <url>Application%20Files/INavPortable_1_2_3/INavPortable.application.
-            client.OpenRead(url & vergleichVer & "/INavPortable.application")
+            client.OpenRead(url & vergleichVer & "/INavPortable.application").Close()
             Return False
         Catch ex As Exception
             Common.Diagnostics.ErrorReporting.ReportError(ex)
@@ -72,6 +74,8 @@ Public Class PortableVersionManager
             If ex.Message.Contains("404") Then Return True
             MsgBox("NewVersionAvailable: " & url & vergleichVer & "/INavPortable.application" & Environment.NewLine & Environment.NewLine & ex.Message)
             Return True
+        Finally
+            client.Dispose()
         End Try
     End Function
 

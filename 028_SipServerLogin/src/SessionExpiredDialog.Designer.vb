@@ -55,6 +55,7 @@ Partial Class SessionExpiredDialog
         Me.txtPassword.Name = "txtPassword"
         Me.txtPassword.Size = New System.Drawing.Size(225, 22)
         Me.txtPassword.TabIndex = 4
+        Me.txtPassword.UseSystemPasswordChar = True
         '
         'cmdOk
         '

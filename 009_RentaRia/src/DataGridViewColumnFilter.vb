@@ -142,9 +142,8 @@ Public Class DataGridViewColumnFilter
                     Dim bContained As Boolean = True
                     If ctrl.Text.Length > 0 Then
                         ' Case-insensitive substring match. A box holding only spaces trims to
-                        ' "", which every value contains. Every cell needs a non-Nothing
-                        ' value.
-                        bContained = (sourceRow.Cells(col.Index).Value.ToString.ToLower.Contains(ctrl.Text.Trim.ToLower))
+                        ' "", which every value contains. A cell without a value counts as "".
+                        bContained = (Convert.ToString(sourceRow.Cells(col.Index).Value).ToLower.Contains(ctrl.Text.Trim.ToLower))
                     End If
 
                     ' If it fails for any column, don't show the row and skip next columns

@@ -126,8 +126,8 @@ Public Class IPCItem
             str.Append(C1)
             ' Fixed-width number, for example H, 01, M, 0002 and 260000 give H01M0002260000.
             ' FillWithZeros throws if C4 exceeds 4 digits or C5 exceeds 6 characters.
-            str.Append(FillWithZeros(C2.ToString, 2, True))
-            str.Append(C3)
+            If C2 <> -1 Then str.Append(FillWithZeros(C2.ToString, 2, True))
+            If C3 <> "-" Then str.Append(C3)
             If C4 <> -1 Then str.Append(FillWithZeros(C4, 4, True))
             If C5 <> "-" Then str.Append(FillWithZeros(C5, 6, False))
 
@@ -142,8 +142,8 @@ Public Class IPCItem
         ElseIf (Type And IPCSelect.IPCItemType.ECLA) = IPCSelect.IPCItemType.ECLA Then
             Dim str As New StringBuilder("")
             str.Append(C1)
-            str.Append(FillWithZeros(C2.ToString, 2, True))
-            str.Append(C3)
+            If C2 <> -1 Then str.Append(FillWithZeros(C2.ToString, 2, True))
+            str.Append(ReturnEmptyIfNull(C3))
             ' The helpers drop absent parts, so only present parts appear in the ECLA number.
             str.Append(ReturnEmptyIfminusOne(C4))
             If C5 <> "-" Then

@@ -53,6 +53,18 @@ Public Class ImageDownloadTests
         Assert.Equal(1, Take(pages))
     End Sub
 
+    ''' <summary>
+    ''' A figure on the last page, which also holds the end of the description, stays a figure
+    ''' page when the page layout is rebuilt into sections.
+    ''' </summary>
+    <Fact>
+    Public Sub FigureOnTheDescriptionsLastPageIsKept()
+        Dim info As New ImageInfo(5, {New Integer() {1, 1, PageType.Bib}, New Integer() {2, 5, PageType.Desc}, New Integer() {5, 5, PageType.Figure}})
+        Assert.Equal(1, info.GetFigureCount)
+        Assert.Equal(5, info.Figure)
+        Assert.Equal(2, info.Desc)
+    End Sub
+
     <Fact>
     Public Sub UnknownDocumentIsNotAvailable()
         Start("XX", "1", "A").StartDownloadFigures()

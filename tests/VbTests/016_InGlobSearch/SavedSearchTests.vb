@@ -99,4 +99,21 @@ Public Class SavedSearchTests
         Assert.Equal("<cnd><txt>pump</txt></cnd>", CType(back.fields(1), Field).xmlCond)
         Assert.Equal("Valves", CType(back.fields(2), Field).subSearchObj.name)
     End Sub
+
+    ''' <summary>
+    ''' A search opened from the server keeps its id when a new sub-search is added to it; the new
+    ''' one gets another id, so the XML reads back as the same tree.
+    ''' </summary>
+    <Fact>
+    Public Sub OpenedSearchWithANewSubSearchConvertsToXmlAndBack()
+        Dim sObj As [Object] = NewSearch("Pumps", True, "<cnd><txt>pump</txt></cnd>")
+        sObj.id = 2
+        sObj.isNew = False
+        AddSubSearch(sObj, NewSearch("Valves", False, "<cnd><txt>valve</txt></cnd>"))
+        Dim back As [Object] = New InGlobSearch.Itf().XmlToSearchObject(New InGlobSearch.Itf().SearchObjectToXml(sObj))
+
+        Assert.NotNull(back)
+        Assert.Equal(2L, back.id)
+        Assert.Equal("Valves", CType(back.fields(2), Field).subSearchObj.name)
+    End Sub
 End Class

@@ -15,4 +15,12 @@ Public Class IPCListTests
         Assert.Equal({"A01B 33/00", "A01B 33/02"}, ipc.GetItemsByKey("A01B 33", 10).Select(Function(i) i.GetKey(True)))
         Assert.Null(ipc.GetItemByKey("A01B 34/00"))
     End Sub
+
+    ''' <summary>The DEPATISnet link of a subclass or a class holds only the parts it has.</summary>
+    <Fact>
+    Public Sub LinkOfASubclassOrClassHoldsOnlyItsParts()
+        Dim ipc As New IPCSelect.Itf
+        Assert.Equal("http://depatisnet.dpma.de/ipc/ipc.do?s=A01B&l=EN#A01B", ipc.GetItemByKey("A01B").GetLink())
+        Assert.Equal("http://depatisnet.dpma.de/ipc/ipc.do?s=A01&l=EN#A01", ipc.GetItemByKey("A01").GetLink())
+    End Sub
 End Class

@@ -13,9 +13,9 @@ Public Class SipProgressColumn
 			Return MyBase.CellTemplate
 		End Get
 		Set(ByVal value As DataGridViewCell)
-			' Ensure that the cell used for the template is a SipProgressCell.
+			' Ensure that the cell used for the template is a SipProgressCell or derives from it.
 			If (value IsNot Nothing) AndAlso _
-				Not value.GetType().IsAssignableFrom(GetType(SipProgressCell)) Then
+				Not GetType(SipProgressCell).IsAssignableFrom(value.GetType()) Then
 				Throw New InvalidCastException("Must be a SipProgressCell")
 			End If
 			MyBase.CellTemplate = value

@@ -160,6 +160,7 @@ Public Class SipMenuTrackItem
         t = itm.MaxValue.ToString.Length
         Dim a As Integer = 1
         mf = g.MeasureString(m, f, s, sf, t, a)
+        sf.Dispose()
         g.Dispose()
 
         If CType(itm.Owner, ToolStripDropDownMenu).ShowImageMargin Then

@@ -166,7 +166,10 @@ Public Class SipTreeNode
             ' again below, so X = 50 minus the horizontal scroll.
             Dim indtSize As Integer = Me.Level * 10 + 5
             Dim width As Integer = 20
-            Dim strMes As SizeF = g.MeasureString(Me.Text, TreeView.Font, New Size(TreeView.DisplayRectangle.Width, Bounds.Height), New StringFormat(StringFormatFlags.NoWrap), Me.Text.Length, 1)
+            Dim strMes As SizeF
+            Using sf As New StringFormat(StringFormatFlags.NoWrap)
+                strMes = g.MeasureString(Me.Text, TreeView.Font, New Size(TreeView.DisplayRectangle.Width, Bounds.Height), sf, Me.Text.Length, 1)
+            End Using
             Dim strFntSize As Integer = CInt(strMes.Width)
             Dim imgWidth As Integer = CInt(GetIconWidth())
 

@@ -146,7 +146,11 @@ Public Class SipRTFCell
         End If
 
         ' Selected rows get no background fill here.
-        If isSel = False Then graphics.FillRectangle(New SolidBrush(backClr), cellBounds)
+        If isSel = False Then
+            Using br As New SolidBrush(backClr)
+                graphics.FillRectangle(br, cellBounds)
+            End Using
+        End If
 
         DrawText(graphics, isSel)
     End Sub
@@ -334,8 +338,10 @@ Public Class SipRTFCell
                 End If
 
                 If newRow = False And isOutOfBound = False Then
-                    g.FillRectangle(New SolidBrush(bClr), New RectangleF(x + blankWidth / 2, y, cW, s.Height))
-                    g.DrawString(textCell(j), f, New SolidBrush(fClr), x, y)
+                    Using bBr As New SolidBrush(bClr), fBr As New SolidBrush(fClr)
+                        g.FillRectangle(bBr, New RectangleF(x + blankWidth / 2, y, cW, s.Height))
+                        g.DrawString(textCell(j), f, fBr, x, y)
+                    End Using
                 End If
 
                 ' No blank follows the last word, so the next run continues directly after it.

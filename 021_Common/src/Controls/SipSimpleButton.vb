@@ -587,7 +587,9 @@ Public Class SipSimpleButton
     End Sub
     Protected Overridable Sub DrawSimpleBackGround(ByVal g As Graphics, Optional ByVal border As Integer = 1)
         Dim back As Rectangle = New Rectangle(border, border, Me.Width - border * 2, Me.Height - border * 2)
-        g.FillRectangle(New SolidBrush(Me.BackColor), back)
+        Using br As New SolidBrush(Me.BackColor)
+            g.FillRectangle(br, back)
+        End Using
     End Sub
 
     Protected Overridable Sub DrawGradientBackGround(ByVal g As Graphics, Optional ByVal border As Integer = 1)
@@ -683,6 +685,7 @@ Public Class SipSimpleButton
         End If
         Dim gBrush As Brush = New Drawing2D.LinearGradientBrush(back, color1, color2, Drawing2D.LinearGradientMode.Vertical)
         g.FillRectangle(gBrush, back)
+        gBrush.Dispose()
     End Sub
 
     Private Function GetColorFromPoint(ByVal x As Integer, ByVal y As Integer) As Color
@@ -722,7 +725,8 @@ Public Class SipSimpleButton
 
     Protected Overridable Sub DrawText(ByVal g As Graphics, Optional ByVal textPosition As Integer = 0)
         If Not meText Is Nothing Then
-            Dim textSize As SizeF = g.MeasureString(meText, Me.Font, CType(Me.Size, SizeF), New StringFormat(StringFormatFlags.NoWrap))
+            Dim noWrap As New StringFormat(StringFormatFlags.NoWrap)
+            Dim textSize As SizeF = g.MeasureString(meText, Me.Font, CType(Me.Size, SizeF), noWrap)
             Dim width As Integer = Me.Width, height As Integer = Me.Height
             ' Centres the measured single-line text, e.g. Width 100 and 40-pixel text give sX =
             ' 30. A textPosition above zero replaces the alignment. Left alignment uses x = 2, and
@@ -732,6 +736,7 @@ Public Class SipSimpleButton
 
             Dim textBrush As SolidBrush = New SolidBrush(Me.ForeColor)
             If Not Me.Enabled Then
+                textBrush.Dispose()
                 textBrush = New SolidBrush(Color.Gray)
             End If
 
@@ -750,17 +755,19 @@ Public Class SipSimpleButton
             If meText.Equals("#rbrckt#") Then
                 'relevant for the opened right aligned folderitem: 
                 Dim bracket = ")"
-                textSize = g.MeasureString(bracket, Me.Font, CType(Me.Size, SizeF), New StringFormat(StringFormatFlags.NoWrap))
+                textSize = g.MeasureString(bracket, Me.Font, CType(Me.Size, SizeF), noWrap)
                 sY = CType(height / 2, Integer) - (CType(textSize.Height / 2, Integer))
-                g.DrawString(bracket, Me.Font, New SolidBrush(Color.Black), New Point(sX, sY - 1))
-                g.DrawLine(New Pen(Color.Black), sX + textSize.Width - 3, sY + 1 + textSize.Height / 3, sX + textSize.Width, sY + 1 + textSize.Height / 3)
-                g.DrawLine(New Pen(Color.Black), sX + textSize.Width, sY + 1 + textSize.Height / 3, sX + textSize.Width, sY + 10 + textSize.Height / 3)
-                g.DrawLine(New Pen(Color.Black), sX + textSize.Width - 6, sY + 10 + textSize.Height / 3, sX + textSize.Width, sY + 10 + textSize.Height / 3)
-                g.DrawLine(New Pen(Color.Black), sX + textSize.Width - 6, sY + 10 + textSize.Height / 3, sX + textSize.Width - 4, sY + 8 + textSize.Height / 3)
-                g.DrawLine(New Pen(Color.Black), sX + textSize.Width - 6, sY + 10 + textSize.Height / 3, sX + textSize.Width - 4, sY + 12 + textSize.Height / 3)
+                g.DrawString(bracket, Me.Font, Brushes.Black, New Point(sX, sY - 1))
+                g.DrawLine(Pens.Black, sX + textSize.Width - 3, sY + 1 + textSize.Height / 3, sX + textSize.Width, sY + 1 + textSize.Height / 3)
+                g.DrawLine(Pens.Black, sX + textSize.Width, sY + 1 + textSize.Height / 3, sX + textSize.Width, sY + 10 + textSize.Height / 3)
+                g.DrawLine(Pens.Black, sX + textSize.Width - 6, sY + 10 + textSize.Height / 3, sX + textSize.Width, sY + 10 + textSize.Height / 3)
+                g.DrawLine(Pens.Black, sX + textSize.Width - 6, sY + 10 + textSize.Height / 3, sX + textSize.Width - 4, sY + 8 + textSize.Height / 3)
+                g.DrawLine(Pens.Black, sX + textSize.Width - 6, sY + 10 + textSize.Height / 3, sX + textSize.Width - 4, sY + 12 + textSize.Height / 3)
             Else
                 g.DrawString(meText, Me.Font, textBrush, sX, sY)
             End If
+            textBrush.Dispose()
+            noWrap.Dispose()
         End If
     End Sub
 

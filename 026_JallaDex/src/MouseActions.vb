@@ -24,6 +24,9 @@ Public Class ReorderColumnMouseAction
         MyBase.New()
         m_colhc = colhc
         m_selectedColumnIdx = selectedColumnIdx
+        ' Until the pointer moves, the column drops before itself, which changes nothing.
+        m_insertIdx = selectedColumnIdx
+        m_insertbefore = True
     End Sub
 
     Public Overrides Sub SetMousePos(ByVal pos As System.Drawing.Point)
@@ -125,6 +128,8 @@ Public Class ChangeOrderMouseAction
         m_mouseDownPos = mouseDownPos
         m_mousePos = mouseDownPos
         m_selectedRow = selectedRow
+        ' Until the pointer moves, the target is the dragged row itself, so Close changes nothing.
+        m_insertAtRow = selectedRow
     End Sub
 
     Public Overrides Sub Draw(ByVal g As System.Drawing.Graphics)

@@ -50,9 +50,11 @@ Public Class NumberOrProgressCellDesign
 
             ' The label is drawn only when the current value's text is non-empty.
             If s2.Length > 0 Then
-                Dim ds2 As Drawing.Size = Common.Tools.Text.GetTextSize(s2, Font)
-                Dim ds3 As Drawing.Size = Common.Tools.Text.GetTextSize(s3, Font)
-                Dim ds As Drawing.Size = Common.Tools.Text.GetTextSize(s, Font)
+                ' Without a font the label takes the system default font, as the text branch does.
+                Dim labelFont As Drawing.Font = If(Font, SystemFonts.DefaultFont)
+                Dim ds2 As Drawing.Size = Common.Tools.Text.GetTextSize(s2, labelFont)
+                Dim ds3 As Drawing.Size = Common.Tools.Text.GetTextSize(s3, labelFont)
+                Dim ds As Drawing.Size = Common.Tools.Text.GetTextSize(s, labelFont)
                 ' The slash is centred in the cell. The current value ends at the slash's left
                 ' edge and the max value starts at its right edge. Example: cell Left 0, Width
                 ' 100, slash 8 wide: slash at 46, a 20-wide current value at 26, max at 54.
@@ -61,9 +63,10 @@ Public Class NumberOrProgressCellDesign
                 Dim cx2 As Int32 = cxs - ds2.Width
                 Dim cx3 As Int32 = cxs + ds.Width
                 ' The label is always black, whether or not the cell is enabled.
-                g.DrawString(s2, Font, Brushes.Black, cx2, cy)
-                g.DrawString(s, Font, Brushes.Black, cxs, cy)
-                g.DrawString(s3, Font, Brushes.Black, cx3, cy)
+                g.DrawString(s2, labelFont, Brushes.Black, cx2, cy)
+                g.DrawString(s, labelFont, Brushes.Black, cxs, cy)
+                g.DrawString(s3, labelFont, Brushes.Black, cx3, cy)
+                If Font Is Nothing Then labelFont.Dispose()
             End If
         Else
             ' Non-progress values use the same 6-pixel inset and enabled/disabled brushes as

@@ -34,6 +34,7 @@ Public Class HighlightedTextCellDesign
         If value Is Nothing Then
             value = "No Value"
         End If
+        If Not Color.IsEmpty Then m_brush.Color = Color
         Dim brush As Brush = m_brush
         ' DirectCast throws if the value at index 16 is present but is not a Boolean.
         If DirectCast(valueObj.GetValue(16), Boolean) Then

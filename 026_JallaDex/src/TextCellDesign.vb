@@ -41,6 +41,7 @@ Public Class TextCellDesign
         Dim brush As SolidBrush
         ' Disabled cells always use the light gray brush, whatever colour was passed in.
         If isenabled Then
+            If Not Color.IsEmpty Then m_brush.Color = Color
             brush = m_brush
         Else
             brush = m_brushDisabled

@@ -27,11 +27,12 @@ Public Class ListRowDesign
     End Sub
 
     ''' <summary>
-    ''' Statuses other than none and selected paint nothing here. isenabled is not used.
+    ''' The selected flag decides, so hovered or pressed rows keep their background. isenabled is
+    ''' not used.
     ''' </summary>
     Public Overrides Sub DrawRowBackGround(ByVal e As System.Drawing.Graphics, ByVal rowIdx As Integer, ByVal rowRect As System.Drawing.Rectangle, ByVal status As CellStatus, ByVal isenabled As Boolean)
         ' normal
-        If status = CellStatus.none Then
+        If (status And CellStatus.selected) = CellStatus.none Then
             ' The fields are typed Brush. This assignment works only because GenerateBrush stores
             ' SolidBrush instances.
             Dim brushR As SolidBrush
@@ -42,7 +43,7 @@ Public Class ListRowDesign
             End If
             e.FillRectangle(brushR, rowRect)
             e.DrawRectangle(Pens.Black, rowRect)
-        ElseIf status = CellStatus.selected Then
+        ElseIf (status And CellStatus.selected) = CellStatus.selected Then
 
             e.FillRectangle(m_brushRowBackColorSelected, rowRect)
             e.DrawRectangle(Pens.Black, rowRect)

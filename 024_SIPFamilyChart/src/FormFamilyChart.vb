@@ -258,6 +258,7 @@ Public Class FormFamilyChart
         If (PrintDlg.ShowDialog() = Windows.Forms.DialogResult.OK) Then
             PrintDocument1.Print()
         End If
+        PrintDlg.Dispose()
     End Sub
 
     Private Sub PrintDocument1_PrintPage(ByVal sender As System.Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs) Handles PrintDocument1.PrintPage

@@ -51,4 +51,29 @@ Public Class FamilyChartTests
             form.Close()
         End Try
     End Sub
+
+    <Fact>
+    Public Sub ChartShownAgainForAnotherPatentHoldsOnlyThatFamily()
+        INavOptions.SimpleInterface.Default.OptionNum("stndFamChartLayt") = 3
+        Dim chart As New SIPFamilyChart.FamilyChart_Itf(VelneZa.User.Login.ActiveUser)
+        ' The second patent is asked for while the first family is still loading.
+        chart.ShowFamilyChart(101)
+        chart.ShowFamilyChart(200)
+        Dim form As SIPFamilyChart.FormFamilyChart = SIPFamilyChart.FormFamilyChart.FormFamilyChartInstance
+        Try
+            Dim diag As Diagram = form.getFamDiag()
+            WaitFor(Function() form.getFamDiagView().Visible AndAlso diag.Nodes.Any(Function(n) Name(n) = "DE19750000"))
+            ' Time for a worker of the first build to add anything it still would.
+            Dim until As Date = Now.AddSeconds(2)
+            While Now < until
+                System.Windows.Forms.Application.DoEvents()
+                Threading.Thread.Sleep(20)
+            End While
+
+            Dim boxes = diag.Nodes.Where(Function(n) Not CStr(n.Id).StartsWith("Legend")).Select(AddressOf Name)
+            Assert.Equal({"DE19750000"}, boxes)
+        Finally
+            form.Close()
+        End Try
+    End Sub
 End Class

@@ -35,4 +35,33 @@ Public Class PortableUpdateTests
             Directory.Delete(dir, True)
         End Try
     End Sub
+
+    <Fact>
+    Public Sub ExecutionUnpacksFileWhosePackageHasNoFolderEntry()
+        Dim dir As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
+        Directory.CreateDirectory(dir)
+        For Each f In {"PortableUpdateExecutionV2.exe", "ICSharpCode.SharpZipLib.dll", "System.Resources.Extensions.dll", "System.Memory.dll", "System.Buffers.dll", "System.Runtime.CompilerServices.Unsafe.dll", "System.Numerics.Vectors.dll"}
+            File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, f), Path.Combine(dir, f))
+        Next
+        Dim zipPath As String = Path.Combine(dir, "WeldaBexStandalone.zip")
+        ' Packers may leave out folder entries: the file's folder comes only from its path.
+        Using zip As New ZipOutputStream(File.Create(zipPath))
+            zip.PutNextEntry(New ZipEntry("Standalone/lib/b.txt"))
+            zip.Write({110, 101, 119}, 0, 3)
+        End Using
+
+        Dim p As Process = Process.Start(New ProcessStartInfo("mono", """" & Path.Combine(dir, "PortableUpdateExecutionV2.exe") & """") With {.UseShellExecute = False, .WorkingDirectory = dir})
+        Try
+            Dim n As Integer = 0
+            While File.Exists(zipPath) And n < 300
+                Threading.Thread.Sleep(100)
+                n += 1
+            End While
+            Assert.False(File.Exists(zipPath))
+            Assert.Equal("new", File.ReadAllText(Path.Combine(dir, "lib", "b.txt")))
+        Finally
+            If Not p.HasExited Then p.Kill()
+            Directory.Delete(dir, True)
+        End Try
+    End Sub
 End Class

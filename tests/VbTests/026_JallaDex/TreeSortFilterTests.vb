@@ -38,4 +38,21 @@ Public Class TreeSortFilterTests
             Assert.Equal("mango,pear,orange,banana", Rows(tree))
         End Using
     End Sub
+
+    <Fact>
+    Public Sub ResizeEdgeAfterColumnReorderBelongsToTheVisualLeftNeighbour()
+        Dim view As New NodeTreeView()
+        view.AddNodes({New RowNode("pear", 7)})
+        Using tree As New Tree(view)
+            tree.Columns.AddColumn("Name", 0, 100, False)
+            tree.Columns.AddColumn("Count", 1, 60, False)
+            tree.Columns.AddColumn("Other", 0, 80, False)
+            ' Count is dropped before Name, so the order is Count, Name, Other.
+            tree.Columns.SetColumnToIdx(1, 0, True)
+
+            ' A press just inside Other's left edge resizes Name, the column left of it.
+            Dim x As Integer = tree.Columns.GetColumn(2).X1 + 2
+            Assert.Equal(0, tree.Columns.GetColResizeIdx(x, 2))
+        End Using
+    End Sub
 End Class

@@ -59,12 +59,14 @@ Public Class ProjectChildViewModel
 #Region "Interfaces"
     ''' <summary>
     ''' Compares upper-cased names ordinally. For Me "alpha" and a "Beta", "BETA" sorts after
-    ''' "ALPHA", so -1 is returned and alpha comes first. Equal names give 1, never 0.
+    ''' "ALPHA", so -1 is returned and alpha comes first. Equal names give 0.
     ''' </summary>
     Public Function CompareTo(a As Object) As Integer Implements IComparable.CompareTo
         Dim retVal As Integer
         If String.CompareOrdinal((TryCast(a, ProjectChildViewModel)).ProjectName.ToUpper(), Me.ProjectName.ToUpper()) > 0 Then
             retVal = -1
+        ElseIf String.CompareOrdinal((TryCast(a, ProjectChildViewModel)).ProjectName.ToUpper(), Me.ProjectName.ToUpper()) = 0 Then
+            retVal = 0
         Else
             retVal = 1
         End If

@@ -110,13 +110,14 @@ Public Class ResearchTaskChildViewModel
     End Sub
 
     ''' <summary>
-    ''' Names are compared upper-cased. Equal names return 1, so this never reports two items as
-    ''' equal.
+    ''' Names are compared upper-cased. Equal names return 0.
     ''' </summary>
     Public Function CompareTo(ByVal obj As Object) As Integer Implements System.IComparable.CompareTo
         Dim lResTaskChild As ResearchTaskChildViewModel = TryCast(obj, ResearchTaskChildViewModel)
         If lResTaskChild.TaskName.ToUpper > TaskName.ToUpper Then
             Return -1
+        ElseIf lResTaskChild.TaskName.ToUpper = TaskName.ToUpper Then
+            Return 0
         Else
             Return 1
         End If

@@ -262,7 +262,9 @@ Public Class DownloadAreaStartPage
         Dim s As SizeF
         ' The title width drives the content panel width, so a translated title must be
         ' measured again. A 600 px title gives a 630 px panel.
-        s = CreateGraphics().MeasureString(lblTopTitle.Text, lblTopTitle.Font)
+        Using g As System.Drawing.Graphics = CreateGraphics()
+            s = g.MeasureString(lblTopTitle.Text, lblTopTitle.Font)
+        End Using
         pnlMainContent.Width = CInt(1.05 * s.Width)
     End Sub
 #Region "contruction of gui"
@@ -321,7 +323,9 @@ Public Class DownloadAreaStartPage
         lblTopTitle.Dock = DockStyle.Top
         lblTopTitle.TextAlign = System.Drawing.ContentAlignment.MiddleLeft
         'adjust width of layout
-        s = CreateGraphics().MeasureString(lblTopTitle.Text, lblTopTitle.Font)
+        Using g As System.Drawing.Graphics = CreateGraphics()
+            s = g.MeasureString(lblTopTitle.Text, lblTopTitle.Font)
+        End Using
         ' The whole content column is 5% wider than the title text. An 800 px title gives 840
         ' px.
         pnlMainContent.Width = CInt(1.05 * s.Width)

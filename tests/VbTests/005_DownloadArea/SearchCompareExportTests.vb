@@ -84,6 +84,16 @@ Public Class SearchCompareExportTests
     End Sub
 
     ''' <summary>
+    ''' The TXT list of selected rows (members 11 and 12) has the plain "CC DocNo KD" lines, as the
+    ''' list of a whole result has.
+    ''' </summary>
+    <Fact>
+    Public Sub TxtDownloadOfSelectedMembersHasOnePlainNumberALine()
+        Dim txt As String = New ServerCommunicator().DownloadDocNoLst({11, 12}, True)
+        Assert.Equal({"EP 1120001 B1", "US 6500001 B1"}, txt.Split({vbCrLf}, StringSplitOptions.RemoveEmptyEntries))
+    End Sub
+
+    ''' <summary>
     ''' The countries of the dialog's top list become the user's ranking; with one row a family the
     ''' result list shows the member of the best ranked country, else the first.
     ''' </summary>

@@ -94,6 +94,19 @@ Public Class SearchCompareExportTests
     End Sub
 
     ''' <summary>
+    ''' The batch PDF export counts as running while its window is open, so the main window refuses
+    ''' a second one until it is closed.
+    ''' </summary>
+    <Fact>
+    Public Sub PdfExportRunsUntilItsWindowIsClosed()
+        Call New PdfExportStarter().Export({New VelneZa.SipPatentMember(11, 11, "EP", "1120001", "B1")}, 1)
+        Dim progress As Form = Application.OpenForms.OfType(Of FormPDFProgress).Single()
+        Assert.True(PdfExportStarter.isRunning)
+        progress.Close()
+        Assert.False(PdfExportStarter.isRunning)
+    End Sub
+
+    ''' <summary>
     ''' The countries of the dialog's top list become the user's ranking; with one row a family the
     ''' result list shows the member of the best ranked country, else the first.
     ''' </summary>

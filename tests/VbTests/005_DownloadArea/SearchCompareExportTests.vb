@@ -16,6 +16,8 @@ Public Class SearchCompareExportTests
         Assert.True(VelneZa.SimpleInterface.InitServer(""))
         Assert.True(VelneZa.User.Login.Login("demo", "demo", Nothing, Nothing))
         VelneZa.ServerUserOptions.CreateOptions(VelneZa.User.Login.ActiveUser.Id)
+        ' The number dialog reads the options database of the folder in use (see UserAppDataFixture).
+        INavOptions.ExtendedInterface.Default.InitOptionsDB()
         LngSelect.LocalisationDb.Load(Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "bin", "Lng.db")))
     End Sub
 

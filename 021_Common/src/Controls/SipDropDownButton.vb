@@ -461,7 +461,9 @@ Public Class SipDropDownButton
         End If
         ' Repaints only when the pointer crosses into or out of the arrow zone, not on every move.
         If repaint Then
-            PaintButton(GetGraphicsObject)
+            Using g As Graphics = GetGraphicsObject()
+                PaintButton(g)
+            End Using
         End If
 
     End Sub

@@ -187,7 +187,7 @@ Public Class SipDropDownCell
    ' added Key Index to event
    Public Sub SelectItem(ByVal itm As ToolStripItem)
       Dim itmStrKey As String
-      ' The key stays -1 when no item is given or the item's Name is not numeric.
+      ' The key stays -1 when no item is given or the item's Name is not an Int32.
       Dim itmKey As Long = -1
 
       If Not itm Is Nothing Then
@@ -205,8 +205,9 @@ Public Class SipDropDownCell
          ' added Key Index to event
 
          itmStrKey = itm.Name
-         If IsNumeric(itmStrKey) Then
-            itmKey = Convert.ToInt32(itm.Name)
+         Dim intKey As Integer
+         If Integer.TryParse(itmStrKey, intKey) Then
+            itmKey = intKey
          End If
 
       Else

@@ -77,7 +77,7 @@ Public Class SipDropDownCell
       End Get
       Set(ByVal value As Image)
          meImage = value
-         DataGridView.InvalidateCell(Me)
+         Refresh()
       End Set
    End Property
    Public ReadOnly Property Items() As ToolStripItemCollection
@@ -215,7 +215,7 @@ Public Class SipDropDownCell
          Me.Value = ""
       End If
 
-      DataGridView.InvalidateCell(Me)
+      Refresh()
 
       ' This is raised even for Nothing, with key -1, after the cell has been cleared.
       RaiseEvent ItemSelected(Me, CInt(itmKey))

@@ -96,7 +96,7 @@ Public Class SipRTFCell
     End Property
 
     Public Sub Refresh()
-        DataGridView.InvalidateCell(Me)
+        If DataGridView IsNot Nothing Then DataGridView.InvalidateCell(Me)
     End Sub
 
     Public Overrides Property [ReadOnly]() As Boolean

@@ -22,7 +22,7 @@ Public Class SipDropDownColumn
         Set(ByVal value As System.Windows.Forms.DataGridViewCell)
             ' Nothing is let through as a template.
             If (Not (value) Is Nothing) AndAlso _
-                Not value.GetType.IsAssignableFrom(GetType(SipDropDownCell)) Then
+                Not GetType(SipDropDownCell).IsAssignableFrom(value.GetType) Then
 
                 Throw New InvalidCastException("Must be a SipDropDownCell")
             End If

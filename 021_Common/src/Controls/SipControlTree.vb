@@ -496,7 +496,9 @@ Public Class SipSimpleView
         ' The base background is left out so it cannot paint over the custom fill. The row is
         ' cleared with BackgroundColor first so an earlier highlight does not remain.
         e.PaintParts = e.PaintParts And (Not DataGridViewPaintParts.Background)
-        e.Graphics.FillRectangle(New SolidBrush(Me.BackgroundColor), e.RowBounds)
+        Using bgBrush As New SolidBrush(Me.BackgroundColor)
+            e.Graphics.FillRectangle(bgBrush, e.RowBounds)
+        End Using
         If (e.State And DataGridViewElementStates.Selected) = DataGridViewElementStates.Selected Then
             selected = True
         End If
@@ -542,7 +544,9 @@ Public Class SipSimpleView
     End Sub
 
     Protected Overridable Sub DrawRowBorder(ByVal g As Graphics, ByVal rowBounds As Rectangle)
-        g.DrawRectangle(New Pen(Color.FromArgb(244, 225, 155)), rowBounds)
+        Using p As New Pen(Color.FromArgb(244, 225, 155))
+            g.DrawRectangle(p, rowBounds)
+        End Using
     End Sub
 
     Protected Overridable Sub DrawHeaderBackGround(ByVal g As Graphics, ByVal colIdx As Integer, ByVal cellBounds As Rectangle)
@@ -562,10 +566,14 @@ Public Class SipSimpleView
         ' A pressed header gets two nested rectangles, a hovered one a single rectangle, and a
         ' normal one no border.
         If Me.HeaderMouseState(colIdx) = Constants.MouseState.down Then
-            g.DrawRectangle(New Pen(Color.FromArgb(132, 163, 187)), cellBounds)
-            g.DrawRectangle(New Pen(Color.FromArgb(170, 206, 225)), cellBounds.Left + 1, cellBounds.Top + 1, cellBounds.Width - 2, cellBounds.Height - 2)
+            Using darkPen As New Pen(Color.FromArgb(132, 163, 187)), lightPen As New Pen(Color.FromArgb(170, 206, 225))
+                g.DrawRectangle(darkPen, cellBounds)
+                g.DrawRectangle(lightPen, cellBounds.Left + 1, cellBounds.Top + 1, cellBounds.Width - 2, cellBounds.Height - 2)
+            End Using
         ElseIf Me.HeaderMouseState(colIdx) = Constants.MouseState.hover Then
-            g.DrawRectangle(New Pen(Color.FromArgb(72, 215, 251)), cellBounds)
+            Using p As New Pen(Color.FromArgb(72, 215, 251))
+                g.DrawRectangle(p, cellBounds)
+            End Using
         End If
     End Sub
 #End Region
@@ -612,20 +620,25 @@ Public Class SipSortArrowColumnHeaderCell
     Protected Overridable Sub DrawText(ByVal g As System.Drawing.Graphics, ByVal inRect As System.Drawing.Rectangle)
         ' An empty header text draws only the sort arrow.
         If meText IsNot Nothing AndAlso meText.Length <> 0 Then
-            Dim meTextSize As System.Drawing.SizeF = g.MeasureString(Me.meText, Me.DataGridView.Font, CType(Me.Size, SizeF), New StringFormat(StringFormatFlags.NoWrap), meText.Length, 1)
+            Dim meTextSize As System.Drawing.SizeF
+            Using sf As New StringFormat(StringFormatFlags.NoWrap)
+                meTextSize = g.MeasureString(Me.meText, Me.DataGridView.Font, CType(Me.Size, SizeF), sf, meText.Length, 1)
+            End Using
             Dim cellWidth As Integer = inRect.Width
             Dim cellHeight As Integer = inRect.Height
             Dim textLeft As Integer = inRect.Left + 5
             ' The text is indented 5 pixels and centred vertically. A cell height of 24 with text
             ' height 14 gives top + 12 - 7 = top + 5.
             Dim textTop As Integer = inRect.Top + CType(cellHeight / 2, Integer) - CType(meTextSize.Height / 2, Integer)
-            Dim brush As SolidBrush = New SolidBrush(Me.OwningColumn.DefaultCellStyle.ForeColor)
+            Dim textColor As Color = Me.OwningColumn.DefaultCellStyle.ForeColor
             ' A column fore colour with alpha 0, such as Color.Empty, falls back to the grid's
             ' fore colour.
-            If Me.OwningColumn.DefaultCellStyle.ForeColor.A = 0 Then
-                brush = New SolidBrush(Me.DataGridView.ForeColor)
+            If textColor.A = 0 Then
+                textColor = Me.DataGridView.ForeColor
             End If
-            g.DrawString(Me.meText, Me.DataGridView.Font, brush, CType(textLeft, Single), CType(textTop, Single))
+            Using brush As New SolidBrush(textColor)
+                g.DrawString(Me.meText, Me.DataGridView.Font, brush, CType(textLeft, Single), CType(textTop, Single))
+            End Using
         End If
     End Sub
 End Class

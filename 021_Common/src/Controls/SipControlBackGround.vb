@@ -54,6 +54,7 @@ Public Class SipControlBackGround
                 If gradienRec.Width > 0 AndAlso gradienRec.Height > 0 Then
                     brush = New Drawing2D.LinearGradientBrush(gradienRec, color1, color2, Drawing2D.LinearGradientMode.Vertical)
                     g.FillRectangle(brush, gradienRec)
+                    brush.Dispose()
                 End If
 
                 gradienRec = New Rectangle(oneBorder, oneBorder, sender.Width - (oneBorder * 2), (sender.Height / 2) - oneBorder)
@@ -63,6 +64,7 @@ Public Class SipControlBackGround
                 If gradienRec.Width > 0 AndAlso gradienRec.Height > 0 Then
                     brush = New Drawing2D.LinearGradientBrush(gradienRec, color1, color2, Drawing2D.LinearGradientMode.Vertical)
                     g.FillRectangle(brush, gradienRec)
+                    brush.Dispose()
                 End If
             ElseIf style = SipControlGradientSyle.linear Then
                 ' A single gradient from the True set's Color1 to the False set's Color2.
@@ -71,6 +73,7 @@ Public Class SipControlBackGround
                 color2 = Common.Controls.Constants.Colors.GetColor(meColorStyle, meMState, False).Color2
                 brush = New Drawing2D.LinearGradientBrush(gradienRec, color1, color2, Drawing2D.LinearGradientMode.Vertical)
                 g.FillRectangle(brush, gradienRec)
+                brush.Dispose()
             End If
         Catch ex As Exception
             Common.Diagnostics.ErrorReporting.ReportError(ex)

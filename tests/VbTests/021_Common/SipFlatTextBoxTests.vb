@@ -84,4 +84,22 @@ Public Class SipFlatTextBoxTests
             Assert.Equal(saved, box.ScrollPosition)
         End Using
     End Sub
+
+    ''' <summary>
+    ''' A change of language gives the comment box of the patent view the hint in the new
+    ''' language (005 FormPatentView.Translate).
+    ''' </summary>
+    <Fact>
+    Public Sub ANewHintReplacesTheShownHintAndTheBoxStillReadsEmpty()
+        Using box As New GreyedTextBox
+            box.BeginInit()
+            box.EndInit()
+            box.GreyedText = "Comment"
+
+            box.GreyedText = "Kommentar"
+
+            Assert.Equal("Kommentar", box.TextBox.Text)
+            Assert.Equal("", box.Text)
+        End Using
+    End Sub
 End Class

@@ -653,7 +653,7 @@ Namespace Data
                     Return meXDoc.InnerXml
                 Else
                     ' Returns the contents of the root element without the root tag itself.
-                    Return meXDoc.FirstChild.InnerXml
+                    Return meXDoc.DocumentElement.InnerXml
                 End If
 
             End Function

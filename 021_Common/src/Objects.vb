@@ -197,9 +197,8 @@ Public Class Objects
         xoc.XmlResolver = Nothing
         xoc.LoadXml(iXML)
 
-        ' FirstChild must be the Object element itself. A leading XML declaration would make it
-        ' the declaration instead.
-        xonlist = xoc.FirstChild.ChildNodes
+        ' The document element is the Object element itself, also after a leading XML declaration.
+        xonlist = xoc.DocumentElement.ChildNodes
         For Each xon As XmlNode In xonlist
           If Convert.ToBoolean(xon.Attributes("isProperty").Value) Then
             ' The target type comes from the member's current value. If that value is Nothing,

@@ -51,4 +51,12 @@ Public Class XmlManagerTests
         Assert.True(x.SetTable("info"))
         Assert.True(x.EOF)
     End Sub
+
+    <Fact>
+    Public Sub NumericEntityBeyondTheBasicPlaneIsDecoded()
+        Dim x As New XML.Manager("<SipRoot><rows><Row nme=""smile &amp;#128512; here""/></rows></SipRoot>")
+        Assert.True(x.SetTable("rows"))
+        Assert.True(x.Next())
+        Assert.Equal("smile " & Char.ConvertFromUtf32(128512) & " here", x.ValStr("nme"))
+    End Sub
 End Class

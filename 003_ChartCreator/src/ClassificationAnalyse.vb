@@ -300,14 +300,14 @@ Public Class ClassificationAnalyse
         _useClm.Width = 75
         _useClm.Name = "clmUse"
 
-        Dim _classRankClm As New DataGridViewColumn
+        Dim _classRankClm As New DataGridViewColumn(New DataGridViewTextBoxCell)
         _classRankClm.HeaderCell = New SipSortArrowColumnHeaderCell
         _classRankClm.Width = 55
         _classRankClm.SortMode = DataGridViewColumnSortMode.Automatic
         _classRankClm.HeaderText = LocalisationDb.GetLng(1021) 'rank
         _classRankClm.Name = "clmRank"
 
-        Dim _classNumberClm As New DataGridViewColumn
+        Dim _classNumberClm As New DataGridViewColumn(New DataGridViewTextBoxCell)
         _classNumberClm.HeaderCell = New SipSortArrowColumnHeaderCell
         _classNumberClm.SortMode = DataGridViewColumnSortMode.Automatic
         If isIpc Then
@@ -317,13 +317,13 @@ Public Class ClassificationAnalyse
         End If
         _classNumberClm.Name = "clmClass"
 
-        Dim _classTextClm As New DataGridViewColumn
+        Dim _classTextClm As New DataGridViewColumn(New DataGridViewTextBoxCell)
         _classTextClm.HeaderCell = New SipSortArrowColumnHeaderCell
         _classTextClm.SortMode = DataGridViewColumnSortMode.Automatic
         _classTextClm.HeaderText = LocalisationDb.GetLng(65) 'Classification
         _classTextClm.Name = "clmClassTxt"
 
-        Dim _classCountClm As New DataGridViewColumn
+        Dim _classCountClm As New DataGridViewColumn(New DataGridViewTextBoxCell)
         _classCountClm.HeaderCell = New SipSortArrowColumnHeaderCell
         _classCountClm.Width = 60
         _classCountClm.DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleRight

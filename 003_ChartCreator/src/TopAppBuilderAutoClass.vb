@@ -111,7 +111,7 @@ Partial Public Class TopAppBuilderAutoClass
         clmCheck.HeaderText = LocalisationDb.GetLng(2778)
         clmCheck.Name = "clmCheck"
 
-        Dim clmRank As New DataGridViewColumn
+        Dim clmRank As New DataGridViewColumn(New DataGridViewTextBoxCell)
         clmRank.HeaderCell = New Common.Controls.SipSortArrowColumnHeaderCell
         clmRank.Width = 50
         clmRank.SortMode = DataGridViewColumnSortMode.Automatic
@@ -119,14 +119,14 @@ Partial Public Class TopAppBuilderAutoClass
         clmRank.HeaderText = LocalisationDb.GetLng(1021)
         clmRank.Name = "clmRank"
 
-        Dim clmApp As New DataGridViewColumn
+        Dim clmApp As New DataGridViewColumn(New DataGridViewTextBoxCell)
         clmApp.HeaderCell = New Common.Controls.SipSortArrowColumnHeaderCell
         clmApp.SortMode = DataGridViewColumnSortMode.Automatic
         clmApp.HeaderText = LocalisationDb.GetLng(78)
         clmApp.Width = 210
         clmApp.Name = "clmApp"
 
-        Dim clmCount As New DataGridViewColumn
+        Dim clmCount As New DataGridViewColumn(New DataGridViewTextBoxCell)
         clmCount.HeaderCell = New Common.Controls.SipSortArrowColumnHeaderCell
         clmCount.Width = 60
         clmCount.DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleRight

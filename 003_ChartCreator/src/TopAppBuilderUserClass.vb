@@ -102,7 +102,7 @@ Partial Public Class TopAppBuilderUserClass
         clmCheck.Name = "clmCheck"
 
 
-        Dim clmRank As New DataGridViewColumn
+        Dim clmRank As New DataGridViewColumn(New DataGridViewTextBoxCell)
         clmRank.HeaderCell = New Common.Controls.SipSortArrowColumnHeaderCell
         clmRank.Width = 55
         clmRank.SortMode = DataGridViewColumnSortMode.Automatic
@@ -111,7 +111,7 @@ Partial Public Class TopAppBuilderUserClass
         clmRank.Name = "clmRank"
 
 
-        Dim clmApp As New DataGridViewColumn
+        Dim clmApp As New DataGridViewColumn(New DataGridViewTextBoxCell)
         clmApp.HeaderCell = New Common.Controls.SipSortArrowColumnHeaderCell
         clmApp.SortMode = DataGridViewColumnSortMode.Automatic
         clmApp.HeaderText = LocalisationDb.GetLng(78)
@@ -119,7 +119,7 @@ Partial Public Class TopAppBuilderUserClass
         clmApp.Width = 200
 
 
-        Dim clmCount As New DataGridViewColumn
+        Dim clmCount As New DataGridViewColumn(New DataGridViewTextBoxCell)
         clmCount.HeaderCell = New Common.Controls.SipSortArrowColumnHeaderCell
         clmCount.Width = 80
         clmCount.SortMode = DataGridViewColumnSortMode.Automatic

@@ -102,7 +102,7 @@ Partial Public Class TopApplicantsPerYear
         clmCheck.HeaderText = LocalisationDb.GetLng(2778)
         clmCheck.Name = "clmCheck"
 
-        Dim clmRank = New DataGridViewColumn()
+        Dim clmRank = New DataGridViewColumn(New DataGridViewTextBoxCell)
         clmRank.HeaderCell = New SipSortArrowColumnHeaderCell()
         clmRank.Width = 55
         clmRank.SortMode = DataGridViewColumnSortMode.Automatic
@@ -110,13 +110,13 @@ Partial Public Class TopApplicantsPerYear
         clmRank.DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleRight
         clmRank.Name = "clmRank"
 
-        Dim clmAppName = New DataGridViewColumn()
+        Dim clmAppName = New DataGridViewColumn(New DataGridViewTextBoxCell)
         clmAppName.HeaderCell = New SipSortArrowColumnHeaderCell()
         clmAppName.SortMode = DataGridViewColumnSortMode.Automatic
         clmAppName.HeaderText = LocalisationDb.GetLng(78) '"Bewerber"
         clmAppName.Name = "clmApp"
 
-        Dim clmAppCount = New DataGridViewColumn()
+        Dim clmAppCount = New DataGridViewColumn(New DataGridViewTextBoxCell)
         clmAppCount.HeaderCell = New SipSortArrowColumnHeaderCell()
         clmAppCount.Width = 90
         clmAppCount.SortMode = DataGridViewColumnSortMode.Automatic

@@ -106,12 +106,12 @@ Partial Public Class ExportSubDialog_FamilySelectionForm
         Dim sd As New SelectedDocuments(FamilyViewCtrl1)
         Dim lstSelectedIDs() As Integer = Nothing
         ' When no IDs are returned, only a prompt is shown and senddocids is not raised.
-        Me.DialogResult = Windows.Forms.DialogResult.OK
         lstSelectedIDs = sd.GetSelectedDocIds()
         If lstSelectedIDs Is Nothing Then
             MsgBox(LngSelect.My.Resources.strings.pleaseSelectAPatent)
             Exit Sub
         End If
+        Me.DialogResult = Windows.Forms.DialogResult.OK
         ' The event is raised before Close, so handlers receive the IDs while the form still
         ' exists.
         RaiseEvent senddocids(lstSelectedIDs)

@@ -74,6 +74,32 @@ Public Class AnalysisTests
     End Sub
 
     ''' <summary>
+    ''' With smart select, unchecking a child of the checked root unchecks the root as well, so OK
+    ''' then sends only that child, checked again, not the root that holds it.
+    ''' </summary>
+    <Fact>
+    Public Sub SmartSelectSendsNoAncestorThatUncheckingAChildCleared()
+        Dim frm As FormTopIpc = New ChartCreator_Itf().CreateIpcLst(tab, 100)
+        Dim tree As TreeView = Find(Of TreeView)(frm)
+        Dim until As Date = Now.AddSeconds(20)
+        While tree.Nodes.Count = 0 OrElse tree.Nodes(0).Nodes.Count < 2
+            Application.DoEvents()
+            Assert.True(Now < until)
+        End While
+        Dim sent As IPCSelect.IPCItem() = Nothing
+        AddHandler frm.AddToSearch, Sub(lst, ecla, cpc, ico, ipc, smrt) sent = lst
+        frm.SmartSelect = True
+        Dim root As TreeNode = tree.Nodes(0)
+        root.Checked = True
+        root.Nodes(1).Checked = False
+        root.Nodes(1).Checked = True
+        Dim ok As Control = frm.Controls.Find("btnOk", True)(0)
+        GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(ok, {New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0)})
+        Assert.Equal({root.Nodes(1).Text}, sent.Select(Function(i) i.Text))
+        frm.Dispose()
+    End Sub
+
+    ''' <summary>
     ''' Folder "Rails" holds families 1 and 3: Montage has one of its two families there.
     ''' </summary>
     <Fact>

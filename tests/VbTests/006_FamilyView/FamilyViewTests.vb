@@ -96,4 +96,48 @@ Public Class FamilyViewTests
         Assert.Equal({"EP 1120001 A1 11 1", "FR 2700000 A1 23 4"},
                      ids.Select(Function(id) family.First(Function(m) m.DocId = id)).Select(Function(m) m.CC & " " & m.DocNo & " " & m.KD & " " & m.MemId & " " & m.FamId))
     End Sub
+
+    ''' <summary>
+    ''' OK with no document selected (the number list names none) shows a message and keeps the
+    ''' view open, so the user can still choose; here he then cancels.
+    ''' </summary>
+    <Fact>
+    Public Sub OkWithNoDocumentSelectedKeepsTheViewOpen()
+        Dim messageBox As Type = GetType(MessageBox).GetNestedType("MessageBoxForm", Reflection.BindingFlags.NonPublic)
+        Dim ids = Pick({101, 202},
+            [Step](Of FamilyView.FormView)(Sub(f) Click(f, "cmdPatNoSelect")),
+            [Step](Of FamilyView.PatNoSelectForm)(
+                Sub(f)
+                    f.Controls.Find("txtPatNo", True)(0).Text = "DE999A1"
+                    Click(f, "btnOK")
+                End Sub),
+            [Step](Of FamilyView.FormView)(Sub(f) Click(f, "btnOK")),
+            Tuple.Create(messageBox, New Action(Of Form)(Sub(f) f.DialogResult = DialogResult.OK)),
+            [Step](Of FamilyView.FormView)(Sub(f) Click(f, "btnCancel")))
+        Assert.Null(ids)
+    End Sub
+
+    ''' <summary>
+    ''' In "set to top", a kind moved to the list and deleted from it again is offered again for
+    ''' its country (EP, the first, with the most documents).
+    ''' </summary>
+    <Fact>
+    Public Sub SetToTopOffersADeletedKindAgain()
+        Dim before As String() = Nothing, after As String() = Nothing
+        Pick({101, 202},
+            [Step](Of FamilyView.FormView)(Sub(f) Click(f, "Button1")),
+            [Step](Of FamilyView.SetToTopForm)(
+                Sub(f)
+                    Dim kinds = CType(f.Controls.Find("lstType", True)(0), ListBox)
+                    before = kinds.Items.Cast(Of String).ToArray()
+                    Click(f, "btnMoveRight")
+                    CType(f.Controls.Find("lstTop", True)(0), ListBox).SelectedIndex = 0
+                    Click(f, "btnDel")
+                    after = kinds.Items.Cast(Of String).ToArray()
+                    Click(f, "btnCancel")
+                End Sub),
+            [Step](Of FamilyView.FormView)(Sub(f) Click(f, "btnCancel")))
+        Assert.Equal(3, before.Length)
+        Assert.Equal(before, after)
+    End Sub
 End Class

@@ -124,6 +124,7 @@ Namespace DocDataDownload
             ' parameters from Image upward are visited, in ascending order, until the value passes
             ' 262144.
             Dim actParameter = DownloadParameter.Image
+            Dim parsedAll = True
             If Not x.IsValid Then Return False
             Try
 
@@ -177,13 +178,14 @@ Namespace DocDataDownload
 
             Catch ex As Exception
                 Common.Diagnostics.ErrorReporting.ReportError(ex)
+                parsedAll = False
             End Try
             ' Clears the manager the caller passed in, so after ReadXml the caller's x is emptied.
             x.Clear()
             x = Nothing
-            ' Returns True for any valid reply, even if a parse step threw. The exception is only
-            ' reported, and documents parsed so far keep their values.
-            Return True
+            ' Returns False when a parse step threw. The exception is reported, and documents parsed
+            ' so far keep their values.
+            Return parsedAll
         End Function
 
         Private Shared Sub SetEmptyValues(ByVal dd() As Document, ByVal p As DownloadParameter)
@@ -339,11 +341,11 @@ Namespace DocDataDownload
                     Dim fam = CType(d.Values(DownloadParameter.Family), FamilyValue)
                     If fam.List.ContainsKey(x.ValNum("docId")) Then
                         Dim pat = fam.List(x.ValNum("docId"))
-                        ' ToOADate is 0 for an unset Date, so the first priority seen is always
+                        ' ToOADate is 0 for an unset Date, so the first priority with a filing date is
                         ' taken; later rows only replace it with an earlier filing date. The
                         ' member object is shared by every document of the family, so the update
                         ' shows in all of them.
-                        If pat.PrioFiled.ToOADate = 0 Or pat.PrioFiled > x.ValDate("priofiled") Then
+                        If x.ValDate("priofiled").ToOADate <> 0 AndAlso (pat.PrioFiled.ToOADate = 0 Or pat.PrioFiled > x.ValDate("priofiled")) Then
                             pat.PrioFiled = x.ValDate("priofiled")
                             pat.PrioCC = x.ValStr("Priocc")
                             pat.PrioAppNo = x.ValStr("Priono")

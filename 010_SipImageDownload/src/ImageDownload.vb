@@ -602,10 +602,9 @@ Public Class PageSectionList
             Dim lastType As PageType = PageType.None
             Dim lastPage As Page = Nothing
             done = False
-            ' Pages are looked up by real position 1 to count, so the sections must cover every
-            ' page from 1 without a gap.
+            ' Pages are taken in list order, which follows ascending real position.
             For i As Integer = 1 To pgLst.Count
-                Dim pg As Page = pgLst.GetFromRealPosition(i)
+                Dim pg As Page = pgLst(i - 1)
                 If pg.Types.Count > 0 Then
                     If lastType = PageType.None Then
                         lastType = pg.Types(0)
@@ -622,7 +621,7 @@ Public Class PageSectionList
             Next
             If lastType > 0 And Not done Then
                 ' A run that no other type closes extends to the last page.
-                Me.Add(New PageSection(lastPage.RealPosition, pgLst.Count, lastType))
+                Me.Add(New PageSection(lastPage.RealPosition, pgLst(pgLst.Count - 1).RealPosition, lastType))
                 done = True
             End If
         End While

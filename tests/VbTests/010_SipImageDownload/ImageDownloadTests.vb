@@ -65,6 +65,16 @@ Public Class ImageDownloadTests
         Assert.Equal(2, info.Desc)
     End Sub
 
+    ''' <summary>
+    ''' A layout whose sections leave a page out is rebuilt with each section where the server put it.
+    ''' </summary>
+    <Fact>
+    Public Sub LayoutWithAPageBetweenItsSectionsIsRebuilt()
+        Dim info As New ImageInfo(6, {New Integer() {1, 1, PageType.Bib}, New Integer() {3, 4, PageType.Desc}, New Integer() {6, 6, PageType.Figure}})
+        Assert.Equal(3, info.Desc)
+        Assert.Equal(6, info.Figure)
+    End Sub
+
     <Fact>
     Public Sub UnknownDocumentIsNotAvailable()
         Start("XX", "1", "A").StartDownloadFigures()

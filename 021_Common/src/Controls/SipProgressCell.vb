@@ -22,7 +22,7 @@ Public Class SipProgressCell
 	''' Only works once the cell belongs to a grid, because DataGridView is Nothing before that.
 	''' </summary>
 	Public Sub Refresh()
-		Me.DataGridView.InvalidateCell(Me)
+		If Me.DataGridView IsNot Nothing Then Me.DataGridView.InvalidateCell(Me)
 	End Sub
 
 	Public Property Text() As String

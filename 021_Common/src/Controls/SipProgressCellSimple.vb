@@ -35,7 +35,7 @@ Public Class SipProgressCellSimple
 #Region "Local Methods"
 
     Public Sub Refresh()
-        DataGridView.InvalidateCell(Me)
+        If DataGridView IsNot Nothing Then DataGridView.InvalidateCell(Me)
     End Sub
 
 #End Region

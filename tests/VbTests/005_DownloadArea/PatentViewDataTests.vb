@@ -120,4 +120,17 @@ Public Class PatentViewDataTests
             Assert.Equal(frm.MultipageImage.Images.Count, frm.MultipageImage.TotalImageCount)
         End Using
     End Sub
+
+    <Fact>
+    Public Sub BigFigureWindowOpensOnTheFirstFigure()
+        Assert.True(VelneZa.SimpleInterface.TestImageServer())
+        Using frm As New FormBigFigure
+            frm.CreateControl()
+            Dim handle = frm.Handle
+
+            frm.LoadImages(100)
+
+            Assert.Equal(0, frm.MultipageImage.ActImagePosition)
+        End Using
+    End Sub
 End Class

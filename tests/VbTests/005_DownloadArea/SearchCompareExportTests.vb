@@ -55,6 +55,21 @@ Public Class SearchCompareExportTests
         Assert.Equal(3, result.DocCount)
     End Sub
 
+    ''' <summary>
+    ''' A stored number search of the extended tab keeps its option (2: application number) when the
+    ''' dialog opens on it.
+    ''' </summary>
+    <Fact>
+    Public Sub NumberDialogKeepsTheOptionOfAStoredExtendedSearchWhenItOpens()
+        Dim dlg As FormSearchPatentNumber = FormSearchPatentNumber.Instance
+        dlg.SetCond(ConditionMaker.CreatePatNoCondition(SearchArea.PatentNumberParser.GetPatNoList("EP 1120001"), 2))
+        GetType(Form).GetMethod("OnLoad", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(dlg, {EventArgs.Empty})
+        ClickOn(dlg, "btnOk")
+
+        Assert.True(dlg.isOK)
+        Assert.Equal(2, CInt(dlg.searchOptions))
+    End Sub
+
     <Fact>
     Public Sub ComparingTwoResultSetsGivesTheirIntersectionUnionAndDifference()
         Dim rst1 As New IxsaLix.Types.TypeResult(NumberSearch("DE 10001234 A1, EP 1120001").ResultSetId, "1")

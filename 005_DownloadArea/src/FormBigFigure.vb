@@ -39,10 +39,12 @@ Public Class FormBigFigure
     End Sub
 
     Private Sub FormBigFigure_FormClosing(sender As Object, e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
-        ' Closing is cancelled and the window is only hidden, so the instance keeps its images and
-        ' its view handler subscription and can be shown again.
-        e.Cancel = True
-        Me.Visible = False
+        ' When the user closes the window, closing is cancelled and the window is only hidden, so
+        ' the instance keeps its images and its view handler subscription and can be shown again.
+        If e.CloseReason = CloseReason.UserClosing Then
+            e.Cancel = True
+            Me.Visible = False
+        End If
     End Sub
 
     ''' <summary>

@@ -576,9 +576,10 @@ Partial Public Class FormMainOverView
 
     Private Sub ChangePwStripMenuItem_Click(sender As System.Object, e As System.EventArgs) Handles ChangePwdToolStripMenuItem.Click
         Try
-            Dim change As New FormChangePw
-            change.usrNme = VelneZa.User.Login.ActiveUser.Name
-            change.ShowDialog()
+            Using change As New FormChangePw
+                change.usrNme = VelneZa.User.Login.ActiveUser.Name
+                change.ShowDialog()
+            End Using
         Catch ex As Exception
             MsgBox(ex.Message)
         End Try

@@ -769,9 +769,10 @@ Public Class SearchManager
   ''' <param name="resultId2">select pattern for compare containing our result id</param>
   ''' <remarks></remarks>
   Public Function ShowCompareResultSetDialog(ByVal resultId1 As Long, ByVal resultId2 As Long) As FormCompareResultSet.ResultOp
-    Dim x As New FormCompareResultSet
-    x.ShowDialog(MeGlob.Glob1.FormOverView)
-    Return x.Op
+    Using x As New FormCompareResultSet
+      x.ShowDialog(MeGlob.Glob1.FormOverView)
+      Return x.Op
+    End Using
   End Function
 
   ''' <summary>

@@ -62,12 +62,23 @@ Public Class SearchCompareExportTests
     <Fact>
     Public Sub NumberDialogKeepsTheOptionOfAStoredExtendedSearchWhenItOpens()
         Dim dlg As FormSearchPatentNumber = FormSearchPatentNumber.Instance
-        dlg.SetCond(ConditionMaker.CreatePatNoCondition(SearchArea.PatentNumberParser.GetPatNoList("EP 1120001"), 2))
-        GetType(Form).GetMethod("OnLoad", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(dlg, {EventArgs.Empty})
-        ClickOn(dlg, "btnOk")
+        Try
+            dlg.SetCond(ConditionMaker.CreatePatNoCondition(SearchArea.PatentNumberParser.GetPatNoList("EP 1120001"), 2))
+            Using ok As New Timer With {.Interval = 100}
+                AddHandler ok.Tick, Sub()
+                                        ok.Stop()
+                                        ClickOn(dlg, "btnOk")
+                                    End Sub
+                ok.Start()
+                dlg.ShowDialog()
+            End Using
 
-        Assert.True(dlg.isOK)
-        Assert.Equal(2, CInt(dlg.searchOptions))
+            Assert.True(dlg.isOK)
+            Assert.Equal(2, CInt(dlg.searchOptions))
+        Finally
+            ' The shared dialog goes back to its simple tab for the next test that shows it.
+            dlg.SetCond(ConditionMaker.CreatePatNoCondition(New List(Of SearchArea.PatentNumberParser.TypePatNo), 0))
+        End Try
     End Sub
 
     <Fact>

@@ -3,6 +3,26 @@ Imports ICSharpCode.SharpZipLib.Zip
 Public Class PortableUpdateTests
     <Fact>
     Public Sub ExecutionUnpacksPackageOverItsFolder()
+        ' WeldaBex.exe is not in the package, so the form stays open with the error once unpacked.
+        Unpack({"Standalone/data/", "Standalone/data/a.txt", "Standalone/options.db"},
+               Sub(dir)
+                   Assert.Equal("new", File.ReadAllText(Path.Combine(dir, "data", "a.txt")))
+                   Assert.False(File.Exists(Path.Combine(dir, "old.txt")))
+                   Assert.False(File.Exists(Path.Combine(dir, "options.db")))
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub ExecutionUnpacksFileWhosePackageHasNoFolderEntry()
+        ' Packers may leave out folder entries: the file's folder comes only from its path.
+        Unpack({"Standalone/lib/b.txt"}, Sub(dir) Assert.Equal("new", File.ReadAllText(Path.Combine(dir, "lib", "b.txt"))))
+    End Sub
+
+    ''' <summary>
+    ''' Puts the program, a file old.txt and a package of the entries into a temp folder, runs the
+    ''' program until the package is gone and hands the folder to check.
+    ''' </summary>
+    Private Shared Sub Unpack(entries As String(), check As Action(Of String))
         ' The program empties its own folder, so it runs as its own process from a temp folder.
         Dim dir As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
         Directory.CreateDirectory(dir)
@@ -12,13 +32,12 @@ Public Class PortableUpdateTests
         File.WriteAllText(Path.Combine(dir, "old.txt"), "old")
         Dim zipPath As String = Path.Combine(dir, "WeldaBexStandalone.zip")
         Using zip As New ZipOutputStream(File.Create(zipPath))
-            For Each name In {"Standalone/data/", "Standalone/data/a.txt", "Standalone/options.db"}
+            For Each name In entries
                 zip.PutNextEntry(New ZipEntry(name))
                 If Not name.EndsWith("/") Then zip.Write({110, 101, 119}, 0, 3)
             Next
         End Using
 
-        ' WeldaBex.exe is not in the package, so the form stays open with the error once unpacked.
         Dim p As Process = Process.Start(New ProcessStartInfo("mono", """" & Path.Combine(dir, "PortableUpdateExecutionV2.exe") & """") With {.UseShellExecute = False, .WorkingDirectory = dir})
         Try
             Dim n As Integer = 0
@@ -27,38 +46,7 @@ Public Class PortableUpdateTests
                 n += 1
             End While
             Assert.False(File.Exists(zipPath))
-            Assert.Equal("new", File.ReadAllText(Path.Combine(dir, "data", "a.txt")))
-            Assert.False(File.Exists(Path.Combine(dir, "old.txt")))
-            Assert.False(File.Exists(Path.Combine(dir, "options.db")))
-        Finally
-            If Not p.HasExited Then p.Kill()
-            Directory.Delete(dir, True)
-        End Try
-    End Sub
-
-    <Fact>
-    Public Sub ExecutionUnpacksFileWhosePackageHasNoFolderEntry()
-        Dim dir As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
-        Directory.CreateDirectory(dir)
-        For Each f In {"PortableUpdateExecutionV2.exe", "ICSharpCode.SharpZipLib.dll", "System.Resources.Extensions.dll", "System.Memory.dll", "System.Buffers.dll", "System.Runtime.CompilerServices.Unsafe.dll", "System.Numerics.Vectors.dll"}
-            File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, f), Path.Combine(dir, f))
-        Next
-        Dim zipPath As String = Path.Combine(dir, "WeldaBexStandalone.zip")
-        ' Packers may leave out folder entries: the file's folder comes only from its path.
-        Using zip As New ZipOutputStream(File.Create(zipPath))
-            zip.PutNextEntry(New ZipEntry("Standalone/lib/b.txt"))
-            zip.Write({110, 101, 119}, 0, 3)
-        End Using
-
-        Dim p As Process = Process.Start(New ProcessStartInfo("mono", """" & Path.Combine(dir, "PortableUpdateExecutionV2.exe") & """") With {.UseShellExecute = False, .WorkingDirectory = dir})
-        Try
-            Dim n As Integer = 0
-            While File.Exists(zipPath) And n < 300
-                Threading.Thread.Sleep(100)
-                n += 1
-            End While
-            Assert.False(File.Exists(zipPath))
-            Assert.Equal("new", File.ReadAllText(Path.Combine(dir, "lib", "b.txt")))
+            check(dir)
         Finally
             If Not p.HasExited Then p.Kill()
             Directory.Delete(dir, True)

@@ -118,18 +118,7 @@ Public Class PatentViewDataTests
 
             Assert.True(frm.MultipageImage.Images.Count > 0)
             Assert.Equal(frm.MultipageImage.Images.Count, frm.MultipageImage.TotalImageCount)
-        End Using
-    End Sub
-
-    <Fact>
-    Public Sub BigFigureWindowOpensOnTheFirstFigure()
-        Assert.True(VelneZa.SimpleInterface.TestImageServer())
-        Using frm As New FormBigFigure
-            frm.CreateControl()
-            Dim handle = frm.Handle
-
-            frm.LoadImages(100)
-
+            ' It opens on the first figure it loaded.
             Assert.Equal(0, frm.MultipageImage.ActImagePosition)
         End Using
     End Sub

@@ -93,8 +93,7 @@ Public Class AnalysisTests
         root.Checked = True
         root.Nodes(1).Checked = False
         root.Nodes(1).Checked = True
-        Dim ok As Control = frm.Controls.Find("btnOk", True)(0)
-        GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(ok, {New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0)})
+        SearchAreaTests.ClickOn(frm, "btnOk")
         Assert.Equal({root.Nodes(1).Text}, sent.Select(Function(i) i.Text))
         frm.Dispose()
     End Sub

@@ -133,8 +133,6 @@ Public Class ApplicantExport
         Dim arun2 As New Bold()
         rN2.Append(arun2)
 
-        newRow.Append(rN2)
-
         Return newRow
     End Function
 

@@ -87,7 +87,6 @@ Public Class ChartExport
         Dim arun2 As New Bold()
         rN2.Append(arun2)
 
-        newRow.Append(rN2)
         Return newRow
     End Function
 
@@ -111,9 +110,8 @@ Public Class ChartExport
 
             clmCount = 2
 
-            ' sum is Integer, so each Double is added and then rounded back: 1.4 + 1.4 gives 1,
-            ' then 2. Totals above Int32.MaxValue throw.
-            Dim sum As Integer = 0
+            ' sum is Double, so each point value is added as it is, without rounding.
+            Dim sum As Double = 0
             For Each p As DataPoint In el.Points
                 ' The raw Double of each point is written without rounding.
                 newRow.Append(eccV.CreateNumericOrTextCell(p.YValues(0), clmCount, False))
@@ -121,7 +119,7 @@ Public Class ChartExport
                 sum = sum + p.YValues(0)
             Next
             If isCummulated = False Then
-                newRow.Append(eccV.CreateNumericOrTextCell(sum.ToString(), clmCount, False))
+                newRow.Append(eccV.CreateNumericOrTextCell(sum, clmCount, False))
             End If
             Sheetdata.Append(newRow)
 

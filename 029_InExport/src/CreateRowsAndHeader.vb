@@ -37,6 +37,7 @@ Public Class CreateRowsAndHeader
         If ShowColumn.showCol.ImgCol = False Then
             row.Height = 25
         End If
+        m_colIdx = 0
         Try
             ' The row gets one cell per entry in m_columnNameList, so AddColumnHeaders must run
             ' first; without it the row is empty. An exception stops the loop, and the row is
@@ -145,7 +146,7 @@ Public Class CreateRowsAndHeader
             ' The failure is reported and shown to the user, and the cell built so far is
             ' returned. If the failure came before the style step, that cell has no StyleIndex.
             Common.Diagnostics.ErrorReporting.ReportError(ex)
-            MsgBox(ex.Message & Environment.NewLine & "Document: " & dr(columnName).ToString())
+            MsgBox(ex.Message & Environment.NewLine & "Document: " & If(dr.Table.Columns.Contains(columnName), dr(columnName).ToString(), ""))
         End Try
         Return cell
     End Function
@@ -606,7 +607,6 @@ Public Class CreateRowsAndHeader
 
         Dim run As DocumentFormat.OpenXml.Spreadsheet.Run = New DocumentFormat.OpenXml.Spreadsheet.Run()
         run.Append(New DocumentFormat.OpenXml.Spreadsheet.Bold())
-        row.Append(run)
         Return row
     End Function
 

@@ -105,7 +105,7 @@ Public Class FormExcelExport
     Private Sub btnOk_Click(sender As Object, e As EventArgs) Handles btnOk.Click
 
         ' This runs before GetFilePath below, so the saved template path and showCol.TemplatePath
-        ' hold the value from loading or an earlier export, not the file chosen in this click.
+        ' hold the value from loading, not the file chosen in this click.
         SveOptToSvr()
 
         Dim CSV As New ExcelExport_v2()
@@ -163,11 +163,11 @@ Public Class FormExcelExport
         ' download starts.
         Application.DoEvents()
         resList.Download(mDocIds, mUsr)
-        tmplPath = GetFilePath(mDocIds)
+        Dim expPath As String = GetFilePath(mDocIds)
 
         ' An empty path, either from no selected documents or no chosen file, skips the export
         ' entirely.
-        If tmplPath <> "" Then
+        If expPath <> "" Then
             ' After a cancelled download, partial rows are exported only if the user agrees. If
             ' there are no rows, nothing is written.
             If resList.Cancelled Then
@@ -175,11 +175,11 @@ Public Class FormExcelExport
                     Dim msgBox As New DialogBox
                     msgBox.ShowYesNo("Some infos were loaded, do you want to export them?", "SIP")
                     If msgBox.ClickedButton Is msgBox.Buttons.Yes Then
-                        CSV.CreateExcelWorksheet(resList, resList.ImageList, resList.PatentList, bNoImageLink, tmplPath, GetSelAddFlds(), progBar)
+                        CSV.CreateExcelWorksheet(resList, resList.ImageList, resList.PatentList, bNoImageLink, expPath, GetSelAddFlds(), progBar)
                     End If
                 End If
             Else
-                CSV.CreateExcelWorksheet(resList, resList.ImageList, resList.PatentList, bNoImageLink, tmplPath, GetSelAddFlds(), progBar)
+                CSV.CreateExcelWorksheet(resList, resList.ImageList, resList.PatentList, bNoImageLink, expPath, GetSelAddFlds(), progBar)
             End If
 
 
@@ -334,18 +334,18 @@ Public Class FormExcelExport
         Dim str As String = usrOpt.ValStr("exclExp_Opt")
         ' Each character is parsed as an integer, where zero means unchecked and any other digit
         ' means checked. A non-digit character makes Convert.ToInt32 throw.
-        If str.Length > 1 Then chkBxImg.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(str(0))))
-        If str.Length > 2 Then chkBxTitle.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(str(1))))
-        If str.Length > 3 Then chkBxAbst.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(str(2))))
-        If str.Length > 4 Then chkBxFiled.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(str(3))))
-        If str.Length > 5 Then chkBxApp.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(str(4))))
-        If str.Length > 6 Then chkBxInv.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(str(5))))
-        If str.Length > 7 Then chkBxLegalStat.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(str(6))))
-        If str.Length > 8 Then chkBxPub.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(str(7))))
-        If str.Length > 9 Then chkBxCorpAbst.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(str(8))))
+        If str.Length > 0 Then chkBxImg.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(str(0))))
+        If str.Length > 1 Then chkBxTitle.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(str(1))))
+        If str.Length > 2 Then chkBxAbst.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(str(2))))
+        If str.Length > 3 Then chkBxFiled.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(str(3))))
+        If str.Length > 4 Then chkBxApp.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(str(4))))
+        If str.Length > 5 Then chkBxInv.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(str(5))))
+        If str.Length > 6 Then chkBxLegalStat.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(str(6))))
+        If str.Length > 7 Then chkBxPub.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(str(7))))
+        If str.Length > 8 Then chkBxCorpAbst.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(str(8))))
         ' Positions 9 to 11 encode the single status-comment choice. The first one set wins, and
         ' if none is set the item chosen in the Load handler stays selected.
-        If str.Length > 12 Then
+        If str.Length > 11 Then
             If Convert.ToBoolean(Convert.ToInt32(Convert.ToString(str(9)))) Then
                 btnStatCmt.SelectItem(btnPatFam)
             ElseIf Convert.ToBoolean(Convert.ToInt32(Convert.ToString(str(10)))) Then
@@ -354,20 +354,20 @@ Public Class FormExcelExport
                 btnStatCmt.SelectItem(btnMaxEval)
             End If
         End If
-        If str.Length > 13 Then chkBxIPC.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(str(12))))
-        If str.Length > 14 Then chkBxSgt.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(str(13))))
-        If str.Length > 15 Then chkBxFamId.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(str(14))))
-        If str.Length > 16 Then chkBxFam.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(str(15))))
-        If str.Length > 17 Then chkBxFamLegalStat.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(str(16))))
-        If str.Length > 18 Then chkBxDocNoLink.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(str(17))))
-        If str.Length > 19 Then chkBxOppDate.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(str(18))))
-        If str.Length > 20 Then chkPdfLink.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(str(19))))
-        If str.Length > 21 Then chkCpc.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(str(20))))
-        If str.Length > 22 Then chkPriorityDate.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(str(21))))
-        If str.Length > 23 Then chkCititation.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(str(22))))
-        If str.Length > 24 Then chkGrant.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(str(23))))
-        If str.Length > 25 Then chkFiledYearNumb.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(str(24))))
-        If str.Length = 26 Then chkPriority.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(str(25))))
+        If str.Length > 12 Then chkBxIPC.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(str(12))))
+        If str.Length > 13 Then chkBxSgt.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(str(13))))
+        If str.Length > 14 Then chkBxFamId.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(str(14))))
+        If str.Length > 15 Then chkBxFam.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(str(15))))
+        If str.Length > 16 Then chkBxFamLegalStat.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(str(16))))
+        If str.Length > 17 Then chkBxDocNoLink.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(str(17))))
+        If str.Length > 18 Then chkBxOppDate.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(str(18))))
+        If str.Length > 19 Then chkPdfLink.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(str(19))))
+        If str.Length > 20 Then chkCpc.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(str(20))))
+        If str.Length > 21 Then chkPriorityDate.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(str(21))))
+        If str.Length > 22 Then chkCititation.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(str(22))))
+        If str.Length > 23 Then chkGrant.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(str(23))))
+        If str.Length > 24 Then chkFiledYearNumb.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(str(24))))
+        If str.Length > 25 Then chkPriority.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(str(25))))
 
         ' NumericUpDown throws if the stored count lies outside 0 to 65000.
         nudMaxFamCnt.Value = usrOpt.ValNum("exclExp_OptFamCnt")

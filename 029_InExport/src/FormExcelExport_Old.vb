@@ -92,7 +92,7 @@ Public Class FormExcelExport_Old
 #Region "Form Events"
     Private Sub FormExcelExport_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
         ' This flag drives the toggle in btnChkAll_Click. It says which way the next click goes.
-        allChk = True 'Standartmaessig sollen alle Optionen beim Laden des forms aktiviert sein
+        allChk = False 'Der erste Klick soll alle Optionen aktivieren, passend zur Beschriftung
         progBar.Visible = False
 
         Dim optionList As VelneZa.AdditionalFieldList = VelneZa.InAdditionalField.GetFieldList
@@ -236,6 +236,7 @@ Public Class FormExcelExport_Old
         ' This lets the progress bar and wait cursor paint before the blocking download starts.
         Application.DoEvents()
 
+        Try
         resList.Download(mDocIds)
         If Not resList.HasError Then
             Dim go As Boolean = True
@@ -263,6 +264,7 @@ Public Class FormExcelExport_Old
             End If
         End If
 
+        Finally
         ' The controls are re-enabled on every path through the handler, including errors and
         ' cancels.
         btnOk.Enabled = True
@@ -271,6 +273,7 @@ Public Class FormExcelExport_Old
 
         Me.Cursor = Cursors.Default
         m_bIsRunning = False
+        End Try
 
     End Sub
 

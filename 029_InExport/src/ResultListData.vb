@@ -40,6 +40,7 @@ Public Class ResultListData
     Private mTHDownloadDocInfo As System.Threading.Thread = Nothing
     Private mTHDownloadImages As System.Threading.Thread = Nothing
     Private mTHShowWindow As System.Threading.Thread = Nothing
+    Private mFormReady As New System.Threading.ManualResetEvent(False)
 
     Private m_useLocalisedDateFormat As Boolean
 
@@ -90,12 +91,13 @@ Public Class ResultListData
 
                 mTHDownloadDocInfo = New System.Threading.Thread(AddressOf DownloadDocInfo)
 
+                mFormReady.Reset()
                 mTHShowWindow.Start(docIds.Length)
                 ' The download thread calls mFormLoad, which is only assigned inside ShowWindow on
-                ' the other thread, so this pause lets the window object exist before the first
-                ' batch reports progress. Removing or shortening it leaves that reference open to
+                ' the other thread, so this wait lets the window object exist before the first
+                ' batch reports progress. Removing it leaves that reference open to
                 ' being Nothing.
-                System.Threading.Thread.Sleep(500)
+                mFormReady.WaitOne()
 
                 ' DownloadDocInfo unpacks index 0 as the document ids and index 1 as the user, so
                 ' this array order must stay as it is.
@@ -124,7 +126,11 @@ Public Class ResultListData
     End Property
 
     Private Sub ShowWindow(docCnt As Integer)
-        mFormLoad = New FormLoading
+        Try
+            mFormLoad = New FormLoading
+        Finally
+            mFormReady.Set()
+        End Try
         mFormLoad.SetText(LocalisationDb.GetLng(7106) & " " & docCnt.ToString & " " & LocalisationDb.GetLng(7110))
         mFormLoad.ShowWindow()
     End Sub
@@ -408,6 +414,11 @@ Public Class ResultListData
 
                                     If Not mImageList.ContainsKey(d.DocId) Then
                                         mImageList.Add(d.DocId, thmbImg)
+                                    Else
+                                        thmbImg.Dispose()
+                                    End If
+                                    If thmbImg IsNot tmpImg Then
+                                        tmpImg.Dispose()
                                     End If
                                     leerBild = False
                                 End If
@@ -657,7 +668,7 @@ Public Class ResultListData
                         End If
                         ' The value comment is the one whose status has the highest Value. A
                         ' status with Value 0 never replaces the placeholder.
-                        If higVal < mem.DocCmtStatList.Item(com.StatId).Value Or (higVal = mem.DocCmtStatList.Item(com.StatId).Value And lastFamComm.CrDate < com.CrDate) Then
+                        If higVal < mem.DocCmtStatList.Item(com.StatId).Value Or (higVal > 0 And higVal = mem.DocCmtStatList.Item(com.StatId).Value And lastVal.CrDate < com.CrDate) Then
                             lastVal = com
                             lastValStat = mem.DocCmtStatList.Item(com.StatId).Text
                             higVal = mem.DocCmtStatList.Item(com.StatId).Value

@@ -212,6 +212,7 @@ Public Class Itf
          Try
             SearchAreaDialog.ResetFormMain()
             AddHandler SearchAreaDialog.Default.SearchPatNo, AddressOf FormMain_SearchPatNo
+            AddHandler SearchAreaDialog.Default.SearchAdvanced, AddressOf FormMain_SearchAdvanced
 
             SearchAreaDialog.Default.CreateHandle()
             SearchAreaDialog.Default.Show(parForm, clearSearch, checkPublicSegments)

@@ -562,6 +562,8 @@ Public MustInherit Class BaseSearchContainer
                 ' Default noEmptyCheck is False. If the container is empty after the placeholder
                 ' is removed, a new placeholder is added.
                 Me.RemoveChildBlock(tmpPnlDummy)
+                RemoveHandler tmpPnlDummy.ActiveStateChanged, AddressOf Me.Dummy_ActiveStateChanged
+                tmpPnlDummy.Dispose()
                 Me.SetBlockSettings()
             End If
         End If
@@ -774,6 +776,7 @@ Public MustInherit Class BaseSearchContainer
             g.DrawLine(Pens.Gray, 4, 24, 4, Me.Height - 4)
             g.DrawLine(Pens.Gray, 4, Me.Height - 4, Me.Width - 4, Me.Height - 4)
             g.DrawLine(Pens.Gray, Me.Width - 4, Me.Height - 4, Me.Width - 4, Me.Height - 26)
+            g.Dispose()
         End If
     End Sub
 

@@ -92,10 +92,11 @@ Public Class CleanRichTextBox
             ' drops all formatting.
             If Clipboard.ContainsText(TextDataFormat.Rtf) Then
 
-                Dim rtf As New RichTextBox()
-                rtf.Rtf = Clipboard.GetText(TextDataFormat.Rtf)
+                Using rtf As New RichTextBox()
+                    rtf.Rtf = Clipboard.GetText(TextDataFormat.Rtf)
 
-                s = rtf.Text
+                    s = rtf.Text
+                End Using
             ElseIf Clipboard.ContainsText Then
                 ' Just a backup.
                 s = Clipboard.GetText

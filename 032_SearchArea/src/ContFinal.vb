@@ -14,6 +14,7 @@ Public Class ContFinal
     Private mOpenSearchDialog As SaveSearchDialog = Nothing
     Private meOpenedSearchObject As SearchObject = Nothing
     Private mCitOptions As String = ""
+    Private mErrorToolTip As ToolTip = Nothing
 
     Protected Overrides Sub OnSaveButtonClick()
         MyBase.OnSaveButtonClick()
@@ -126,14 +127,18 @@ Public Class ContFinal
             If meOpenedSearchObject Is Nothing Then
                 'New Search
                 If Title.Trim.Length > 0 Then
-                    If MeGlob.Glob.SearchList.IsNameInList(Title, Search.Location.Simple, idToReplace) Then
+                    If MeGlob.Glob.SearchList.IsNameInList(Title, location, idToReplace) Then
                         dlg.ShowYesNo(LocalisationDb.GetLng(2307)) ' "Sie überschreiben ein vorhandenen Namen. Trotzdem ersetzen?"
                         If dlg.ClickedButton Is dlg.Buttons.Yes Then
                             searchObj = GetSearchObjectForSave(False, Title, idToReplace, location, "")
+                        Else
+                            Exit Sub
                         End If
                     Else
                         searchObj = GetSearchObjectForSave(True, Title, 0, location, "")
                     End If
+                Else
+                    Exit Sub
                 End If
             Else
                 If Title.Trim.Length > 0 Then
@@ -145,6 +150,8 @@ Public Class ContFinal
                             dlg.ShowYesNo(LocalisationDb.GetLng(2307)) ' "Sie überschreiben ein vorhandenen Namen. Trotzdem ersetzen?"
                             If dlg.ClickedButton Is dlg.Buttons.Yes Then
                                 searchObj = GetSearchObjectForSave(False, Title, idToReplace, meOpenedSearchObject.type, "")
+                            Else
+                                Exit Sub
                             End If
                         Else
                             searchObj = GetSearchObjectForSave(True, Title, 0, meOpenedSearchObject.type, "")
@@ -164,7 +171,7 @@ Public Class ContFinal
             If ShowSaveDialog(inloc, newName, DoReplace, idToReplace, filePath, defName) = False Then
                 Exit Sub
             Else
-                searchObj = GetSearchObjectForSave(False, newName, idToReplace, inloc, filePath)
+                searchObj = GetSearchObjectForSave(idToReplace = 0, newName, idToReplace, inloc, filePath)
                 checkName = False 'wird schon im saveDlg überprüft
             End If
         Else
@@ -173,9 +180,8 @@ Public Class ContFinal
             searchObj = GetSearchObjectForSave(False, meOpenedSearchObject.name, meOpenedSearchObject.id, meOpenedSearchObject.type, meOpenedSearchObject.filePath)
         End If
 
-        ' searchObj is still Nothing here if the container has no blocks. With no dialog, it
-        ' is also Nothing when the title is blank and no search is open, or when the overwrite
-        ' prompt is answered No. In those cases this throws.
+        ' searchObj is still Nothing here if the container has no blocks. In that case this
+        ' throws.
         If searchObj Is Nothing Then
             Throw New Exception("Search is empty")
         End If
@@ -315,7 +321,7 @@ Public Class ContFinal
         ' Example: A(1) holds B(2) and C(3), and both hold D(4); this is accepted. It is
         ' rejected only if D also holds A(1).
         For Each f As Search.Field In DirectCast(sObj.fields, System.Collections.Hashtable).Values
-            If f.isSubSearch Then
+            If f.isSubSearch AndAlso f.subSearchObj IsNot Nothing Then
                 If idList.Contains(f.subSearchObj.id) Then
                     ret = True
                 Else
@@ -424,7 +430,9 @@ Public Class ContFinal
             MsgBox(errormessage, MsgBoxStyle.Exclamation)
         Else
             If errormessage.Length > 0 Then
+                If mErrorToolTip IsNot Nothing Then mErrorToolTip.Dispose()
                 Dim tp As New ToolTip()
+                mErrorToolTip = tp
                 ' The balloon points at the block's top-left corner, converted into this
                 ' container's coordinates.
                 Dim pp As Point = errorBlock.PointToScreen(New Point(0, 0))
@@ -438,6 +446,13 @@ Public Class ContFinal
                 tp.Show("  ", Me, pp2, 1)
                 tp.Show("  ", Me, pp2, 3000)
             End If
+        End If
+    End Sub
+
+    Private Sub ContFinal_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Disposed
+        If mErrorToolTip IsNot Nothing Then
+            mErrorToolTip.Dispose()
+            mErrorToolTip = Nothing
         End If
     End Sub
 
@@ -901,7 +916,7 @@ Public Class ContFinal
                 txt &= StrDup((lvl + 1) * 3, Convert.ToChar(32))
                 txt &= "-----------"
                 txt &= Environment.NewLine
-                AddSearchText(f.subSearchObj, txt, lvl + 1, f.op)
+                If f.subSearchObj IsNot Nothing Then AddSearchText(f.subSearchObj, txt, lvl + 1, f.op)
                 txt &= StrDup((lvl + 1) * 3, Convert.ToChar(32))
                 txt &= "-----------"
                 txt &= Environment.NewLine

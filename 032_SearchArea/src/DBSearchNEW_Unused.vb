@@ -215,15 +215,17 @@ Public Class DBSearchNEW_Unused
                 ' On first use the sequence starts at the highest id in SearchIndex plus one.
                 Dim sRSet2 As RecordSet = db.GetRecordSet("select max(id) maxId from SearchIndex")
                 seqNo = sRSet2.ValInt("maxId") + 1
+                sRSet2.Close()
                 db.Execute("insert into InSeq (nme, seqno) values('SearchId', " & seqNo.ToString & ")")
             End If
+            sRSet.Close()
             Return seqNo
         Catch exc As Exception
             Common.Diagnostics.ErrorReporting.ReportError(exc)
             MsgBox(exc.Message)
+            Throw
         End Try
-        ' 0 is returned on failure. Because 0 is below 1, PrepareSearchObject asks for a new id
-        ' again on the next save.
+        ' Not reached: on failure the error is reported and passed on to the caller.
         Return 0
     End Function
 

@@ -202,32 +202,45 @@ Public Class DBSearchNEW
         If db.Connect(Glob.SearchDbPath) Then
             ' Both deletes commit together or are rolled back together.
             db.BeginTransaction()
+            Do
             ' These two connection types use NOT IN subqueries. All others use the
             ' delete-with-join syntax.
             If db.DatabaseType = SipConnection.ConnectionType.access Or db.DatabaseType = SipConnection.ConnectionType.sqlServer Or db.DatabaseType = SipConnection.ConnectionType.sqLite Then
                 If Not db.Execute("delete from SearchRel where (parId) not in (select Id from SearchIndex)") Then
                     db.RollbackTransaction()
+                    db.Close()
                     Return False
                 End If
                 If Not db.Execute("delete from SearchIndex where isVisible = 0 and ((id) not in (select id from SearchRel))") Then
                     db.RollbackTransaction()
+                    db.Close()
                     Return False
                 End If
             Else
                 If Not db.Execute("delete sr.* from SearchRel as sr LEFT JOIN SearchIndex as si ON (sr.parId = si.Id) where si.Id is null") Then
                     db.RollbackTransaction()
+                    db.Close()
                     Return False
                 End If
                 If Not db.Execute("delete si.* from SearchIndex as si LEFT JOIN SearchRel as sr ON (si.id = sr.id) where sr.Id is null and si.isVisible = false") Then
                     db.RollbackTransaction()
+                    db.Close()
                     Return False
                 End If
             End If
+            Loop While HasDeadRelations(db)
             db.CommitTransaction()
             db.Close()
             Return True
         End If
         Return False
+    End Function
+
+    Private Shared Function HasDeadRelations(ByVal db As Connector) As Boolean
+        Dim rs As RecordSet = db.GetRecordSet("select sr.parId from SearchRel as sr LEFT JOIN SearchIndex as si ON (sr.parId = si.Id) where si.Id is null")
+        Dim result As Boolean = rs.HasRows
+        rs.Close()
+        Return result
     End Function
 
     ''' <summary>
@@ -423,9 +436,12 @@ Public Class DBSearchNEW
                 db.Execute("update InSeq set seqno = " & newId.ToString & " where nme = 'SearchId'")
             Else
                 Dim rs2 As RecordSet = db.GetRecordSet("select max(id) maxId from SearchIndex")
+                rs2.ReadNext()
                 newId = rs2.ValNum("maxId") + 1
+                rs2.Close()
                 db.Execute("insert into InSeq (nme, seqno) values('SearchId', " & newId.ToString & ")")
             End If
+            rs1.Close()
             Return newId
         Catch ex As Exception
             ErrorReporting.ReportError(ex)

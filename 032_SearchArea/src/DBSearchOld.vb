@@ -20,8 +20,10 @@ Public Class DBSearchOLD
         Dim msgIndex As Integer = 0
         msgIndex = 0
         Dim i As Integer = 0
+        Dim connected As Boolean = False
         Try
-            If db.Connect((INavOptions.ExtendedInterface.Default.SearchDbPath)) Then
+            connected = db.Connect((INavOptions.ExtendedInterface.Default.SearchDbPath))
+            If connected Then
                 ' Only idx values below 999999 with typ 1 are listed, in idx order.
                 If Methods.GetRecordset(db, "Select * from SrchIdx where idx < 999999 and typ = 1 order by idx", rs) Then
                     While rs.ReadNext
@@ -40,12 +42,13 @@ Public Class DBSearchOLD
 
                     End While
                 End If
-                If Not rs Is Nothing Then rs.Close()
-                db.Close()
             End If
         Catch ex As Exception
             ErrorReporting.ReportError(ex)
             MsgBox("error load old searches, Message: " & Environment.NewLine & ex.Message & Environment.NewLine & "Error-Id: " & msgIndex.ToString)
+        Finally
+            If Not rs Is Nothing Then rs.Close()
+            If connected Then db.Close()
         End Try
 
         Return list
@@ -57,6 +60,7 @@ Public Class DBSearchOLD
         If db.Connect(Glob.SearchDbPath) Then
             ' Single quotes are doubled for the SQL literal.
             db.Execute("update SrchIdx set name = '" & Replace(newName, "'", "''") & "' where idx = " & searchId.ToString)
+            result = True
             db.Close()
         End If
         Return result

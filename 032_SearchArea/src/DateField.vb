@@ -124,17 +124,23 @@ Public Class DateField
         ' And evaluates all three checks, with no short-circuit.
         isOk = FieldIsValid(txtDay, 1) And FieldIsValid(txtMonth, 2) _
         And FieldIsValid(txtYear, 3)
+        If isOk Then
+            isOk = FieldValue(txtDay) <= Date.DaysInMonth(FieldValue(txtYear), FieldValue(txtMonth))
+        End If
 
         Return isOk
     End Function
     Public Function GetDate() As Date
         Dim outDate As Date
-        ' Call only after IsDateOk. Even then, a day past the month's end, for example 31 with
-        ' month 2, makes the Date constructor throw. This reads the raw text, without the
-        ' separator stripping FieldIsValid does.
-        outDate = New Date(Convert.ToInt32(Me.txtYear.Text), Convert.ToInt32(Me.txtMonth.Text), Convert.ToInt32(Me.txtDay.Text))
+        ' Call only after IsDateOk. This reads the text with the same separator stripping
+        ' FieldIsValid does.
+        outDate = New Date(FieldValue(Me.txtYear), FieldValue(Me.txtMonth), FieldValue(Me.txtDay))
 
         Return outDate
+    End Function
+
+    Private Shared Function FieldValue(ByVal inField As SipFlatTextBox) As Integer
+        Return Convert.ToInt32(inField.Text.Replace(".", "").Replace(":", "").Replace(",", "").Trim())
     End Function
 
     Public Sub SetDate(ByVal inDate As Date)

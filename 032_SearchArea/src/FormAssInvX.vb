@@ -42,8 +42,8 @@ Public Class FormAssInvX
         AddHandler ctrlFoundList.RowsOrg.CollectionChanged, AddressOf ctrlFoundList_ListChanged
         ctrlSelList_ListChanged(ctrlSelList, Nothing)
         ctrlFoundList_ListChanged(ctrlFoundList, Nothing)
-        ctrlSelList.ResizeColumn = 2
-        ctrlFoundList.ResizeColumn = 2
+        ctrlSelList.ResizeColumn = ctrlSelList.Columns("nme").Index
+        ctrlFoundList.ResizeColumn = ctrlFoundList.Columns("nme").Index
     End Sub
 
     Sub Init(iType As WindowType, Optional inIdList As ArrayList = Nothing)

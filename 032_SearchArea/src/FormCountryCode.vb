@@ -34,6 +34,7 @@ Public Class FormCountryCode
 
     Private Sub lstCC_CellDoubleClick(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles lstCC.CellDoubleClick
         ' Both targets may be set; each one that is not Nothing receives the code from column 0.
+        If e.RowIndex < 0 Then Exit Sub
         If ccCls IsNot Nothing Then
             ccCls.AddCountry(lstCC.Rows(e.RowIndex).Cells(0).Value)
         End If

@@ -264,11 +264,12 @@ Public Class FormPublicSegments
         Dim sgt As TypeSgt
 
         sgt = Me.sgtList.Item(CLng(e.Node.Name))
-        Me.txtDsc.Text = sgt.Text
+        Me.txtDsc.Text = sgt.Dsc
     End Sub
 
     Private Sub sgtTree_KeyDown(sender As Object, e As System.Windows.Forms.KeyEventArgs) Handles sgtTree.KeyDown
         If e.KeyCode = Keys.Space AndAlso Not Me.sgtTree.SelectedNode Is Nothing Then
+            e.SuppressKeyPress = True
             If Me.sgtTree.SelectedNode.Checked Then
                 Me.sgtTree.SelectedNode.Checked = False
             Else

@@ -19,6 +19,7 @@ Public Class FormPublicSegments_Unused
         InitializeComponent()
         ' Add any initialization after the InitializeComponent() call.
         Me.Text = LocalisationDb.GetLng(45)
+        Translate()
     End Sub
 
     Private Sub frmPublicSegments_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
@@ -93,9 +94,13 @@ Public Class FormPublicSegments_Unused
 
     Private Sub ShowList()
         Dim lst As ArrayList = GetRootElements()
+        Dim doneParIds As New List(Of Integer)
         For Each sgt As TypeSgt In lst
             ' The root's parent id is passed, so the roots are added as the children of that id.
-            AddNode(sgt.ParId, sgtTree.Nodes)
+            If Not doneParIds.Contains(sgt.ParId) Then
+                doneParIds.Add(sgt.ParId)
+                AddNode(sgt.ParId, sgtTree.Nodes)
+            End If
         Next
     End Sub
 
@@ -225,12 +230,13 @@ Public Class FormPublicSegments_Unused
     Private Sub sgtTree_AfterSelect(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewEventArgs) Handles sgtTree.AfterSelect
         ' Node names are always segment ids, so the lookup uses the parsed name as the key.
         Dim sgt As TypeSgt = Me.sgtList(Integer.Parse(e.Node.Name))
-        Me.txtDsc.Text = sgt.Text
+        Me.txtDsc.Text = sgt.Dsc
 
     End Sub
 
     Private Sub sgtTree_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles sgtTree.KeyDown
         If e.KeyCode = Keys.Space AndAlso Me.sgtTree.SelectedNode IsNot Nothing Then
+            e.SuppressKeyPress = True
             If Me.sgtTree.SelectedNode.Checked Then
                 Me.sgtTree.SelectedNode.Checked = False
             Else
@@ -270,10 +276,12 @@ Public Class FormPublicSegments_Unused
         If Not Me.okDown Then
             Me.isOk = False
         End If
-        ' Closing is cancelled and the form is only hidden, so one instance and its loaded tree
+        ' When the user closes it, closing is cancelled and the form is only hidden, so one instance and its loaded tree
         ' can be reused and the caller can still read isOk and checkedNodes afterwards.
-        e.Cancel = True
-        Me.Hide()
+        If e.CloseReason = CloseReason.UserClosing Then
+            e.Cancel = True
+            Me.Hide()
+        End If
     End Sub
 
     Private Sub GetCheckedSegments(ByVal ndeCol As TreeNodeCollection, ByRef lst As List(Of Long))

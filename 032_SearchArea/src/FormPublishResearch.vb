@@ -99,6 +99,8 @@ Public Class FormPublishResearch
         actSrchId = inSrchId
         _actUsrPms = inActUsrPms
         ' Rows are loaded before the modal call, so they are in place when the dialog opens.
+        lstOrgUsrLst.Rows.Clear()
+        _visibleUsers.Clear()
         InitList(inSrchId)
 
         MyBase.ShowDialog(frmParent)

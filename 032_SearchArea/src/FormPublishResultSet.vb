@@ -11,6 +11,7 @@ Public Class FormPublishResultSet
     Private isOwner As Boolean = False
     Private _isClosed As Boolean = False
     Private _visibleUsers As List(Of VelneZa.User.Model) = New List(Of VelneZa.User.Model)
+    Private _actPms As Long = 0
 
 #End Region
 
@@ -103,6 +104,7 @@ Public Class FormPublishResultSet
         Dim pmsHt As Hashtable = Nothing
         Dim usrList As List(Of VelneZa.User.Model) = ServerUserChecker.GetResultPubUser(Me.resultId, VelneZa.User.Login.ActiveUser.Id, pmsHt)
         Me.lstOrgUsrLst.Rows.Clear()
+        _visibleUsers.Clear()
 
         Dim actPms As Long
         If Me.isOwner Then
@@ -122,6 +124,8 @@ Public Class FormPublishResultSet
                 End If
             End If
         End If
+
+        _actPms = actPms
 
         Dim pms As Long
         For Each tUsr As VelneZa.User.Model In usrList
@@ -295,7 +299,7 @@ Public Class FormPublishResultSet
                             End If
                         Next
                         If Not bContains Then
-                            AddRow(tUsr, 0, 2)
+                            AddRow(tUsr, 0, _actPms)
                             ' AddUser is called only for users missing from the network list. Both
                             ' Name and Id must match for a user to count as known.
                             If Not (IsKnownUser(users, tUsr)) Then

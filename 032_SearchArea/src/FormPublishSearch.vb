@@ -202,7 +202,7 @@ Public Class FormPublishSearch
 
                 usrs = ServerUserChecker.GetExistingUsers(usrNames)
 
-                If Not usrs Is Nothing AndAlso usrs.Length <> 0 Then
+                If Not usrs Is Nothing AndAlso usrs.Length <> 0 AndAlso usrs(0).Id <> MeGlob.Glob.User.Id AndAlso Me.lstOrgUsrLst.Rows.Item(usrs(0).Id) Is Nothing Then
                     ' A newly typed user is added with no right (0) and stays editable (2).
                     AddRow(usrs(0), 0, 2)
                 End If
@@ -278,7 +278,7 @@ Public Class FormPublishSearch
                         End If
                     Next
 
-                    If Not exist Then Me.AddRow(usrList(i), 0, 2)
+                    If Not exist Then Me.AddRow(usrList(i), 0, Me.actUsrPms)
 
                     ' Reset for each picked user, since the flag is shared across the outer loop.
                     exist = False

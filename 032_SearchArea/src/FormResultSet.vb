@@ -103,9 +103,11 @@ Public Class FormResultSet
   End Sub
 
   Private Sub frmResultSet_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
-    ' Closing is cancelled and the form only hidden, so the same instance can be shown again and
+    ' Closing by the user is cancelled and the form only hidden, so the same instance can be shown again and
     ' the caller can still read isOk and outSelectedList after the dialog returns.
-    e.Cancel = True
-    Me.Hide()
+    If e.CloseReason = System.Windows.Forms.CloseReason.UserClosing Then
+      e.Cancel = True
+      Me.Hide()
+    End If
   End Sub
 End Class

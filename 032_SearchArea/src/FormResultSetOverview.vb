@@ -157,6 +157,12 @@ Public Class FormResultSetOverview
             _initThreadListAsync.Abort()
         End If
 
+        ' The grid handle must exist before the worker invokes onto it; reading Handle creates it
+        ' on this thread, together with the form handle.
+        If Not orgResLst.IsHandleCreated Then
+            Dim h As IntPtr = orgResLst.Handle
+        End If
+
         _initThreadListAsync = New Threading.Thread(Sub() THREAD_InitListAsync(selId))
         _initThreadListAsync.Name = "InitList"
         _initThreadListAsync.Start()
@@ -550,15 +556,18 @@ Public Class FormResultSetOverview
 
     Private Sub RowSelect(ByVal row As DataGridViewRowExt)
 
-        ' Buttons are enabled for a known set that has pms above -1 or whose owner matches the
-        ' active user, ignoring case and outer spaces. They are never enabled in select context.
+        ' Buttons are enabled for a known set that has owner (0) or write (2) pms or whose owner
+        ' matches the active user, ignoring case and outer spaces. They are never enabled in
+        ' select context.
         If Instance.ResultSets.ContainsKey(row.Key) AndAlso _
-            (Instance.ResultSets(row.Key).pms > -1 _
+            (Instance.ResultSets(row.Key).pms = 0 Or Instance.ResultSets(row.Key).pms = 2 _
             Or Instance.ResultSets(row.Key).owner.Trim.ToLower.Equals(VelneZa.User.Login.ActiveUser.Name.Trim.ToLower)) AndAlso _
             Not m_Context = EContext.eContext_SelectAndAppend Then
             InitButtons(True)
         Else
             InitButtons(False)
+            ' A new list takes nothing from the selected one.
+            btnNew.Enabled = Not m_Context = EContext.eContext_SelectAndAppend
         End If
     End Sub
 

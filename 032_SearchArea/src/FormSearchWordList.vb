@@ -179,24 +179,25 @@ Partial Public Class FormSearchWordList
     Private Delegate Sub SetWordCountHandler(inCount As Long)
 
     Private Sub ExecuteSearchInThread(ByVal strSrchWord As Object)
+        Dim th As Threading.Thread = Threading.Thread.CurrentThread
         Try
             Dim xml As New IxsaLix.Data.XML.Manager
             Dim strRet As String = Nothing
             Dim CacheValue As String = ""
             Dim Words() As String = Nothing
 
-            Dim searchWord As String = Me.txtSearchWord.Text
+            Dim searchWord As String = CStr(strSrchWord)
 
             ' These calls run on a worker thread, so the controls are switched through
             ' BeginInvoke. They stay disabled while the server call blocks.
-            Me.txtSearchWord.BeginInvoke(New SetCtrlEnabledHandler(AddressOf SetCtrlEnabled), Me.txtSearchWord, False)
-            Me.btnSearch.BeginInvoke(New SetCtrlEnabledHandler(AddressOf SetCtrlEnabled), Me.btnSearch, False)
+            PostIfCurrent(th, New SetCtrlEnabledHandler(AddressOf SetCtrlEnabled), Me.txtSearchWord, False)
+            PostIfCurrent(th, New SetCtrlEnabledHandler(AddressOf SetCtrlEnabled), Me.btnSearch, False)
 
             Dim srv = New VelneZa.WordList(MeGlob.Glob.User.Id, MeGlob.Glob.User.PW, MeGlob.Glob.User.License)
             strRet = srv.GetWordListFromSvr(searchWord, WORD_SEARCH_LIMIT)
 
-            Me.txtSearchWord.BeginInvoke(New SetCtrlEnabledHandler(AddressOf SetCtrlEnabled), Me.txtSearchWord, True)
-            Me.btnSearch.BeginInvoke(New SetCtrlEnabledHandler(AddressOf SetCtrlEnabled), Me.btnSearch, True)
+            PostIfCurrent(th, New SetCtrlEnabledHandler(AddressOf SetCtrlEnabled), Me.txtSearchWord, True)
+            PostIfCurrent(th, New SetCtrlEnabledHandler(AddressOf SetCtrlEnabled), Me.btnSearch, True)
 
             xml.Source = strRet
             ' count stays 0 when the reply is not valid XML, has no WordList table or has an empty
@@ -209,19 +210,32 @@ Partial Public Class FormSearchWordList
                 End If
             End If
             If Me.txtWordList.InvokeRequired Then
-                Me.txtWordList.BeginInvoke(New SetWordListTextHandler(AddressOf SetWordListText), Words, searchWord)
+                PostIfCurrent(th, New SetWordListTextHandler(AddressOf SetWordListText), Words, searchWord)
             Else
                 SetWordListText(Words, searchWord)
             End If
             If Me.InvokeRequired Then
-                Me.BeginInvoke(New SetWordCountHandler(AddressOf SetWordCount), count)
+                PostIfCurrent(th, New SetWordCountHandler(AddressOf SetWordCount), count)
             Else
                 SetWordCount(count)
             End If
+        Catch ex As Threading.ThreadAbortException
         Catch ex As Exception
             IxsaLix.Diagnostics.ErrorReporting.ReportError(ex)
+            Try
+                PostIfCurrent(th, New MethodInvoker(Sub() Me.txtWordList.Text = String.Empty))
+                PostIfCurrent(th, New SetCtrlEnabledHandler(AddressOf SetCtrlEnabled), Me.txtSearchWord, True)
+                PostIfCurrent(th, New SetCtrlEnabledHandler(AddressOf SetCtrlEnabled), Me.btnSearch, True)
+            Catch ex2 As Exception
+                IxsaLix.Diagnostics.ErrorReporting.ReportError(ex2)
+            End Try
         End Try
 
+    End Sub
+    Private Sub PostIfCurrent(ByVal th As Threading.Thread, ByVal d As [Delegate], ByVal ParamArray args() As Object)
+        Me.BeginInvoke(New MethodInvoker(Sub()
+                                             If th Is Me.searchTh Then d.DynamicInvoke(args)
+                                         End Sub))
     End Sub
     Private Sub SetCtrlEnabled(ctrl As Control, isEnabled As Boolean)
         ctrl.Enabled = isEnabled

@@ -334,16 +334,20 @@ Public Class FormSelectIPC
     End Sub
 
     ''' <summary>
-    ''' Runs on a worker thread. Only the cache is filled here; the TreeView must be changed on the
-    ''' UI thread, so EndExpand is marshalled there.
+    ''' Runs on a worker thread. Only the items are fetched here; the cache and the TreeView must be
+    ''' changed on the UI thread, so both are marshalled there.
     ''' </summary>
     Private Sub BeginExpand(ByVal nde As TreeNode)
         Try
             Dim ipc As IPCSelect.IPCItem = TryCast(nde.Tag, IPCItem)
-            LoadNodeToCache(ipc.Id, 2)
+            Dim nodes As Dictionary(Of Integer, IPCItem) = IPCList.GetTree(ipc.Id, 2)
             If ipcTree.InvokeRequired Then
-                ipcTree.Invoke(New MethodInvoker(Sub() EndExpand(nde)))
+                ipcTree.Invoke(New MethodInvoker(Sub()
+                                                     AddIpcToCache(nodes)
+                                                     EndExpand(nde)
+                                                 End Sub))
             Else
+                AddIpcToCache(nodes)
                 EndExpand(nde)
             End If
         Catch ex As Exception
@@ -467,6 +471,9 @@ Public Class FormSelectIPC
             Dim parId As Integer = itm.Id
             ' Turns on the schemes the found item carries so the filter cannot hide it. Each
             ' change runs chkCPC_CheckedChanged.
+            If CInt(itm.Type And 1) = 1 And Not chkIpc.Checked Then
+                chkIpc.Checked = True
+            End If
             If CInt(itm.Type And 2) = 2 And Not chkEcla.Checked Then
                 chkEcla.Checked = True
             End If
@@ -692,9 +699,9 @@ Public Class FormSelectIPC
         Next
     End Sub
     Private Function ParentInList(ByVal x As IPCItem, ByVal list As Dictionary(Of Integer, IPCItem))
-        ' The parent must be in the cache; Item throws KeyNotFoundException otherwise. The walk
-        ' stops at the first ancestor that is not cached.
-        Dim par As IPCItem = m_nodeCache.Item(x.ParId)
+        ' The walk stops at the first ancestor that is not cached.
+        Dim par As IPCItem = Nothing
+        m_nodeCache.TryGetValue(x.ParId, par)
         Do Until par Is Nothing
             If list.ContainsKey(par.Id) Then
                 Return True
@@ -725,10 +732,10 @@ Public Class FormSelectIPC
         btnFind.Enabled = enabled
         txtFind.Enabled = enabled
         btnClear.Enabled = enabled
-        chkCpc.Enabled = enabled
-        chkIpc.Enabled = enabled
-        chkEcla.Enabled = enabled
-        chkIco.Enabled = enabled
+        chkCpc.Enabled = enabled And cpcEnabled
+        chkIpc.Enabled = enabled And ipcEnabled
+        chkEcla.Enabled = enabled And eclaEnabled
+        chkIco.Enabled = enabled And icoEnabled
         chkSmart.Enabled = enabled
     End Sub
 

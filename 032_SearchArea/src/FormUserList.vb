@@ -94,7 +94,7 @@ Public Class FormUserList
         Dim meIsVisible As Boolean
 
         For Each jr As Common.Controls.SipViewRow In lstUsr.Rows
-            meStringLst = New String() {CStr(jr.Cells(1).Value), CStr(jr.Cells(2).Value), CStr(jr.Cells(3).Value), CStr(jr.Cells(4).Value)}
+            meStringLst = New String() {Convert.ToString(jr.Cells(1).Value), Convert.ToString(jr.Cells(2).Value), Convert.ToString(jr.Cells(3).Value), Convert.ToString(jr.Cells(4).Value)}
             meIsVisible = False
             For Each s In meStringLst
                 ' An empty filter is contained in every string, so clearing the box shows all rows

@@ -141,6 +141,7 @@ Public Class FullTextOperatorChecker
         ' becomes <quote1#>.
         While inText.Contains(Convert.ToChar(34))
             potLength = potLength + 1
+            potEnd = inText.Length - 1
             Call FindFunctionEnd(inText, Convert.ToChar(34), Convert.ToChar(34), 0, potStart, potEnd)
 
             potEnd = potEnd + 1

@@ -11,8 +11,10 @@ Public Class MainSearchContainer
          txtSize = New SizeF(ClientRectangle.Width - 20, ClientRectangle.Height - 20)
          txtPos = New PointF(20, 0)
          msg = LngSelect.LocalisationDb.GetLng(2526)
-         e.Graphics.DrawString(msg, New Font(Font.FontFamily, 10, FontStyle.Regular), Brushes.Black, _
-            New RectangleF(txtPos.X, txtPos.Y, txtSize.Width, txtSize.Height))
+         Using hintFont As New Font(Font.FontFamily, 10, FontStyle.Regular)
+            e.Graphics.DrawString(msg, hintFont, Brushes.Black, _
+               New RectangleF(txtPos.X, txtPos.Y, txtSize.Width, txtSize.Height))
+         End Using
       End If
    End Sub
 

@@ -275,7 +275,7 @@ Public Class MainSearchManager
             SearchIO.SetSObjType(sObj, IxsaLix.Types.Search.Location.Saved)
             SearchIO.Save(sObj)
         End If
-        Return True
+        Return isOk
     End Function
 
     Public Sub UpdateResultSetBlocks()

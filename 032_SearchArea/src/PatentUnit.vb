@@ -39,7 +39,7 @@ Public Class PatentUnit
 
                 u = AddUnit(lst, "weight", "Gewicht", "Gramm")
                 u.AddSubUnit("Tonnen", 6)
-                u.AddSubUnit("Englische tons", 9.0718474, 6)
+                u.AddSubUnit("Englische tons", 9.0718474, 5)
                 u.AddSubUnit("Kilogramm", 3)
                 u.AddSubUnit("Milligramm", -3)
                 u.AddSubUnit("Mikrogramm", -6)
@@ -83,7 +83,7 @@ Public Class PatentUnit
 
                 u = AddUnit(lst, "weight", "weight", "grams")
                 u.AddSubUnit("ton (1000 kg)", 6)
-                u.AddSubUnit("tons", 9.0718474, 6)
+                u.AddSubUnit("tons", 9.0718474, 5)
                 u.AddSubUnit("kilogram", 3)
                 u.AddSubUnit("milligram", -3)
                 u.AddSubUnit("mikrogram", -6)

@@ -72,7 +72,7 @@ Public Class SBAdditionalField
     Private Sub ctrlFldList_CellClick(sender As Object, e As System.Windows.Forms.DataGridViewCellEventArgs) Handles ctrlFldList.CellClick
         ' Column 1 is "colVal"; clicking it clears the row selection and opens the cell for
         ' editing.
-        If e.ColumnIndex = 1 Then
+        If e.ColumnIndex = 1 AndAlso e.RowIndex >= 0 Then
             ctrlFldList.Rows(e.RowIndex).Selected = False
             ctrlFldList.BeginEdit(False)
         End If

@@ -159,9 +159,10 @@ Public Class SBCountry
     End Sub
 
     Private Sub btnSelect_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSelect.Click
-        Dim frm As New FormCountryCode
-        frm.ccCls = Me
-        frm.ShowDialog()
+        Using frm As New FormCountryCode
+            frm.ccCls = Me
+            frm.ShowDialog()
+        End Using
     End Sub
 
 

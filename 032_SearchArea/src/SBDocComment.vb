@@ -515,9 +515,10 @@ Public Class SBDocComment
 
 	Private Function GetListFromArray(ByVal str() As String) As List(Of Long)
 		GetListFromArray = New List(Of Long)
-		' Each entry must be numeric. Convert.ToInt32 throws a FormatException otherwise.
+		' Empty entries are skipped. Every other entry must be numeric. Convert.ToInt32 throws a
+		' FormatException otherwise.
 		For Each s As String In str
-			GetListFromArray.Add(Convert.ToInt32(s))
+			If s.Length > 0 Then GetListFromArray.Add(Convert.ToInt32(s))
 		Next
 	End Function
 

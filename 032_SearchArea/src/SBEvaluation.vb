@@ -177,7 +177,12 @@ Public Class SBEvaluation
     End Sub
 
     Private Sub SetEvIds(prs As Parse)
-        dim xList as ArrayList = GetEvList
+        dim xList as new ArrayList
+        For Each xEv as object In GetEvList
+            if (Len(xEv.val)>0 or Len(xEv.cmt)>0)
+                xList.Add(xEv)
+            End If
+        Next
 
         ' The "and" is written only when a status condition came before and there are rows to
         ' follow.
@@ -294,7 +299,11 @@ Public Class SBEvaluation
         dim valChg as string
 
         For Each xEval in inEvList
-            xArChg = xEval.val.split(",")
+            if (Len(xEval.val)>0)
+                xArChg = xEval.val.split(",")
+            else
+                xArChg = new string() {}
+            End If
             xRow = ctrlEvalList.Rows.Item(xEval.id)
             ' Saved attributes that are no longer in the grid are skipped.
             if (xRow isnot nothing)
@@ -312,11 +321,11 @@ Public Class SBEvaluation
         dim xList as new ArrayList
         Dim xParent As XmlNode
 
-        xParent = xNde.FirstChild
         Dim TxChild As XmlNode
         Dim xChild  As XmlNode
         dim valStr as String
         dim xEval as TypeEval
+        For Each xParent In xNde.ChildNodes
         For Each TxChild In xParent.ChildNodes
             xEval = nothing
             ' Only child nodes that have children of their own become entries.
@@ -340,6 +349,7 @@ Public Class SBEvaluation
             if (xEval isnot Nothing)
                 xList.Add(xEval)
             end if
+        Next
         Next
         Return xList
     End Function

@@ -37,7 +37,7 @@ Public Class SBFamComment
 
     Protected Overrides Sub CreateControls()
         Me.chkDate = Me.MakeCtrl(New System.Windows.Forms.CheckBox, "chkDate", New System.Drawing.Size(95, 15), New System.Drawing.Point(7, 18), "Date")
-        Me.chkCmt = Me.MakeCtrl(New System.Windows.Forms.CheckBox, "chkDate", New System.Drawing.Size(95, 15), New System.Drawing.Point(7, 44), "Comment")
+        Me.chkCmt = Me.MakeCtrl(New System.Windows.Forms.CheckBox, "chkCmt", New System.Drawing.Size(95, 15), New System.Drawing.Point(7, 44), "Comment")
         Me.lblDay = Me.MakeCtrl(New System.Windows.Forms.Label, "lblDay", New System.Drawing.Size(30, 15), New System.Drawing.Point(105, 3), 1597)
         Me.lblMonth = Me.MakeCtrl(New System.Windows.Forms.Label, "lblMonth", New System.Drawing.Size(30, 15), New System.Drawing.Point(155, 3), 1598)
         Me.lblYear = Me.MakeCtrl(New System.Windows.Forms.Label, "lblYear", New System.Drawing.Size(70, 15), New System.Drawing.Point(205, 3), 1599)
@@ -90,7 +90,7 @@ Public Class SBFamComment
         ' handle may exist.
         Dim SetDateCtrlsEnabledDelayedThread As New System.Threading.Thread(AddressOf THREAD_SetDateCtrlsEnabledDelayed)
         SetDateCtrlsEnabledDelayedThread.Name = "SetDateCtrlsEnabledDelayed"
-        SetDateCtrlsEnabledDelayedThread.Start()
+        SetDateCtrlsEnabledDelayedThread.Start(isEnabled)
 
     End Sub
 

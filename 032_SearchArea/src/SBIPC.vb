@@ -183,7 +183,7 @@ Public Class SBIPC
         End If
         If (e.Data.GetDataPresent("sbipc")) Then
             Dim lSb As SBIPC = e.Data.GetData("sbipc")
-            lSb.RemIpcItems(e.Data.GetData("ipclist"))
+            If lSb IsNot Me Then lSb.RemIpcItems(Array.ConvertAll(Of IPCSelect.IPCItem, Integer)(DirectCast(e.Data.GetData("ipclist"), IPCSelect.IPCItem()), Function(x) x.Id))
         End If
     End Sub
 
@@ -331,6 +331,7 @@ Public Class SBIPC
                     ipcList.Rows.Remove(row)
                 End If
             Next
+            ReloadList()
             SetIPCTextFromList()
         End If
     End Sub
@@ -508,8 +509,8 @@ Public Class SBIPC
 
     ''' <summary>
     ''' Ids are appended with no separator, and AddIdsFromString splits them again every six
-    ''' characters. An id therefore only round-trips when its ToString is exactly six characters
-    ''' long. With makeShort only the first selected item is looked at, whether or not its type was
+    ''' characters. Each id is padded with zeros to six digits, so an id round-trips when it has at
+    ''' most six digits. With makeShort only the first selected item is looked at, whether or not its type was
     ''' appended.
     ''' </summary>
     Private Sub MakeIPCList(ByRef outIpcStr As String, ByRef outEclaStr As String, ByRef outIcoStr As String, ByRef outCpcStr As String, ByVal makeShort As Boolean, ByVal inIsText As Boolean)
@@ -520,10 +521,10 @@ Public Class SBIPC
         Dim longIcoStr As New Text.StringBuilder
         Dim longCpcStr As New Text.StringBuilder
         For Each ipc As IPCSelect.IPCItem In selectedItems.Values
-            If chkIPC.Checked And (ipc.Type And IPCSelect.IPCItemType.Ipc) = IPCSelect.IPCItemType.Ipc Then longIpcStr.Append(ipc.Id.ToString())
-            If chkECLA.Checked And (ipc.Type And IPCSelect.IPCItemType.Ecla) = IPCSelect.IPCItemType.Ecla Then longEclaStr.Append(ipc.Id.ToString())
-            If chkICO.Checked And (ipc.Type And IPCSelect.IPCItemType.ICO) = IPCSelect.IPCItemType.ICO Then longIcoStr.Append(ipc.Id.ToString())
-            If chkCPC.Checked And (ipc.Type And IPCSelect.IPCItemType.Cpc) = IPCSelect.IPCItemType.Cpc Then longCpcStr.Append(ipc.Id.ToString())
+            If chkIPC.Checked And (ipc.Type And IPCSelect.IPCItemType.Ipc) = IPCSelect.IPCItemType.Ipc Then longIpcStr.Append(ipc.Id.ToString("D6"))
+            If chkECLA.Checked And (ipc.Type And IPCSelect.IPCItemType.Ecla) = IPCSelect.IPCItemType.Ecla Then longEclaStr.Append(ipc.Id.ToString("D6"))
+            If chkICO.Checked And (ipc.Type And IPCSelect.IPCItemType.ICO) = IPCSelect.IPCItemType.ICO Then longIcoStr.Append(ipc.Id.ToString("D6"))
+            If chkCPC.Checked And (ipc.Type And IPCSelect.IPCItemType.Cpc) = IPCSelect.IPCItemType.Cpc Then longCpcStr.Append(ipc.Id.ToString("D6"))
             If makeShort Then Exit For
         Next
 
@@ -967,11 +968,15 @@ Public Class SBIPC
                         resolved.Add(key)
                     Else
                         If rid = m_resolveId Then
-                            Me.AddSelectedItem(dbItm)
                             ' Invoke blocks until the row is on the list, so rows appear in
-                            ' resolve order. The item is already in selectedItems, which the count
-                            ' label reads.
-                            Me.ipcList.Invoke(New MethodInvoker(Sub() Me.AfterClassResolved(dbItm)))
+                            ' resolve order. The item is added to selectedItems on the UI thread,
+                            ' before the count label reads it.
+                            Me.ipcList.Invoke(New MethodInvoker(Sub()
+                                                                     If rid = m_resolveId Then
+                                                                         Me.AddSelectedItem(dbItm)
+                                                                         Me.AfterClassResolved(dbItm)
+                                                                     End If
+                                                                 End Sub))
                         Else
                             Exit Sub
                         End If

@@ -96,7 +96,7 @@ Public Class SBInventor
     Private countTextDeEn As String = ""
 
     Private Sub List_Changed(ByVal sender As Object, ByVal e As System.ComponentModel.CollectionChangeEventArgs)
-        Me.lblCount.Visible = True
+        Me.lblCount.Visible = Me.optInvNorm.Checked
         ' Gives the localised label followed by the row count, for example "<label>: 3".
         Me.lblCount.Text = countTextDeEn + Me.invList.Rows.Count.ToString
         ' The label sits left of the list, lblCountSpace away, with its bottom aligned to the
@@ -164,6 +164,7 @@ Public Class SBInventor
             Next
 
         End If
+        lInventorForm.Dispose()
     End Sub
     Public Overrides Function GetSearch() As SearchBase
         If optInvNorm.Checked = True Then

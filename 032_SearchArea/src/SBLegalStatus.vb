@@ -199,7 +199,7 @@ Public Class SBLegalStatus
     Next
 
 
-    Dim meFormLsX As New FormKdLsX(FormKdLsX.WindowType.ls)
+    Using meFormLsX As New FormKdLsX(FormKdLsX.WindowType.ls)
 
     meFormLsX.SetList(inLsList)
     If meFormLsX.ShowDialog() = Windows.Forms.DialogResult.OK Then
@@ -214,6 +214,7 @@ Public Class SBLegalStatus
         lsList.Rows.Add(ls.Id, lst)
       Next
     End If
+    End Using
   End Sub
 
   ''' <summary>
@@ -420,7 +421,7 @@ Public Class SBLegalStatus
   Private Sub lsSimple_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles lsSimple.Paint
     ' DrawRectangle covers width plus one pixel, so subtracting 1 keeps the right and bottom
     ' edges visible.
-    e.Graphics.DrawRectangle(New Pen(Color.Gray), New Rectangle(0, 0, lsSimple.Width - 1, lsSimple.Height - 1))
+    e.Graphics.DrawRectangle(Pens.Gray, New Rectangle(0, 0, lsSimple.Width - 1, lsSimple.Height - 1))
   End Sub
 
   Private Sub lblSimpleTip_SipLinkClicked(ByVal l As SipFlatTextBox.Link) Handles lblSimpleTip.SipLinkClicked

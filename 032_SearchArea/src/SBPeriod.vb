@@ -334,6 +334,9 @@ Public Class SBPeriod
                 Dim ldTemp As Long = lDate1
                 lDate1 = lDate2
                 lDate2 = ldTemp
+                Dim dteTemp As Date = dte1
+                dte1 = dte2
+                dte2 = dteTemp
             End If
 
             prs.xmlSrch.AddMoreAttribute("d1", CStr(lDate1))
@@ -356,16 +359,16 @@ Public Class SBPeriod
             End If
         End If
 
-        ' In a .NET custom format "/" becomes the culture's date separator. The Replace turns
-        ' cultures that use "." back into "/", e.g. "03.05.2021" becomes "03/05/2021".
-        Dim dat As String = Format(dte1, "MM/dd/yyyy")
+        ' In a .NET custom format "/" becomes the culture's date separator. Formatting with the
+        ' invariant culture keeps "/", e.g. "03/05/2021".
+        Dim dat As String = dte1.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture)
         dat = Replace(dat, ".", "/")
         ' A nonzero Long converts to True. Only "between" with a parsed second date writes a >=
         ' and <= pair. Every other case writes one value with cmp.
         If lDate2 Then
             prs.xmlSrch.AddVal(dat, 0, xmlSearch.compareType.xsGreaterEqual)
             prs.xmlSrch.AddOp("and", 0)
-            dat = Format(dte2, "MM/dd/yyyy")
+            dat = dte2.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture)
             dat = Replace(dat, ".", "/")
             prs.xmlSrch.AddVal(dat, 0, xmlSearch.compareType.xsLowerEqual)
         Else

@@ -206,7 +206,8 @@ Public Class SBPhrase
 
             Else
                 Dim and_or As String = " "
-                If (old.ToLower().EndsWith("and") Or old.ToLower().EndsWith("or")) Then
+                Dim lastWord As String = old.Substring(old.LastIndexOfAny(New Char() {" "c, ControlChars.Tab, ControlChars.Cr, ControlChars.Lf, "("c, ")"c}) + 1).ToLower()
+                If (lastWord = "and" Or lastWord = "or") Then
                     'expression already has and/or at end
                 Else 'add and
                     and_or = " AND "
@@ -722,6 +723,7 @@ Public Class SBPhrase
 
             txtBox.Text = planStr.ToString
             frm.ShowDialog()
+            frm.Dispose()
 
         Else
             Throw New Exception(retXml)

@@ -155,7 +155,9 @@ Public Class SBPublicSegment
             ' block.
             If sgtLst.Count > 0 Then
                 For Each sField As IxsaLix.Types.Search.Field In sObj.fields.Values
-                    OpenSearch(sField.xmlCond)
+                    If Me.GetTypeFromXML(sField.xmlCond).Trim.Equals("sgt") Then
+                        OpenSearch(sField.xmlCond)
+                    End If
                 Next
             End If
 
@@ -437,7 +439,7 @@ Public Class SBPublicSegment
                     Exit While
                 End If
                 ident = CLng(sgtNameListStr.Substring(pos1, pos - pos1))
-                pos1 = sgtNameListStr.IndexOf("##", pos)
+                pos1 = sgtNameListStr.IndexOf("##", pos + 1)
                 If pos1 = -1 Then
                     Exit While
                 End If

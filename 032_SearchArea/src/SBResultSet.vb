@@ -138,7 +138,7 @@ Public Class SBResultSet
   Public Sub OpenFromSearchObject(sObj As IxsaLix.Types.Search.Object)
     Dim sgtFields As FieldList = GetSgtFields(sObj)
     If sgtFields.Count > 0 Then
-      For Each field As Field In sObj.fields.Values
+      For Each field As Field In sgtFields.Values
         OpenSearch(field.xmlCond)
       Next
     End If
@@ -646,6 +646,7 @@ Public Class SBResultSet
 
   Public Overrides Sub ClearBlock()
     lstResList.Rows.Clear()
+    AddEmptyRow()
   End Sub
 #End Region
 

@@ -200,7 +200,7 @@ Public Class SBTask
 
         prs.xmlSrch.AddMoreAttribute("statlst", sb.ToString())
         prs.xmlSrch.AddMoreAttribute("searchType", _vm.SearchType.ToString())
-        prs.xmlSrch.AddMoreAttribute("wholefam", IncludeWholeFam)
+        prs.xmlSrch.AddMoreAttribute("wholefam", If(IncludeWholeFam, "1", "0"))
     End Sub
 
 
@@ -210,11 +210,13 @@ Public Class SBTask
         Dim xnode As System.Xml.XmlNode = xDoc.FirstChild.FirstChild
         Dim agnId As Integer = Integer.Parse(xnode.Attributes.GetNamedItem("taskid").Value)
         Dim statLst As String = xnode.Attributes.GetNamedItem("statlst").Value
+        ' AddMoreAttribute writes attribute names in lower case, so "searchType" is read as
+        ' "searchtype"; its value is the type's name.
         Dim aType As System.Xml.XmlAttribute = xnode.Attributes("searchtype")
         Dim typ As VmBlocks.Task.TaskSearchType
         ' Without a search type attribute, the block falls back to a plain task search.
         If aType IsNot Nothing Then
-            typ = CType(Long.Parse(aType.Value), VmBlocks.Task.TaskSearchType)
+            typ = CType([Enum].Parse(GetType(VmBlocks.Task.TaskSearchType), aType.Value), VmBlocks.Task.TaskSearchType)
             _vm.SetTaskSearchType(typ)
         Else
             _vm.SetTaskSearchType(VmBlocks.Task.TaskSearchType.Task)

@@ -395,6 +395,12 @@ Public Class SBpatentunit
     Dim valMaxDec As Decimal
 
     m_selectedUnit = PatentUnit.GetUnit(unit)
+    For Each item As PatentUnit.Unit In cbUnit.Items
+      If item.Name = m_selectedUnit.Name Then cbUnit.SelectedItem = item
+    Next
+    If cbSubUnit.Items.Count >= 1 Then
+      cbSubUnit.SelectedIndex = 0
+    End If
     ' The saved values are in the base unit, so they are always restored in the first sub-unit
     ' of the saved unit and divided by its factors.
     m_selectedSubUnit = m_selectedUnit.GetSubUnits()(0)
@@ -427,7 +433,9 @@ Public Class SBpatentunit
   Public Shared Function StrToDecimal(str As String) As Decimal
     ' Empty or missing text counts as 0.
     If String.IsNullOrEmpty(str) Then Return 0
-    str = str.Replace("0.", "0,")
+    If Globalization.NumberFormatInfo.CurrentInfo.NumberDecimalSeparator = "," Then
+      str = str.Replace("0.", "0,")
+    End If
 
     Return Decimal.Parse(str)
   End Function

@@ -268,7 +268,7 @@ Public Class SSBCountry
     End Sub
 
     Private Sub GetList(lst As List(Of Integer))
-        MakeCCList(ccLst, ctrlCC.Text)
+        MakeValidCCList()
         lst.Clear()
 
         For Each t As typeCC In ccLst

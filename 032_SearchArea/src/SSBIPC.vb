@@ -285,6 +285,7 @@ Public Class SSBIPC
                 End If
             Next
 
+            ReloadList()
             SetIPCTextFromList()
         End If
     End Sub
@@ -327,6 +328,7 @@ Public Class SSBIPC
             Else
                 m_resolveComplete = True
                 m_unresolvedClasses = Nothing
+                ResolveCompleted()
             End If
 
         End If
@@ -555,6 +557,12 @@ Public Class SSBIPC
     End Sub
 
     Private Sub InitIPCList(ByVal selectedItems As Generic.List(Of IPCSelect.IPCItem), ByVal isSearchTest As Boolean)
+        Me.selectedItems = New Dictionary(Of Integer, IPCItem)
+        For Each item As IPCSelect.IPCItem In selectedItems
+            If Not Me.selectedItems.ContainsKey(item.Id) Then
+                Me.selectedItems.Add(item.Id, item)
+            End If
+        Next
         ' In search-test mode the list and text are not refreshed.
         If Not isSearchTest Then
             ReloadList()
@@ -664,6 +672,10 @@ Public Class SSBIPC
     Public Overrides Sub ClearBlock()
         ' With no items, ReloadList hides the count and the text becomes empty without triggering
         ' a reparse.
+        AbortResolveClasses()
+        m_resolveComplete = True
+        m_unresolvedClasses = Nothing
+        ResolveCompleted()
         selectedItems.Clear()
         ShowExampleText()
         ReloadList()
@@ -734,9 +746,13 @@ Public Class SSBIPC
                         ' Only the current generation may add. A stale thread returns without
                         ' touching selectedItems or the list.
                         If rid = m_resolveId Then
-                            selectedItems.Add(out.Id, out)
-                            ' Invoke runs the row add on the UI thread and waits for it to finish.
-                            ipcList.Invoke(New MethodInvoker(Sub() AfterClassResolved(out)))
+                            ' Invoke runs the add and the row add on the UI thread and waits for it to finish.
+                            ipcList.Invoke(New MethodInvoker(Sub()
+                                                                 If rid = m_resolveId AndAlso Not selectedItems.ContainsKey(out.Id) Then
+                                                                     selectedItems.Add(out.Id, out)
+                                                                     AfterClassResolved(out)
+                                                                 End If
+                                                             End Sub))
                         Else
                             'not active anymore
                             Return

@@ -162,6 +162,7 @@ Public Class SSBInventor
                 invList.Rows.Add(objItem.Id, row)
             Next
         End If
+        frmInv.Dispose()
     End Sub
 
     Public Overrides Function GetSearch() As SearchBase
@@ -233,7 +234,7 @@ Public Class SSBInventor
 
         For Each itm As SipViewRow In invList.Rows
             If inWithName Then
-                sb.Append(itm.Key.ToString() & "#" & itm.Cells("invCol").Value.ToString & "##")
+                sb.Append(itm.Key.ToString() & "#" & itm.Cells("invCol").Value.ToString.Replace("#", "&$35;") & "##")
             Else
                 sb.Append("," & itm.Key.ToString)
             End If

@@ -155,11 +155,11 @@ Public Class SSBPeriod
     Private Sub DateField_Changed(ByVal sender As System.Object, ByVal e As System.EventArgs)
         ' check the value is between min and max
         Dim curType As Integer = 0
-        If sender Is txtDay Then
+        If sender Is txtDay Or sender Is txtDay1 Then
             curType = 1
-        ElseIf sender Is txtMonth Then
+        ElseIf sender Is txtMonth Or sender Is txtMonth1 Then
             curType = 2
-        ElseIf sender Is txtYear Then
+        ElseIf sender Is txtYear Or sender Is txtYear1 Then
             curType = 3
         End If
         If DateField.FieldIsValid(sender, curType) Then

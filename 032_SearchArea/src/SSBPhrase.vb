@@ -106,7 +106,8 @@ Public Class SSBPhrase
                 ctrlPhrase.Text = "(" + e.Data.GetData("search_phrase") + ")"
             Else
                 Dim AndText As String = " "
-                If Not (trimTxt.ToLower.EndsWith("and") Or trimTxt.ToLower.EndsWith("or")) Then
+                Dim lastWord As String = trimTxt.Substring(trimTxt.LastIndexOfAny(New Char() {" "c, ControlChars.Tab, ControlChars.Cr, ControlChars.Lf, ")"c}) + 1).ToLower
+                If Not (lastWord = "and" Or lastWord = "or") Then
                     AndText = " AND "
                 End If
                 ctrlPhrase.Text = trimTxt + AndText + "(" + e.Data.GetData("search_phrase") + ")"

@@ -80,8 +80,8 @@ Public Class SSBPublicSegment
             If Not segSelVm Is Nothing Then
                 ' The dialog's tree is checked from the current rows before it is shown.
                 segSelVm.SetTreeCheck(selList.ToArray)
-                MeGlob.Glob.ServerTreeList.SelectionForm.ShowDialog()
                 isSelWndOpen = True
+                MeGlob.Glob.ServerTreeList.SelectionForm.ShowDialog()
             End If
         End If
     End Sub
@@ -122,7 +122,7 @@ Public Class SSBPublicSegment
             Dim sgtFieldList As IxsaLix.Types.Search.FieldList
             sgtFieldList = GetSgtFields(sObj)
             If sgtFieldList.Count > 0 Then
-                For Each fld As IxsaLix.Types.Search.Field In sObj.fields.Values
+                For Each fld As IxsaLix.Types.Search.Field In sgtFieldList.Values
                     OpenSearch(fld.xmlCond)
                 Next
             End If

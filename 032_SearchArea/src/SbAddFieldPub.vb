@@ -190,8 +190,9 @@ Public Class SbAddFieldPub
         ' Expects the settings on the first child of the root element. A missing txt or fldlst
         ' attribute makes .Value throw.
         txtFld.Text = nde.Attributes(("txt")).Value.Replace("###chr10", vbLf).Replace("###chr13", vbCr)
-        ' Runs on the calling thread with whatever field list is currently loaded. Only the saved
+        ' Loads the field list on the calling thread first, then fills the rows. Only the saved
         ' ids are ticked.
+        MeGlob.Glob.SvrAddFld.LoadFields()
         INVOKE_InitFieldList(GetIdListFromString(nde.Attributes(("fldlst")).Value), True, False)
 
     End Sub
@@ -331,8 +332,8 @@ Public Class SbAddFieldPub
 
 			For Each s As String In items
 				' Suggestions are limited to the fields ticked at the time of typing. Each item
-				' matches when its trimmed lower-case form starts with inText.
-				If s.Trim.ToLower.StartsWith(inText) Then
+				' matches when its trimmed lower-case form starts with the lower-case inText.
+				If s.Trim.ToLower.StartsWith(inText.ToLower) Then
 					lst.Add(New Common.Controls.BaseSmartTextBox.ItemTemplate(s))
 				End If
 

@@ -96,8 +96,8 @@ Partial Public Class SearchAreaDialog
         End If
     End Sub
     Private Sub INVOKE_DoShowDialog(ByVal parForm As System.Windows.Forms.Form, clearSearch As Boolean, ByVal isModal As Boolean, ByVal checkPublicSegments As Boolean)
-        ' initDone stays False while the menus and options below are set up, and becomes True at
-        ' the end.
+        ' initDone stays False while the menus and options below are set up, and becomes True once
+        ' they have been applied.
         initDone = False
 
         ' The menus are rebuilt on every show, so their labels follow the current localisation.
@@ -116,6 +116,7 @@ Partial Public Class SearchAreaDialog
         ' run.
         If Not Me.Visible Then
             If isModal Then
+                ApplyShowSettings()
                 If showFormDialog Then
                     ' ShowDialog blocks, so the lines after it run only once the dialog has been
                     ' hidden.
@@ -137,6 +138,10 @@ Partial Public Class SearchAreaDialog
 
             End If
         End If
+        ApplyShowSettings()
+    End Sub
+
+    Private Sub ApplyShowSettings()
         ' Or evaluates both sides. Public-segment search is forced on when searching is inactive
         ' or its validity has passed.
         If Not MeGlob.Glob.User.SearchActive Or MeGlob.Glob.User.SearchValid < DateTime.Now Then
@@ -162,8 +167,12 @@ Partial Public Class SearchAreaDialog
     Private Sub FormMainDialog_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
 
         'Damit closing verhindert wird
-        e.Cancel = True
-        Me.Hide()
+        If e.CloseReason = CloseReason.UserClosing Then
+            e.Cancel = True
+            Me.Hide()
+        Else
+            ResetFormMain()
+        End If
     End Sub
 #End Region
 

@@ -54,7 +54,10 @@ Public Class SearchBlockDragDrop
         x = lastContainer.ChildMargin.Left
         breite = 20
         ' This is drawn straight onto the control and is not kept, so the next repaint clears it.
-        g.DrawRectangle(New Pen(Color.Blue), New Rectangle(x, posToInsert, lastContainer.Width - x - lastContainer.ChildMargin.Right - 1, breite))
+        Using p As New Pen(Color.Blue)
+            g.DrawRectangle(p, New Rectangle(x, posToInsert, lastContainer.Width - x - lastContainer.ChildMargin.Right - 1, breite))
+        End Using
+        g.Dispose()
     End Sub
 
     'Wird aufgerufen wenn ein Block über dem Container "hovert"

@@ -269,18 +269,18 @@ Public Class SearchCitationViewModel : Inherits BaseViewModel
             Return res
         End Get
         Set(value As Integer)
-            If (value And 1) = 1 Then GetSearchReport = True
-            If (value And 2) = 2 Then GetCitByApp = True
-            If (value And 4) = 4 Then GetRevealByExam = True
-            If (value And 8) = 8 Then GetReveaoByOpposition = True
-            If (value And 16) = 16 Then GetArticle115 = True
-            If (value And 32) = 32 Then GetFromInternationSearchReport = True
-            If (value And 64) = 64 Then GetFromSupplementarySearchReport = True
-            If (value And 128) = 128 Then GetFromPreGrant = True
-            If (value And 256) = 256 Then GetFromAppealByApp = True
-            If (value And 512) = 512 Then GetFromOppostionByThird = True
-            If (value And 1024) = 1024 Then GetFromChapterTwo = True
-            If (value And 2048) = 2048 Then GetOther = True
+            GetSearchReport = ((value And 1) = 1)
+            GetCitByApp = ((value And 2) = 2)
+            GetRevealByExam = ((value And 4) = 4)
+            GetReveaoByOpposition = ((value And 8) = 8)
+            GetArticle115 = ((value And 16) = 16)
+            GetFromInternationSearchReport = ((value And 32) = 32)
+            GetFromSupplementarySearchReport = ((value And 64) = 64)
+            GetFromPreGrant = ((value And 128) = 128)
+            GetFromAppealByApp = ((value And 256) = 256)
+            GetFromOppostionByThird = ((value And 512) = 512)
+            GetFromChapterTwo = ((value And 1024) = 1024)
+            GetOther = ((value And 2048) = 2048)
         End Set
     End Property
 

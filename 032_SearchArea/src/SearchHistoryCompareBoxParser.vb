@@ -38,6 +38,7 @@ Public Class SearchHistoryCompareBoxParser
     ''' </summary>
     Function Parse() As SearchBase
         Dim search As SearchBase = ParseExpression()
+        SkipWhiteSpace()
         While m_parsePos < m_maxParsePos
             Dim op As SearchOperator = Nothing
             If ParseOperator(op) Then

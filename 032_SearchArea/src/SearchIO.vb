@@ -165,7 +165,7 @@ Public Class SearchIO
   ''' "a.isf", "a" becomes "a.isf", and "a.ISF" stays as it is.
   ''' </summary>
   Public Shared Function GetValidSearchFileName(ByVal inName As String) As String
-    If inName.LastIndexOf(".") > -1 Then
+    If inName.LastIndexOf(".") > inName.LastIndexOfAny(New Char() {"\"c, "/"c}) Then
       If Not inName.Substring(inName.LastIndexOf(".")).ToLower.Equals(".isf") Then
         inName = inName.Substring(0, inName.LastIndexOf(".")) & ".isf"
       End If

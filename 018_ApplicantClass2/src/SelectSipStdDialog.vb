@@ -180,12 +180,11 @@ Public Class SelectSipStdDialog
     Private Function GetAssDict() As Dictionary(Of Long, String)
         Dim lst As Dictionary(Of Long, String) = New Dictionary(Of Long, String)()
         ' Takes every top-level node, checked or not, so btnOk_Click hands over the whole bottom
-        ' list. Dictionary.Add throws on a repeated AtId, which btnOk_Click reports in a message
-        ' box.
+        ' list. A repeated AtId is kept once.
         For Each topLvl As TreeNode In BottomTLV.Nodes
             Dim tTerm = GetSipStdTermFromNode(topLvl)
             If tTerm IsNot Nothing Then
-                lst.Add(tTerm.AtId, tTerm.Name)
+                lst(tTerm.AtId) = tTerm.Name
             End If
         Next
         Return lst
@@ -227,13 +226,12 @@ Public Class SelectSipStdDialog
     Private Function GetAssDictOriginal() As Dictionary(Of Integer, String)
         Dim lst As Dictionary(Of Integer, String) = New Dictionary(Of Integer, String)()
         ' Also ignores check state. An applicant that belongs to two groups in the list repeats
-        ' its AuId and Add throws; btnAddOrginalNamesToSearch_Click shows the message and the
-        ' dialog stays open.
+        ' its AuId and is kept once.
         For Each topLvl As TreeNode In BottomTLV.Nodes
             Dim tTerm = GetSipStdTermFromNode(topLvl)
             If tTerm IsNot Nothing Then
                 For Each tass In tTerm.GetApplicants
-                    lst.Add(CInt(tass.AuId), tass.Name)
+                    lst(CInt(tass.AuId)) = tass.Name
                 Next
             End If
         Next

@@ -77,9 +77,9 @@ Public Class ServerDocComment
         Else
             readList = True
         End If
-        ' The loaded flag still decides: once the list has been read, no value of onlyIfEmpty
-        ' reads it again, so these calls never refresh the cache.
-        If (readList = True) And (meUsrLstLoaded = False) Then
+        ' The loaded flag only records that a read has happened; with onlyIfEmpty False
+        ' every call reads the list again and refreshes the cache.
+        If readList = True Then
             meUsrLst = Array.ConvertAll(VelneZa.ServerDocComment.GetAllUsrInGroup(MeGlob.Glob.User.Id), Function(m) New IxsaLix.Types.User(m.Id, m.Name) With {.PreName = m.PreName, .SurName = m.SurName, .Email = m.Email})
             meUsrLstLoaded = True
         End If
@@ -90,14 +90,14 @@ Public Class ServerDocComment
     ''' </summary>
     Public Sub UpdateStatus(ByVal onlyIfEmpty As Boolean)
         Dim readList As Boolean = False
-        ' Same rule as UpdateUser: an empty list counts as not read, but the status list is
-        ' fetched at most once per instance.
+        ' Same rule as UpdateUser: an empty list counts as not read, and onlyIfEmpty False
+        ' always reads the status list again.
         If onlyIfEmpty = True Then
             readList = (meStatLst.Count = 0)
         Else
             readList = True
         End If
-        If (readList = True) And (meStatLstLoaded = False) Then
+        If readList = True Then
             meStatLst = VelneZa.ServerDocComment.GetCmtStatusList()
             meStatLstLoaded = True
         End If

@@ -33,7 +33,7 @@ Public Class Tools
                 Return val
             End If
         Catch ex As Exception
-            Return Nothing
+            Return defaultVal
         End Try
     End Function
 

@@ -14,6 +14,7 @@ Public Class WebCall
         Dim n As Integer = 0
 
         AddHandler wC.DownloadProgressChanged, AddressOf wc_DownloadProgessChanged
+        AddHandler wC.DownloadFileCompleted, AddressOf wc_DownloadFileCompleted
 
         Try
             downloadComplete = False
@@ -107,8 +108,9 @@ Public Class WebCall
         End Try
         Try
             If errMsg Is Nothing Then
-                Dim st As New StreamReader(e.Result)
-                result = st.ReadToEnd
+                Using st As New StreamReader(e.Result)
+                    result = st.ReadToEnd
+                End Using
             Else
                 errMsg = e.[Error].InnerException.Message
             End If
@@ -125,9 +127,10 @@ Public Class WebCall
 
     Private Sub wc_DownloadProgessChanged(ByVal sender As Object, ByVal e As System.Net.DownloadProgressChangedEventArgs)
         Try
-            If frmUpdate.progressBar.Maximum = 0 Then frmUpdate.progressBar.Maximum = e.TotalBytesToReceive
-            If e.BytesReceived = e.TotalBytesToReceive Then downloadComplete = True
-            frmUpdate.progressBar.Value = e.BytesReceived
+            If e.TotalBytesToReceive > 0 Then
+                If frmUpdate.progressBar.Maximum = 0 Then frmUpdate.progressBar.Maximum = e.TotalBytesToReceive
+                frmUpdate.progressBar.Value = e.BytesReceived
+            End If
 
 
         Catch ex As Exception
@@ -135,5 +138,10 @@ Public Class WebCall
             downloadComplete = True
         End Try
 
+    End Sub
+
+    Private Sub wc_DownloadFileCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.AsyncCompletedEventArgs)
+        If e.Error IsNot Nothing Then errMsg = e.Error.Message
+        downloadComplete = True
     End Sub
 End Class

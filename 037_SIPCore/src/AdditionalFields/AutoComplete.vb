@@ -10,10 +10,13 @@ Public Class AutoComplete
     ''' </summary>
     Private Shared _itmLst As Dictionary(Of Long, List(Of String)) = Nothing
 
+    Private Shared ReadOnly _itmLstLock As New Object()
+
     Private Sub New()
     End Sub
 
     Public Shared Function GetItemList(fldId As Long) As String()
+        SyncLock _itmLstLock
         If _itmLst Is Nothing Then
             _itmLst = InAdditionalField.GetFldDistinctVal()
         End If
@@ -21,12 +24,14 @@ Public Class AutoComplete
         If _itmLst.ContainsKey(fldId) Then
             Return _itmLst(fldId).ToArray()
         End If
+        End SyncLock
 
         Return {}
     End Function
 
     Public Shared Sub AddItems(fldId As Long, val As String())
         ' Values for a field not yet cached are ignored; empty and duplicate values are skipped.
+        SyncLock _itmLstLock
         If _itmLst.ContainsKey(fldId) Then
             Dim lst = _itmLst(fldId)
             For Each v As String In val
@@ -37,14 +42,17 @@ Public Class AutoComplete
                 End If
             Next
         End If
+        End SyncLock
     End Sub
 
     Public Shared Sub DeleteVal(fldId As Long, fldVal As String)
         InAdditionalField.DeleteDistinctVal(fldId, fldVal)
 
+        SyncLock _itmLstLock
         If _itmLst.ContainsKey(fldId) Then
             _itmLst(fldId).Remove(fldVal)
         End If
+        End SyncLock
     End Sub
 End Class
 End Namespace

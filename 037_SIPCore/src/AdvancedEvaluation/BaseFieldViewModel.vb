@@ -321,6 +321,7 @@ Public Class CheckBoxCategoryValueViewModel
                 ' Id, so a rebuild from the model does not bring it back.
                 _parent.Values.Remove(Me)
                 CType(_parent.Model, Models.FieldCheckBox).Values.Remove(_model.Id)
+                _parent.OnPointsChanged()
             End If
         End If
     End Sub

@@ -164,8 +164,8 @@ Public Class CategoryViewModel
     End Sub
 
     Public Sub DeleteField(field As BaseFieldViewModel) Implements IFieldDeleted.DeleteField
-        If Model.Fields.ContainsKey(Model.Id) Then
-            Model.Fields.Remove(Model.Id)
+        If Model.Fields.ContainsKey(field.Model.Id) Then
+            Model.Fields.Remove(field.Model.Id)
         End If
         If Fields.Contains(field) Then
             Fields.Remove(field)

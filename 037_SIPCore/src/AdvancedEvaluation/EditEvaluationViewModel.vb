@@ -39,6 +39,10 @@ Public Property Evaluation As EvaluationViewModel
         _fieldTemplates = New ThreadsafeObservableCollection(Of BaseFieldViewModel)()
         _evaluation.Load_Async()
         LoadFieldTemplates_Async()
+        OnPropertyChanged("Evaluation")
+        OnPropertyChanged("FieldTemplates")
+        OnPropertyChanged("Categories")
+        OnPropertyChanged("Flags")
     End Set
 End Property
 
@@ -84,7 +88,8 @@ Public ReadOnly Property Flags As ThreadsafeObservableCollection(Of FlagViewMode
 End Property
 
 Private Sub LoadFieldTemplates_Async()
-    Dim t = New Thread(Sub() LoadFieldTemplates())
+    Dim target = _fieldTemplates
+    Dim t = New Thread(Sub() LoadFieldTemplates(target))
     t.Name = "EditEvaluationViewModel::LoadFieldTemplates"
     t.Start()
 End Sub
@@ -93,11 +98,11 @@ End Sub
 ''' Runs on a background thread and adds straight to the thread-safe collection. A Nothing result
 ''' leaves the list empty.
 ''' </summary>
-Private Sub LoadFieldTemplates()
+Private Sub LoadFieldTemplates(ByVal target As ThreadsafeObservableCollection(Of BaseFieldViewModel))
     Dim lst = Server.GetFieldTemplates()
     If lst IsNot Nothing Then
         For Each f As Models.FieldBase In lst.Values
-            _fieldTemplates.Add(BaseFieldViewModel.CreateFieldViewModel(f, BaseFieldViewModel.Mode.Template, Me))
+            target.Add(BaseFieldViewModel.CreateFieldViewModel(f, BaseFieldViewModel.Mode.Template, Me))
         Next
     End If
 End Sub

@@ -92,6 +92,9 @@ Public Class FormularOverviewControl
 
                 ' The form is listed before the edit dialog opens, so it stays in the list however
                 ' the dialog is closed.
+                If FormularList Is Nothing Then
+                    FormularList = New ObservableCollection(Of EvaluationViewModel)()
+                End If
                 FormularList.Add(asevm)
                 Dim newWindow As WindowEditEvaluationFormular = New WindowEditEvaluationFormular(asevm)
                 newWindow.ShowDialog()

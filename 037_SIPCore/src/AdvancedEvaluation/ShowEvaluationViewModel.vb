@@ -182,6 +182,7 @@ Namespace AdvancedEvaluation
 
     Private Sub SaveTemporary()
       ' True stores the values as temporary, with no SomethingChanged check, unlike Save.
+      If (_eval Is Nothing) Then Return
       _eval.SaveValues(_docId, _pId, _taskId, True)
     End Sub
 

@@ -172,7 +172,7 @@ Namespace History
         End Sub
 
         Private Sub SavePosition()
-            Dim isMax As Boolean = (WindowState.Equals(System.Windows.Forms.FormWindowState.Minimized))
+            Dim isMax As Boolean = (WindowState = System.Windows.WindowState.Maximized)
             RentaRia.WindowPosition.Instance.SaveWPF("HistoryWindow", Me.Width, Me.Height, Me.Left, Me.Top, isMax)
         End Sub
         

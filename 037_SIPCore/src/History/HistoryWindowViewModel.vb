@@ -240,7 +240,7 @@ Public Class HistoryWindowViewModel
         If overviewVM.SelectedSession Is Nothing Then Exit Sub
 
         ' Choosing the session that is already active changes nothing and keeps the current list.
-        If _session.Id = overviewVM.SelectedSession.Id Then Exit Sub ' Session already active -> no changes
+        If _session IsNot Nothing AndAlso _session.Id = overviewVM.SelectedSession.Id Then Exit Sub ' Session already active -> no changes
         Manager.SetActiveSession(DirectCast(overviewVM.SelectedSession, SessionViewModel).Model)
 
         ' Now update
@@ -259,7 +259,7 @@ Public Class HistoryWindowViewModel
         ' An empty name cancels the save.
         If txt.Length <= 0 Then Exit Sub
 
-        Manager.SaveSessionAs(_session.Id, txt)
+        Manager.SaveSessionAs(If(_session Is Nothing, 0L, _session.Id), txt)
 
         ' Now update
         Init()
@@ -539,7 +539,7 @@ Public Class HistoryWindowViewModel
 
     Private Sub DeleteAll()
         ' The session is cleared before the visible list.
-        _session.Clear()
+        If _session IsNot Nothing Then _session.Clear()
         HistoryList.Clear()
     End Sub
 

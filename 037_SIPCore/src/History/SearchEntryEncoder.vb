@@ -118,6 +118,10 @@ Namespace History
                 lRes1 = xmlMan.ValNum("svrTab1")
                 lRes2 = xmlMan.ValNum("svrTab2")
                 strComp = xmlMan.ValStr("compare")
+                ' Drops the first and last character. For example, a 5-character value keeps
+                ' characters 2 to 4. A value shorter than 2 characters throws, and GetText turns that
+                ' into "".
+                strComp = strComp.Substring(1).Substring(0, strComp.Length - 2)
             End If
 
             For Each ety In allEty
@@ -128,10 +132,6 @@ Namespace History
                 End If
             Next
 
-            ' Drops the first and last character. For example, a 5-character value keeps
-            ' characters 2 to 4. A value shorter than 2 characters throws, and GetText turns that
-            ' into "".
-            strComp = strComp.Substring(1).Substring(0, strComp.Length - 2)
             Return LngSelect.LocalisationDb.GetLng(842) & " No. " & lRes1Idx.ToString & " " & strComp.ToUpper & " " & LngSelect.LocalisationDb.GetLng(842) & " No. " & lRes2idx.ToString
         End Function
 

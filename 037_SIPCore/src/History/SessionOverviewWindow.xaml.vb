@@ -50,7 +50,7 @@ Namespace History
             Dim viewModel = DirectCast(DataContext, SessionOverviewWindowViewModel)
             ' In save mode, picking a row copies its name into the box, so saving then asks before
             ' overwriting that session.
-            If viewModel.TextboxVisibility = Visibility.Visible Then
+            If viewModel.TextboxVisibility = Visibility.Visible AndAlso viewModel.SelectedSession IsNot Nothing Then
                 viewModel.TextboxText = viewModel.SelectedSession.Name
             End If
         End Sub

@@ -121,7 +121,7 @@ Namespace History
         ''' </summary>
         Private Sub Delete(session As Object)
             Manager.DeleteSession(DirectCast(session, SessionViewModel).Model)
-            Sessions.Remove(SelectedSession)
+            Sessions.Remove(DirectCast(session, SessionViewModel))
         End Sub
         ''' <summary>
         ''' Rename

@@ -118,7 +118,7 @@ Public Class NetworkGroupOverviewControl
 
 
     Public Shared ReadOnly DisplayEditIconProperty As DependencyProperty = _
-      DependencyProperty.Register("DisplayEditIcon", GetType(Boolean), GetType(NetworkGroupViewModel))
+      DependencyProperty.Register("DisplayEditIcon", GetType(Boolean), GetType(NetworkGroupOverviewControl))
 
     Public Property DisplayEditIcon As Boolean
         Get
@@ -130,7 +130,7 @@ Public Class NetworkGroupOverviewControl
     End Property
 
     Public Shared ReadOnly DisplayDeleteIconProperty As DependencyProperty = _
-     DependencyProperty.Register("DisplayDeleteIcon", GetType(Boolean), GetType(NetworkGroupViewModel))
+     DependencyProperty.Register("DisplayDeleteIcon", GetType(Boolean), GetType(NetworkGroupOverviewControl))
 
     Public Property DisplayDeleteIcon As Boolean
         Get
@@ -143,7 +143,7 @@ Public Class NetworkGroupOverviewControl
 
 
     Public Shared ReadOnly DisplayCreateGroupProperty As DependencyProperty = _
-     DependencyProperty.Register("DisplayCreateGroup", GetType(Boolean), GetType(NetworkGroupViewModel))
+     DependencyProperty.Register("DisplayCreateGroup", GetType(Boolean), GetType(NetworkGroupOverviewControl))
 
     Public Property DisplayCreateGroup As Boolean
         Get

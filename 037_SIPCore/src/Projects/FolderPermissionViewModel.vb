@@ -96,6 +96,7 @@ Public Class FolderPermissionViewModel
     End Get
     Set(value As Boolean)
       _enabled = value
+      MyBase.OnPropertiesChanged("Enabled")
     End Set
   End Property
 

@@ -13,13 +13,13 @@ Public Class FolderPermissionWindow
 
     ' Dieser Aufruf ist für den Designer erforderlich.
     InitializeComponent()
-    ' The XAML binds to this window's own AvailableFolderIds and GroupList.
-    Me.DataContext = Me
 
 
     ' Fügen Sie Initialisierungen nach dem InitializeComponent()-Aufruf hinzu.
     _availableFolders = inAvailableFolders
     _groups = inGroups
+    ' The XAML binds to this window's own AvailableFolderIds and GroupList.
+    Me.DataContext = Me
   End Sub
 
   ''' <summary>

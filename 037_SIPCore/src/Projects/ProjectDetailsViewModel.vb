@@ -34,7 +34,7 @@ Namespace Projects
                 _name = _project.Name
                 _description = _project.Description
             End If
-            ' Called last, because the loader adds to _groupList, which must already exist.
+            ' Called last, because the loader reads _project, which must already be set.
             ' Loading runs on another thread, so GroupList and SelectedGroup can still be empty or
             ' Nothing right after construction.
             Call LoadInformationsAsync()
@@ -221,17 +221,19 @@ Namespace Projects
         ''' Loads informations for the project
         ''' </summary>
         Private Sub LoadInformations()
+            Dim loaded As New List(Of GroupViewModel)
             'groups
             If _project Is Nothing Then
-                _groupList.Add(New AdminGroup)
+                loaded.Add(New AdminGroup)
             Else
                 For Each grp As Group.Model In _project.Groups
-                    GroupList.Add(New GroupViewModel(grp))
+                    loaded.Add(New GroupViewModel(grp))
                 Next
             End If
             ' Replaces the collection with a copy sorted by name. GroupList(0) below is then the
             ' alphabetically first group, e.g. "Admin" before "Sales".
-            _groupList = New ObjectModel.ObservableCollection(Of GroupViewModel)((From group In GroupList Order By group.Name).ToList)
+            _groupList = New ObjectModel.ObservableCollection(Of GroupViewModel)((From group In loaded Order By group.Name).ToList)
+            OnPropertyChanged(NameOf(GroupList))
 
             'select first group
             If GroupList.Count > 0 Then

@@ -122,6 +122,7 @@ Public Class ProjectGroupsControl
 
       ' A selected group hidden by the filter is deselected.
       If Me.SelectedGroup IsNot Nothing AndAlso Me.SelectedGroup.Visibility = Visibility.Collapsed Then
+        Me.SelectedGroup.Selected = False
         Me.SelectedGroup = Nothing
       End If
     End If

@@ -280,6 +280,7 @@ Namespace Projects
             Dim newPrj = VelneZa.Projects.ProjectManager.CreateNewProject(data.Name, data.Description, data.EvalShowOpt, data.Groups, data.SelectedFolderIds)
             ' If the server creates nothing, the list stays unchanged.
             If newPrj Is Nothing Then Return
+            If ProjectList Is Nothing Then ProjectList = New Collections.ObjectModel.ObservableCollection(Of ProjectViewModel)
             ' The new project goes to the end of the list, not to its alphabetical position.
             ProjectList.Add(New ProjectViewModel(newPrj))
         End Sub

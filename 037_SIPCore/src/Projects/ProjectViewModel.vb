@@ -138,6 +138,8 @@ Namespace Projects
             ' The model is changed in place, and the same instance stays in the list.
             _model.Modify(data.Name, data.Description, data.EvalShowOpt, data.Groups, data.SelectedFolderIds)
             Me.OnPropertyChanged("Name")
+            Me.OnPropertyChanged("Description")
+            Me.OnPropertyChanged("InfoVisibility")
         End Sub
 #End Region
 

@@ -73,9 +73,10 @@ Public Class ResearchTaskStatusViewModel
         Get
             If TaskItemStat IsNot Nothing Then
                 Try
-                    Dim img As System.Drawing.Bitmap = System.Drawing.Bitmap.FromStream(
+                    Using img As System.Drawing.Bitmap = System.Drawing.Bitmap.FromStream(
                         New IO.MemoryStream(TaskItemStat.Icon))
-                    Return ImageConverter.ConvertImgToImageSource(img)
+                        Return ImageConverter.ConvertImgToImageSource(img)
+                    End Using
                 Catch ex As Exception
                     Return Nothing
                 End Try
@@ -93,6 +94,10 @@ Public Class ResearchTaskStatusViewModel
     ''' </summary>
     Public ReadOnly Property StatusColor() As System.Windows.Media.RadialGradientBrush
         Get
+            If TaskItemStat Is Nothing Then
+                Return Nothing
+            End If
+
             Dim clr1 As System.Windows.Media.Color = System.Windows.Media.ColorConverter.ConvertFromString(TaskItemStat.Color)
             Dim clr2 As System.Windows.Media.Color = ChangeLightness(clr1, 4)
 

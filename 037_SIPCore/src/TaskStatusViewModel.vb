@@ -47,7 +47,11 @@ Public Class TaskStatusViewModel
             Try
                 ' The icon is decoded again on every read; null, empty or undecodable bytes end in
                 ' the Catch and show no icon.
-                Return WPFCommon.ImageConverter.ConvertImgToImageSource(DirectCast(Drawing.Image.FromStream(New IO.MemoryStream(_model.Icon)), Drawing.Bitmap))
+                Using stream As New IO.MemoryStream(_model.Icon)
+                    Using img As Drawing.Image = Drawing.Image.FromStream(stream)
+                        Return WPFCommon.ImageConverter.ConvertImgToImageSource(DirectCast(img, Drawing.Bitmap))
+                    End Using
+                End Using
             Catch ex As Exception
                 Return Nothing
             End Try

@@ -106,10 +106,10 @@ Public Partial Class SelectTaskStatusControl
             Next
         End If
 
-        Me.Dispatcher.Invoke(Sub() SetPreselectedIds())
+        Me.Dispatcher.Invoke(Sub() If StatusList IsNot Nothing Then SetPreselectedIds())
         ' Replaces the collection with a copy ordered by Value and then Name. It holds the same
         ' view model objects, so the flags set by SetPreselectedIds carry over.
-        Me.Dispatcher.Invoke(Sub() StatusList = New ObservableCollection(Of TaskStatusViewModel)(From s In StatusList Order By s.Value, s.Name))
+        Me.Dispatcher.Invoke(Sub() If StatusList IsNot Nothing Then StatusList = New ObservableCollection(Of TaskStatusViewModel)(From s In StatusList Order By s.Value, s.Name))
         Me.Dispatcher.Invoke(Sub() UpdateDeadlineEnabled(Me.DeadlineEnabled))
     End Sub
 

@@ -86,6 +86,9 @@ Public Class TreeBuilder
 
         If Not CType(shwFrm.TabCtrl, TabControl).TabPages(0).Name = "Tab1" Then
             Call CreateNewTab(memid, shwFrm)
+            If resStr = "" OrElse resStr = "No citations found" Then
+                Exit Sub
+            End If
             ' CreateNewTab must run first because it fills rootPat, whose cc, docno and kd name
             ' the tab.
             Dim myNewTabPage As New LngSelect.LocalisedControls.TabPage(rootPat.cc & rootPat.docno & rootPat.kd)
@@ -185,7 +188,7 @@ Public Class TreeBuilder
         Return True
     End Function
     Public Sub GetLayout()
-        Dim layoutForm As New frmSelectLayout
+        Using layoutForm As New frmSelectLayout
         ' A non-zero saved option skips the dialog; setStyle reads Glob.treeLayout, where 1 gives
         ' a vertical layout and any other value horizontal.
         If INavOptions.SimpleInterface.Default.OptionNum("stndCitTreeLayt") <> 0 Then
@@ -193,6 +196,7 @@ Public Class TreeBuilder
         Else
             layoutForm.ShowDialog()
         End If
+        End Using
     End Sub
 
     ''' <summary>

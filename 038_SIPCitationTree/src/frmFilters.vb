@@ -98,7 +98,7 @@ Public Class frmFilters
         'Set ComboEnd to the max year
         comboEnd.SelectedIndex = comboEnd.Items.Count - 1
         'Set ComboStart to the min year
-        comboStart.SelectedIndex = 0
+        If comboStart.Items.Count > 0 Then comboStart.SelectedIndex = 0
     End Sub
 
     ''' <summary>

@@ -101,9 +101,11 @@ Public Class frmShwTree
         Dim tree As TreeBuilder = Nothing
         If doNothing = False Then
 
-            Glob.DiagLst(Glob.lastActiveMemId).zoomFactor = DiagramView1.ZoomFactor
-            Glob.DiagLst(Glob.lastActiveMemId).scrollX = DiagramView1.ScrollX
-            Glob.DiagLst(Glob.lastActiveMemId).scrollY = DiagramView1.ScrollY
+            If Glob.DiagLst.ContainsKey(Glob.lastActiveMemId) Then
+                Glob.DiagLst(Glob.lastActiveMemId).zoomFactor = DiagramView1.ZoomFactor
+                Glob.DiagLst(Glob.lastActiveMemId).scrollX = DiagramView1.ScrollX
+                Glob.DiagLst(Glob.lastActiveMemId).scrollY = DiagramView1.ScrollY
+            End If
             ' A tab with an empty Name has no entry in Glob.DiagLst and is left as it is.
             If Not TabCtrl.SelectedTab.Name = "" Then
                 tree = Glob.DiagLst(TabCtrl.SelectedTab.Name)
@@ -408,6 +410,9 @@ Public Class frmShwTree
         ' closing and the form closes with it.
         If TabCtrl.TabPages.Count = 1 Then
             Me.Close()
+        ElseIf TabCtrl.TabPages.Cast(Of TabPage)().Count(Function(tp) tp.Name = e.TabPage.Name) = 1 Then
+            ' A tree opened twice has two tabs on one entry; the entry goes with its last tab.
+            Glob.DiagLst.Remove(e.TabPage.Name)
         End If
     End Sub
 
@@ -416,6 +421,9 @@ Public Class frmShwTree
     '-----------------------------------------------------------------------------------------------------------------
     Private Sub btnTitle_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnTitle.Click
         Dim tree As TreeBuilder = Nothing
+        If Not Glob.DiagLst.ContainsKey(TabCtrl.SelectedTab.Name) Then
+            Exit Sub
+        End If
         tree = Glob.DiagLst(TabCtrl.SelectedTab.Name)
         ' showTitle is stored per tree. Tab switches copy it back to the button.
         If btnTitle.Checked Then
@@ -430,18 +438,28 @@ Public Class frmShwTree
     '--------Event function when the citation tree should be exported as a JPG picture-------------
     '----------------------------------------------------------
     Private Sub sipBtnExport_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles sipBtnExport.Click
-        ' Any exception, from rendering or from saving, shows the same message.
+        ' An exception before the image exists shows the size message; a later one shows its own.
+        Dim bm As Bitmap = Nothing
         Try
             SaveFileDialog1.FileName = "CitationTree"
             SaveFileDialog1.Filter = "JPEG Files (*.jpg)|*.jpg"
             If SaveFileDialog1.ShowDialog() = Windows.Forms.DialogResult.OK Then
                 Dim Filestr As String = SaveFileDialog1.FileName
-                Dim bm As Bitmap = treeDiag.CreateImage()
+                bm = treeDiag.CreateImage()
                 bm.Save(Filestr, System.Drawing.Imaging.ImageFormat.Jpeg)
 
             End If
         Catch ex As Exception
-            MsgBox("The Citation tree is too big to be exported!")
+            If bm Is Nothing Then
+                MsgBox("The Citation tree is too big to be exported!")
+            Else
+                ErrorReporting.ReportError(ex)
+                MsgBox(ex.Message)
+            End If
+        Finally
+            If bm IsNot Nothing Then
+                bm.Dispose()
+            End If
         End Try
 
     End Sub
@@ -512,6 +530,7 @@ Public Class frmShwTree
         End If
 
         graphics.DrawImage(bm, 50, 50, newWidth, newHeight)
+        bm.Dispose()
         graphics.Dispose()
         ' Everything goes on one page. Larger trees are shrunk rather than split.
         e.HasMorePages = False

@@ -179,7 +179,13 @@ Public Class BaseSmartTextBox
         Else
             ' Letter key codes equal uppercase character codes, hence ToLower when Shift is not
             ' held.
-            keyString = Convert.ToString(c).ToLower
+            If keyCode = Keys.OemPeriod Then
+                keyString = "."
+            ElseIf keyCode = Keys.OemMinus Then
+                keyString = "-"
+            Else
+                keyString = Convert.ToString(c).ToLower
+            End If
         End If
 
     End Sub
@@ -278,6 +284,10 @@ Public Class BaseSmartTextBox
     Protected Sub DropDown(ByVal inText As String, ByVal offsetY As Integer)
         dropDownThreadIdx += 1  'immer um eins erhöhen
         Me.dropDownOffset = offsetY
+        ' The list needs a window handle on this thread so the lookup thread can marshal back to it.
+        If Not dropDownList.IsHandleCreated Then
+            Dim h As IntPtr = dropDownList.Handle
+        End If
         Me.dropDownThread = New Threading.Thread(AddressOf ShowDropDownAsync)
         Me.dropDownThread.Start(New DropDownInfo(inText, dropDownThreadIdx))
 

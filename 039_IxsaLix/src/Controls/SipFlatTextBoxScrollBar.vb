@@ -16,7 +16,9 @@ Public Class SipFlatTextBoxScrollBar
     ''' </summary>
     Protected Overrides Sub OnScrollPanelPaint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs)
         For Each kv As KeyValuePair(Of Integer, Color) In MarkerList
-            e.Graphics.DrawLine(New Pen(kv.Value), 0, kv.Key, mScrollPanel.Width, kv.Key)
+            Using markerPen As New Pen(kv.Value)
+                e.Graphics.DrawLine(markerPen, 0, kv.Key, mScrollPanel.Width, kv.Key)
+            End Using
         Next
     End Sub
 

@@ -69,6 +69,7 @@ Public Class IniFile
         m_isDirty = True
         ' Sections are dropped so a reload does not merge with earlier content.
         m_sections = New Dictionary ( Of String, IniSection ) ( )
+        m_defaultSection = Nothing
         Return TryLoad()
     End Function
 
@@ -81,6 +82,7 @@ Public Class IniFile
             m_fileName = fileName
             m_isDirty = True
             m_sections = New Dictionary ( Of String, IniSection ) ( )
+            m_defaultSection = Nothing
 
             Load ( )
             Return True
@@ -197,13 +199,13 @@ Public Class IniFile
 
                                     ' When loading, try to convert numbers to the int64 data type
                                     Dim valueLng As Int64 = 0
-                                    ' Numeric text is parsed and then stored back as a string, so
-                                    ' "007" is saved as "7" and "+5" as "5".
+                                    ' Numeric text is stored exactly as read, so "007" stays
+                                    ' "007" and "+5" stays "+5".
                                     If Int64.TryParse ( valueStr, valueLng ) Then
                                         ' CreateValue lowercases the name, and a duplicate name
                                         ' keeps its first value; later lines with the same name
                                         ' are ignored.
-                                        currSection.CreateValue ( valueName, valueLng )
+                                        currSection.CreateValue ( valueName, valueStr )
                                     Else
                                         currSection.CreateValue ( valueName, valueStr )
                                     End If
@@ -215,7 +217,7 @@ Public Class IniFile
                                     ' When loading, try to convert numbers to the int64 data type
                                     Dim valueLng As Int64 = 0
                                     If Int64.TryParse ( valueStr, valueLng ) Then
-                                        currSection.CreateValue ( valueName, valueLng )
+                                        currSection.CreateValue ( valueName, valueStr )
                                     Else
                                         currSection.CreateValue ( valueName, valueStr )
                                     End If
@@ -600,6 +602,13 @@ Public Class IniFile
 
             Return False
         End Try
+
+        If tempFilename <> "" Then
+            Try
+                File.Delete ( tempFilename )
+            Catch
+            End Try
+        End If
 
         Return True
     End Function
@@ -1037,9 +1046,9 @@ Public Class IniValueString
         End Get
 
         Set ( value As Long )
-            ' Unlike Value and ValueStr, this setter does not call SetDirty, so callers mark the
-            ' file themselves.
+            ' Like Value and ValueStr, this setter marks the file dirty.
             m_value = value.ToString ( )
+            SetDirty ( )
         End Set
     End Property
 

@@ -37,20 +37,26 @@ Public Class RemoteConfigFile
             ' Open remote config file
             Dim url As String = ""
             If netCfg.CreateIniFileReader ( url ) Then
-                ' Get the remote object
-                Dim remoteItf As IIniFile = TryCast ( Activator.GetObject ( GetType ( IIniFile ), "Tcp://" + hostname + ":" + port.ToString ( ) + "/" + url ), IIniFile )
-                If remoteItf Is Nothing Then
-                    Throw New Exception ( "Connect error" )
-                End If
+                Try
+                    ' Get the remote object
+                    Dim remoteItf As IIniFile = TryCast ( Activator.GetObject ( GetType ( IIniFile ), "Tcp://" + hostname + ":" + port.ToString ( ) + "/" + url ), IIniFile )
+                    If remoteItf Is Nothing Then
+                        Throw New Exception ( "Connect error" )
+                    End If
 
-                ' Load file
-                If Not remoteItf.Load ( fileName ) Then
-                    Throw New Exception ( "File cannot be opened." )
-                End If
+                    ' Load file
+                    If Not remoteItf.Load ( fileName ) Then
+                        Throw New Exception ( "File cannot be opened." )
+                    End If
 
-                ' Create a RemoteConfig file
-                rcf = New RemoteConfigFile ( remoteItf, hostname, port, url )
-                Return rcf
+                    ' Create a RemoteConfig file
+                    rcf = New RemoteConfigFile ( remoteItf, hostname, port, url )
+                    Return rcf
+                Catch
+                    ' Release the reader created on the server for this url
+                    netCfg.CloseIniFileReader ( url )
+                    Throw
+                End Try
             End If
         Catch ex As Exception
             Console.WriteLine ( ex.Message )

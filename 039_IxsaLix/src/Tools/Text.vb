@@ -165,7 +165,7 @@ Public Class Text
                     fitsInside = False
                 End If
                 strSize = GetTextSize(inText.Substring(lastLineBegin, lastPoint - lastLineBegin), inFont).Width
-                If strSize > maxWidth Then
+                If strSize > maxWidth AndAlso lastSpace > lastLineBegin Then
                     ' The break index is the separator position, so the new line begins with that
                     ' separator, for example the space.
                     inserList.Add(lastSpace)
@@ -195,9 +195,11 @@ Public Class Text
     Public Shared Function GetTextSize(ByRef inText As String, ByVal inFont As Font) As Size
         ' Measures with a Graphics from a new Control on every call, so results follow that
         ' control's display resolution.
-        Dim c As Control = New Control
-        Dim g As Graphics = c.CreateGraphics()
-        Return GetTextSize(g, inText, inFont)
+        Using c As Control = New Control
+            Using g As Graphics = c.CreateGraphics()
+                Return GetTextSize(g, inText, inFont)
+            End Using
+        End Using
     End Function
 
     ''' <summary>
@@ -231,7 +233,11 @@ Public Class Text
         Try
             ' The word starts after the first separator at or after inPos. If inPos is inside a
             ' word, the following word is returned, not that one.
-            startPos = GetNextPos(inText, inPos, True, SearchDirection.forward) + 1
+            startPos = GetNextPos(inText, inPos, True, SearchDirection.forward)
+            If startPos = -1 Then
+                Return ""
+            End If
+            startPos += 1
             endPos = GetNextPos(inText, startPos, True, SearchDirection.forward)
             If endPos = -1 Then
                 endPos = inText.Length
@@ -396,9 +402,10 @@ Public Class Text
             Dim idx As Integer = 0
             Dim lastidx As Integer = 0
             Do While idx > -1
-                idx = inText.IndexOf(stringToSearch, idx + 1)
+                idx = inText.IndexOf(stringToSearch, lastidx)
                 If idx > -1 Then
                     count = count + 1
+                    lastidx = idx + 1
                 End If
             Loop
         Catch ex As Exception

@@ -52,12 +52,13 @@ Public Class FormBigFigure
             Dim cntFig As Integer = doc.ImageInfo.GetFigureCount
             If cntFig > 0 Then
                 Dim sections = doc.ImageInfo.GetFigureSections
+                Dim p As Integer = 0
                 For Each sec In sections
                     For pg = sec.Start To sec.End
                         Dim data As Byte() = {}
-                        ' p counts from 1 within each section and restarts per section, e.g. a
-                        ' section from 5 to 7 gives p = 1, 2, 3 against cntFig.
-                        Dim p As Integer = pg - sec.Start + 1
+                        ' p counts from 1 across all sections, one step per figure page, against
+                        ' cntFig.
+                        p += 1
                         ' A page that fails to download is skipped and gets no progress update.
                         If doc.DownloadPage(pg, data) Then
                             ImageControlHandler.SetImagePage(Me.picImage, data, p, cntFig, Glob.ViewHandler)

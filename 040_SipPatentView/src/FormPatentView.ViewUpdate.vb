@@ -165,12 +165,14 @@ Partial Public Class FormPatentView
 
     Private Sub FormPatentView_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         SaveSplitSettings()
-        ' Closing is always cancelled and the form is only hidden, so this instance and its
-        ' handlers stay alive for the next patent. Split settings are saved first because no later
-        ' close event reaches this form.
-        e.Cancel = True
-        HostLoadingCircle.Visible = False
-        Visible = False
+        ' A close by the user is cancelled and the form is only hidden, so this instance and its
+        ' handlers stay alive for the next patent. Split settings are saved first because a hidden
+        ' form gets no later close event.
+        If e.CloseReason = CloseReason.UserClosing Then
+            e.Cancel = True
+            HostLoadingCircle.Visible = False
+            Visible = False
+        End If
     End Sub
 
 
@@ -437,8 +439,7 @@ Partial Public Class FormPatentView
             ' icon, a width of 0 collapses the panel.
             pnlDocNoIco.Width = ico.Width + 3
             pnlDocNoIco.Image = ico
-            Dim tt As New ToolTip
-            tt.SetToolTip(pnlDocNoIco, txt)
+            _toolTipLs.SetToolTip(pnlDocNoIco, txt)
         Else
             pnlDocNoIco.Width = 0
             pnlDocNoIco.Image = Nothing
@@ -470,7 +471,9 @@ Partial Public Class FormPatentView
     Private Sub INVOKE_SetDocNoText(ByVal d As DocNoValue)
         ' The near-unlimited layout size keeps the number on one line. A measured width of 84.3
         ' plus 10 padding gives 94 pixels.
-        txtDocNo.Width = CInt(txtDocNo.CreateGraphics.MeasureString(d.FullDocNo, New Font("Verdana", 9), New SizeF(1000000.0F, 1000000.0F)).Width + 10)
+        Using g As Graphics = txtDocNo.CreateGraphics(), f As New Font("Verdana", 9)
+            txtDocNo.Width = CInt(g.MeasureString(d.FullDocNo, f, New SizeF(1000000.0F, 1000000.0F)).Width + 10)
+        End Using
         txtDocNo.Text = d.FullDocNo
     End Sub
 
@@ -557,10 +560,9 @@ Partial Public Class FormPatentView
 
 
     Private Sub SetRTF(ByVal t As TextChangeValue)
-        ' The caller's thread returns at once. Marshalling to the UI thread happens from this
-        ' separate thread instead.
-        Dim thread As New System.Threading.Thread(Sub() THREAD_SetRTF(t))
-        thread.Start()
+        ' The caller's thread returns at once. The update is queued on the UI thread in the order
+        ' the events arrive.
+        BeginInvoke(New System.Windows.Forms.MethodInvoker(Sub() INVOKE_SetRTF(t)))
     End Sub
 
 

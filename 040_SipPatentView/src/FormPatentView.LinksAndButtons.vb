@@ -132,7 +132,7 @@ Partial Public Class FormPatentView
         Try
             If meFamily.ContainsKey(meDocId) Then
                 Dim marker As New SipFlatTextBox.AddMarker(meFamily(meDocId).FullName, Color.Blue)
-                txtPatentInfo.AdditionalMarker.Add(marker)
+                fb.AdditionalMarker.Add(marker)
             End If
             ' Sections are numbered from 1. Numbers without a section are skipped. Captions carry
             ' [-] when expanded and [+] when collapsed.
@@ -140,7 +140,7 @@ Partial Public Class FormPatentView
                 If meFullText.Contains(x) AndAlso meFullText.GetSection(x).ShowCaption Then
                     Dim caption As String = meFullText.GetSection(x).Caption + IIf(meFullText.GetSection(x).Expanded, "[-]", "[+]")
                     Dim marker As New SipFlatTextBox.AddMarker(caption, Color.Black)
-                    txtPatentInfo.AdditionalMarker.Add(marker)
+                    fb.AdditionalMarker.Add(marker)
                 End If
             Next
         Catch ex As Exception

@@ -97,6 +97,7 @@ Public Class FullTextHandler
         If ft.ShowCaption AndAlso Not (GlobMain.Glob.User.TreeId = 0 And ft.Type = FullTextType.Comment) Then
             rtfDoc.Elements.Add(cap)
             If ft.LG.Length > 0 Then
+                rtfDoc.Elements.Add(lg)
             End If
             If ft.OrgDocNo.Length > 0 Then
                 rtfDoc.Elements.Add(DocNo)
@@ -299,6 +300,9 @@ Public Class FullTextHandler
         docP = New RTF.Text(")")
         newRTF.Elements.Add(docNo)
         If d.LsText.Trim.Length <> 0 Then
+            newRTF.Elements.Add(docTxt)
+            newRTF.Elements.Add(docLs)
+            newRTF.Elements.Add(docP)
         End If
 
         v = New TextChangeValue(newRTF.RTF, "txtDocNo")

@@ -69,6 +69,7 @@ Public Class ImageControlHandler
             Else
                 ' A page that fails the check is shown blank in the meantime. A reload is only
                 ' requested for pages above 0.
+                imgToRet.Dispose()
                 If page > 0 Then vh.ReloadBlackPage(page)
                 Return CreateEmptyPage()
             End If

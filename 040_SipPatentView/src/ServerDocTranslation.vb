@@ -29,9 +29,11 @@ Public Class Translation
     ''' <param name="getDsc">Translation of description.</param>
     Public Sub StartDownloadTranslation(docId As Long, targetLng As String, getTitle As Boolean, getAbst As Boolean, getClm As Boolean, getDsc As Boolean, doc As String)
         Dim TH As Threading.Thread
-        ' The thread is a foreground thread by default, so it keeps the process alive until
-        ' polling ends.
+        mIsCancelled = False
+        ' The thread is a background thread, so it does not keep the process alive when the
+        ' application closes.
         TH = New Threading.Thread(Sub() TH_DownloadTranslation(docId, targetLng, getTitle, getAbst, getClm, getDsc, doc))
+        TH.IsBackground = True
         TH.Name = "DownloadTranslation"
         TH.Start()
     End Sub
@@ -74,9 +76,14 @@ Public Class Translation
             If mIsCancelled Then Exit Sub
             RaiseEvent GotTranslation(outTrans, getTitle, getAbst, getClm, getDsc)
         Catch ex As Exception
-            ' Exceptions are reported and not rethrown, so listeners receive no event after a
-            ' failure.
+            ' Exceptions are reported and not rethrown; listeners receive an event carrying the
+            ' error message.
             ErrorReporting.ReportError(ex)
+            If mIsCancelled Then Exit Sub
+            Dim errTrans As New DocumentTranslation
+            errTrans.Status = False
+            errTrans.ErrMsg = ex.Message
+            RaiseEvent GotTranslation(errTrans, getTitle, getAbst, getClm, getDsc)
         End Try
     End Sub
 
@@ -90,7 +97,7 @@ Public Class Translation
     ''' <summary>Cancels translation getting.</summary>
     Public Sub Cancel()
         ' The flag is read only between steps, so a running request or sleep finishes first. The
-        ' flag is never reset, so later downloads on this instance raise no events.
+        ' flag is reset when a new download starts on this instance.
         mIsCancelled = True
     End Sub
 End Class

@@ -100,6 +100,7 @@ Public Class ViewHandler
         End If
 
         meImageCount = 0
+        meReloadedPageList.Clear()
         ' New download objects are created for every start. Reassigning the WithEvents fields
         ' means events from the previous patent's downloads are no longer handled.
         meImageDownload = New ImageDownload(vp.Patent.CC, vp.Patent.DocNo, vp.Patent.KD)
@@ -312,8 +313,8 @@ Public Class ViewHandler
             Dim pl As SipImageDownload.PageList = meImageDownload.ImageInfo.GetFigurePages()
             Dim ppos As Integer = pl.GetFromPosition(page).RealPosition
 
-            ' Each real page is reloaded at most once. meReloadedPageList is never cleared, not
-            ' even by Start.
+            ' Each real page is reloaded at most once per patent. meReloadedPageList is cleared
+            ' by Start.
             If meReloadedPageList.Contains(ppos) = False Then
                 meImageDownload.BlamePage(ppos)
                 meImageDownload.StartDownloadPage(ppos)
@@ -659,9 +660,10 @@ Public Class ViewHandler
             If o Is Nothing Then
                 Me.DoRaiseEvent(New DocNoIcoValue(v, o, t), EventType.DocNoIco)
             Else
-                ' The icon is cloned before CreateBmp, so the status icon from the family list is
-                ' not passed on.
-                Me.DoRaiseEvent(New DocNoIcoValue(v, GlobMain.Glob.CreateBmp(DirectCast(o.Clone, Drawing.Image)), t), EventType.DocNoIco)
+                ' GetMaxDocCmtVal already returns a clone, so the status icon from the family list
+                ' is not passed on; the clone is released once CreateBmp has copied it.
+                Me.DoRaiseEvent(New DocNoIcoValue(v, GlobMain.Glob.CreateBmp(o), t), EventType.DocNoIco)
+                o.Dispose()
             End If
         Catch ex As Exception
             ErrorReporting.ReportError(ex)

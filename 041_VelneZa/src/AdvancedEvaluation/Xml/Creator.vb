@@ -337,18 +337,16 @@ Namespace AdvancedEvaluation.Xml
             '-----Save field template checkbox values-----
             xmlManager.AddTable("templateCheckBoxValues")
             ' These rows repeat the checkbox options without points.
-            For Each currentCategory As Models.Category In evaluation.Categories.Values
-                For Each field As Models.FieldBase In currentCategory.Fields.Values
-                    If TypeOf field Is Models.FieldCheckBox Then
-                        Dim fieldCheck As Models.FieldCheckBox = field
-                        For Each checkBoxVal As Models.FieldCheckBox.CheckBoxValue In fieldCheck.Values.Values
-                            xmlManager.AddNew()
-                            xmlManager.ValNum("fldTypeId") = checkBoxVal.Id
-                            xmlManager.ValNum("fldType") = 3
-                            xmlManager.ValStr("fldTypeName") = checkBoxVal.Name
-                        Next
-                    End If
-                Next
+            For Each field As Models.FieldBase In templates
+                If TypeOf field Is Models.FieldCheckBox Then
+                    Dim fieldCheck As Models.FieldCheckBox = field
+                    For Each checkBoxVal As Models.FieldCheckBox.CheckBoxValue In fieldCheck.Values.Values
+                        xmlManager.AddNew()
+                        xmlManager.ValNum("fldTypeId") = checkBoxVal.Id
+                        xmlManager.ValNum("fldType") = 3
+                        xmlManager.ValStr("fldTypeName") = checkBoxVal.Name
+                    Next
+                End If
             Next
 
             Return xmlManager.Source

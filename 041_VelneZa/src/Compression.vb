@@ -63,7 +63,12 @@ Public Class Compression
             Dim outputBytes As Byte() = New Byte(dataLength - 1) {}
             memoryStream.Position = 0
             Using gZipStream As New GZipStream(memoryStream, CompressionMode.Decompress)
-                gZipStream.Read(outputBytes, 0, outputBytes.Length)
+                Dim totalRead As Integer = 0
+                Do While totalRead < outputBytes.Length
+                    Dim bytesRead As Integer = gZipStream.Read(outputBytes, totalRead, outputBytes.Length - totalRead)
+                    If bytesRead = 0 Then Exit Do
+                    totalRead += bytesRead
+                Loop
             End Using
             memoryStream.Close()
             memoryStream.Dispose()

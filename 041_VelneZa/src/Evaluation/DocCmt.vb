@@ -22,12 +22,13 @@ Namespace Evaluation
             Return _evaluationStatus
         End Function
         Shared Function AddDocCmtStat(ByVal name As String, ByVal value As Int64, ByVal icon As Bitmap) As Status.Model
+            GetStatusList()
             Dim cmd As String = XML.Creator.CreateAddStatusXML(name, value, icon)
             Dim newStats As Generic.Dictionary(Of Integer, Status.Model) = XML.Parser.ParseStatusList(New Common.Data.XML.Manager(GetServerResponse(ServerObject.Type.InpDocCmt, cmd)))
             ' The reply must parse to exactly one status. Zero or several is treated as a failed
             ' add.
             If newStats.Count <> 1 Then Throw New Exception("Add status failed")
-            ' Expects GetStatusList to have loaded the cache already. A duplicate Id makes
+            ' The cache was loaded through GetStatusList before the add. A duplicate Id makes
             ' Dictionary.Add throw.
             _evaluationStatus.Add(newStats.Values.First.Id, newStats.Values.First)
             Return newStats.Values.First

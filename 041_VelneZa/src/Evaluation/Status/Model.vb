@@ -112,12 +112,12 @@ Namespace Evaluation.Status
             ExecuteProcess(ServerObject.Type.InpDocCmt, XML.Creator.Delete(Id), res, cErr, False, False)
         End Sub
         ''' <summary>
-        ''' Local fields are updated whatever res and cErr hold, and the result is always True.
+        ''' Local fields are updated only when the call succeeds and cErr is 0; otherwise the result is False.
         ''' </summary>
         Public Function Edit(ByVal inName As String, ByVal inValue As Int64, ByVal inIcon As Bitmap) As Boolean
             Dim res As String = ""
             Dim cErr As Integer = 0
-            ExecuteProcess(ServerObject.Type.InpDocCmt, XML.Creator.Edit(Id, inName, inValue, inIcon), res, cErr, False, False)
+            If Not ExecuteProcess(ServerObject.Type.InpDocCmt, XML.Creator.Edit(Id, inName, inValue, inIcon), res, cErr, False, False) OrElse cErr <> 0 Then Return False
             _text = inName
             _value = inValue
             If inIcon IsNot Nothing Then
@@ -130,6 +130,7 @@ Namespace Evaluation.Status
             ' With no new icon this clears the cached image, so IconImage decodes again from the
             ' kept bytes.
             _iconImage = inIcon
+            _iconBitmap = Nothing
             Return True
         End Function
     End Class

@@ -10,7 +10,7 @@ Public Class GetUseridBySessnStr
         Dim respXMLstr As String = ""
         Dim serverXML As String = CreateServerXML(inUsrId, sessnStr)
         If Not ExecuteProcess(ServerObject.Type.InGetUseridBySession, serverXML, respXMLstr) Then
-            Return CLng("")
+            Return 0
         End If
         ' ReadPubKey yields 0 when the reply is not valid or has no Info table.
         Return ReadPubKey(respXMLstr)

@@ -106,8 +106,8 @@ Public Class SearchManager6
         Try
             Me.MakeCollectionsFromXml(inXmlStr, True)
 
-            ' If inXmlStr is not valid XML the lists are not rebuilt, so srchCol still holds the
-            ' previous call's content.
+            ' If inXmlStr is not valid XML the lists are left empty, so srchCol holds nothing from
+            ' the previous call.
             If srchCol.Count > 0 Then
                 Dim topId As Int64 = GetTopId(inXmlStr)
                 For Each obj As Types.Search.Object In srchCol
@@ -220,11 +220,11 @@ Public Class SearchManager6
     Private Sub MakeCollectionsFromXml(ByVal inXml As String, ByVal withFields As Boolean)
         Dim xman As New Data.XML.Manager
 
-        xman.Source = inXml
-        If xman.IsValid = False Then Exit Sub
-
         srchCol = New List(Of Types.Search.Object)
         relCol = New List(Of Field)
+
+        xman.Source = inXml
+        If xman.IsValid = False Then Exit Sub
 
         If xman.SetTable("SearchIndex") = True Then
             While xman.Next = True
@@ -439,14 +439,15 @@ Public Class SearchManager6
     End Sub
 
     ''' <summary>
-    ''' Gives the smallest positive id not yet handed out when the id is below 1 or was already
+    ''' Gives the smallest positive id not yet handed out nor held by a search already collected when
+    ''' the id is below 1 or was already
     ''' handed out. Example: handed out {1, 2, 4} and id 0 gives 3. Other positive ids are kept and
     ''' not recorded.
     ''' </summary>
     Private Sub SetFreeId(ByRef inSObj As Types.Search.Object)
         Dim vtmp As Int32 = 1
         If newSrchIds.Contains(inSObj.id) = True Or inSObj.id < 1 Then
-            While newSrchIds.Contains(vtmp) = True
+            While newSrchIds.Contains(vtmp) = True OrElse SearchInList(srchCol, vtmp) = True
                 vtmp += 1
             End While
 

@@ -190,10 +190,14 @@ Namespace History.Entry
       ' from that reply with the new name, and with the search, which is loaded first where an
       ' entry read from the server does not hold it yet.
       Refresh()
-      SimpleInterface.ExecuteProcess(CType(114, ServerObject.Type), XML.Creator.OpenEntry(Me), result, 0, False, False)
+      If Not SimpleInterface.ExecuteProcess(CType(114, ServerObject.Type), XML.Creator.OpenEntry(Me), result, 0, False, False) Then Exit Sub
+      Dim oldText As String = _text
       _text = newName
-      SimpleInterface.ExecuteProcess(CType(114, ServerObject.Type), XML.Creator.CreateUpdate(Me, result), "", 0, False, False)
-      ' Set only after both server calls return without throwing.
+      If Not SimpleInterface.ExecuteProcess(CType(114, ServerObject.Type), XML.Creator.CreateUpdate(Me, result), "", 0, False, False) Then
+        _text = oldText
+        Exit Sub
+      End If
+      ' Set only after both server calls succeed.
       _textChanged = True
     End Sub
 

@@ -22,7 +22,6 @@ Public Class Manager
                     ' session up in the dictionary built on the line above.
                     XML.Parser.ParseEntries(_sessions, man)
                 End If
-            End SyncLock
 
             ' Preference order is the active session, then the temp session, then the first
             ' session in enumeration order, and Nothing when the server returned no sessions.
@@ -41,6 +40,7 @@ Public Class Manager
             If _sessions.Any Then
                 Return _sessions.Values(0)
             End If
+            End SyncLock
 
             Return Nothing
         End Get
@@ -82,6 +82,8 @@ Public Class Manager
             ' time, because the reply carries only its id.
             Dim newSession As Session = XML.Parser.ParseNewSession(name, result)
             If newSession Is Nothing Then Return Nothing
+            SyncLock _SessionLock
+            If _sessions Is Nothing Then _sessions = New Dictionary(Of Long, Session)
             Dim alreadyThere As Boolean = False
             For Each sessionKeyValue As KeyValuePair(Of Long, Session) In _sessions
                 If sessionKeyValue.Key = newSession.Id Then
@@ -97,7 +99,6 @@ Public Class Manager
             XML.Parser.ParseEntries(_sessions, New Common.Data.XML.Manager(result))
 
             ' SBPRT-800 remove all Entries, they will be reloaded once requested
-            SyncLock _SessionLock
                 ' Clearing drops the session just added as well, so the returned object is not the
                 ' one a later read of Sessions will hold.
                 _sessions.Clear()
@@ -130,7 +131,9 @@ Public Class Manager
         SimpleInterface.ExecuteProcess(ServerObject.Type.SearchHistory, XML.Creator.DeleteSession(session), result, 0, False, False)
         ' Remove is by id only after the server call returns. An id that is no longer cached is
         ' ignored.
-        _sessions.Remove(session.Id)
+        SyncLock _SessionLock
+            _sessions.Remove(session.Id)
+        End SyncLock
     End Sub
 
     Public Shared Sub DeleteEntries(ByVal entries As List(Of History.Entry.Base))

@@ -37,7 +37,7 @@ Public Class TcpMessageComp
         End If
 
         ' Opens one new connection for each call.
-        Dim client As New TcpClient
+        Using client As New TcpClient
         client.Connect(m_ip, m_port)
         If client.Connected = False Then
             Throw New Exception("not connected")
@@ -58,7 +58,14 @@ Public Class TcpMessageComp
 
             ' The array has five elements; only the first four hold the return id.
             Dim buf(4) As Byte
-            If ns.Read(buf, 0, 4) < 4 Then
+            Dim got As Integer = 0
+            Dim n As Integer
+            Do While got < 4
+                n = ns.Read(buf, got, 4 - got)
+                If n <= 0 Then Exit Do
+                got += n
+            Loop
+            If got < 4 Then
                 Throw New Exception("Connection lost")
             Else
                 Dim sr As New StreamReader(ns, m_encoding)
@@ -73,6 +80,7 @@ Public Class TcpMessageComp
                 Return r
             End If
         End If
+        End Using
     End Function
 
     Public Property UserId() As Integer Implements IMessageComp.UserId

@@ -126,7 +126,7 @@ Namespace MessageCompClient
 
         Private Sub CreateKeyPair(ByRef pubKeyStrng As String, ByRef pvtKeyStrng As String)
             Dim pvtKey = New SBPGPKeys.TElPGPSecretKey
-            pvtKey.Generate("", 1024, 3, 1024, 16, "username", 0)
+            pvtKey.Generate("", 2048, 3, 2048, 16, "username", 0)
 
             Dim pvtKyVlBts As Byte()
             Dim ms1 = New MemoryStream()
@@ -248,6 +248,8 @@ Namespace MessageCompClient
             Dim Encoding As Encoding = System.Text.Encoding.Default
 
             Dim Reader As New SBPGP.TElPGPReader()
+            Dim pvtRing As SBPGPKeys.TElPGPKeyring = Nothing
+            Try
 
             Dim Mout As MemoryStream = New MemoryStream
             Dim Min As MemoryStream = New MemoryStream
@@ -262,7 +264,8 @@ Namespace MessageCompClient
             Min.Write(keyVlBts, 0, keyVlBts.Length)
             Min.Flush()
             Min.Seek(0, SeekOrigin.Begin)
-            Reader.DecryptingKeys = GetPvtKeyring(key)
+            pvtRing = GetPvtKeyring(key)
+            Reader.DecryptingKeys = pvtRing
             Reader.OutputStream = Mout
 
             Reader.DecryptAndVerify(Min, 0)
@@ -272,8 +275,11 @@ Namespace MessageCompClient
             Min.Close()
             Min.Dispose()
             dcrptdStrng = Encoding.GetString(outBts)
-            Reader.Dispose()
             Return dcrptdStrng
+            Finally
+                Reader.Dispose()
+                If pvtRing IsNot Nothing Then pvtRing.Dispose()
+            End Try
         End Function
 #Region "Helpers"
         Public Function GetSymmetricSessionString() As String Implements IMessageCompWcf.GetSymmetricSessionString

@@ -139,7 +139,7 @@ Namespace PatDownload
                 Return Me.OutReportField
             End Get
             Set
-                If (Object.ReferenceEquals(Me.OutReportField, value) <> true) Then
+                If (Me.OutReportField.Equals(value) <> true) Then
                     Me.OutReportField = value
                     Me.RaisePropertyChanged("OutReport")
                 End If

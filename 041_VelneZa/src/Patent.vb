@@ -572,10 +572,10 @@ Public Class Patent
             ' DirectCast there throws InvalidCastException for any other type carrying this tag.
             Dim newInval As Prio = TryCast(inval, Prio)
             If newInval IsNot Nothing Then
-                ' The incoming container is kept by reference. When it comes from another Patent
-                ' through AddMissingInfos, both patents share one list, and entries appended to
-                ' either show up in both.
-                _prioData = newInval
+                ' The entries of the incoming container are copied into a new one, so a container
+                ' that comes from another Patent through AddMissingInfos is not shared by both.
+                _prioData = New Prio
+                _prioData.Prios.AddRange(newInval.Prios)
             Else
                 If Not _prioData.Prios.Contains(DirectCast(inval, Prio.PrioValue)) Then _prioData.Prios.Add(DirectCast(inval, Prio.PrioValue))
             End If
@@ -583,7 +583,8 @@ Public Class Patent
         ElseIf inval.InfoParamater = InfoPar.Prs Then
             Dim newInval As Prs = TryCast(inval, Prs)
             If newInval IsNot Nothing Then
-                _prsData = newInval
+                _prsData = New Prs
+                _prsData.Prss.AddRange(newInval.Prss)
             Else
                 If Not _prsData.Prss.Contains(DirectCast(inval, Prs.PrsValue)) Then _prsData.Prss.Add(DirectCast(inval, Prs.PrsValue))
             End If
@@ -591,7 +592,8 @@ Public Class Patent
         ElseIf inval.InfoParamater = InfoPar.RsDsgCc Then
             Dim newInval As RsDsgCc = TryCast(inval, RsDsgCc)
             If newInval IsNot Nothing Then
-                _rsDsgCcData = newInval
+                _rsDsgCcData = New RsDsgCc
+                _rsDsgCcData.RsDsgCcs.AddRange(newInval.RsDsgCcs)
             Else
                 If Not _rsDsgCcData.RsDsgCcs.Contains(DirectCast(inval, RsDsgCc.RsDsgCcValue)) Then _rsDsgCcData.RsDsgCcs.Add(DirectCast(inval, RsDsgCc.RsDsgCcValue))
             End If
@@ -599,7 +601,8 @@ Public Class Patent
         ElseIf inval.InfoParamater = InfoPar.Title Then
             Dim newInval As Title = TryCast(inval, Title)
             If newInval IsNot Nothing Then
-                _titleData = newInval
+                _titleData = New Title
+                _titleData.Titles.AddRange(newInval.Titles)
             Else
                 If Not _titleData.Titles.Contains(DirectCast(inval, Title.TitleValue)) Then _titleData.Titles.Add(DirectCast(inval, Title.TitleValue))
             End If

@@ -193,6 +193,9 @@ Public Class Permissions
         outserial = ""
         Dim errcode As Int64
         SimpleInterface.ExecuteProcess(Me.m_procno, xmlparams, outserial, errcode, False, False)
+        If errcode <> 0 Then
+            Throw New Exception(outserial)
+        End If
 
         Dim xmlm As New Common.Data.XML.Manager(outserial)
 
@@ -255,7 +258,7 @@ Public Class Permissions
     Public Class Permission
         Protected m_id As Int64
         Protected x As IPermittedObject
-        Protected m_pms As Int32
+        Protected m_pms As Int64
 
         Public Property ID As Int64
             Get
@@ -267,8 +270,7 @@ Public Class Permissions
         End Property
 
         ''' <summary>
-        ''' The backing field is Int32, so only values within the Int32 range can be stored,
-        ''' although the property is Int64.
+        ''' The backing field is Int64, so the full 64-bit permission mask can be stored.
         ''' </summary>
         Public Property PMS As Int64
             Get

@@ -62,8 +62,9 @@ Namespace Processes
             _name = inName
             ' The ids are copied into the existing list, so code holding AdminUserIds sees the new
             ' set. Later changes to inAdminUserIds do not reach the cache.
+            Dim newIds As New List(Of Long)(inAdminUserIds)
             AdminUserIds.Clear()
-            For Each adminId In inAdminUserIds
+            For Each adminId In newIds
                 AdminUserIds.Add(adminId)
             Next
         End Sub

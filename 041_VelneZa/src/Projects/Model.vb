@@ -94,8 +94,9 @@ Namespace Projects
                 ' The list contents are replaced in place, so references to Groups held elsewhere
                 ' see the new groups. The group objects themselves are shared with the caller, not
                 ' copied.
+                Dim newGroups As New List(Of Group.Model)(inGroups)
                 Groups.Clear()
-                For Each _group In inGroups
+                For Each _group In newGroups
                     Groups.Add(_group)
                 Next
             End If

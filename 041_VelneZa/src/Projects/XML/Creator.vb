@@ -91,6 +91,7 @@ Namespace Projects.XML
             xml.ValNum("pid") = p.Id
             xml.ValStr("name") = name
             xml.ValStr("dsc") = dsc
+            xml.ValNum("docCmtShowOpt") = evalShowOpt
             xml.AddTable("Folders")
             For Each folder As Long In folders
                 xml.AddNew()

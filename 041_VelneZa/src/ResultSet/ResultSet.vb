@@ -61,6 +61,7 @@ Public Class ResulSet
 
             ' Cleared before the server call, so if that call throws, the list stays empty and
             ' InitDone stays False.
+            _initDone = False
             _resultSets.Clear()
 
             dicSets = Server.GetResultSets()
@@ -75,9 +76,9 @@ Public Class ResulSet
                         item = item.Substring(1)
                     End If
                     If IsNumeric(item) Then
-                        ' The stored key is the key text from its second character on, so "N17"
+                        ' The stored key is the key text without its optional leading "N", so "N17"
                         ' gives 17.
-                        resSet.Key = CInt(Mid(dicSets(restag).resColKey, 2))
+                        resSet.Key = CInt(item)
                         CType(resSet, KeyNameType).Name = dicSets(restag).resColNme
                         resSet.lModSvr = dicSets(restag).resColLModSvr
                         resSet.owner = dicSets(restag).resColOwner
@@ -114,7 +115,7 @@ Public Class ResulSet
             Try
                 ' The file is named after the result set and lives in the temp directory.
                 ' WriteAllText overwrites an earlier export of the same name.
-                Dim path As String = New INavOptions.TempDirectory().Directory & "\" & CType(inResult, KeyNameType).Name
+                Dim path As String = New INavOptions.TempDirectory().Directory & "\" & GetValidResultFileName(CType(inResult, KeyNameType).Name)
                 path = GetValidResultFileName(path)
                 ResultToFile(path, inResult, usrId)
                 If d Is Nothing Then d = New DataObject()
@@ -265,7 +266,7 @@ Public Class ResulSet
         ' OverflowException before the server is called.
         If Server.Append(ikey, svrTabId, CInt(usrId), "", CInt(srchAllCnt), cnt) Then
             key = ikey
-            If Not Me._resultSets(key) Is Nothing Then
+            If Me._resultSets.ContainsKey(key) Then
 
                 resultSet = Me._resultSets(key)
                 Me._resultSets.Remove(key)
@@ -369,7 +370,7 @@ Public Class ResulSet
         End If
 
         If Server.Rename(name, iKey) Then
-            If Not Me._resultSets(key) Is Nothing Then
+            If Me._resultSets.ContainsKey(key) Then
 
                 resultSet = Me._resultSets(key)
                 Me._resultSets.Remove(key)

@@ -331,12 +331,14 @@ Friend Class SBOGetPatentInfo
         While (x.Next())
             famId = x.ValNum("famId")
             If (Not famRel.ContainsKey(famId)) Then
-                ' memIds must be a comma list of integers, such as "12,15". Each entry goes to
-                ' Long.Parse, so an empty or non-numeric entry throws FormatException.
+                ' memIds must be a comma list of integers, such as "12,15". Empty entries are
+                ' skipped. Each other entry goes to Long.Parse, so a non-numeric entry throws FormatException.
                 Dim memIds As String() = x.ValStr("memIds").Split(CChar(","))
                 famIds = New List(Of Long)
                 For Each memId As String In memIds
-                    famIds.Add(Long.Parse(memId))
+                    If (memId.Length > 0) Then
+                        famIds.Add(Long.Parse(memId))
+                    End If
                 Next
                 famRel.Add(famId, famIds)
             End If

@@ -214,8 +214,7 @@ Public Class SegmentLinkEditor
 
         If infos.Count = 3 Then
 
-            ' CInt throws OverflowException for a link id above Integer.MaxValue.
-            Dim req As String = Me.CreateXmlUpdate(Me.StartXml(Action.UpdateLink), infos, CInt(linkId))
+            Dim req As String = Me.CreateXmlUpdate(Me.StartXml(Action.UpdateLink), infos, linkId)
             Dim rsp As String = ""
             SimpleInterface.ExecuteProcess(ServerObject.Type.DataBaseSrv, req, rsp, errCode, False, False)
             res = Me.ParseXML(rsp)
@@ -340,7 +339,7 @@ Public Class SegmentLinkEditor
 
     Private Function CreateXmlUpdate(ByVal x As Manager, _
                                    ByVal infos() As String, _
-                                   ByVal linkId As Integer) As String
+                                   ByVal linkId As Long) As String
         x.ValStr("title") = infos(0)
         x.ValStr("docpath") = infos(1)
         x.ValStr("info") = infos(2)

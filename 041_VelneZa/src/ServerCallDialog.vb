@@ -117,11 +117,13 @@ Public Class ServerCallDialog
         Try
             txtretCode.Text = retCode.ToString
             m_response = sResp.ToString
+            m_textChanging = True
             If m_response.Length > 1000 Then
                 txtRetXML.Text = m_response.Substring(0,1000)
             Else
                 txtRetXML.Text = m_response
             End if
+            m_textChanging = False
             sw.Stop()
             txtRetTime.Text = sw.ElapsedMilliseconds.ToString
         Catch ex As Exception

@@ -281,12 +281,12 @@ Public Class ServerOptions
                 x = New Common.Data.XML.Manager(res)
                 Me.InitFromXml(x)
                 mInitAllDone = True
+                For Each item As String In name
+                    If Not ContainsKey(item.Trim.ToLower) Then
+                        Add(item.Trim.ToLower, New ServerOption(item.Trim.ToLower, 0))
+                    End If
+                Next
             End If
-            For Each item As String In name
-                If Not ContainsKey(item.Trim.ToLower) Then
-                    Add(item.Trim.ToLower, New ServerOption(item.Trim.ToLower, 0))
-                End If
-            Next
 
         End Sub
 
@@ -667,7 +667,7 @@ Public Class ServerOptions
                 Return Me("ForceUseNtwDistributedData")
             End Get
             Set(value As Boolean)
-                MyBase.ForceUseNtwDistributedData = value
+                Me("ForceUseNtwDistributedData") = value
             End Set
         End Property
         Public Overrides Property InternServerServices() As String

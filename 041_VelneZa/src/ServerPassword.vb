@@ -18,9 +18,10 @@ Public Class ServerPassword
 		Try
 			ret = SimpleInterface.ExecuteProcess(ServerObject.Type.InChangePw, req, xml, cnt, False, False)
 		Catch ex As Exception
-			' A thrown error is only reported; the reply is still parsed and the checks below
-			' decide the outcome.
+			' A thrown error is reported and passed on to the caller; otherwise the reply is
+			' parsed and the checks below decide the outcome.
 			Diagnostics.ErrorReporting.ReportError(ex)
+			Throw
 		End Try
 		Dim manager As New XML.Manager
 		manager.Source = xml

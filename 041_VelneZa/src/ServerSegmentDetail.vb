@@ -44,10 +44,10 @@ Class ServerSegmentDetail
                 End While
             End If
 
+            If filterLst Is Nothing Then
+                filterLst = New Dictionary(Of Integer, String)
+            End If
             If x.SetTable("fltnet") Then
-                If filterLst Is Nothing Then
-                    filterLst = New Dictionary(Of Integer, String)
-                End If
                 While x.Next
                     filterLst.Add(CInt(x.ValNum("filterid")), x.ValStr("name"))
                 End While

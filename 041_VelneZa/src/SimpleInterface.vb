@@ -280,6 +280,7 @@ Public Class SimpleInterface
         Dim TestImageId As Int32 = 79852369
         Try
             _ImageServer_RemoteAddress = DefaultImageServer3_RemoteAddress
+            _imgSrv = Nothing
             _imgSrv = GetImageServer()
             _imgSrv.GetFirstPages(New Int32() {TestImageId})
             Return True

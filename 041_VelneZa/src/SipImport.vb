@@ -17,6 +17,7 @@ Public Class SipImport
         memids.Add(Convert.ToInt64(x.ValStr("memId")), x.ValStr("cc") & " " & x.ValStr("docno") & " " & x.ValStr("kd"))
         docids.Add(Convert.ToInt64(x.ValStr("docId")), x.ValStr("cc") & " " & x.ValStr("docno") & " " & x.ValStr("kd"))
       Loop
+      retValue = True
     End If
 
     Return retValue

@@ -40,10 +40,11 @@ Public Class SipNetworkLogo
   ''' </summary>
   Public Sub InitFromXml(xml As Common.Data.XML.Manager)
     Try
-      Dim img As Image = GetPicFromRes(xml)
-      If img IsNot Nothing Then
-        img.Save(_filepath)
-      End If
+      Using img As Image = GetPicFromRes(xml)
+        If img IsNot Nothing Then
+          img.Save(_filepath)
+        End If
+      End Using
     Catch exc As Exception
     End Try
   End Sub
@@ -146,6 +147,10 @@ Public Class SipNetworkLogo
         End If
       End If
     Catch exc As Exception
+    Finally
+      If img IsNot Nothing Then
+        img.Dispose()
+      End If
     End Try
   End Sub
 

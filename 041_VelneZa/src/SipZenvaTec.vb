@@ -25,7 +25,7 @@ Public Class SipZenvaTec
 
     If xml.IsValid AndAlso xml.SetTable("Family") Then
       Do While xml.Next
-        ReDim Preserve patFamLst(patCnt + 1)
+        ReDim Preserve patFamLst(patCnt)
         patFamLst(patCnt) = New SipPatentMember
         patFamLst(patCnt).CC = xml.ValStr("cc")
         patFamLst(patCnt).DocNo = xml.ValStr("docno")

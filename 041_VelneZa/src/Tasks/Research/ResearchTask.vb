@@ -132,10 +132,10 @@ Public Class ResearchTaskManager
     ''' </summary>
     Public Shared Function CreateResearchTask(name As String, projectId As Long, statusIds As System.Collections.Generic.List(Of Long), cmt As String, docCmtStatusIds As System.Collections.Generic.List(Of Long)) As ResearchTask
 
-        ' If nothing was loaded yet, the cache starts empty here. Once it is set, ResearchTasks no
-        ' longer fetches the full list.
+        ' If nothing was loaded yet, the full list is loaded here first, so the new task joins
+        ' the complete cache.
         If _researchTasks Is Nothing Then
-            _researchTasks = New Dictionary(Of Long, ResearchTask)
+            _researchTasks = ResearchTasks
         End If
 
         Dim xTmp = ""
@@ -213,7 +213,9 @@ Public Class ResearchTaskManager
         SimpleInterface.ExecuteProcess(ServerObject.Type.InpResearchTask, xSource, xTmp, 0, False, False)
 
         ' Keeps the cache in step with the server without reloading it.
-        _researchTasks.Remove(taskId)
+        If _researchTasks IsNot Nothing Then
+            _researchTasks.Remove(taskId)
+        End If
     End Sub
 
 #End Region
@@ -226,8 +228,12 @@ Public Class ResearchTaskManager
         SimpleInterface.ExecuteProcess(ServerObject.Type.InpResearchTask, xSource, xTmp, 0, False, False)
         ' The cached flag is flipped, not read back, so every call toggles it. The return value is
         ' the new local state.
-        _researchTasks(taskId).Archive = Not _researchTasks(taskId).Archive
-        Return _researchTasks(taskId).Archive
+        Dim t = GetResearchTask(taskId)
+        If t Is Nothing Then
+            Return False
+        End If
+        t.Archive = Not t.Archive
+        Return t.Archive
     End Function
 #End Region
 

@@ -43,14 +43,16 @@ Public Class TaskProjectStatus
 
     ''' <summary>
     ''' Sorts by StatId in descending order: a higher StatId returns -1 and comes first. Equal ids
-    ''' also return 1. obj must be a TaskProjectStatus, otherwise TryCast yields Nothing and the
+    ''' return 0. obj must be a TaskProjectStatus, otherwise TryCast yields Nothing and the
     ''' member access throws.
     ''' </summary>
     Public Function CompareTo(ByVal obj As Object) As Integer Implements IComparable.CompareTo
         If (TryCast(obj, TaskProjectStatus)).StatId < StatId Then
             Return -1
-        Else
+        ElseIf (TryCast(obj, TaskProjectStatus)).StatId > StatId Then
             Return 1
+        Else
+            Return 0
         End If
     End Function
 End Class

@@ -75,6 +75,7 @@ Public Class SearchHistoryManager
     ''' </summary>
     Sub Load()
         LoadSessionList()
+        If m_sessions.Count > 0 Then DefaultSession = Nothing
         For Each s In m_sessions
             If s.IsDefault Then
                 DefaultSession = s

@@ -55,10 +55,10 @@ Public Class FormatSectionFromSynonym
             Return m_Synonym
         End Get
         Set(ByVal value As Synonym)
-            m_Synonym = value
             If value Is Nothing Then
                 Throw New ArgumentException("")
             End If
+            m_Synonym = value
         End Set
     End Property
 
@@ -84,7 +84,9 @@ Public Class FormatSectionFromSynonym
             ' Showing a section also shows its group. Hiding a section hides only the synonym and
             ' leaves the group as it is.
             If value Then
-                m_Synonym.Group.Visible = True
+                If m_Synonym.Group IsNot Nothing Then
+                    m_Synonym.Group.Visible = True
+                End If
                 m_Synonym.Visible = True
             Else
                 m_Synonym.Visible = False

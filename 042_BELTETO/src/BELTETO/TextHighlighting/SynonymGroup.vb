@@ -151,7 +151,9 @@ Namespace BELTETO.TextHighlighting
                     m_visible = value
                     onPropertyChanged()
 
-                    m_schema.RaiseSynonymGroupVisibleChanged(Me)
+                    If Not (m_schema Is Nothing) Then
+                        m_schema.RaiseSynonymGroupVisibleChanged(Me)
+                    End If
                 End If
             End Set
         End Property
@@ -175,7 +177,9 @@ Namespace BELTETO.TextHighlighting
                     m_style = value
                     onPropertyChanged()
 
-                    m_schema.RaiseSynonymGroupStyleChanged(Me)
+                    If Not (m_schema Is Nothing) Then
+                        m_schema.RaiseSynonymGroupStyleChanged(Me)
+                    End If
                 End If
             End Set
         End Property
@@ -297,7 +301,9 @@ Namespace BELTETO.TextHighlighting
             m_synonyms.Clear()
 
             For Each s In items
-                m_schema.RaiseSynonymRemoved(s)
+                If Not (m_schema Is Nothing) Then
+                    m_schema.RaiseSynonymRemoved(s)
+                End If
                 RaiseEvent ItemRemoved(s)
             Next
         End Sub
@@ -339,7 +345,9 @@ Namespace BELTETO.TextHighlighting
         Public Function ShowDialog(ByVal showModal As Boolean) As UI.DialogResult Implements UO.IUserObject.ShowDialog
             Dim dlg = New SynonymGroupDialog(Me)
             If (showModal) Then
-                Return dlg.ShowDialog
+                Using dlg
+                    Return dlg.ShowDialog
+                End Using
             Else
                 ' The non-modal path returns DialogResult.None.
                 dlg.Show()

@@ -178,8 +178,8 @@ Namespace SIP.TextHighlighting
                     importReader = XmlReader.Create(reader)
 
                     ' Read the "Schema" element.
-                    importReader.ReadToFollowing("Schema")
-                    sch.Name = importReader.GetAttribute("name")
+                    importReader.MoveToContent()
+                    If importReader.Name = "Schema" Then sch.Name = importReader.GetAttribute("name")
                     ' AutoSave stays off while the schema is filled. It is turned back on only if
                     ' reading completes without an exception.
                     sch.AutoSave = False

@@ -201,7 +201,7 @@ Namespace SIP.TextHighlighting
             Me.SelectionStart = charIdx
             SelectionLength = 0
             line = GetLineFromCharIndex(charIdx)
-            charIdx = charIdx - (line - 1)
+            charIdx = GetFirstCharIndexFromLine(line)
             lineStart = GetPositionFromCharIndex(0)
             c = GetPositionFromCharIndex(charIdx)
 

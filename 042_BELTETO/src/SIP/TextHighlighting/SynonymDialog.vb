@@ -86,9 +86,11 @@ Namespace SIP.TextHighlighting
 
         Private Sub cmdCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdCancel.Click
             Me.DialogResult = System.Windows.Forms.DialogResult.Cancel
-            ' Cancel removes the synonym from its group whether it was new or already existed, and
-            ' m_syn keeps its old values.
-            m_syngroup.RemoveItem(m_syn)
+            ' Cancel removes only a synonym that has no saved Expression yet; m_syn keeps its old
+            ' values.
+            If String.IsNullOrEmpty(m_syn.Expression) Then
+                m_syngroup.RemoveItem(m_syn)
+            End If
             Me.Close()
         End Sub
 

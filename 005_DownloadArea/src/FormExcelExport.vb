@@ -313,16 +313,17 @@ Public Class FormExcelExport
                 End If
 
                 If isExportNeeded Then
+                    Dim expPath As String
                     If m_bFamilySelection Then
-                        tmplPath = GetFilePath(mDocIds_ByFamView)
+                        expPath = GetFilePath(mDocIds_ByFamView)
                     Else
-                        tmplPath = GetFilePath(mDocIds)
+                        expPath = GetFilePath(mDocIds)
                     End If
 
                     ' An empty path means no documents or an aborted file choice, and the export
                     ' is skipped.
-                    If tmplPath <> "" Then
-                        excelExp.CreateExcelWorksheet(resList, resList.ImageList, resList.PatentList, showDocLink, tmplPath, GetSelAddFlds, progBar)
+                    If expPath <> "" Then
+                        excelExp.CreateExcelWorksheet(resList, resList.ImageList, resList.PatentList, showDocLink, expPath, GetSelAddFlds, progBar)
                     End If
                 End If
             End If
@@ -510,8 +511,7 @@ Public Class FormExcelExport
         Dim uo As ServerUserOptions = ServerUserOptions.UserOptions
         uo.ValStr("exclExp_Opt") = optStr
         uo.ValNum("exclExp_OptFamCnt") = Convert.ToInt32(nudMaxFamCnt.Value)
-        ' At this point tmplPath still holds the path from the previous export or from the stored
-        ' options. The path chosen in this run is only assigned later in btnOk_Click.
+        ' tmplPath holds the template path from the stored options, not an export's file.
         uo.ValStr("exclExp_OptTmplPath") = tmplPath
         uo.ValStr("exclExp_AddFlds") = addFldIdStr
         uo.Upload()
@@ -522,21 +522,21 @@ Public Class FormExcelExport
         Dim optStr As String = uo.ValStr("exclExp_Opt")
 
         ' The read positions must mirror the order in SveOptToSvr. A flag is applied only when the
-        ' stored string is longer than its position plus one. A shorter or empty string leaves the
+        ' stored string is longer than its position. A shorter or empty string leaves the
         ' designer defaults in place for the remaining boxes.
-        If optStr.Length > 1 Then chkBxImg.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(optStr(0))))
-        If optStr.Length > 2 Then chkBxTitle.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(optStr(1))))
-        If optStr.Length > 3 Then chkBxAbst.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(optStr(2))))
-        If optStr.Length > 4 Then chkBxFiled.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(optStr(3))))
-        If optStr.Length > 5 Then chkBxApplicant.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(optStr(4))))
-        If optStr.Length > 6 Then chkBxInventor.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(optStr(5))))
-        If optStr.Length > 7 Then chkBxLegalStat.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(optStr(6))))
-        If optStr.Length > 8 Then chkBxPub.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(optStr(7))))
-        If optStr.Length > 9 Then chkBxCorpAbst.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(optStr(8))))
+        If optStr.Length > 0 Then chkBxImg.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(optStr(0))))
+        If optStr.Length > 1 Then chkBxTitle.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(optStr(1))))
+        If optStr.Length > 2 Then chkBxAbst.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(optStr(2))))
+        If optStr.Length > 3 Then chkBxFiled.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(optStr(3))))
+        If optStr.Length > 4 Then chkBxApplicant.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(optStr(4))))
+        If optStr.Length > 5 Then chkBxInventor.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(optStr(5))))
+        If optStr.Length > 6 Then chkBxLegalStat.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(optStr(6))))
+        If optStr.Length > 7 Then chkBxPub.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(optStr(7))))
+        If optStr.Length > 8 Then chkBxCorpAbst.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(optStr(8))))
         ' The three status-comment flags are read as a group and the first set one wins. The combo
         ' items must already be added, which FormExcelExport_Load does before InitDefVal, or the
         ' SelectedItem assignments would find nothing to match.
-        If optStr.Length > 12 Then
+        If optStr.Length > 11 Then
             If Convert.ToBoolean(Convert.ToInt32(Convert.ToString(optStr(9)))) Then
                 cboStatCmt.SelectedItem = btnLastStatusCommentOfZenvaTec
             ElseIf Convert.ToBoolean(Convert.ToInt32(Convert.ToString(optStr(10)))) Then
@@ -548,22 +548,20 @@ Public Class FormExcelExport
             End If
         End If
 
-        If optStr.Length > 13 Then chkBxIPC.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(optStr(12))))
-        If optStr.Length > 14 Then chkBxSgt.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(optStr(13))))
-        If optStr.Length > 15 Then chkBxInternalFamId.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(optStr(14))))
-        If optStr.Length > 16 Then chkBxZenvaTec.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(optStr(15))))
-        If optStr.Length > 17 Then chkBxFamLegalStat.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(optStr(16))))
-        If optStr.Length > 18 Then chkBxNoDocLink.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(optStr(17))))
-        If optStr.Length > 19 Then chkBxOppDate.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(optStr(18))))
-        If optStr.Length > 20 Then chkPdfLink.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(optStr(19))))
-        If optStr.Length > 21 Then chkCpc.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(optStr(20))))
-        If optStr.Length > 22 Then chkPriorityDate.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(optStr(21))))
-        If optStr.Length > 23 Then chkCititation.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(optStr(22))))
-        If optStr.Length > 24 Then chkGrant.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(optStr(23))))
-        If optStr.Length > 25 Then chkFiledYearNumb.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(optStr(24))))
-        ' The last flag is only read when the string has exactly the 26 characters that
-        ' SveOptToSvr writes.
-        If optStr.Length = 26 Then chkPriority.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(optStr(25))))
+        If optStr.Length > 12 Then chkBxIPC.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(optStr(12))))
+        If optStr.Length > 13 Then chkBxSgt.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(optStr(13))))
+        If optStr.Length > 14 Then chkBxInternalFamId.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(optStr(14))))
+        If optStr.Length > 15 Then chkBxZenvaTec.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(optStr(15))))
+        If optStr.Length > 16 Then chkBxFamLegalStat.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(optStr(16))))
+        If optStr.Length > 17 Then chkBxNoDocLink.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(optStr(17))))
+        If optStr.Length > 18 Then chkBxOppDate.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(optStr(18))))
+        If optStr.Length > 19 Then chkPdfLink.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(optStr(19))))
+        If optStr.Length > 20 Then chkCpc.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(optStr(20))))
+        If optStr.Length > 21 Then chkPriorityDate.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(optStr(21))))
+        If optStr.Length > 22 Then chkCititation.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(optStr(22))))
+        If optStr.Length > 23 Then chkGrant.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(optStr(23))))
+        If optStr.Length > 24 Then chkFiledYearNumb.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(optStr(24))))
+        If optStr.Length > 25 Then chkPriority.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(optStr(25))))
 
         ' NumericUpDown throws if the stored count lies outside the 0 to 65000 range set in the
         ' designer.

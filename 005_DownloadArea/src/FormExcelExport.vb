@@ -107,7 +107,7 @@ Public Class FormExcelExport
 #Region "Forms/Controls Events"
 
     Private Sub FormExcelExport_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
-        allChk = True
+        allChk = False
         progBar.Visible = False
 
         ' Zusätzliche Felder laden
@@ -159,7 +159,7 @@ Public Class FormExcelExport
     End Sub
 
     ''' <summary>
-    ''' allChk is set true in FormExcelExport_Load, so the first click clears all boxes.
+    ''' allChk is set false in FormExcelExport_Load, so the first click checks all boxes, as the label says.
     ''' </summary>
     Private Sub btnChkAll_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnChkAll.Click
         If allChk Then

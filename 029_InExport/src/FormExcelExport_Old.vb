@@ -168,7 +168,7 @@ Public Class FormExcelExport_Old
     Private Sub btnOk_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOk.Click
         m_bIsRunning = True
         ' Options are saved before the export runs. The tmplPath stored here is the one from
-        ' loading or the previous run. The path chosen below is stored only on the next OK.
+        ' loading; the export's file chosen below is not stored.
         SveOptToSvr()
         Dim exExp As New ExcelExport_v2
 
@@ -255,11 +255,11 @@ Public Class FormExcelExport_Old
 
             If go Then
 
-                tmplPath = GetFilePath(mDocIds)
+                Dim expPath As String = GetFilePath(mDocIds)
                 ' An empty path means the user chose no file or there were no documents, so no
                 ' workbook is written.
-                If Not tmplPath = "" Then
-                    exExp.CreateExcelWorksheet(resList, resList.ImageList, resList.PatentList, withDocLink, tmplPath, GetSelAddFlds, progBar)
+                If Not expPath = "" Then
+                    exExp.CreateExcelWorksheet(resList, resList.ImageList, resList.PatentList, withDocLink, expPath, GetSelAddFlds, progBar)
                 End If
             End If
         End If
@@ -439,39 +439,38 @@ Public Class FormExcelExport_Old
         Dim loadOpt As String = svrOpt.ValStr("exclExp_Opt")
 
         ' Each character of the saved string is a 0 or 1 at a fixed position. Chars(i) is read
-        ' only when the string is longer than i + 1. Position 25 is read only when the length is
-        ' exactly 26, which is what SveOptToSvr writes. Any other digit counts as True. A
+        ' only when the string is longer than i. Any other digit counts as True. A
         ' non-digit makes CInt throw.
-        If loadOpt.Length > 1 Then
+        If loadOpt.Length > 0 Then
             chkBxImg.Checked = Convert.ToBoolean(CInt(Convert.ToString(loadOpt.Chars(0))))
         End If
-        If loadOpt.Length > 2 Then
+        If loadOpt.Length > 1 Then
             chkBxTitle.Checked = Convert.ToBoolean(CInt(Convert.ToString(loadOpt.Chars(1))))
         End If
-        If loadOpt.Length > 3 Then
+        If loadOpt.Length > 2 Then
             chkBxAbst.Checked = Convert.ToBoolean(CInt(Convert.ToString(loadOpt.Chars(2))))
         End If
-        If loadOpt.Length > 4 Then
+        If loadOpt.Length > 3 Then
             chkBxFiled.Checked = Convert.ToBoolean(CInt(Convert.ToString(loadOpt.Chars(3))))
         End If
-        If loadOpt.Length > 5 Then
+        If loadOpt.Length > 4 Then
             chkBxApplicant.Checked = Convert.ToBoolean(CInt(Convert.ToString(loadOpt.Chars(4))))
         End If
-        If loadOpt.Length > 6 Then
+        If loadOpt.Length > 5 Then
             chkBxInventor.Checked = Convert.ToBoolean(CInt(Convert.ToString(loadOpt.Chars(5))))
         End If
-        If loadOpt.Length > 7 Then
+        If loadOpt.Length > 6 Then
             chkBxLegalStat.Checked = Convert.ToBoolean(CInt(Convert.ToString(loadOpt.Chars(6))))
         End If
-        If loadOpt.Length > 8 Then
+        If loadOpt.Length > 7 Then
             chkBxPub.Checked = Convert.ToBoolean(CInt(Convert.ToString(loadOpt.Chars(7))))
         End If
-        If loadOpt.Length > 9 Then
+        If loadOpt.Length > 8 Then
             chkBxCorpAbst.Checked = Convert.ToBoolean(CInt(Convert.ToString(loadOpt.Chars(8))))
         End If
         ' At most one of positions 9-11 is applied, checked in order. If none is set, the combo
         ' keeps index 0 from the Load handler.
-        If loadOpt.Length > 12 Then
+        If loadOpt.Length > 11 Then
             If Convert.ToBoolean(CInt(Convert.ToString(loadOpt.Chars(9)))) Then
                 cboStatCmt.SelectedItem = btnLastStatusCommentOfZenvaTec
             ElseIf Convert.ToBoolean(CInt(Convert.ToString(loadOpt.Chars(10)))) Then
@@ -482,48 +481,48 @@ Public Class FormExcelExport_Old
                 btnNone.Select()
             End If
         End If
-        If loadOpt.Length > 13 Then
+        If loadOpt.Length > 12 Then
             chkBxIPC.Checked = Convert.ToBoolean(CInt(Convert.ToString(loadOpt.Chars(12))))
         End If
 
-        If loadOpt.Length > 14 Then
+        If loadOpt.Length > 13 Then
             chkBxSgt.Checked = Convert.ToBoolean(CInt(Convert.ToString(loadOpt.Chars(13))))
         End If
-        If loadOpt.Length > 15 Then
+        If loadOpt.Length > 14 Then
             chkBxInternalFamId.Checked = Convert.ToBoolean(CInt(Convert.ToString(loadOpt.Chars(14))))
         End If
 
-        If loadOpt.Length > 16 Then
+        If loadOpt.Length > 15 Then
             chkBxZenvaTec.Checked = Convert.ToBoolean(CInt(Convert.ToString(loadOpt.Chars(15))))
         End If
-        If loadOpt.Length > 17 Then
+        If loadOpt.Length > 16 Then
             chkBxFamLegalStat.Checked = Convert.ToBoolean(CInt(Convert.ToString(loadOpt.Chars(16))))
         End If
-        If loadOpt.Length > 18 Then
+        If loadOpt.Length > 17 Then
             chkBxNoDocLink.Checked = Convert.ToBoolean(CInt(Convert.ToString(loadOpt.Chars(17))))
         End If
-        If loadOpt.Length > 19 Then
+        If loadOpt.Length > 18 Then
             chkBxOppDate.Checked = Convert.ToBoolean(CInt(Convert.ToString(loadOpt.Chars(18))))
         End If
-        If loadOpt.Length > 20 Then
+        If loadOpt.Length > 19 Then
             chkPdfLink.Checked = Convert.ToBoolean(CInt(Convert.ToString(loadOpt.Chars(19))))
         End If
-        If loadOpt.Length > 21 Then
+        If loadOpt.Length > 20 Then
             chkCpc.Checked = Convert.ToBoolean(CInt(Convert.ToString(loadOpt.Chars(20))))
         End If
-        If loadOpt.Length > 22 Then
+        If loadOpt.Length > 21 Then
             chkPriorityDate.Checked = Convert.ToBoolean(CInt(Convert.ToString(loadOpt.Chars(21))))
         End If
-        If loadOpt.Length > 23 Then
+        If loadOpt.Length > 22 Then
             chkCititation.Checked = Convert.ToBoolean(CInt(Convert.ToString(loadOpt.Chars(22))))
         End If
-        If loadOpt.Length > 24 Then
+        If loadOpt.Length > 23 Then
             chkGrant.Checked = Convert.ToBoolean(CInt(Convert.ToString(loadOpt.Chars(23))))
         End If
-        If loadOpt.Length > 25 Then
+        If loadOpt.Length > 24 Then
             chkFiledYearNumb.Checked = Convert.ToBoolean(CInt(Convert.ToString(loadOpt.Chars(24))))
         End If
-        If loadOpt.Length = 26 Then
+        If loadOpt.Length > 25 Then
             chkPriority.Checked = Convert.ToBoolean(CInt(Convert.ToString(loadOpt.Chars(25))))
         End If
 
@@ -532,9 +531,7 @@ Public Class FormExcelExport_Old
         ' throws.
         nudMaxFamCnt.Value = svrOpt.ValNum("exclExp_OptFamCnt")
 
-        ' This path may point to the workbook chosen on the last export, because btnOk_Click
-        ' overwrites tmplPath with the save path. A missing file is reported and cleared, so a
-        ' stale path is never handed on.
+        ' A missing file is reported and cleared, so a stale path is never handed on.
         tmplPath = svrOpt.ValStr("exclExp_OptTmplPath")
         If Not tmplPath = "" Then
             If Not System.IO.File.Exists(tmplPath) Then

@@ -96,6 +96,22 @@ Public Class ExcelSemanticTests
     End Sub
 
     ''' <summary>
+    ''' The dialog opens with its button labelled "Select all"; the first click on it checks every
+    ''' column box.
+    ''' </summary>
+    <Fact>
+    Public Sub TheFirstClickOnSelectAllChecksEveryColumn()
+        Using dlg As New FormExcelExport
+            Run(dlg, GetType(Form), "OnLoad", EventArgs.Empty)
+            Dim button As Control = dlg.Controls.Find("btnChkAll", True).Single()
+            Assert.Equal(LngSelect.My.Resources.strings.selectAll, button.Text)
+            Run(button, GetType(Control), "OnClick", EventArgs.Empty)
+            Assert.All({"chkBxTitle", "chkBxAbst", "chkBxApplicant", "chkBxIPC", "chkPriority"},
+                       Sub(name) Assert.True(CType(dlg.Controls.Find(name, True).Single(), CheckBox).Checked, name))
+        End Using
+    End Sub
+
+    ''' <summary>
     ''' The dialog keeps its ResultListData for its life and each OK downloads into it again, so a
     ''' second export of the same dialog writes a workbook of its own documents, as the first does.
     ''' </summary>

@@ -203,8 +203,8 @@ Public Class FormPublishSearch
                 usrs = ServerUserChecker.GetExistingUsers(usrNames)
 
                 If Not usrs Is Nothing AndAlso usrs.Length <> 0 AndAlso usrs(0).Id <> MeGlob.Glob.User.Id AndAlso Me.lstOrgUsrLst.Rows.Item(usrs(0).Id) Is Nothing Then
-                    ' A newly typed user is added with no right (0) and stays editable (2).
-                    AddRow(usrs(0), 0, 2)
+                    ' A newly typed user is added with no right (0), editable as the own right allows.
+                    AddRow(usrs(0), 0, Me.actUsrPms)
                 End If
             Else
                 Me.lstOrgUsrLst.CancelEdit()

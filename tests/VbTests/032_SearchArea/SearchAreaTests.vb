@@ -366,6 +366,30 @@ Public Class SearchAreaTests
     End Sub
 
     <Fact>
+    Public Sub SavingAPartUnderATakenNameIsCancelledByNo()
+        AddPhrase("rail")
+        SaveAs("Rail part")
+        dlg.SearchManager.ClearSearch()
+        AddPhrase("clamp")
+        SaveAs("Clamp part to rename")
+        dlg.SearchManager.ClearSearch()
+
+        AddPhrase("rail OR clamp")
+        Dim window As FormOpenSaveSearch = Shown(Of FormOpenSaveSearch)(Sub() ClickOn(DirectCast(Member("btnAddSavedSearch"), Control)))
+        SelectRow(window, "Clamp part to rename")
+        ClickOn(window, "btnOk")
+        ' The part's own save button (its handler: a click there also activates the part, which
+        ' recurses without end), under the name of the other search: No leaves both as they are.
+        Dim part As ContFinal = dlg.SearchManager.TopContainer.Controls.OfType(Of ContFinal)().Single()
+        part.Title = "Rail part"
+        Dim save As MethodInfo = GetType(BaseSearchContainer).GetMethod("btnSave_Click", BindingFlags.NonPublic Or BindingFlags.Instance)
+        Answering(Of Common.Forms.DialogBox)(Sub(d) ClickOn(d.Buttons.No), Sub() save.Invoke(part, {Nothing, EventArgs.Empty}))
+        Assert.NotNull(Saved("Clamp part to rename"))
+        Assert.True(SearchIO.Remove(Saved("Rail part")))
+        Assert.True(SearchIO.Remove(Saved("Clamp part to rename")))
+    End Sub
+
+    <Fact>
     Public Sub SavedSearchIsRenamedInTheOpenWindow()
         AddPhrase("clamp")
         SaveAs("Clamps to rename")

@@ -176,4 +176,38 @@ Public Class SearchColumnTests
         End Using
         Assert.True(SearchIO.Remove(saved))
     End Sub
+
+    ''' <summary>A user typed into the publishing window's last row a second time is listed once.</summary>
+    <Fact>
+    Public Sub PublishingListsATypedUserOnce()
+        dlg.SearchManager.AddSearchBlock(GlobalDeclarations.SearchBlockType.Phrase)
+        dlg.SearchManager.TopContainer.Controls.OfType(Of SBPhrase)().Last().Phrase = "rail"
+        Dim sObj As [Object] = dlg.SearchManager.GetSearchObject()
+        dlg.SearchManager.ClearSearch()
+        sObj.name = "Typed " & Guid.NewGuid().ToString()
+        sObj.type = Location.globNEW
+        sObj.isNew = True
+        SearchIO.Save(sObj)
+        Dim saved As [Object] = SearchIO.GetSearchList(SearchIO.SearchLocation.serverNew).Values.Cast(Of [Object]).Single(Function(s) s.name = sObj.name)
+
+        Using form As New FormPublishSearch
+            form.Show(owner, saved.id, saved.Pms(CInt(VelneZa.User.Login.ActiveUser.Id)))
+            Dim listed As DataGridView = DirectCast(form.Controls.Find("lstOrgUsrLst", True).Single(), DataGridView)
+            For i As Integer = 1 To 2
+                ' The name typed into the placeholder row, then the edit ends.
+                Dim cell As DataGridViewCell = listed.Rows(listed.Rows.Count - 1).Cells("colUsrNme")
+                cell.Value = "colleague"
+                GetType(DataGridView).GetMethod("OnCellEndEdit", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(listed, {New DataGridViewCellEventArgs(cell.ColumnIndex, cell.RowIndex)})
+                ' The window puts its placeholder row back from a thread of its own.
+                Dim deadline As Date = Now.AddMilliseconds(300)
+                While Now < deadline
+                    Application.DoEvents()
+                    Threading.Thread.Sleep(10)
+                End While
+            Next
+            Assert.Single(listed.Rows.Cast(Of DataGridViewRow)(), Function(r) CStr(r.Cells(0).Value) = "colleague")
+            form.Close()
+        End Using
+        Assert.True(SearchIO.Remove(saved))
+    End Sub
 End Class

@@ -314,10 +314,12 @@ Public Class FormPublicSegments
             isOk = False
         End If
 
-        ' Closing is cancelled and the form is only hidden, so the caller can still read isOk and
-        ' checkedNodes and show the same instance again.
-        e.Cancel = True
-        Me.Hide()
+        ' When the user closes it, closing is cancelled and the form is only hidden, so the caller
+        ' can still read isOk and checkedNodes and show the same instance again.
+        If e.CloseReason = CloseReason.UserClosing Then
+            e.Cancel = True
+            Me.Hide()
+        End If
     End Sub
 
     Private Sub GetCheckedSegments(ndeCol As TreeNodeCollection, ByRef lst As Generic.List(Of Long))

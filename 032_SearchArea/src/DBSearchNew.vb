@@ -423,7 +423,7 @@ Public Class DBSearchNEW
     ''' <summary>
     ''' The InSeq row 'SearchId' holds the last id issued. The first call seeds it from the
     ''' highest SearchIndex id: with max id 41, it stores and returns 42, and the next call
-    ''' returns 43. On an exception the error is reported and shown, and the function returns 0.
+    ''' returns 43. On an exception the error is reported, shown and passed on to the caller.
     ''' </summary>
     Private Shared Function GetIdFromSeq(ByVal db As Connector) As Long
         Try
@@ -446,6 +446,7 @@ Public Class DBSearchNEW
         Catch ex As Exception
             ErrorReporting.ReportError(ex)
             MsgBox(ex.Message)
+            Throw
         End Try
     End Function
     Private Shared Sub EnsureSeqTabExists(ByRef db As Connector)

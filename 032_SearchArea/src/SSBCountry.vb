@@ -98,10 +98,10 @@ Public Class SSBCountry
     End Sub
 
     Private Sub btnSelect_Click(sender As Object, e As EventArgs) Handles btnSelect.Click
-        Dim frmCSn As New FormCountryCode()
-
-        frmCSn.ccClsS = Me
-        frmCSn.ShowDialog()
+        Using frmCSn As New FormCountryCode()
+            frmCSn.ccClsS = Me
+            frmCSn.ShowDialog()
+        End Using
         HideExampleText()
     End Sub
 

@@ -401,18 +401,18 @@ Public Class SSBIPC
         Dim cpcSb As New Text.StringBuilder
         For Each ipcItem As IPCSelect.IPCItem In selectedItems.Values
             ' Type is a flag set; one item can belong to several schemes and is then written to
-            ' each list.
+            ' each list. Ids are padded to six digits, the chunks SBIPC.GetDistinctIpcLst reads.
             If (ipcItem.Type And IPCSelect.IPCItemType.IPC) = IPCSelect.IPCItemType.IPC Then
-                ipcSb.Append(ipcItem.Id.ToString)
+                ipcSb.Append(ipcItem.Id.ToString("D6"))
             End If
             If (ipcItem.Type And IPCSelect.IPCItemType.Ecla) = IPCSelect.IPCItemType.Ecla Then
-                eclaSb.Append(ipcItem.Id.ToString)
+                eclaSb.Append(ipcItem.Id.ToString("D6"))
             End If
             If (ipcItem.Type And IPCSelect.IPCItemType.Ico) = IPCSelect.IPCItemType.Ico Then
-                icoSb.Append(ipcItem.Id.ToString)
+                icoSb.Append(ipcItem.Id.ToString("D6"))
             End If
             If (ipcItem.Type And IPCSelect.IPCItemType.Cpc) = IPCSelect.IPCItemType.Cpc Then
-                cpcSb.Append(ipcItem.Id.ToString)
+                cpcSb.Append(ipcItem.Id.ToString("D6"))
             End If
 
             If makeShort Then

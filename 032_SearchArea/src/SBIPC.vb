@@ -366,6 +366,7 @@ Public Class SBIPC
             Else
                 Me.m_resolveComplete = True
                 Me.m_unresolvedClasses = Nothing
+                Me.ResolveCompleted()
             End If
             Me.HighlightUnrecognised(Me.m_notRecognisedClasses, Color.Orange)
         Catch ex As Exception
@@ -896,6 +897,12 @@ Public Class SBIPC
     ''' Clears only the class selection; F-Term and IPC7 text stay.
     ''' </summary>
     Public Overrides Sub ClearBlock()
+        ' A running resolve is invalidated, so it adds no class back and leaves no unresolved
+        ' names behind.
+        Me.AbortResolveClasses()
+        Me.m_resolveComplete = True
+        Me.m_unresolvedClasses = Nothing
+        Me.ResolveCompleted()
         selectedItems.Clear()
         ReloadList()
         SetIPCTextFromList()

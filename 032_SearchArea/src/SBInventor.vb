@@ -242,7 +242,7 @@ Public Class SBInventor
 
         For Each lRow As SipViewRow In Me.invList.Rows
             If inWithName = True Then
-                lNms.Append(lRow.Key.ToString + "#" + lRow.Cells("invCol").Value.ToString + "##")
+                lNms.Append(lRow.Key.ToString + "#" + lRow.Cells("invCol").Value.ToString.Replace("#", "&$35;") + "##")
             Else
                 lNms.Append("," + lRow.Key.ToString)
             End If

@@ -368,7 +368,7 @@ Public Class SBInventor
 
                     ' CLng throws if the text before "#" is not numeric.
                     invId = CLng(inStr.Substring(lastPos, findPos - lastPos))
-                    lastPos = inStr.IndexOf("##", findPos)
+                    lastPos = inStr.IndexOf("##", findPos + 1)
                     If lastPos = -1 Then Exit While
                     'ohne trennzeichen kopieren
                     findPos += 1

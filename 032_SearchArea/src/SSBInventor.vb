@@ -354,7 +354,7 @@ Public Class SSBInventor
                     ' (12, Smith) and (7, Lee). A non-numeric id makes Long.Parse throw, and a
                     ' repeated id makes Hashtable.Add throw.
                     inventorID = Long.Parse(inStr.Substring(start, pos - start))
-                    start = inStr.IndexOf("##", pos)
+                    start = inStr.IndexOf("##", pos + 1)
                     If start = -1 Then Exit While
                     pos += 1
                     ' The name starts just after the single "#" and ends before the "##"

@@ -361,7 +361,7 @@ Public Class SSBPublicSegment
                 End If
                 ' Long.Parse throws if the text before "#" is not a number.
                 sgtId = Long.Parse(sgtNameListStr.Substring(nextEnd, nextEnt - nextEnd))
-                nextEnd = sgtNameListStr.IndexOf("##", nextEnt)
+                nextEnd = sgtNameListStr.IndexOf("##", nextEnt + 1)
                 If nextEnd = -1 Then
                     Exit While
                 End If

@@ -590,7 +590,7 @@ Public Class SBResultSet
           ' Hashtable.Add throw. OpenSearch catches and reports both.
           rsId = Long.Parse(inStr.Substring(last, pos - last))
 
-          last = inStr.IndexOf("##", pos)
+          last = inStr.IndexOf("##", pos + 1)
 
           If Not last = -1 Then
             pos += 1

@@ -298,14 +298,14 @@ Public Class SSBPeriod
         End If
 
         ' SDI is the only system that use fulltextsearch for this kind of date => use different format (mm/dd/yyyy www_aa(dd/mm/yyyy))
-        Dim strVal As String = Format(dte1, "MM/dd/yyyy")
+        Dim strVal As String = dte1.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture)
         strVal = Replace(strVal, ".", "/")
         ' A non-zero second date makes a closed range, >= first and <= second. Otherwise only the
         ' first date is written, with the block's own compare type.
         If dVal2 <> 0 Then
             prs.xmlSrch.AddVal(strVal, 0, xmlSearch.compareType.xsGreaterEqual)
             prs.xmlSrch.AddOp("and", 0)
-            strVal = Format(dte2, "MM/dd/yyyy")
+            strVal = dte2.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture)
             strVal = Replace(strVal, ".", "/")
             prs.xmlSrch.AddVal(strVal, 0, xmlSearch.compareType.xsLowerEqual)
         Else

@@ -309,21 +309,20 @@ Public Class CitationSearchViewModel
 
     End Get
         Set(ByVal value As Integer)
-            ' The setter only switches flags on. A clear bit leaves its flag as it was, so
-            ' assigning 17 to the default state still reads back as 4095. Bits above 2048 are
-            ' ignored.
-            If (value And 1) = 1 Then Me.GetSearchReport = True
-            If (value And 2) = 2 Then Me.GetCitByApp = True
-            If (value And 4) = 4 Then Me.GetRevealByExam = True
-            If (value And 8) = 8 Then Me.GetReveaoByOpposition = True
-            If (value And 16) = 16 Then Me.GetArticle115 = True
-            If (value And 32) = 32 Then Me.GetFromInternationSearchReport = True
-            If (value And 64) = 64 Then Me.GetFromSupplementarySearchReport = True
-            If (value And 128) = 128 Then Me.GetFromPreGrant = True
-            If (value And 256) = 256 Then Me.GetFromAppealByApp = True
-            If (value And 512) = 512 Then Me.GetFromOppostionByThird = True
-            If (value And 1024) = 1024 Then Me.GetFromChapterTwo = True
-            If (value And 2048) = 2048 Then Me.GetOther = True
+            ' Each flag takes its bit, so a clear bit switches its flag off and the mask reads back
+            ' as assigned. Bits above 2048 are ignored.
+            Me.GetSearchReport = ((value And 1) = 1)
+            Me.GetCitByApp = ((value And 2) = 2)
+            Me.GetRevealByExam = ((value And 4) = 4)
+            Me.GetReveaoByOpposition = ((value And 8) = 8)
+            Me.GetArticle115 = ((value And 16) = 16)
+            Me.GetFromInternationSearchReport = ((value And 32) = 32)
+            Me.GetFromSupplementarySearchReport = ((value And 64) = 64)
+            Me.GetFromPreGrant = ((value And 128) = 128)
+            Me.GetFromAppealByApp = ((value And 256) = 256)
+            Me.GetFromOppostionByThird = ((value And 512) = 512)
+            Me.GetFromChapterTwo = ((value And 1024) = 1024)
+            Me.GetOther = ((value And 2048) = 2048)
         End Set
     End Property
 

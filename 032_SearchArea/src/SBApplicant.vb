@@ -246,6 +246,7 @@ Public Class SBApplicant
                 res = True
                 tmpList = frm.GetList()
             End If
+            frm.Dispose()
         End If
         If optAssNonStd.Checked Or optAssStd.Checked Then
             Dim tType As FormAssInvX.WindowType
@@ -264,6 +265,7 @@ Public Class SBApplicant
                 tmpList = frm.GetList
                 res = True
             End If
+            frm.Dispose()
         End If
 
         If optAssSipCls.Checked Then
@@ -293,6 +295,7 @@ Public Class SBApplicant
             Else
                 res = False
             End If
+            frm.Dispose()
         End If
 
         ' Rows are replaced only when a dialog was confirmed with OK. Cancelling keeps the

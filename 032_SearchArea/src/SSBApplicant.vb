@@ -153,6 +153,7 @@ Partial Public Class SSBApplicant
             lstApp = FormRes.GetList
             doIt = True
         End If
+        FormRes.Dispose()
         If doIt Then
             appList.Rows.Clear()
             HideExampleText()

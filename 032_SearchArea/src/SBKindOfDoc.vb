@@ -132,6 +132,7 @@ Public Class SBKindOfDoc
 			Next
 
 		End If
+		frm.Dispose()
 	End Sub
 
 	''' <summary>

@@ -284,6 +284,7 @@ Public Class SBIPC
             Me.ReloadList()
             Me.SetIPCTextFromList()
         End If
+        dlg.Dispose()
     End Sub
 
     Public Sub RemIpcItems(ByVal ids As Integer())

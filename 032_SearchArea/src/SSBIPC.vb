@@ -248,6 +248,7 @@ Public Class SSBIPC
             ReloadList()
             SetIPCTextFromList()
         End If
+        ssel.Dispose()
 
         HideExampleText()
     End Sub

@@ -236,7 +236,7 @@ Public Class SearchAreaTests
     End Function
 
     ''' <summary>Raises a control's Click as a mouse click on it does.</summary>
-    Private Shared Sub ClickOn(ByVal c As Control)
+    Friend Shared Sub ClickOn(ByVal c As Control)
         GetType(Control).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(c, {New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0)})
     End Sub
 

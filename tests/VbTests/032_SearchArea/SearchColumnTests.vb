@@ -129,6 +129,73 @@ Public Class SearchColumnTests
         Assert.Equal({11}, run(SIP.Core.Search.ViewModels.Blocks.Task.TaskSearchType.ResearchTask, rt.Id, {5}))
     End Sub
 
+    ''' <summary>A control of a block by its name.</summary>
+    Private Shared Function Named(Of T As Control)(ByVal block As Control, ByVal name As String) As T
+        Return DirectCast(block.Controls.Find(name, True).Single(), T)
+    End Function
+
+    ''' <summary>
+    ''' The search is stored as the window stores it and opened again in the window; a message box
+    ''' meanwhile (the window's "Could not open Search") is closed and fails the test.
+    ''' </summary>
+    Private Function Reopened(Of T As BaseSearchBlock)() As T
+        Dim sObj As [Object] = dlg.SearchManager.GetSearchObject()
+        dlg.SearchManager.ClearSearch()
+        Dim messages As New List(Of String)
+        Using timer As New Timer With {.Interval = 100}
+            AddHandler timer.Tick,
+                Sub()
+                    Dim box As Form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.Visible AndAlso f.GetType().Name = "MessageBoxForm")
+                    If box IsNot Nothing Then
+                        messages.Add(box.Text)
+                        box.DialogResult = DialogResult.Cancel
+                    End If
+                End Sub
+            timer.Start()
+            dlg.SearchManager.OpenSearch(sObj)
+        End Using
+        Assert.Empty(messages)
+        Return dlg.SearchManager.TopContainer.Controls.OfType(Of T)().Single()
+    End Function
+
+    <Fact>
+    Public Sub CommentBlockFilteredByNoUserOpensAgain()
+        Dim block = AddBlock(Of SBDocComment)(GlobalDeclarations.SearchBlockType.DocComment)
+        Named(Of Control)(block, "txtDocCmt").Text = "rail"
+        Named(Of CheckBox)(block, "chkUser").Checked = True
+        Assert.True(Named(Of CheckBox)(Reopened(Of SBDocComment)(), "chkUser").Checked)
+    End Sub
+
+    <Fact>
+    Public Sub PatentUnitValuesAreReadAsTypedAndOpenAgain()
+        ' The units' names follow the language, which the program's login loads.
+        LngSelect.LocalisationDb.Load(IO.Path.GetFullPath(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "bin", "Lng.db")))
+        Dim block = AddBlock(Of SBpatentunit)(GlobalDeclarations.SearchBlockType.Patentunit)
+        Named(Of TextBox)(block, "txtMinimum").Text = "0.5"
+        Named(Of TextBox)(block, "txtMaximum").Text = "2.5"
+        Dim again = Reopened(Of SBpatentunit)()
+        Assert.Equal({"0.5", "2.5"}, {Named(Of TextBox)(again, "txtMinimum").Text, Named(Of TextBox)(again, "txtMaximum").Text})
+    End Sub
+
+    <Fact>
+    Public Sub ResultSetBlockKeepsItsInputRowWhenCleared()
+        Dim block = AddBlock(Of SBResultSet)(GlobalDeclarations.SearchBlockType.ResultSet)
+        SearchAreaTests.ClickOn(DirectCast(GetType(BaseBlock).GetProperty("btnClear", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(block), Control))
+        Assert.Equal(1, Named(Of DataGridView)(block, "lstRes").Rows.Count)
+    End Sub
+
+    <Fact>
+    Public Sub ClassesDraggedToAnotherClassBlockMoveThere()
+        Dim source = AddBlock(Of SBIPC)(GlobalDeclarations.SearchBlockType.IPC)
+        source.AddIpcItems({IPCSelect.IPCList.GetItemsById({100022})(100022)})
+        Dim target = AddBlock(Of SBIPC)(GlobalDeclarations.SearchBlockType.IPC)
+        ' The source list packs the drag (its PreDragDrop handler); the drop lands on the target's list.
+        Dim data As Object = Nothing
+        source.List_PreDragDrop(data, DragDropEffects.All, False, False, False)
+        GetType(Control).GetMethod("OnDragDrop", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Named(Of Control)(target, "lstRes"), {New DragEventArgs(data, 0, 0, 0, DragDropEffects.All, DragDropEffects.Move)})
+        Assert.Equal({0, 1}, {Named(Of DataGridView)(source, "lstRes").Rows.Count, Named(Of DataGridView)(target, "lstRes").Rows.Count})
+    End Sub
+
     ''' <summary>
     ''' The publishing window of a saved search, as the open/save window opens it: "Select user"
     ''' offers the network's users, and the colleague picked there is listed.

@@ -378,9 +378,9 @@ Partial Public Class FormSegmentAssign
 
     Private Sub SavePosition()
 
-        ' The minimized state is stored along with the size and position.
-        Dim ismini As Boolean = (Me.WindowState = System.Windows.WindowState.Minimized)
-        WindowPosition.Instance.SaveWPF("FormSegmentAssign", Width, Height, Left, Top, ismini)
+        ' The maximized state is stored along with the size and position.
+        Dim isMax As Boolean = (Me.WindowState = System.Windows.WindowState.Maximized)
+        WindowPosition.Instance.SaveWPF("FormSegmentAssign", Width, Height, Left, Top, isMax)
 
     End Sub
 

@@ -24,7 +24,7 @@ Public Class ResultListTests
     End Function
 
     ''' <summary>Runs action and answers Yes to the question it asks.</summary>
-    Private Shared Sub AnswerYes(ByVal action As Action)
+    Friend Shared Sub AnswerYes(ByVal action As Action)
         Dim timer As New Timer With {.Interval = 100}
         AddHandler timer.Tick, Sub()
                                    For Each f As Form In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Visible).ToList()

@@ -131,6 +131,20 @@ Public Class CoreProcessTests
         Assert.Single(reread.HistoryEntries)
     End Sub
 
+    <Fact>
+    Public Sub EvaluationFieldDeletedInTheEditorLeavesItsCategory()
+        Dim form = Server.CreateNewEvaluation("Rating " & Guid.NewGuid().ToString())
+        Dim cat = form.CreateNewCategory("Technique")
+        Dim a = cat.CreateNewField(FieldTypes.TextBox, "Summary", False)
+        Dim b = cat.CreateNewField(FieldTypes.TextBox, "Notes", False)
+        ' The field whose id differs from the category's is deleted; the other one stays.
+        Dim gone = If(a.Id = cat.Id, b, a)
+        Dim vm = New SIP.Core.AdvancedEvaluation.EvaluationViewModel(form, SIP.Core.AdvancedEvaluation.BaseFieldViewModel.Mode.Creation).Categories.Single()
+        ResultListTests.AnswerYes(Sub() vm.Fields.Single(Function(f) f.Model Is gone).DeleteCommand.Execute(Nothing))
+
+        Assert.Equal({If(gone Is a, b, a).Id}, cat.Fields.Keys)
+    End Sub
+
     Private Class Parent
         Implements SIP.Core.AdditionalFields.IFieldValueChanged
         Public Sub ValueChanged(ByVal fldId As Long, ByVal value As String) Implements SIP.Core.AdditionalFields.IFieldValueChanged.ValueChanged

@@ -89,6 +89,7 @@ Public Class FullTextHandler
     ' network.
     If ft.ShowCaption AndAlso Not (VelneZa.User.Login.ActiveUser.Network Is Nothing And ft.Type = FullTextType.Comment) Then
       rtfDoc.Elements.Add(caption)
+      If Not ft.LG.Length = 0 Then rtfDoc.Elements.Add(lang)
       If Not ft.OrgDocNo.Length = 0 Then rtfDoc.Elements.Add(OrgNr)
       ' Trimmed so that the leading new lines do not become part of the link text.
       linkList.Add(New SectionLink(ft.Type, txt.Trim))

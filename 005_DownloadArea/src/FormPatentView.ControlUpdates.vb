@@ -410,10 +410,9 @@ Partial Public Class FormPatentView
     End Sub
 
     Private Sub SetRTF(ByVal t As TextChangeValue)
-        ' The caller returns at once and does not wait for the RTF to be rendered.
-        Dim thrRtf As New Threading.ThreadStart(Sub() Me.THREAD_SetRTF(t))
-        Dim thrRtfTh As New Threading.Thread(thrRtf)
-        thrRtfTh.Start()
+        ' The caller returns at once and does not wait for the RTF to be rendered. The update is
+        ' queued on the UI thread from the caller's thread, so updates keep the order they arrive in.
+        Me.THREAD_SetRTF(t)
     End Sub
 
     Private Sub THREAD_SetRTF(ByVal t As TextChangeValue)

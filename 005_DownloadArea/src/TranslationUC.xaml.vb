@@ -310,8 +310,7 @@ Public Class Translation
     Private mCallInterval As Integer      'Intervall in dem getestet wird in Millisekunden
     Private mTimeLimit As Integer      'Zeitbegrenzung auf 3 Minuten, int, in Millisekunden. 180000 = 3 Minuten
     ''' <summary>
-    ''' This flag is never reset. After Cancel, any later download on this instance stops after its
-    ''' first request and raises no event.
+    ''' Reset when a new download starts on this instance.
     ''' </summary>
     Private mIsCancelled As Boolean  'Abbruch?
 
@@ -322,9 +321,11 @@ Public Class Translation
     End Sub 'New
 
     Public Sub StartDownloadTranslation(docId As Long, targetLng As String, getTitle As Boolean, getAbst As Boolean, getClm As Boolean, getDsc As Boolean, doc As String)
-        ' A new thread is started for each call. Thread.IsBackground defaults to False, so an
-        ' unfinished poll keeps the process alive until it ends.
+        ' A new thread is started for each call. It is a background thread, so an unfinished poll
+        ' does not keep the process alive when the application closes.
+        mIsCancelled = False
         Dim oThread As New System.Threading.Thread(Sub() TH_DownloadTranslation(docId, targetLng, getTitle, getAbst, getClm, getDsc, doc))
+        oThread.IsBackground = True
         oThread.Name = "DownloadTranslation"
         oThread.Start()
     End Sub 'StartDownloadTranslation
@@ -381,9 +382,13 @@ Public Class Translation
             RaiseEvent GotTranslation(oDocTrans, getTitle, getAbst, getClm, getDsc)
 
         Catch ex As Exception
-            ' When a request throws, no final event is raised, and listeners get nothing more for
-            ' this document.
+            ' When a request throws, the final event carries Status False and the error message.
             ErrorReporting.ReportError(ex)
+            If mIsCancelled Then Exit Sub
+            Dim oErrTrans As New VelneZa.DocumentTranslation
+            oErrTrans.Status = False
+            oErrTrans.ErrMsg = ex.Message
+            RaiseEvent GotTranslation(oErrTrans, getTitle, getAbst, getClm, getDsc)
         End Try
     End Sub 'TH_DownloadTranslation
 

@@ -1,3 +1,4 @@
+Imports System.Drawing
 Imports MindFusion.Diagramming
 Imports MindFusion.Diagramming.WinForms
 Imports SIPCitationTree
@@ -66,5 +67,36 @@ Public Class CitationTreeTests
         Assert.Contains("DE19750000A1", names)
         Assert.Contains("CN1900001A", names)
         Assert.Contains("EP1120001B1", names)
+    End Sub
+
+    ''' <summary>
+    ''' A right click on a node opens its tree in a tab; once that tab is closed with its closer,
+    ''' the next right click on the node opens the tree again.
+    ''' </summary>
+    <Fact>
+    Public Sub ClosedTreeTabOpensAgainOnTheNextRightClick()
+        Dim frm As frmShwTree = CType(tree.getStatus(), frmShwTree)
+        Dim tabs As System.Windows.Forms.TabControl = frm.Controls.Find("TabCtrl", True).Single()
+        Dim dv As DiagramView = View(frm)
+        Dim mouse = Sub(c As System.Windows.Forms.Control, handler As String, x As Integer, y As Integer, b As System.Windows.Forms.MouseButtons)
+                        GetType(System.Windows.Forms.Control).GetMethod(handler, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(c, {New System.Windows.Forms.MouseEventArgs(b, 1, x, y, 0)})
+                    End Sub
+        Dim rightClick = Sub(node As String)
+                             Dim r As RectangleF = dv.Diagram.Nodes.Single(Function(n) Name(n) = node).Bounds
+                             Dim x As Integer = CInt((r.X + r.Width / 2 - dv.ScrollX) * dv.ZoomFactor / 100)
+                             Dim y As Integer = CInt((r.Y + r.Height / 2 - dv.ScrollY) * dv.ZoomFactor / 100)
+                             mouse(dv, "OnMouseDown", x, y, System.Windows.Forms.MouseButtons.Right)
+                             mouse(dv, "OnMouseUp", x, y, System.Windows.Forms.MouseButtons.Right)
+                         End Sub
+        Dim tabOf31 = Function() tabs.TabPages.Cast(Of System.Windows.Forms.TabPage)().FirstOrDefault(Function(p) p.Name = "31")
+
+        rightClick("US7000001B2")
+        Assert.NotNull(tabOf31())
+        Dim closer As Rectangle = tabs.GetTabRect(tabs.TabPages.IndexOf(tabOf31()))
+        mouse(tabs, "OnMouseUp", closer.Right - 8, closer.Top + closer.Height \ 2, System.Windows.Forms.MouseButtons.Left)
+        Assert.Null(tabOf31())
+
+        rightClick("US7000001B2")
+        Assert.NotNull(tabOf31())
     End Sub
 End Class

@@ -195,6 +195,10 @@ Public Class BaseSmartTextBox
                 keyString = "!"
             End If
 
+        ElseIf keyCode = Keys.OemPeriod Then
+            keyString = "."
+        ElseIf keyCode = Keys.OemMinus Then
+            keyString = "-"
         Else
             keyString = Convert.ToString(enteredChar).ToLower
         End If

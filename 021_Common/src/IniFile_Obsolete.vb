@@ -108,6 +108,7 @@ Public Class IniFile_Obsolete : Implements IIniFile_Obsolete
         m_fileName = fileName
         m_isDirty = True
         m_sections = New Dictionary(Of String, IniSection_Obsolete)
+        m_defaultSection = Nothing
 
         ' Returns False rather than throwing when the file is missing or unreadable.
         Return TryLoad()
@@ -122,6 +123,7 @@ Public Class IniFile_Obsolete : Implements IIniFile_Obsolete
             m_fileName = fileName
             m_isDirty = True
             m_sections = New Dictionary(Of String, IniSection_Obsolete)
+            m_defaultSection = Nothing
 
             ' Any failure, including a missing file, gives False. Sections read before the failure
             ' stay in m_sections.
@@ -243,10 +245,9 @@ Public Class IniFile_Obsolete : Implements IIniFile_Obsolete
                                     Dim value As String = x(1)
                                     value = value.Trim()
                                     Dim valueLong As Int64 = 0
-                                    ' Values that parse as Int64 are stored as numbers, so "007"
-                                    ' becomes 7.
+                                    ' Numeric text is stored exactly as read, so "007" stays "007".
                                     If Int64.TryParse(value, valueLong) Then
-                                        curSection.CreateValue(valueName, valueLong)
+                                        curSection.CreateValue(valueName, value)
                                     Else
                                         curSection.CreateValue(valueName, value)
                                     End If
@@ -261,7 +262,7 @@ Public Class IniFile_Obsolete : Implements IIniFile_Obsolete
 
                                     Dim valueLong As Int64 = 0
                                     If Int64.TryParse(value, valueLong) Then
-                                        curSection.CreateValue(valueName, valueLong)
+                                        curSection.CreateValue(valueName, value)
                                     Else
                                         curSection.CreateValue(valueName, value)
                                     End If

@@ -79,7 +79,7 @@ Public Class Synonym
             If m_expression <> value Then
                 m_expression = value
                 onPropertyChanged()
-                If Not m_group Is Nothing Then
+                If Not m_group Is Nothing AndAlso m_group.Schema IsNot Nothing Then
                     m_group.Schema.RaiseSynonymExpressionChanged(Me)
                 End If
             End If
@@ -111,7 +111,7 @@ Public Class Synonym
             If m_expressionIsRegex = Not value Then
                 m_expressionIsRegex = value
                 onPropertyChanged()
-                If Not m_group Is Nothing Then
+                If Not m_group Is Nothing AndAlso m_group.Schema IsNot Nothing Then
                     m_group.Schema.RaiseSynonymExpressionChanged(Me)
                 End If
             End If
@@ -141,7 +141,7 @@ Public Class Synonym
         Set(ByVal value As Boolean)
             If m_ispositive = Not value Then
                 m_ispositive = value
-                If Not m_group Is Nothing Then
+                If Not m_group Is Nothing AndAlso m_group.Schema IsNot Nothing Then
                     m_group.Schema.RaiseSynonymPositiveChanged()
                 End If
             End If
@@ -155,7 +155,7 @@ Public Class Synonym
             If m_priority <> value Then
                 m_priority = value
                 onPropertyChanged()
-                If Not m_group Is Nothing Then
+                If Not m_group Is Nothing AndAlso m_group.Schema IsNot Nothing Then
                     m_group.Schema.RaiseSynonymPriorityChanged(Me)
                 End If
             End If
@@ -169,7 +169,7 @@ Public Class Synonym
             If m_markWholeWord = Not value Then
                 m_markWholeWord = value
                 onPropertyChanged()
-                If Not m_group Is Nothing Then
+                If Not m_group Is Nothing AndAlso m_group.Schema IsNot Nothing Then
                     m_group.Schema.RaiseSynonymMarkWholeWordChanged(Me)
                 End If
             End If
@@ -183,7 +183,7 @@ Public Class Synonym
             If m_caseSensitive = Not value Then
                 m_caseSensitive = value
                 onPropertyChanged()
-                If Not m_group Is Nothing Then
+                If Not m_group Is Nothing AndAlso m_group.Schema IsNot Nothing Then
                     m_group.Schema.RaiseSynonymExpressionChanged(Me)
                 End If
             End If
@@ -198,7 +198,9 @@ Public Class Synonym
 
         dlg = New SynonymDialog(Me, m_group)
         If showModal Then
-            Return dlg.ShowDialog()
+            Using dlg
+                Return dlg.ShowDialog()
+            End Using
         Else
             dlg.Show()
         End If

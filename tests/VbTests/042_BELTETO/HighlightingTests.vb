@@ -1,10 +1,12 @@
 Imports System.Drawing
+Imports System.Windows.Forms
 Imports BELTETO.TextHighlighting
 Imports SIP.TextHighlighting
 Imports SipTextSearch
 Imports RTF = Common.Data.RTF
 
 Public Class HighlightingTests
+    Implements IClassFixture(Of UserAppDataFixture)
 
     ''' <summary>
     ''' The runs of the RTF that carry a background colour, read back by the program's RTF parser.
@@ -118,6 +120,37 @@ Public Class HighlightingTests
             Assert.Equal(Color.Yellow.ToArgb(), groups(0).Style.BackColor.WindowsColor.ToArgb())
             Assert.Equal("wine", groups(1).Name)
             Assert.Equal(Color.Blue.ToArgb(), groups(1).Style.BackColor.WindowsColor.ToArgb())
+        Finally
+            IO.File.Delete(file)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub CancelledEditOfASynonymKeepsItInItsGroup()
+        Dim grp As SynonymGroup = NewGroup(New Schema, "vehicles", Color.Orange, "car", "boat")
+        Call New EditSynonymMenuItem(grp(0)).PerformClick()
+        Dim dlg As Form = Application.OpenForms.OfType(Of SynonymDialog)().Single()
+        dlg.Controls.Find("txtExpression", True)(0).Text = "bus"
+        CType(dlg.Controls.Find("cmdCancel", True)(0), Button).PerformClick()
+
+        Assert.Equal({"car", "boat"}, grp.GetAllItems().Select(Function(s) s.Expression).ToArray())
+        Assert.Empty(Application.OpenForms.OfType(Of SynonymDialog)())
+    End Sub
+
+    <Fact>
+    Public Sub GroupFileDroppedOnASchemaBringsItsGroup()
+        Dim file As String = Path.Combine(Path.GetTempPath(), "vehicles_" & Guid.NewGuid().ToString("N") & ".inavsg")
+        Try
+            Dim source As New Schema
+            NewGroup(source, "vehicles", Color.Orange, "car*", "boat").Style.Bold = True
+            ' The file a group dragged out of the schema dialog is written to.
+            Assert.True(New INAVHL(file).TryExport(source.GetAllItems()))
+            Dim files As New DataObject(DataFormats.FileDrop, New String() {file})
+            Dim target As New Schema
+
+            Call New SynonymGroupDropHandler(target).HandleDrop(True, files, 0, DragDropEffects.None)
+
+            Assert.Equal(Describe(source), Describe(target))
         Finally
             IO.File.Delete(file)
         End Try

@@ -23,4 +23,19 @@ Public Class IniFileTests
             IO.File.Delete(path)
         End Try
     End Sub
+
+    <Fact>
+    Public Sub NumbersKeepTheirTextWhenTheFileIsLoadedAndSaved()
+        Dim path As String = IO.Path.Combine(IO.Path.GetTempPath(), "ini_" & Guid.NewGuid().ToString("N") & ".ini")
+        Try
+            IO.File.WriteAllText(path, "[Client]" & vbLf & "id = 007" & vbLf & "offset = +5" & vbLf)
+            Assert.True(IniFile.Open(path).Save())
+
+            Dim text As String = IO.File.ReadAllText(path)
+            Assert.Contains("id = 007", text)
+            Assert.Contains("offset = +5", text)
+        Finally
+            IO.File.Delete(path)
+        End Try
+    End Sub
 End Class

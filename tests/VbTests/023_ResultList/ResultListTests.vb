@@ -68,6 +68,19 @@ Public Class ResultListTests
     End Sub
 
     ''' <summary>
+    ''' A search result is appended (as 005's SearchManager.SaveSearchResultSet does) to a list saved in
+    ''' an earlier session, which is on the server but not in this session's cache.
+    ''' </summary>
+    <Fact>
+    Public Sub ResultIsAppendedToAListSavedInAnEarlierSession()
+        Dim key As Long = 1, count As Long = 4
+        Assert.True(Server.Save(key, 0, VelneZa.User.Login.ActiveUser.Id, "Earlier rails", count, ""))
+        Assert.True(ResulSet.Instance.Append(key, 2, 3, VelneZa.User.Login.ActiveUser.Id))
+        Assert.Equal(6L, Listed(key).count)
+        AnswerYes(Sub() ResulSet.Instance.Remove(key))
+    End Sub
+
+    ''' <summary>
     ''' A list the owner publishes to a colleague (rstpub as 032's FormPublishResultSet sends it)
     ''' is in the colleague's lists with his right; removing it there only drops it from them.
     ''' </summary>

@@ -98,6 +98,16 @@ Public Class FamilyViewTests
     End Sub
 
     ''' <summary>
+    ''' The families the PDF export looks the kept documents up in hold members only, so a document
+    ''' they lack (999) is passed over as the export's loop walks them all.
+    ''' </summary>
+    <Fact>
+    Public Sub PdfExportPassesOverADocumentTheFamiliesLack()
+        Dim family() As VelneZa.SipPatentMember = New VelneZa.SipZenvaTec().GetZenvaTec(VelneZa.User.Login.ActiveUser, {11, 23})
+        Assert.DoesNotContain(family, Function(m) m.DocId = 999)
+    End Sub
+
+    ''' <summary>
     ''' OK with no document selected (the number list names none) shows a message and keeps the
     ''' view open, so the user can still choose; here he then cancels.
     ''' </summary>

@@ -15,6 +15,43 @@ Public Class MessageCompTests
     End Sub
 
     ''' <summary>
+    ''' TCP transport: a return id that arrives in two pieces is read whole, and the connection is
+    ''' closed once the reply is read.
+    ''' </summary>
+    <Fact>
+    Public Sub TcpReadsAReturnIdInPiecesAndClosesTheConnection()
+        Dim listener As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        listener.Start()
+        Dim server = Threading.Tasks.Task.Run(
+            Function()
+                Using c As Net.Sockets.TcpClient = listener.AcceptTcpClient()
+                    Dim s As Net.Sockets.NetworkStream = c.GetStream()
+                    Dim request As New List(Of Byte)
+                    While request.Count < 18 OrElse request.Count Mod 2 = 1 OrElse request(request.Count - 1) <> 0 OrElse request(request.Count - 2) <> 0
+                        request.Add(CByte(s.ReadByte()))
+                    End While
+                    s.Write(BitConverter.GetBytes(7), 0, 2)
+                    Threading.Thread.Sleep(300)
+                    s.Write(BitConverter.GetBytes(7), 2, 2)
+                    Dim reply As Byte() = Text.Encoding.Unicode.GetBytes("<RN/>")
+                    s.Write(reply, 0, reply.Length)
+                    c.Client.Shutdown(Net.Sockets.SocketShutdown.Send)
+                    s.ReadTimeout = 3000
+                    Return s.Read(New Byte(0) {}, 0, 1)
+                End Using
+            End Function)
+        Try
+            Dim port As Integer = CType(listener.LocalEndpoint, Net.IPEndPoint).Port
+            Dim r As MessageCompResponse = New TcpMessageComp("127.0.0.1", port, 0).ExecuteProcess(ServerObject.Type.SBOUserOptions, "<x/>")
+            Assert.Equal(7L, r.ReturnId)
+            Assert.Equal("<RN/>", r.ReturnStr)
+            Assert.Equal(0, server.Result)
+        Finally
+            listener.Stop()
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' The portable bit does not count; a licence without it is not higher than its level.
     ''' </summary>
     <Fact>

@@ -310,9 +310,15 @@ Public Class WcfMsgCompSymetric
         stream2.Flush()
         stream2.Seek(0, System.IO.SeekOrigin.Begin)
 
-        reader.DecryptingKeys = GetNewPvtKeyring(key)
-        reader.OutputStream = stream
-        reader.DecryptAndVerify(stream2, 0)
+        Using ring As SBPGPKeys.TElPGPKeyring = GetNewPvtKeyring(key)
+            Try
+                reader.DecryptingKeys = ring
+                reader.OutputStream = stream
+                reader.DecryptAndVerify(stream2, 0)
+            Finally
+                reader.Dispose()
+            End Try
+        End Using
 
         stream.Seek(0, System.IO.SeekOrigin.Begin)
 
@@ -321,7 +327,6 @@ Public Class WcfMsgCompSymetric
         stream2.Dispose()
 
         strInput = encoding.GetString(output)
-        reader.Dispose()
         Return strInput
     End Function
 
@@ -397,7 +402,7 @@ Public Class WcfMsgCompSymetric
         Public Sub CreateKeyPair(ByRef pubKeyStrng As String, ByRef pvtKeyStrng As String)
 
             Dim pvtKey As SBPGPKeys.TElPGPSecretKey = New SBPGPKeys.TElPGPSecretKey()
-            pvtKey.Generate("", 1024, 3, 1024, 16, "username", 0)
+            pvtKey.Generate("", 2048, 3, 2048, 16, "username", 0)
 
 
             Dim stream As System.IO.MemoryStream = New System.IO.MemoryStream()

@@ -158,7 +158,7 @@ Public Class WcfUserServerMsgComp
         Dim KeysForOpenPGP = New SBPGPKeys.TElPGPSecretKey
 
         'Generate Keys.
-        KeysForOpenPGP.Generate("", 1024, 3, 1024, 16, "username", 0)
+        KeysForOpenPGP.Generate("", 2048, 3, 2048, 16, "username", 0)
 
 
         Dim outputStream As IO.MemoryStream = New IO.MemoryStream()
@@ -284,10 +284,16 @@ Public Class WcfUserServerMsgComp
         inputStream.Flush()
         inputStream.Seek(0, IO.SeekOrigin.Begin)
 
-        Decrypter.DecryptingKeys = GetPvtKeyring(key)
-        Decrypter.OutputStream = outputStream
-        'To call decryption the Keys must be known.
-        Decrypter.DecryptAndVerify(inputStream, 0)
+        Using ring As SBPGPKeys.TElPGPKeyring = GetPvtKeyring(key)
+            Try
+                Decrypter.DecryptingKeys = ring
+                Decrypter.OutputStream = outputStream
+                'To call decryption the Keys must be known.
+                Decrypter.DecryptAndVerify(inputStream, 0)
+            Finally
+                Decrypter.Dispose()
+            End Try
+        End Using
         outputStream.Seek(0, IO.SeekOrigin.Begin)
         tmpStrng = outputStream.ToArray()
 
@@ -297,7 +303,6 @@ Public Class WcfUserServerMsgComp
 
         outputString = LocalEncoding.GetString(tmpStrng)
 
-        Decrypter.Dispose()
 
         Return outputString
 

@@ -39,7 +39,7 @@ Public Class WcfMsgComp
 
         Public Sub CreateKeyPair(ByRef pubKeyStrng As String, ByRef pvtKeyStrng As String)
             Dim pgpkey As New TElPGPSecretKey
-            pgpkey.Generate("", 1024, 3, 1024, 16, "username", 0)
+            pgpkey.Generate("", 2048, 3, 2048, 16, "username", 0)
 
             Dim memStrm As New MemoryStream
             Dim binBfr As Byte()

@@ -40,7 +40,7 @@ Public Class WcfMsgCompSymetric
 
         Public Sub CreateKeyPair(ByRef pubKeyStrng As String, ByRef pvtKeyStrng As String)
             Dim pgpkey As New TElPGPSecretKey
-            pgpkey.Generate("", 1024, 3, 1024, 16, "username", 0)
+            pgpkey.Generate("", 2048, 3, 2048, 16, "username", 0)
 
             Dim memStrm As New MemoryStream
             Dim binBfr As Byte()
@@ -411,15 +411,20 @@ Public Class WcfMsgCompSymetric
         inMemoryStream.Write(bfrByt, 0, bfrByt.Length)
         inMemoryStream.Flush()
         inMemoryStream.Seek(0, SeekOrigin.Begin)
-        pgprdr.DecryptingKeys = GetNewPvtKeyring(key)
-        pgprdr.OutputStream = outMemoryStream
-        pgprdr.DecryptAndVerify(inMemoryStream, 0)
+        Using ring As TElPGPKeyring = GetNewPvtKeyring(key)
+            Try
+                pgprdr.DecryptingKeys = ring
+                pgprdr.OutputStream = outMemoryStream
+                pgprdr.DecryptAndVerify(inMemoryStream, 0)
+            Finally
+                pgprdr.Dispose()
+            End Try
+        End Using
         outMemoryStream.Seek(0, SeekOrigin.Begin)
         decryptedText = outMemoryStream.ToArray
         inMemoryStream.Close()
         inMemoryStream.Dispose()
         returnStr = strngByt.GetString(decryptedText)
-        pgprdr.Dispose()
         Return returnStr
     End Function
 

@@ -56,6 +56,22 @@ Public Class CoreProcessTests
         Assert.Equal("Solar rails", sessions.Values.Single(Function(s) s.Name = name).Entries.Values.Single().Text)
     End Sub
 
+    ''' <summary>
+    ''' A search opened from the server (id 2) with a new sub-search, as a run writes it into the
+    ''' history (005's search manager) and the history reads it back: the same tree.
+    ''' </summary>
+    <Fact>
+    Public Sub OpenedSearchWithANewSubSearchComesBackFromTheHistoryXml()
+        Dim sObj As New IxsaLix.Types.Search.Object With {.id = 2, .name = "Pumps"}
+        sObj.fields.Add(1, New IxsaLix.Types.Search.Field With {.op = "and", .pos = 1, .xmlCond = "<cnd><txt>pump</txt></cnd>"})
+        sObj.fields.Add(2, New IxsaLix.Types.Search.Field With {.op = "or", .pos = 2, .isSubSearch = True,
+                        .subSearchObj = New IxsaLix.Types.Search.Object With {.name = "Valves", .isNew = True}})
+        Dim back = SIP.Core.History.SearchEntryEncoder.SearchObjectFromXml(GlobalSearch.GlobalSearch_Itf.SearchObjectToXml(sObj))
+        Assert.NotNull(back)
+        Assert.Equal("Pumps", back.name)
+        Assert.Equal("Valves", CType(back.fields(2), IxsaLix.Types.Search.Field).subSearchObj.name)
+    End Sub
+
     <Fact>
     Public Sub ProjectIsCreatedWithAGroupAndAFolderPermissionAndListed()
         Dim grp As New Projects.Group.Model(-1, "Reviewers", Projects.Group.GroupType.Regular)

@@ -101,8 +101,9 @@ Namespace Projects
                 Next
             End If
             If Not segments Is Nothing Then
+                Dim newSegments As New List(Of Long)(segments)
                 SegmentList.Clear()
-                For Each segment In segments
+                For Each segment In newSegments
                     SegmentList.Add(segment)
                 Next
             End If

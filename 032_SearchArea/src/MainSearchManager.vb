@@ -3,7 +3,8 @@ Imports SearchArea.ContFinal
 Public Class MainSearchManager
     Private WithEvents meTopContainer As ContFinal = Nothing
     ''' <summary>
-    ''' Starts as the top container and changes only when a container raises WasSetActive.
+    ''' Starts as the top container, changes when a container raises WasSetActive and is the top
+    ''' container again when the search is cleared.
     ''' </summary>
     Private meActiveContainer As ContFinal = Nothing 'active Container to add blocks
     Private dragDropManager As New SearchBlockDragDrop
@@ -316,6 +317,7 @@ Public Class MainSearchManager
 
     Public Sub ClearSearch()
         meTopContainer.Clear()
+        meActiveContainer = meTopContainer
 
         ' Clearing the search also resets the result-set ids and the DateBehind flag shared
         ' through the dialog.
@@ -345,7 +347,8 @@ Public Class MainSearchManager
         ' Clearing every container first keeps a single active container; from here on
         ' AddSearchBlock adds to the sender rather than the top container.
         SetAllContainerInactive()
-        sender.SetIsActive(True, True)
+        ' BasePanel's overload: the sender is set active without raising WasSetActive again.
+        DirectCast(sender, BasePanel).SetIsActive(True, True)
         meActiveContainer = sender
     End Sub
 

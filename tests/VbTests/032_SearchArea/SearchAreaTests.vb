@@ -378,12 +378,11 @@ Public Class SearchAreaTests
         Dim window As FormOpenSaveSearch = Shown(Of FormOpenSaveSearch)(Sub() ClickOn(DirectCast(Member("btnAddSavedSearch"), Control)))
         SelectRow(window, "Clamp part to rename")
         ClickOn(window, "btnOk")
-        ' The part's own save button (its handler: a click there also activates the part, which
-        ' recurses without end), under the name of the other search: No leaves both as they are.
+        ' The part's own save button, under the name of the other search: No leaves both as they are.
         Dim part As ContFinal = dlg.SearchManager.TopContainer.Controls.OfType(Of ContFinal)().Single()
         part.Title = "Rail part"
-        Dim save As MethodInfo = GetType(BaseSearchContainer).GetMethod("btnSave_Click", BindingFlags.NonPublic Or BindingFlags.Instance)
-        Answering(Of Common.Forms.DialogBox)(Sub(d) ClickOn(d.Buttons.No), Sub() save.Invoke(part, {Nothing, EventArgs.Empty}))
+        Dim save As Control = DirectCast(GetType(BaseSearchContainer).GetField("btnSave", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(part), Control)
+        Answering(Of Common.Forms.DialogBox)(Sub(d) ClickOn(d.Buttons.No), Sub() ClickOn(save))
         Assert.NotNull(Saved("Clamp part to rename"))
         Assert.True(SearchIO.Remove(Saved("Rail part")))
         Assert.True(SearchIO.Remove(Saved("Clamp part to rename")))

@@ -361,10 +361,11 @@ Public Class FormResearchOverview
     End Sub
 
     ''' <summary>
-    ''' Closing is always cancelled so the form can be shown again with its list intact.
+    ''' The user's close is cancelled so the form can be shown again with its list intact; an
+    ''' owner's close or the application's exit goes on.
     ''' </summary>
-    Private Sub FormResearchOverview_Closing(sender As Object, e As CancelEventArgs) Handles Me.Closing
-        e.Cancel = True
+    Private Sub FormResearchOverview_Closing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
+        e.Cancel = (e.CloseReason = CloseReason.UserClosing)
         OnClose()
     End Sub
 

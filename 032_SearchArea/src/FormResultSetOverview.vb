@@ -637,11 +637,11 @@ Public Class FormResultSetOverview
     End Sub
 
     ''' <summary>
-    ''' Cancelling the close keeps the form alive for reuse. Unlike Cancel, closing with the
-    ''' title-bar X leaves IsOk unchanged.
+    ''' Cancelling the user's close keeps the form alive for reuse; an owner's close or the
+    ''' application's exit goes on. Unlike Cancel, closing with the title-bar X leaves IsOk unchanged.
     ''' </summary>
     Private Sub FormResultSetOverview_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
-        e.Cancel = True
+        e.Cancel = (e.CloseReason = CloseReason.UserClosing)
         OnClose()
     End Sub
 

@@ -261,11 +261,7 @@ Public Class SearchAreaTests
                         windows.Add(f)
                         answer(f)
                     ElseIf f Is Nothing Then
-                        Dim box As Form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(x) x.Visible AndAlso x.GetType().Name = "MessageBoxForm")
-                        If box IsNot Nothing Then
-                            messages.Add(box.Text)
-                            box.DialogResult = DialogResult.Cancel
-                        End If
+                        CloseMessageBox(messages)
                     End If
                 End Sub
             timer.Start()
@@ -278,6 +274,15 @@ Public Class SearchAreaTests
         Next
         Assert.Empty(messages)
         Assert.True(answered)
+    End Sub
+
+    ''' <summary>Closes a message box that shows, noting its title.</summary>
+    Friend Shared Sub CloseMessageBox(ByVal messages As List(Of String))
+        Dim box As Form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(x) x.Visible AndAlso x.GetType().Name = "MessageBoxForm")
+        If box IsNot Nothing Then
+            messages.Add(box.Text)
+            box.DialogResult = DialogResult.Cancel
+        End If
     End Sub
 
     ''' <summary>Picks an entry of one of the window's drop-down buttons, as a click on it does.</summary>

@@ -143,14 +143,7 @@ Public Class SearchColumnTests
         dlg.SearchManager.ClearSearch()
         Dim messages As New List(Of String)
         Using timer As New Timer With {.Interval = 100}
-            AddHandler timer.Tick,
-                Sub()
-                    Dim box As Form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.Visible AndAlso f.GetType().Name = "MessageBoxForm")
-                    If box IsNot Nothing Then
-                        messages.Add(box.Text)
-                        box.DialogResult = DialogResult.Cancel
-                    End If
-                End Sub
+            AddHandler timer.Tick, Sub() SearchAreaTests.CloseMessageBox(messages)
             timer.Start()
             dlg.SearchManager.OpenSearch(sObj)
         End Using
@@ -196,21 +189,26 @@ Public Class SearchColumnTests
         Assert.Equal({0, 1}, {Named(Of DataGridView)(source, "lstRes").Rows.Count, Named(Of DataGridView)(target, "lstRes").Rows.Count})
     End Sub
 
+    ''' <summary>A new global search of one phrase, saved as the open/save window saves it, as the server lists it.</summary>
+    Private Function SavedGlobalSearch(ByVal phrase As String, ByVal name As String) As [Object]
+        dlg.SearchManager.AddSearchBlock(GlobalDeclarations.SearchBlockType.Phrase)
+        dlg.SearchManager.TopContainer.Controls.OfType(Of SBPhrase)().Last().Phrase = phrase
+        Dim sObj As [Object] = dlg.SearchManager.GetSearchObject()
+        dlg.SearchManager.ClearSearch()
+        sObj.name = name & " " & Guid.NewGuid().ToString()
+        sObj.type = Location.globNEW
+        sObj.isNew = True
+        SearchIO.Save(sObj)
+        Return SearchIO.GetSearchList(SearchIO.SearchLocation.serverNew).Values.Cast(Of [Object]).Single(Function(s) s.name = sObj.name)
+    End Function
+
     ''' <summary>
     ''' The publishing window of a saved search, as the open/save window opens it: "Select user"
     ''' offers the network's users, and the colleague picked there is listed.
     ''' </summary>
     <Fact>
     Public Sub PublishingOffersTheNetworksUsersAndListsThePickedOne()
-        dlg.SearchManager.AddSearchBlock(GlobalDeclarations.SearchBlockType.Phrase)
-        dlg.SearchManager.TopContainer.Controls.OfType(Of SBPhrase)().Last().Phrase = "clamp"
-        Dim sObj As [Object] = dlg.SearchManager.GetSearchObject()
-        dlg.SearchManager.ClearSearch()
-        sObj.name = "Published " & Guid.NewGuid().ToString()
-        sObj.type = Location.globNEW
-        sObj.isNew = True
-        SearchIO.Save(sObj)
-        Dim saved As [Object] = SearchIO.GetSearchList(SearchIO.SearchLocation.serverNew).Values.Cast(Of [Object]).Single(Function(s) s.name = sObj.name)
+        Dim saved As [Object] = SavedGlobalSearch("clamp", "Published")
 
         Dim offered As String() = Nothing
         Dim timer As New Timer With {.Interval = 100}
@@ -247,15 +245,7 @@ Public Class SearchColumnTests
     ''' <summary>A user typed into the publishing window's last row a second time is listed once.</summary>
     <Fact>
     Public Sub PublishingListsATypedUserOnce()
-        dlg.SearchManager.AddSearchBlock(GlobalDeclarations.SearchBlockType.Phrase)
-        dlg.SearchManager.TopContainer.Controls.OfType(Of SBPhrase)().Last().Phrase = "rail"
-        Dim sObj As [Object] = dlg.SearchManager.GetSearchObject()
-        dlg.SearchManager.ClearSearch()
-        sObj.name = "Typed " & Guid.NewGuid().ToString()
-        sObj.type = Location.globNEW
-        sObj.isNew = True
-        SearchIO.Save(sObj)
-        Dim saved As [Object] = SearchIO.GetSearchList(SearchIO.SearchLocation.serverNew).Values.Cast(Of [Object]).Single(Function(s) s.name = sObj.name)
+        Dim saved As [Object] = SavedGlobalSearch("rail", "Typed")
 
         Using form As New FormPublishSearch
             form.Show(owner, saved.id, saved.Pms(CInt(VelneZa.User.Login.ActiveUser.Id)))

@@ -605,8 +605,6 @@ Public Class CreateRowsAndHeader
             Next
         Next
 
-        Dim run As DocumentFormat.OpenXml.Spreadsheet.Run = New DocumentFormat.OpenXml.Spreadsheet.Run()
-        run.Append(New DocumentFormat.OpenXml.Spreadsheet.Bold())
         Return row
     End Function
 

@@ -129,10 +129,6 @@ Public Class ApplicantExport
             colm = colm + 1
         Next
 
-        Dim rN2 As New Run()
-        Dim arun2 As New Bold()
-        rN2.Append(arun2)
-
         Return newRow
     End Function
 

@@ -83,10 +83,6 @@ Public Class ChartExport
             newRow.Append(eccV.CreateNumericOrTextCell("All", clmCount, True))
         End If
 
-        Dim rN2 As New Run()
-        Dim arun2 As New Bold()
-        rN2.Append(arun2)
-
         Return newRow
     End Function
 

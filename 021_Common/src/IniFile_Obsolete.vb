@@ -244,13 +244,8 @@ Public Class IniFile_Obsolete : Implements IIniFile_Obsolete
                                     valueName = valueName.Trim()
                                     Dim value As String = x(1)
                                     value = value.Trim()
-                                    Dim valueLong As Int64 = 0
                                     ' Numeric text is stored exactly as read, so "007" stays "007".
-                                    If Int64.TryParse(value, valueLong) Then
-                                        curSection.CreateValue(valueName, value)
-                                    Else
-                                        curSection.CreateValue(valueName, value)
-                                    End If
+                                    curSection.CreateValue(valueName, value)
                                 Else
                                     ' With more than one "=" the line is split at the first one,
                                     ' so "a=b=c" gives name "a" and value "b=c".
@@ -260,12 +255,7 @@ Public Class IniFile_Obsolete : Implements IIniFile_Obsolete
                                     Dim value As String = _
                                         curLine.Substring(idx + 1).Trim
 
-                                    Dim valueLong As Int64 = 0
-                                    If Int64.TryParse(value, valueLong) Then
-                                        curSection.CreateValue(valueName, value)
-                                    Else
-                                        curSection.CreateValue(valueName, value)
-                                    End If
+                                    curSection.CreateValue(valueName, value)
                                 End If
                             End If
                         End If

@@ -197,30 +197,17 @@ Public Class IniFile
                                     Dim valueStr As String = asStr ( 1 )
                                     valueStr = valueStr.Trim ( )
 
-                                    ' When loading, try to convert numbers to the int64 data type
-                                    Dim valueLng As Int64 = 0
                                     ' Numeric text is stored exactly as read, so "007" stays
-                                    ' "007" and "+5" stays "+5".
-                                    If Int64.TryParse ( valueStr, valueLng ) Then
-                                        ' CreateValue lowercases the name, and a duplicate name
-                                        ' keeps its first value; later lines with the same name
-                                        ' are ignored.
-                                        currSection.CreateValue ( valueName, valueStr )
-                                    Else
-                                        currSection.CreateValue ( valueName, valueStr )
-                                    End If
+                                    ' "007" and "+5" stays "+5". CreateValue lowercases the name,
+                                    ' and a duplicate name keeps its first value; later lines with
+                                    ' the same name are ignored.
+                                    currSection.CreateValue ( valueName, valueStr )
                                 Else
                                     Dim idx As Integer = line.IndexOf ( "="c )
                                     Dim valueName As String = line.Substring ( 0, idx ).Trim ( )
                                     Dim valueStr As String = line.Substring ( idx + 1 ).Trim ( )
 
-                                    ' When loading, try to convert numbers to the int64 data type
-                                    Dim valueLng As Int64 = 0
-                                    If Int64.TryParse ( valueStr, valueLng ) Then
-                                        currSection.CreateValue ( valueName, valueStr )
-                                    Else
-                                        currSection.CreateValue ( valueName, valueStr )
-                                    End If
+                                    currSection.CreateValue ( valueName, valueStr )
                                 End If
                             End If
                         End If

@@ -116,7 +116,6 @@ Public Class ResulSet
                 ' The file is named after the result set and lives in the temp directory.
                 ' WriteAllText overwrites an earlier export of the same name.
                 Dim path As String = New INavOptions.TempDirectory().Directory & "\" & GetValidResultFileName(CType(inResult, KeyNameType).Name)
-                path = GetValidResultFileName(path)
                 ResultToFile(path, inResult, usrId)
                 If d Is Nothing Then d = New DataObject()
 

@@ -73,14 +73,14 @@ Public Class CitationSearchViewModel
         End Set
     End Property
 
-    Private _getZenvaTec As Boolean = False
-    Public Property GetZenvaTec() As Boolean
+    Private _getPatentFamily As Boolean = False
+    Public Property GetPatentFamily() As Boolean
         Get
-            Return _getZenvaTec
+            Return _getPatentFamily
         End Get
         Set(ByVal value As Boolean)
-            _getZenvaTec = value
-            OnPropertyChanged("GetZenvaTec")
+            _getPatentFamily = value
+            OnPropertyChanged("GetPatentFamily")
         End Set
     End Property
 

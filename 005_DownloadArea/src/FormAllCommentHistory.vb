@@ -116,7 +116,7 @@ Public Class FormAllCommentHistory
         cmdCancel.Text = LocalisationDb.GetLng(24) 'Abbrechen
         lblAddFld.Text = LocalisationDb.GetLng(1582) & " (" & LngSelect.My.Resources.strings.documentSpecific & ")" 'Zusaetzliche Felder
         lblFamCmt.Text = LocalisationDb.GetLng(2429) 'Firmenabstract
-        lblPatCmt.Text = LocalisationDb.GetLng(147) & " " & LocalisationDb.GetLng(2255) & " (" & LngSelect.My.Resources.strings.zenvaTec & ")"
+        lblPatCmt.Text = LocalisationDb.GetLng(147) & " " & LocalisationDb.GetLng(2255) & " (" & LngSelect.My.Resources.strings.patentFamily & ")"
         Me.Text = LocalisationDb.GetLng(66) & " " & LocalisationDb.GetLng(2255)
         cmdSveCmt.TooltipText = ""
     End Sub

@@ -37,7 +37,7 @@ Partial Class FormExcelExport
         Me.gbExportDetails = New System.Windows.Forms.GroupBox()
         Me.BiblioDataPanel = New System.Windows.Forms.TableLayoutPanel()
         Me.chkBxTitle = New RentaRia.CheckboxExt()
-        Me.chkBxZenvaTec = New RentaRia.CheckboxExt()
+        Me.chkBxPatentFamily = New RentaRia.CheckboxExt()
         Me.LabelMax = New RentaRia.LabelExt()
         Me.nudMaxFamCnt = New System.Windows.Forms.NumericUpDown()
         Me.chkBxAbst = New RentaRia.CheckboxExt()
@@ -69,9 +69,9 @@ Partial Class FormExcelExport
         Me.lstAddFlds = New RentaRia.DataGridViewExt()
         Me.colChk = New System.Windows.Forms.DataGridViewCheckBoxColumn()
         Me.colAddFldName = New System.Windows.Forms.DataGridViewTextBoxColumn()
-        Me.btnLastStatusCommentOfZenvaTec = New System.Windows.Forms.ToolStripMenuItem()
+        Me.btnLastStatusCommentOfPatentFamily = New System.Windows.Forms.ToolStripMenuItem()
         Me.btnLastStatusCommentOfDocument = New System.Windows.Forms.ToolStripMenuItem()
-        Me.btnHighestStatusCommentOfZenvaTec = New System.Windows.Forms.ToolStripMenuItem()
+        Me.btnHighestStatusCommentOfPatentFamily = New System.Windows.Forms.ToolStripMenuItem()
         Me.btnNone = New System.Windows.Forms.ToolStripMenuItem()
         Me.TopPanel.SuspendLayout()
         Me.BottomPanel.SuspendLayout()
@@ -237,7 +237,7 @@ Partial Class FormExcelExport
         Me.BiblioDataPanel.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 13.0!))
         Me.BiblioDataPanel.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 12.0!))
         Me.BiblioDataPanel.Controls.Add(Me.chkBxTitle, 0, 0)
-        Me.BiblioDataPanel.Controls.Add(Me.chkBxZenvaTec, 1, 0)
+        Me.BiblioDataPanel.Controls.Add(Me.chkBxPatentFamily, 1, 0)
         Me.BiblioDataPanel.Controls.Add(Me.LabelMax, 2, 0)
         Me.BiblioDataPanel.Controls.Add(Me.nudMaxFamCnt, 3, 0)
         Me.BiblioDataPanel.Controls.Add(Me.chkBxAbst, 0, 1)
@@ -292,17 +292,17 @@ Partial Class FormExcelExport
         Me.chkBxTitle.Text = "Titel"
         Me.chkBxTitle.UseVisualStyleBackColor = True
         '
-        'chkBxZenvaTec
+        'chkBxPatentFamily
         '
-        Me.chkBxZenvaTec.AutoSize = True
-        Me.chkBxZenvaTec.Dock = System.Windows.Forms.DockStyle.Fill
-        Me.chkBxZenvaTec.Location = New System.Drawing.Point(218, 3)
-        Me.chkBxZenvaTec.Margin = New System.Windows.Forms.Padding(3, 3, 0, 0)
-        Me.chkBxZenvaTec.Name = "chkBxZenvaTec"
-        Me.chkBxZenvaTec.Size = New System.Drawing.Size(140, 26)
-        Me.chkBxZenvaTec.TabIndex = 12
-        Me.chkBxZenvaTec.Text = "Patentfamilie"
-        Me.chkBxZenvaTec.UseVisualStyleBackColor = True
+        Me.chkBxPatentFamily.AutoSize = True
+        Me.chkBxPatentFamily.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.chkBxPatentFamily.Location = New System.Drawing.Point(218, 3)
+        Me.chkBxPatentFamily.Margin = New System.Windows.Forms.Padding(3, 3, 0, 0)
+        Me.chkBxPatentFamily.Name = "chkBxPatentFamily"
+        Me.chkBxPatentFamily.Size = New System.Drawing.Size(140, 26)
+        Me.chkBxPatentFamily.TabIndex = 12
+        Me.chkBxPatentFamily.Text = "Patentfamilie"
+        Me.chkBxPatentFamily.UseVisualStyleBackColor = True
         '
         'LabelMax
         '
@@ -688,11 +688,11 @@ Partial Class FormExcelExport
         Me.colAddFldName.Name = "colAddFldName"
         Me.colAddFldName.ReadOnly = True
         '
-        'btnLastStatusCommentOfZenvaTec
+        'btnLastStatusCommentOfPatentFamily
         '
-        Me.btnLastStatusCommentOfZenvaTec.Name = "btnLastStatusCommentOfZenvaTec"
-        Me.btnLastStatusCommentOfZenvaTec.Size = New System.Drawing.Size(120, 22)
-        Me.btnLastStatusCommentOfZenvaTec.Text = "Letzter Status-Kommentar aus Patentfamilie"
+        Me.btnLastStatusCommentOfPatentFamily.Name = "btnLastStatusCommentOfPatentFamily"
+        Me.btnLastStatusCommentOfPatentFamily.Size = New System.Drawing.Size(120, 22)
+        Me.btnLastStatusCommentOfPatentFamily.Text = "Letzter Status-Kommentar aus Patentfamilie"
         '
         'btnLastStatusCommentOfDocument
         '
@@ -700,11 +700,11 @@ Partial Class FormExcelExport
         Me.btnLastStatusCommentOfDocument.Size = New System.Drawing.Size(120, 22)
         Me.btnLastStatusCommentOfDocument.Text = "Letzter Status-Kommentar aus Dokument"
         '
-        'btnHighestStatusCommentOfZenvaTec
+        'btnHighestStatusCommentOfPatentFamily
         '
-        Me.btnHighestStatusCommentOfZenvaTec.Name = "btnHighestStatusCommentOfZenvaTec"
-        Me.btnHighestStatusCommentOfZenvaTec.Size = New System.Drawing.Size(120, 22)
-        Me.btnHighestStatusCommentOfZenvaTec.Text = "Höchster Status-Kommentar aus Patentfamilie"
+        Me.btnHighestStatusCommentOfPatentFamily.Name = "btnHighestStatusCommentOfPatentFamily"
+        Me.btnHighestStatusCommentOfPatentFamily.Size = New System.Drawing.Size(120, 22)
+        Me.btnHighestStatusCommentOfPatentFamily.Text = "Höchster Status-Kommentar aus Patentfamilie"
         '
         'btnNone
         '
@@ -765,16 +765,16 @@ Partial Class FormExcelExport
     Friend WithEvents colChk As System.Windows.Forms.DataGridViewCheckBoxColumn
     Friend WithEvents colAddFldName As System.Windows.Forms.DataGridViewTextBoxColumn
     Friend WithEvents cboStatCmt As RentaRia.ComboBoxExt
-    Friend WithEvents btnLastStatusCommentOfZenvaTec As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents btnLastStatusCommentOfPatentFamily As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents btnLastStatusCommentOfDocument As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents btnHighestStatusCommentOfZenvaTec As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents btnHighestStatusCommentOfPatentFamily As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents btnNone As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents btnFamilyView As RentaRia.ButtonExt
     Friend WithEvents chkBxPub As RentaRia.CheckboxExt
     Friend WithEvents chkBxNoDocLink As RentaRia.CheckboxExt
     Friend WithEvents chkBxLegalStat As RentaRia.CheckboxExt
     Friend WithEvents chkBxInternalFamId As RentaRia.CheckboxExt
-    Friend WithEvents chkBxZenvaTec As RentaRia.CheckboxExt
+    Friend WithEvents chkBxPatentFamily As RentaRia.CheckboxExt
     Friend WithEvents chkBxFamLegalStat As RentaRia.CheckboxExt
     Friend WithEvents chkBxOppDate As RentaRia.CheckboxExt
     Friend WithEvents chkBxIPC As RentaRia.CheckboxExt

@@ -78,7 +78,7 @@ Public Class FormExcelExport
         chkCpc.Text = "CPC"
         chkBxIPC.Text = "IPC"
         chkBxOppDate.Text = LngSelect.My.Resources.strings.OppositionDate
-        chkBxFamLegalStat.Text = LngSelect.My.Resources.strings.legalStatusOfZenvaTec
+        chkBxFamLegalStat.Text = LngSelect.My.Resources.strings.legalStatusOfPatentFamily
         chkBxLegalStat.Text = LngSelect.My.Resources.strings.simplifiedLegalStatus
         chkBxNoDocLink.Text = LngSelect.My.Resources.strings.noDocLink
         chkBxInternalFamId.Text = LngSelect.My.Resources.strings.internalFamID
@@ -90,7 +90,7 @@ Public Class FormExcelExport
         chkBxPub.Text = LngSelect.My.Resources.strings.publishedDate
         chkBxFiled.Text = LngSelect.My.Resources.strings.filed
         chkBxCorpAbst.Text = LngSelect.My.Resources.strings.corporateAbst
-        chkBxZenvaTec.Text = LngSelect.My.Resources.strings.zenvaTec
+        chkBxPatentFamily.Text = LngSelect.My.Resources.strings.patentFamily
         LabelMax.Text = "max."
 
         gbExportDetails.Text = LngSelect.My.Resources.strings.bibliographicData
@@ -99,9 +99,9 @@ Public Class FormExcelExport
         LabelAdditionalFields.Text = LngSelect.My.Resources.strings.additionalFields
 
         btnNone.Text = "<" & LngSelect.My.Resources.strings.none & ">"
-        btnHighestStatusCommentOfZenvaTec.Text = LngSelect.My.Resources.strings.highestStatusCommentOfZenvaTec
+        btnHighestStatusCommentOfPatentFamily.Text = LngSelect.My.Resources.strings.highestStatusCommentOfPatentFamily
         btnLastStatusCommentOfDocument.Text = LngSelect.My.Resources.strings.lastStatusCommentOfDocument
-        btnLastStatusCommentOfZenvaTec.Text = LngSelect.My.Resources.strings.lastStatusCommentOfZenvaTec
+        btnLastStatusCommentOfPatentFamily.Text = LngSelect.My.Resources.strings.lastStatusCommentOfPatentFamily
     End Sub
 
 #Region "Forms/Controls Events"
@@ -122,7 +122,7 @@ Public Class FormExcelExport
         End If
 
         cboStatCmt.Items.Clear()
-        cboStatCmt.Items.AddRange(New System.Windows.Forms.ToolStripItem() {btnNone, btnLastStatusCommentOfZenvaTec, btnLastStatusCommentOfDocument, btnHighestStatusCommentOfZenvaTec})
+        cboStatCmt.Items.AddRange(New System.Windows.Forms.ToolStripItem() {btnNone, btnLastStatusCommentOfPatentFamily, btnLastStatusCommentOfDocument, btnHighestStatusCommentOfPatentFamily})
         cboStatCmt.SelectedIndex = 0 ' does somehow not work in the designer file
 
         SetLng()
@@ -244,7 +244,7 @@ Public Class FormExcelExport
             ShowColumn.showCol.CpcCol = chkCpc.Checked
             ShowColumn.showCol.SgtCol = chkBxSgt.Checked
             ShowColumn.showCol.FamIdCol = chkBxInternalFamId.Checked
-            ShowColumn.showCol.FamCol = chkBxZenvaTec.Checked
+            ShowColumn.showCol.FamCol = chkBxPatentFamily.Checked
             ShowColumn.showCol.MaxPatFamCnt = Convert.ToInt32(nudMaxFamCnt.Value)
             ' This is read even while the box is disabled, so a previously checked family legal
             ' status is still exported when Patentfamilie is off.
@@ -268,11 +268,11 @@ Public Class FormExcelExport
             ' The choice is matched by display text, so the four status-comment item texts set in
             ' Translate must stay distinct.
             Dim selecedStatusComment As ToolStripMenuItem = DirectCast(cboStatCmt.SelectedItem, ToolStripMenuItem)
-            If selecedStatusComment.Text = btnLastStatusCommentOfZenvaTec.Text Then
+            If selecedStatusComment.Text = btnLastStatusCommentOfPatentFamily.Text Then
                 ShowColumn.showCol.CmtFamCol = True
             ElseIf selecedStatusComment.Text = btnLastStatusCommentOfDocument.Text Then
                 ShowColumn.showCol.CmtDocCol = True
-            ElseIf selecedStatusComment.Text = btnHighestStatusCommentOfZenvaTec.Text Then
+            ElseIf selecedStatusComment.Text = btnHighestStatusCommentOfPatentFamily.Text Then
                 ShowColumn.showCol.CmtValCol = True
             End If
 
@@ -412,7 +412,7 @@ Public Class FormExcelExport
         chkCpc.Checked = chk
         chkBxSgt.Checked = chk
         chkBxInternalFamId.Checked = chk
-        chkBxZenvaTec.Checked = chk
+        chkBxPatentFamily.Checked = chk
         chkBxFamLegalStat.Checked = chk
         chkBxOppDate.Checked = chk
         chkPdfLink.Checked = chk
@@ -457,9 +457,9 @@ Public Class FormExcelExport
     Private Sub SveOptToSvr()
         Dim selecedStatusComment As ToolStripMenuItem = DirectCast(cboStatCmt.SelectedItem, ToolStripMenuItem)
 
-        Dim cmtFam As Boolean = selecedStatusComment.Text = btnLastStatusCommentOfZenvaTec.Text
+        Dim cmtFam As Boolean = selecedStatusComment.Text = btnLastStatusCommentOfPatentFamily.Text
         Dim cmtDoc As Boolean = selecedStatusComment.Text = btnLastStatusCommentOfDocument.Text
-        Dim cmtVal As Boolean = selecedStatusComment.Text = btnHighestStatusCommentOfZenvaTec.Text
+        Dim cmtVal As Boolean = selecedStatusComment.Text = btnHighestStatusCommentOfPatentFamily.Text
         ' The options are stored as one '0'/'1' character per flag, in this fixed order.
         ' LoadOptFromSvr reads them back by position, so a new flag must go at the end and no
         ' existing position may move. Positions 9 to 11 are the three status-comment choices, and
@@ -480,7 +480,7 @@ Public Class FormExcelExport
             Convert.ToInt32(chkBxIPC.Checked).ToString & _
             Convert.ToInt32(chkBxSgt.Checked).ToString & _
             Convert.ToInt32(chkBxInternalFamId.Checked).ToString & _
-            Convert.ToInt32(chkBxZenvaTec.Checked).ToString & _
+            Convert.ToInt32(chkBxPatentFamily.Checked).ToString & _
             Convert.ToInt32(chkBxFamLegalStat.Checked).ToString & _
             Convert.ToInt32(chkBxNoDocLink.Checked).ToString & _
             Convert.ToInt32(chkBxOppDate.Checked).ToString & _
@@ -538,11 +538,11 @@ Public Class FormExcelExport
         ' SelectedItem assignments would find nothing to match.
         If optStr.Length > 11 Then
             If Convert.ToBoolean(Convert.ToInt32(Convert.ToString(optStr(9)))) Then
-                cboStatCmt.SelectedItem = btnLastStatusCommentOfZenvaTec
+                cboStatCmt.SelectedItem = btnLastStatusCommentOfPatentFamily
             ElseIf Convert.ToBoolean(Convert.ToInt32(Convert.ToString(optStr(10)))) Then
                 cboStatCmt.SelectedItem = btnLastStatusCommentOfDocument
             ElseIf Convert.ToBoolean(Convert.ToInt32(Convert.ToString(optStr(11)))) Then
-                cboStatCmt.SelectedItem = btnHighestStatusCommentOfZenvaTec
+                cboStatCmt.SelectedItem = btnHighestStatusCommentOfPatentFamily
             Else
                 btnNone.Select()
             End If
@@ -551,7 +551,7 @@ Public Class FormExcelExport
         If optStr.Length > 12 Then chkBxIPC.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(optStr(12))))
         If optStr.Length > 13 Then chkBxSgt.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(optStr(13))))
         If optStr.Length > 14 Then chkBxInternalFamId.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(optStr(14))))
-        If optStr.Length > 15 Then chkBxZenvaTec.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(optStr(15))))
+        If optStr.Length > 15 Then chkBxPatentFamily.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(optStr(15))))
         If optStr.Length > 16 Then chkBxFamLegalStat.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(optStr(16))))
         If optStr.Length > 17 Then chkBxNoDocLink.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(optStr(17))))
         If optStr.Length > 18 Then chkBxOppDate.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(optStr(18))))
@@ -622,8 +622,8 @@ Public Class FormExcelExport
     ''' The family count and family legal status only apply with the patent family column, so they
     ''' are enabled together with it.
     ''' </summary>
-    Private Sub chkBxFam_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chkBxZenvaTec.CheckedChanged
-        If chkBxZenvaTec.Checked Then
+    Private Sub chkBxFam_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chkBxPatentFamily.CheckedChanged
+        If chkBxPatentFamily.Checked Then
             nudMaxFamCnt.Enabled = True
             chkBxFamLegalStat.Enabled = True
         Else

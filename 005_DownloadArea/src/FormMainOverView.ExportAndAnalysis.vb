@@ -114,7 +114,7 @@ Partial Public Class FormMainOverView
 
             Dim visibleDocIds As Integer() = Nothing
             Dim lstFamilyDocId() As Integer = Nothing 'Docids that result from the family expansiion
-            Dim fam As New SipZenvaTec()
+            Dim fam As New SipPatentFamily()
             Dim docId2MemId As New Dictionary(Of Long, Long)
             Dim fullFamily() As SipPatentMember = Nothing
             Dim exportFamily() As SipPatentMember = Nothing
@@ -161,7 +161,7 @@ Partial Public Class FormMainOverView
             End If
 
             '3) restrict fammembers to visible members / docids 
-            fullFamily = fam.GetZenvaTec(User.Login.ActiveUser, lstMemberId)
+            fullFamily = fam.GetPatentFamily(User.Login.ActiveUser, lstMemberId)
             ' Without a family from the server nothing is exported and no message is shown.
             If Not fullFamily Is Nothing Then
                 ' The export list follows the order of lstFamilyDocId. A document id with no

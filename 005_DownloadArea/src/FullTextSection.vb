@@ -35,7 +35,7 @@ Public Class FullTextSection
       If Type = FullTextType.Claims Then Return LngSelect.ExtendedInterface.Claims
       If Type = FullTextType.Description Then Return LngSelect.ExtendedInterface.Description
       If Type = FullTextType.Comment Then Return LngSelect.ExtendedInterface.CorporateAbstract
-      If Type = FullTextType.Family Then Return LngSelect.ExtendedInterface.ZenvaTec
+      If Type = FullTextType.Family Then Return LngSelect.ExtendedInterface.PatentFamily
       Return ""
     End Get
   End Property

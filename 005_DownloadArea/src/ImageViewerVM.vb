@@ -64,7 +64,7 @@ Public Class ImageViewerVM
     ''' Rebuilds the grid from scratch, so every tile is new and any previous selection is lost.
     ''' </summary>
     Public Sub CreateImages()
-        Dim oPatList As Dictionary(Of Integer, ZenvaTec).ValueCollection
+        Dim oPatList As Dictionary(Of Integer, PatentFamily).ValueCollection
         Dim Images As ObservableCollection(Of ImageTile)
         Dim ss As SetToTopList = Nothing
 
@@ -83,7 +83,7 @@ Public Class ImageViewerVM
         If Not m_result Is Nothing Then
 
             oPatList = m_result.PatentList.Values()
-            For Each pf As ZenvaTec In oPatList
+            For Each pf As PatentFamily In oPatList
                 oMemGrp.Clear()
                 If (Not ss Is Nothing) Then
                     oMemGrp.Add(ss.Member(pf.PatentMembers).MemId)

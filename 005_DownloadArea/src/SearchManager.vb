@@ -913,7 +913,7 @@ Public Class SearchManager
     Dim selMemi As Integer()
 
     ' Set before SetCitationForm, which overrides it when citEty is given.
-    CType(WindowCitationSearch.Instance.DataContext, CitationSearchViewModel).GetZenvaTec = withFam
+    CType(WindowCitationSearch.Instance.DataContext, CitationSearchViewModel).GetPatentFamily = withFam
 
     SetCitationForm(citEty)
     If (WindowCitationSearch.Instance.ShowDialog()) Then
@@ -947,7 +947,7 @@ Public Class SearchManager
     ' SelectedIndex 0 becomes 1. SetCitationForm subtracts 1 again.
     Dim CitEty As New SearchCitationEntry(MeGlob.Glob1.Search.resultMaxCount, MeGlob.Glob1.Search.serverTabId, _
                                           context.GetCitations, context.GetCitatedBy, _
-                                          context.OnlySel, context.GetZenvaTec, _
+                                          context.OnlySel, context.GetPatentFamily, _
                                           context.SelMask, Convert.ToInt32(context.CitationsSelectedIndex + 1), _
                                           Convert.ToInt32(context.CitatedBySelectedIndex + 1), memIds)
     SetCitationPatList(CitEty)
@@ -955,7 +955,7 @@ Public Class SearchManager
     HideStartpage()
     MeGlob.Glob1.FormOverView.ShowWaitMessage()
     If (MeGlob.Glob1.Server.SearchCitations(resultSetXML, context.GetCitations, context.GetCitatedBy, _
-                                            context.OnlySel, context.GetZenvaTec, context.SelMask, context.CitationsSelectedIndex + 1, _
+                                            context.OnlySel, context.GetPatentFamily, context.SelMask, context.CitationsSelectedIndex + 1, _
                                             context.CitatedBySelectedIndex + 1, memIds)) Then
       Dim searchResult As SearchResult = SearchResult.Parse(resultSetXML)
       ReadSearchResult(searchResult)
@@ -1029,7 +1029,7 @@ Public Class SearchManager
       context.GetCitations = citEty.cited
       context.GetCitatedBy = citEty.citedBy
       context.OnlySel = citEty.onlySel
-      context.GetZenvaTec = citEty.withFam
+      context.GetPatentFamily = citEty.withFam
       context.SelMask = citEty.selMask
       ' Reverse of the +1 in RunCitationSearch, turning the stored one-based order back into a
       ' list index.

@@ -40,7 +40,7 @@ Public Class SipResultList
   ''' <summary>
   ''' Both properties need a loaded result; with m_result Nothing they throw.
   ''' </summary>
-  Private ReadOnly Property PatentList As Dictionary(Of Integer, ZenvaTec)
+  Private ReadOnly Property PatentList As Dictionary(Of Integer, PatentFamily)
     Get
       Return m_result.PatentList
     End Get
@@ -675,7 +675,7 @@ Public Class SipResultList
   ''' </summary>
   Public Function HasFullFamily() As Boolean
     Dim full As Boolean = False
-    For Each fam As ZenvaTec In PatentList.Values
+    For Each fam As PatentFamily In PatentList.Values
       If fam.PatentMembers.Count > 1 Then
         full = True
         Exit For
@@ -698,7 +698,7 @@ Public Class SipResultList
 
     Rows.Clear()
 
-    For Each fam As ZenvaTec In PatentList.Values
+    For Each fam As PatentFamily In PatentList.Values
       idList.Clear()
 
       If onePerFam Then
@@ -959,7 +959,7 @@ Public Class SipResultList
     Dim patMem As PatentMember = Nothing
     If GetMember(memId, patMem) Then
 
-      Dim patFam As ZenvaTec = PatentList(patMem.FamId)
+      Dim patFam As PatentFamily = PatentList(patMem.FamId)
       If patMem.DocStatus IsNot Nothing Then
         patFam.Member(memId).DocStatus = newDocStatus
       Else
@@ -985,7 +985,7 @@ Public Class SipResultList
     If Not MemberList.ContainsKey(memId) Then Return False
 
     If isFam Then
-      Dim patFam As ZenvaTec = PatentList(MemberList(memId).FamId)
+      Dim patFam As PatentFamily = PatentList(MemberList(memId).FamId)
       If patFam.FamMaxDocStatus Is Nothing Then Return False
       If patFam.FamMaxDocStatus.Id > 0 Then
         outStat = patFam.FamMaxDocStatus
@@ -1345,7 +1345,7 @@ Public Class SipResultList
   End Sub
 
   Private Sub AddDropDownItems(ByVal memId As Integer, ByRef dropDownCell As Common.Controls.SipDropDownCell)
-    Dim pf As ZenvaTec = PatentList(Me.GetFamFromMem(memId))
+    Dim pf As PatentFamily = PatentList(Me.GetFamFromMem(memId))
     Dim i As Integer = 0
     If Not pf Is Nothing Then
       For Each mem As PatentMember In pf.Values

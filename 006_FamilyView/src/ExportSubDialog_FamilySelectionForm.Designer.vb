@@ -25,7 +25,7 @@ Partial Class ExportSubDialog_FamilySelectionForm
         Me.components = New System.ComponentModel.Container()
         Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(ExportSubDialog_FamilySelectionForm))
         Me.cmsSelectAllOfFamily = New System.Windows.Forms.ContextMenuStrip(Me.components)
-        Me.AllPatentsOfZenvaTec = New System.Windows.Forms.ToolStripMenuItem()
+        Me.AllPatentsOfPatentFamily = New System.Windows.Forms.ToolStripMenuItem()
         Me.FamilyViewCtrl1 = New FamilyView.FamilyViewCtrl()
         Me.btnClearAll = New RentaRia.ButtonExt()
         Me.btnReset = New RentaRia.ButtonExt()
@@ -47,14 +47,14 @@ Partial Class ExportSubDialog_FamilySelectionForm
         'cmsSelectAllOfFamily
         '
         Me.cmsSelectAllOfFamily.ImageScalingSize = New System.Drawing.Size(20, 20)
-        Me.cmsSelectAllOfFamily.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.AllPatentsOfZenvaTec})
+        Me.cmsSelectAllOfFamily.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.AllPatentsOfPatentFamily})
         Me.cmsSelectAllOfFamily.Name = "cmsRepresentative"
         Me.cmsSelectAllOfFamily.Size = New System.Drawing.Size(68, 26)
         '
-        'AllPatentsOfZenvaTec
+        'AllPatentsOfPatentFamily
         '
-        Me.AllPatentsOfZenvaTec.Name = "AllPatentsOfZenvaTec"
-        Me.AllPatentsOfZenvaTec.Size = New System.Drawing.Size(67, 22)
+        Me.AllPatentsOfPatentFamily.Name = "AllPatentsOfPatentFamily"
+        Me.AllPatentsOfPatentFamily.Size = New System.Drawing.Size(67, 22)
         '
         'FamilyViewCtrl1
         '
@@ -252,7 +252,7 @@ Partial Class ExportSubDialog_FamilySelectionForm
     Friend WithEvents FamilyViewCtrl1 As FamilyView.FamilyViewCtrl
     Friend WithEvents TopPanel As System.Windows.Forms.Panel
     Friend WithEvents TableLayoutPanel3 As System.Windows.Forms.TableLayoutPanel
-    Friend WithEvents AllPatentsOfZenvaTec As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents AllPatentsOfPatentFamily As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents cmdPatNoSelect As RentaRia.ButtonExt
     Friend WithEvents btnSelAll As RentaRia.ButtonExt
     Friend WithEvents btnSelectionAssistant As RentaRia.ButtonExt

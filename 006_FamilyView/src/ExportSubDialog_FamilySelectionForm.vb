@@ -42,7 +42,7 @@ Partial Public Class ExportSubDialog_FamilySelectionForm
         btnOK.Text = LngSelect.My.Resources.strings.ok
         btnCancel.Text = LngSelect.My.Resources.strings.cancel
         lblSelection.Text = LngSelect.My.Resources.strings.selection
-        AllPatentsOfZenvaTec.Text = LngSelect.My.Resources.strings.selectAll
+        AllPatentsOfPatentFamily.Text = LngSelect.My.Resources.strings.selectAll
         _ttip.SetToolTip(btnClearAll, LngSelect.My.Resources.strings.clearAll)
         _ttip.SetToolTip(btnReset, LngSelect.My.Resources.strings.reset)
         _ttip.SetToolTip(btnSelAll, LngSelect.My.Resources.strings.selectAll)
@@ -189,7 +189,7 @@ Partial Public Class ExportSubDialog_FamilySelectionForm
         End If
     End Sub
 
-    Private Sub AllPatentsOfZenvaTec_click(sender As System.Object, e As System.EventArgs) Handles AllPatentsOfZenvaTec.Click
+    Private Sub AllPatentsOfPatentFamily_click(sender As System.Object, e As System.EventArgs) Handles AllPatentsOfPatentFamily.Click
         For Each f As Family In FamilyViewCtrl1.Families
             If f.Hover = True Then
                 For Each mb As Member In f.Members

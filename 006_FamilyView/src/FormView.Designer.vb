@@ -25,7 +25,7 @@ Partial Class FormView
         Me.components = New System.ComponentModel.Container()
         Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(FormView))
         Me.cmsSelectAllOfFamily = New System.Windows.Forms.ContextMenuStrip(Me.components)
-        Me.AllPatentsOfZenvaTec = New System.Windows.Forms.ToolStripMenuItem()
+        Me.AllPatentsOfPatentFamily = New System.Windows.Forms.ToolStripMenuItem()
         Me.ttSetToTop = New System.Windows.Forms.ToolTip(Me.components)
         Me.ttFamMembers = New System.Windows.Forms.ToolTip(Me.components)
         Me.pnlFmlyCntrl = New System.Windows.Forms.Panel()
@@ -54,14 +54,14 @@ Partial Class FormView
         '
         'cmsSelectAllOfFamily
         '
-        Me.cmsSelectAllOfFamily.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.AllPatentsOfZenvaTec})
+        Me.cmsSelectAllOfFamily.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.AllPatentsOfPatentFamily})
         Me.cmsSelectAllOfFamily.Name = "cmsRepresentative"
         Me.cmsSelectAllOfFamily.Size = New System.Drawing.Size(68, 26)
         '
-        'AllPatentsOfZenvaTec
+        'AllPatentsOfPatentFamily
         '
-        Me.AllPatentsOfZenvaTec.Name = "AllPatentsOfZenvaTec"
-        Me.AllPatentsOfZenvaTec.Size = New System.Drawing.Size(67, 22)
+        Me.AllPatentsOfPatentFamily.Name = "AllPatentsOfPatentFamily"
+        Me.AllPatentsOfPatentFamily.Size = New System.Drawing.Size(67, 22)
         '
         'pnlFmlyCntrl
         '
@@ -318,7 +318,7 @@ Partial Class FormView
     Friend WithEvents btnReset As LngSelect.LocalisedControls.Button
     Friend WithEvents TableLayoutPanel4 As System.Windows.Forms.TableLayoutPanel
     Friend WithEvents btnCancel As LngSelect.LocalisedControls.Button
-    Friend WithEvents AllPatentsOfZenvaTec As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents AllPatentsOfPatentFamily As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents Label1 As LngSelect.LocalisedControls.Label
     Friend WithEvents Button1 As LngSelect.LocalisedControls.Button
     Friend WithEvents TableLayoutPanel3 As System.Windows.Forms.TableLayoutPanel

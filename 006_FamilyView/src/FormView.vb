@@ -58,7 +58,7 @@ Public Class FormView
 
         Text = LocalisationDb.GetLng(2844)
         btnShowAll.Text = LocalisationDb.GetLng(7057)
-        AllPatentsOfZenvaTec.Text = LocalisationDb.GetLng(7052)
+        AllPatentsOfPatentFamily.Text = LocalisationDb.GetLng(7052)
         ttFamMembers.SetToolTip(btnFamMem, LocalisationDb.GetLng(7055))
         seldoc.SetRepresentative(Glob.DocIdsLst)
         BringToFront()
@@ -229,7 +229,7 @@ Public Class FormView
         End If
     End Sub
 
-    Private Sub AllPatentsOfZenvaTec_click(ByVal sender As Object, ByVal e As System.EventArgs) Handles AllPatentsOfZenvaTec.Click
+    Private Sub AllPatentsOfPatentFamily_click(ByVal sender As Object, ByVal e As System.EventArgs) Handles AllPatentsOfPatentFamily.Click
         For Each fam As Family In FamilyViewCtrl1.Families
             If fam.Hover Then
 

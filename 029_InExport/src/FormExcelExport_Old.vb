@@ -65,7 +65,7 @@ Public Class FormExcelExport_Old
         chkCpc.Text = "CPC"
         chkBxIPC.Text = "IPC"
         chkBxOppDate.Text = LngSelect.My.Resources.strings.OppositionDate
-        chkBxFamLegalStat.Text = LngSelect.My.Resources.strings.legalStatusOfZenvaTec
+        chkBxFamLegalStat.Text = LngSelect.My.Resources.strings.legalStatusOfPatentFamily
         chkBxLegalStat.Text = LngSelect.My.Resources.strings.simplifiedLegalStatus
         chkBxNoDocLink.Text = LngSelect.My.Resources.strings.noDocLink
         chkBxInternalFamId.Text = LngSelect.My.Resources.strings.internalFamID
@@ -77,16 +77,16 @@ Public Class FormExcelExport_Old
         chkBxPub.Text = LngSelect.My.Resources.strings.publishedDate
         chkBxFiled.Text = LngSelect.My.Resources.strings.filed
         chkBxCorpAbst.Text = LngSelect.My.Resources.strings.corporateAbst
-        chkBxZenvaTec.Text = LngSelect.My.Resources.strings.zenvaTec
+        chkBxPatentFamily.Text = LngSelect.My.Resources.strings.patentFamily
         LabelMax.Text = "max."
         gbExportDetails.Text = LngSelect.My.Resources.strings.bibliographicData
         gbCompanyDetails.Text = LngSelect.My.Resources.strings.companySpecificData
         LabelCommentStatus.Text = LngSelect.My.Resources.strings.commentStatus
         LabelAdditionalFields.Text = LngSelect.My.Resources.strings.additionalFields
         btnNone.Text = String.Format("<{0}>", LngSelect.My.Resources.strings.none)
-        btnHighestStatusCommentOfZenvaTec.Text = LngSelect.My.Resources.strings.highestStatusCommentOfZenvaTec
+        btnHighestStatusCommentOfPatentFamily.Text = LngSelect.My.Resources.strings.highestStatusCommentOfPatentFamily
         btnLastStatusCommentOfDocument.Text = LngSelect.My.Resources.strings.lastStatusCommentOfDocument
-        btnLastStatusCommentOfZenvaTec.Text = LngSelect.My.Resources.strings.lastStatusCommentOfZenvaTec
+        btnLastStatusCommentOfPatentFamily.Text = LngSelect.My.Resources.strings.lastStatusCommentOfPatentFamily
     End Sub
 #End Region
 #Region "Form Events"
@@ -104,7 +104,7 @@ Public Class FormExcelExport_Old
         End If
 
         cboStatCmt.Items.Clear()
-        cboStatCmt.Items.AddRange(New System.Windows.Forms.ToolStripItem() {btnNone, btnLastStatusCommentOfZenvaTec, btnLastStatusCommentOfDocument, btnHighestStatusCommentOfZenvaTec})
+        cboStatCmt.Items.AddRange(New System.Windows.Forms.ToolStripItem() {btnNone, btnLastStatusCommentOfPatentFamily, btnLastStatusCommentOfDocument, btnHighestStatusCommentOfPatentFamily})
         cboStatCmt.SelectedIndex = 0
 
         SetLng()
@@ -197,7 +197,7 @@ Public Class FormExcelExport_Old
             .CpcCol = chkCpc.Checked
             .SgtCol = chkBxSgt.Checked
             .FamIdCol = chkBxInternalFamId.Checked
-            .FamCol = chkBxZenvaTec.Checked
+            .FamCol = chkBxPatentFamily.Checked
             .MaxPatFamCnt = nudMaxFamCnt.Value
             .FamLegalStatCol = chkBxFamLegalStat.Checked
             .ShowDocNoLink = chkBxNoDocLink.Checked
@@ -214,11 +214,11 @@ Public Class FormExcelExport_Old
             .CmtFamCol = False
             .CmtDocCol = False
             .CmtValCol = False
-            If cboStatCmt.SelectedItem.Text = btnLastStatusCommentOfZenvaTec.Text Then
+            If cboStatCmt.SelectedItem.Text = btnLastStatusCommentOfPatentFamily.Text Then
                 .CmtFamCol = True
             ElseIf cboStatCmt.SelectedItem.Text = btnLastStatusCommentOfDocument.Text Then
                 .CmtDocCol = True
-            ElseIf cboStatCmt.SelectedItem.Text = btnHighestStatusCommentOfZenvaTec.Text Then
+            ElseIf cboStatCmt.SelectedItem.Text = btnHighestStatusCommentOfPatentFamily.Text Then
                 .CmtValCol = True
             End If
 
@@ -328,7 +328,7 @@ Public Class FormExcelExport_Old
         chkCpc.Checked = chk
         chkBxSgt.Checked = chk
         chkBxInternalFamId.Checked = chk
-        chkBxZenvaTec.Checked = chk
+        chkBxPatentFamily.Checked = chk
         ' This box is set even while it is disabled. Its value is still saved and exported.
         chkBxFamLegalStat.Checked = chk
         chkBxOppDate.Checked = chk
@@ -375,9 +375,9 @@ Public Class FormExcelExport_Old
         ' Position 9 is set for the last family comment, 10 for the last document comment and 11
         ' for the highest family comment, whatever the variable names say. LoadOptFromSvr reads
         ' them in that same order.
-        Dim commentDocSel As Boolean = (cboStatCmt.SelectedItem.Text = btnLastStatusCommentOfZenvaTec.Text)
+        Dim commentDocSel As Boolean = (cboStatCmt.SelectedItem.Text = btnLastStatusCommentOfPatentFamily.Text)
         Dim commentValueSel As Boolean = (cboStatCmt.SelectedItem.Text = btnLastStatusCommentOfDocument.Text)
-        Dim commentStatusSel As Boolean = (cboStatCmt.SelectedItem.Text = btnHighestStatusCommentOfZenvaTec.Text)
+        Dim commentStatusSel As Boolean = (cboStatCmt.SelectedItem.Text = btnHighestStatusCommentOfPatentFamily.Text)
         ' The position of each flag is the contract with LoadOptFromSvr. Positions 0-8 are single
         ' boxes and 9-11 are the status comment choice. Positions 12-25 follow in this order. Only
         ' append new flags at the end, or profiles saved earlier will load into the wrong boxes.
@@ -396,7 +396,7 @@ Public Class FormExcelExport_Old
                         Convert.ToInt32(chkBxIPC.Checked).ToString & _
                         Convert.ToInt32(chkBxSgt.Checked).ToString & _
                         Convert.ToInt32(chkBxInternalFamId.Checked).ToString & _
-                        Convert.ToInt32(chkBxZenvaTec.Checked).ToString & _
+                        Convert.ToInt32(chkBxPatentFamily.Checked).ToString & _
                         Convert.ToInt32(chkBxFamLegalStat.Checked).ToString & _
                         Convert.ToInt32(chkBxNoDocLink.Checked).ToString & _
                         Convert.ToInt32(chkBxOppDate.Checked).ToString & _
@@ -472,11 +472,11 @@ Public Class FormExcelExport_Old
         ' keeps index 0 from the Load handler.
         If loadOpt.Length > 11 Then
             If Convert.ToBoolean(CInt(Convert.ToString(loadOpt.Chars(9)))) Then
-                cboStatCmt.SelectedItem = btnLastStatusCommentOfZenvaTec
+                cboStatCmt.SelectedItem = btnLastStatusCommentOfPatentFamily
             ElseIf Convert.ToBoolean(CInt(Convert.ToString(loadOpt.Chars(10)))) Then
                 cboStatCmt.SelectedItem = btnLastStatusCommentOfDocument
             ElseIf Convert.ToBoolean(CInt(Convert.ToString(loadOpt.Chars(11)))) Then
-                cboStatCmt.SelectedItem = btnHighestStatusCommentOfZenvaTec
+                cboStatCmt.SelectedItem = btnHighestStatusCommentOfPatentFamily
             Else
                 btnNone.Select()
             End If
@@ -493,7 +493,7 @@ Public Class FormExcelExport_Old
         End If
 
         If loadOpt.Length > 15 Then
-            chkBxZenvaTec.Checked = Convert.ToBoolean(CInt(Convert.ToString(loadOpt.Chars(15))))
+            chkBxPatentFamily.Checked = Convert.ToBoolean(CInt(Convert.ToString(loadOpt.Chars(15))))
         End If
         If loadOpt.Length > 16 Then
             chkBxFamLegalStat.Checked = Convert.ToBoolean(CInt(Convert.ToString(loadOpt.Chars(16))))
@@ -576,10 +576,10 @@ Public Class FormExcelExport_Old
     End Sub
 
 
-    Private Sub chkBxFam_CheckedChanged(sender As Object, e As EventArgs) Handles chkBxZenvaTec.CheckedChanged
+    Private Sub chkBxFam_CheckedChanged(sender As Object, e As EventArgs) Handles chkBxPatentFamily.CheckedChanged
         ' The family count and family legal status apply only when the family column is exported.
         ' The designer starts both disabled to match the unchecked box.
-        If chkBxZenvaTec.Checked Then
+        If chkBxPatentFamily.Checked Then
             nudMaxFamCnt.Enabled = True
             chkBxFamLegalStat.Enabled = True
         Else

@@ -135,7 +135,7 @@ namespace LngSelect
             get { return LocalisationDb.GetLng(2483L); }
         }
 
-        public static string ZenvaTec
+        public static string PatentFamily
         {
             get { return LocalisationDb.GetLng(0x9fL); }
         }

@@ -43,7 +43,7 @@ Public Class ContFinal
             ' Fewer than six values, for example an empty string, leaves the view model at its
             ' defaults. Only the first value is trimmed before comparing.
             If values.Length > 5 Then
-                cit.GetZenvaTec = IIf(values(0).Trim() = "1", True, False)
+                cit.GetPatentFamily = IIf(values(0).Trim() = "1", True, False)
                 cit.GetCitations = IIf(values(1) = "1", True, False)
                 cit.GetCitatedBy = IIf(values(2) = "1", True, False)
                 If IsNumeric(values(3)) Then cit.CitationsSelectedIndex = Convert.ToInt32(values(3)) - 1
@@ -57,7 +57,7 @@ Public Class ContFinal
                 'Patent / Family; Citations; Cited By; Number selected Citations; Number selected Cited by;
                 mCitOptions = ""
                 mCitOptions += IIf(cit.SearchEnabled, "1", "0") + ":"
-                mCitOptions += If(cit.GetZenvaTec, "1", "0") + ","
+                mCitOptions += If(cit.GetPatentFamily, "1", "0") + ","
                 mCitOptions += If(cit.GetCitations, "1", "0") + ","
                 mCitOptions += If(cit.GetCitatedBy, "1", "0") + ","
                 mCitOptions += (cit.CitationsSelectedIndex + 1).ToString() + ","

@@ -21,7 +21,7 @@ End Class
 ''' <summary>
 ''' A family of a search result: its loaded members by member id.
 ''' </summary>
-Public Class ZenvaTec
+Public Class PatentFamily
     Inherits Dictionary(Of Integer, PatentMember)
 
     Public FamId As Integer

@@ -22,7 +22,7 @@ Public Class SearchCitationViewModel : Inherits BaseViewModel
     Private _citationsSelectedIndex As Long = 0
     Private _citatedBySelectedIndex As Long = 0
 
-    Private _getZenvaTec As Boolean = False
+    Private _getPatentFamily As Boolean = False
 
     Public Property SearchEnabled As Boolean
         Get
@@ -87,13 +87,13 @@ Public Class SearchCitationViewModel : Inherits BaseViewModel
         End Set
     End Property
 
-    Public Property GetZenvaTec As Boolean
+    Public Property GetPatentFamily As Boolean
         Get
-            Return _getZenvaTec
+            Return _getPatentFamily
         End Get
         Set(value As Boolean)
-            _getZenvaTec = value
-            OnPropertyChanged("GetZenvaTec")
+            _getPatentFamily = value
+            OnPropertyChanged("GetPatentFamily")
         End Set
     End Property
 

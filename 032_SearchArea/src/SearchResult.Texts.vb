@@ -52,7 +52,7 @@ Partial Public Class SearchResult
             Dim m As PatentMember = Nothing
             If Not MemberList.TryGetValue(CInt(cmt.MemId), m) OrElse cmt.Status Is Nothing Then Continue For
             If m.DocStatus Is Nothing OrElse m.DocStatus.Value < cmt.Status.Value Then m.DocStatus = cmt.Status
-            Dim fam As ZenvaTec = Nothing
+            Dim fam As PatentFamily = Nothing
             If PatentList.TryGetValue(m.FamId, fam) AndAlso (fam.FamMaxDocStatus Is Nothing OrElse fam.FamMaxDocStatus.Value < cmt.Status.Value) Then fam.FamMaxDocStatus = cmt.Status
         Next
     End Sub

@@ -47,7 +47,7 @@ Public Class SearchResult
     ''' <summary>
     ''' The loaded rows (one a member) by family id and by member id.
     ''' </summary>
-    Public PatentList As New Dictionary(Of Integer, ZenvaTec)
+    Public PatentList As New Dictionary(Of Integer, PatentFamily)
     Public MemberList As New Dictionary(Of Integer, PatentMember)
 
     ''' <summary>
@@ -142,7 +142,7 @@ Public Class SearchResult
             m.CitFrwCnt = CInt(Val(Attr(row, "citfrw")))
             m.Rank = StartIndex + MemberList.Count
             MemberList(m.MemId) = m
-            If Not PatentList.ContainsKey(m.FamId) Then PatentList.Add(m.FamId, New ZenvaTec With {.FamId = m.FamId})
+            If Not PatentList.ContainsKey(m.FamId) Then PatentList.Add(m.FamId, New PatentFamily With {.FamId = m.FamId})
             PatentList(m.FamId)(m.MemId) = m
             n += 1
         Next

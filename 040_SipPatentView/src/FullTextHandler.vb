@@ -513,7 +513,7 @@ Public Class FullTextSection
                 Case FullTextType.Comment
                     Return ExtendedInterface.CorporateAbstract
                 Case FullTextType.Family
-                    Return ExtendedInterface.ZenvaTec
+                    Return ExtendedInterface.PatentFamily
                 Case Else
                     Return ""
             End Select

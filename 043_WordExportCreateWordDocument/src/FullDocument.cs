@@ -151,7 +151,7 @@ namespace WordExport.CreateWordDocument
 
                     currentLevel = ECreateLevel.ELevel_DocInf;
                     // recFigInFamilyCount goes up once per record and is also passed by ref into
-                    // ZenvaTec, so family rows keep numbering across records.
+                    // PatentFamily, so family rows keep numbering across records.
                     body1.Append(tables.DocInf(dsRead, mdp, pdfLink, recFigInFamilyCount));
                     recFigInFamilyCount++;
 
@@ -159,8 +159,8 @@ namespace WordExport.CreateWordDocument
                     if (Options.Word.ExportFamily)
                     {
                         body1.Append(BreakLine());
-                        body1.Append(paragraphs.UnderHeader(WordStrings.ZenvaTec, ""));
-                        body1.Append(tables.ZenvaTec(dsRead, mdp, pdfLink, ref recFigInFamilyCount));
+                        body1.Append(paragraphs.UnderHeader(WordStrings.PatentFamily, ""));
+                        body1.Append(tables.PatentFamily(dsRead, mdp, pdfLink, ref recFigInFamilyCount));
                     }
 
                     currentLevel = ECreateLevel.ELevel_ExportAddFields;

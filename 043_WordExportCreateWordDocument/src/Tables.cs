@@ -241,7 +241,7 @@ namespace WordExport.CreateWordDocument
             return table5;
         }
 
-        public Table ZenvaTec(DataDownload dsRead, MainDocumentPart mdp, PDFLink pdfLink, ref int id)
+        public Table PatentFamily(DataDownload dsRead, MainDocumentPart mdp, PDFLink pdfLink, ref int id)
         {
             Table table4 = new Table();
 

@@ -29,7 +29,7 @@ namespace WordExport
         public static string AppNoDate => strings.applicationNumber + " (" + strings.filingDate + ")";
         public static string PrioNoDate => strings.priority + " (" + strings.priorityDate + ")";
         public static string FilingDate => strings.filingDate;
-        public static string ZenvaTec => strings.zenvaTec;
+        public static string PatentFamily => strings.patentFamily;
 
         /// <summary>The line that counts the family members left out.</summary>
         public static string More(int count) => "+ " + count + " " + strings.famMember;

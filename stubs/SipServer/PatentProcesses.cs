@@ -2,7 +2,7 @@
 // tables patents, priorities, legalEvents, designatedStates, citations and memberStatus.
 // 164: family data of documents (041_VelneZa/src/SBOGetPatentInfo.vb);
 // 79: citing and cited patents of members (038_SIPCitationTree/src/Server.vb, TreeBuilder.vb);
-// 184: the documents of members' families (041_VelneZa/src/SipZenvaTec.vb, for 005's PDF export).
+// 184: the documents of members' families (041_VelneZa/src/SipPatentFamily.vb, for 005's PDF export).
 using System.Xml.Linq;
 using static SipServer.Server;
 

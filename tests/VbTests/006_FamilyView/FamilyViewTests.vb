@@ -92,7 +92,7 @@ Public Class FamilyViewTests
     <Fact>
     Public Sub PdfExportFindsTheChosenDocumentsInTheFamiliesOfTheMembers()
         Dim ids = Pick({101, 202}, [Step](Of FamilyView.FormView)(Sub(f) Click(f, "btnOK")))
-        Dim family() As VelneZa.SipPatentMember = New VelneZa.SipZenvaTec().GetZenvaTec(VelneZa.User.Login.ActiveUser, {11, 23})
+        Dim family() As VelneZa.SipPatentMember = New VelneZa.SipPatentFamily().GetPatentFamily(VelneZa.User.Login.ActiveUser, {11, 23})
         Assert.Equal({"EP 1120001 A1 11 1", "FR 2700000 A1 23 4"},
                      ids.Select(Function(id) family.First(Function(m) m.DocId = id)).Select(Function(m) m.CC & " " & m.DocNo & " " & m.KD & " " & m.MemId & " " & m.FamId))
     End Sub
@@ -103,7 +103,7 @@ Public Class FamilyViewTests
     ''' </summary>
     <Fact>
     Public Sub PdfExportPassesOverADocumentTheFamiliesLack()
-        Dim family() As VelneZa.SipPatentMember = New VelneZa.SipZenvaTec().GetZenvaTec(VelneZa.User.Login.ActiveUser, {11, 23})
+        Dim family() As VelneZa.SipPatentMember = New VelneZa.SipPatentFamily().GetPatentFamily(VelneZa.User.Login.ActiveUser, {11, 23})
         Assert.DoesNotContain(family, Function(m) m.DocId = 999)
     End Sub
 

@@ -181,7 +181,7 @@ namespace LngSelect.My.Resources
         public static string groupingAuto { get { return ResourceManager.GetString("groupingAuto", resourceCulture); } }
         public static string groupingManu { get { return ResourceManager.GetString("groupingManu", resourceCulture); } }
         public static string help { get { return ResourceManager.GetString("help", resourceCulture); } }
-        public static string highestStatusCommentOfZenvaTec { get { return ResourceManager.GetString("highestStatusCommentOfZenvaTec", resourceCulture); } }
+        public static string highestStatusCommentOfPatentFamily { get { return ResourceManager.GetString("highestStatusCommentOfPatentFamily", resourceCulture); } }
         public static string highlighting { get { return ResourceManager.GetString("highlighting", resourceCulture); } }
         public static string hintExcelExport { get { return ResourceManager.GetString("hintExcelExport", resourceCulture); } }
         public static string hintUseSynonymHighlighting { get { return ResourceManager.GetString("hintUseSynonymHighlighting", resourceCulture); } }
@@ -196,9 +196,9 @@ namespace LngSelect.My.Resources
         public static string lastModified { get { return ResourceManager.GetString("lastModified", resourceCulture); } }
         public static string lastModifiedUser { get { return ResourceManager.GetString("lastModifiedUser", resourceCulture); } }
         public static string lastStatusCommentOfDocument { get { return ResourceManager.GetString("lastStatusCommentOfDocument", resourceCulture); } }
-        public static string lastStatusCommentOfZenvaTec { get { return ResourceManager.GetString("lastStatusCommentOfZenvaTec", resourceCulture); } }
+        public static string lastStatusCommentOfPatentFamily { get { return ResourceManager.GetString("lastStatusCommentOfPatentFamily", resourceCulture); } }
         public static string legalStatus { get { return ResourceManager.GetString("legalStatus", resourceCulture); } }
-        public static string legalStatusOfZenvaTec { get { return ResourceManager.GetString("legalStatusOfZenvaTec", resourceCulture); } }
+        public static string legalStatusOfPatentFamily { get { return ResourceManager.GetString("legalStatusOfPatentFamily", resourceCulture); } }
         public static string lessThanSixLettersAreNotAllowed { get { return ResourceManager.GetString("lessThanSixLettersAreNotAllowed", resourceCulture); } }
         public static string load { get { return ResourceManager.GetString("load", resourceCulture); } }
         public static string loaded { get { return ResourceManager.GetString("loaded", resourceCulture); } }
@@ -350,6 +350,6 @@ namespace LngSelect.My.Resources
         public static string wordStatistic { get { return ResourceManager.GetString("wordStatistic", resourceCulture); } }
         public static string write { get { return ResourceManager.GetString("write", resourceCulture); } }
         public static string yourSessionWasTerminated { get { return ResourceManager.GetString("yourSessionWasTerminated", resourceCulture); } }
-        public static string zenvaTec { get { return ResourceManager.GetString("zenvaTec", resourceCulture); } }
+        public static string patentFamily { get { return ResourceManager.GetString("patentFamily", resourceCulture); } }
     }
 }

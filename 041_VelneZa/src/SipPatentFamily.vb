@@ -1,15 +1,15 @@
 Imports Common
 
-Public Class SipZenvaTec
+Public Class SipPatentFamily
 
   ''' <summary>
   ''' Returns Nothing when the server call fails. memids must not be Nothing.
   ''' </summary>
-  Public Function GetZenvaTec(user As User.Model, memids As Integer()) As SipPatentMember()
+  Public Function GetPatentFamily(user As User.Model, memids As Integer()) As SipPatentMember()
     Dim resStr As String = ""
-    Dim reqStr As String = GetZenvaTecReqStr(user, memids)
+    Dim reqStr As String = GetPatentFamilyReqStr(user, memids)
     If SimpleInterface.ExecuteProcess(ServerObject.Type.PatFam, reqStr, resStr, 0, False, False) Then
-      Return GetZenvaTecResStr(resStr)
+      Return GetPatentFamilyResStr(resStr)
     Else
       Return Nothing
     End If
@@ -18,7 +18,7 @@ Public Class SipZenvaTec
   ''' <summary>
   ''' Returns Nothing when the reply is not valid XML or has no "Family" table.
   ''' </summary>
-  Private Function GetZenvaTecResStr(resStr As String) As SipPatentMember()
+  Private Function GetPatentFamilyResStr(resStr As String) As SipPatentMember()
     Dim xml As New Data.XML.Manager(resStr)
     Dim patFamLst() As SipPatentMember = Nothing
     Dim patCnt As Int64 = 0
@@ -44,7 +44,7 @@ Public Class SipZenvaTec
   ''' One "memlst" row is sent per member id, in the order given, after an "info" row with action
   ''' 2 and the user name.
   ''' </summary>
-  Private Function GetZenvaTecReqStr(user As User.Model, memids As Integer()) As String
+  Private Function GetPatentFamilyReqStr(user As User.Model, memids As Integer()) As String
     Dim xml As New Common.Data.XML.Manager
 
     xml.AddTable("info")

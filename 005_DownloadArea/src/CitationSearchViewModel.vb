@@ -162,14 +162,14 @@ Public Class CitationSearchViewModel
         End Set
     End Property
 
-    Private _getReveaoByOpposition As Boolean = True
-    Public Property GetReveaoByOpposition() As Boolean
+    Private _getRevealByOpposition As Boolean = True
+    Public Property GetRevealByOpposition() As Boolean
         Get
-            Return _getReveaoByOpposition
+            Return _getRevealByOpposition
         End Get
         Set(ByVal value As Boolean)
-            _getReveaoByOpposition = value
-            OnPropertyChanged("GetReveaoByOpposition")
+            _getRevealByOpposition = value
+            OnPropertyChanged("GetRevealByOpposition")
         End Set
     End Property
 
@@ -295,7 +295,7 @@ Public Class CitationSearchViewModel
         If Me.GetSearchReport Then mask += 1
         If Me.GetCitByApp Then mask += 2
         If Me.GetRevealByExam Then mask += 4
-        If Me.GetReveaoByOpposition Then mask += 8
+        If Me.GetRevealByOpposition Then mask += 8
         If Me.GetArticle115 Then mask += 16
         If Me.GetFromInternationSearchReport Then mask += 32
         If Me.GetFromSupplementarySearchReport Then mask += 64
@@ -314,7 +314,7 @@ Public Class CitationSearchViewModel
             Me.GetSearchReport = ((value And 1) = 1)
             Me.GetCitByApp = ((value And 2) = 2)
             Me.GetRevealByExam = ((value And 4) = 4)
-            Me.GetReveaoByOpposition = ((value And 8) = 8)
+            Me.GetRevealByOpposition = ((value And 8) = 8)
             Me.GetArticle115 = ((value And 16) = 16)
             Me.GetFromInternationSearchReport = ((value And 32) = 32)
             Me.GetFromSupplementarySearchReport = ((value And 64) = 64)

@@ -145,14 +145,14 @@ Public Class SearchCitationViewModel : Inherits BaseViewModel
         End Set
     End Property
 
-    Private _getReveaoByOpposition As Boolean = True
-    Public Property GetReveaoByOpposition As Boolean
+    Private _getRevealByOpposition As Boolean = True
+    Public Property GetRevealByOpposition As Boolean
         Get
-            Return _getReveaoByOpposition
+            Return _getRevealByOpposition
         End Get
         Set(value As Boolean)
-            _getReveaoByOpposition = value
-            OnPropertyChanged("GetReveaoByOpposition")
+            _getRevealByOpposition = value
+            OnPropertyChanged("GetRevealByOpposition")
         End Set
     End Property
 
@@ -257,7 +257,7 @@ Public Class SearchCitationViewModel : Inherits BaseViewModel
             If GetSearchReport Then res += 1
             If GetCitByApp Then res += 2
             If GetRevealByExam Then res += 4
-            If GetReveaoByOpposition Then res += 8
+            If GetRevealByOpposition Then res += 8
             If GetArticle115 Then res += 16
             If GetFromInternationSearchReport Then res += 32
             If GetFromSupplementarySearchReport Then res += 64
@@ -272,7 +272,7 @@ Public Class SearchCitationViewModel : Inherits BaseViewModel
             GetSearchReport = ((value And 1) = 1)
             GetCitByApp = ((value And 2) = 2)
             GetRevealByExam = ((value And 4) = 4)
-            GetReveaoByOpposition = ((value And 8) = 8)
+            GetRevealByOpposition = ((value And 8) = 8)
             GetArticle115 = ((value And 16) = 16)
             GetFromInternationSearchReport = ((value And 32) = 32)
             GetFromSupplementarySearchReport = ((value And 64) = 64)

@@ -87,11 +87,11 @@ Partial Public Class FormMainOverView
             m_SearchExplorerIsHidden = False
         End If
 
-        If MeGlob.Glob1.SmiltySrch IsNot Nothing _
+        If MeGlob.Glob1.SemanticSrch IsNot Nothing _
             AndAlso m_CleverSearchIsHidden _
-            AndAlso Not MeGlob.Glob1.SmiltySrch.Visible Then
+            AndAlso Not MeGlob.Glob1.SemanticSrch.Visible Then
 
-            MeGlob.Glob1.SmiltySrch.Visible = True
+            MeGlob.Glob1.SemanticSrch.Visible = True
             m_CleverSearchIsHidden = False
         End If
 
@@ -848,8 +848,8 @@ Partial Public Class FormMainOverView
                     MeGlob.Glob1.PatentView.Translate()
                 End If
 
-                If MeGlob.Glob1.SmiltySrch IsNot Nothing Then
-                    MeGlob.Glob1.SmiltySrch.Translate()
+                If MeGlob.Glob1.SemanticSrch IsNot Nothing Then
+                    MeGlob.Glob1.SemanticSrch.Translate()
                 End If
 
                 If ApplicantForm IsNot Nothing Then

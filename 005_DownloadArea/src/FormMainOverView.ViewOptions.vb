@@ -579,10 +579,10 @@ Partial Public Class FormMainOverView
             End If
         End If
         '### Clever search
-        If Not MeGlob.Glob1.SmiltySrch Is Nothing Then
+        If Not MeGlob.Glob1.SemanticSrch Is Nothing Then
             If Not m_CleverSearchIsHidden Then
-                If MeGlob.Glob1.SmiltySrch.Visible Then
-                    MeGlob.Glob1.SmiltySrch.Visible = False
+                If MeGlob.Glob1.SemanticSrch.Visible Then
+                    MeGlob.Glob1.SemanticSrch.Visible = False
                     m_CleverSearchIsHidden = True
                 End If
             End If

@@ -26,7 +26,7 @@ Public Class GlobalDeclarations1
     Public NoPictureImage As Image
 
     Public PubSgtPool As ServerTree_Itf
-    Public SmiltySrch As FormSemantikSearch
+    Public SemanticSrch As FormSemantikSearch
 
     Public FrmAnalyse As DownloadArea.Forms.FormAnalyse
     Public Analyse As ChartCreator.ChartCreator_Itf
@@ -549,11 +549,11 @@ Public Class GlobalDeclarations1
 
     Friend Sub StartCleverSearch(ByVal docId As Integer, memId As Integer) Handles m_PatentView.StartCleverSearch
         ' A form the user has closed is disposed, so a new one is made in that case as well.
-        If SmiltySrch Is Nothing Then
-            SmiltySrch = New FormSemantikSearch
+        If SemanticSrch Is Nothing Then
+            SemanticSrch = New FormSemantikSearch
         End If
-        If SmiltySrch.IsDisposed Then
-            SmiltySrch = New FormSemantikSearch
+        If SemanticSrch.IsDisposed Then
+            SemanticSrch = New FormSemantikSearch
         End If
 
         ' This is a one-element array that holds only the given document id.
@@ -563,11 +563,11 @@ Public Class GlobalDeclarations1
         ftl.Download()
         Dim wl() = KeyWords.KeyWords_Itf.GetWordLst(fta, ftl)
         Dim men() As Integer = {memId}
-        SmiltySrch.BuildLst(wl, men)
-        If SmiltySrch.Visible Then
-            SmiltySrch.BringToFront()
+        SemanticSrch.BuildLst(wl, men)
+        If SemanticSrch.Visible Then
+            SemanticSrch.BringToFront()
         Else
-            SmiltySrch.Show()
+            SemanticSrch.Show()
         End If
     End Sub
 

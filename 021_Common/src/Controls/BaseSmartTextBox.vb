@@ -27,8 +27,7 @@ Public Class BaseSmartTextBox
     End Sub
 
     Protected Overridable Function CreateDropDownList() As DropDownListForSmartBox
-        Dim v As New DropDownListForSmartBox
-        Return v
+        Return New DropDownListForSmartBox
     End Function
 
 #End Region

@@ -156,8 +156,7 @@ Public Class SipRTFCell
     End Sub
 
     Private Function GetFont() As Font
-        Dim f As Font = New Font("Verdana", 9, FontStyle.Regular)
-        Return f
+        Return New Font("Verdana", 9, FontStyle.Regular)
     End Function
 
     ''' <summary>

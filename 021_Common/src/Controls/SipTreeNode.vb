@@ -402,8 +402,7 @@ Public Class SipTreeNode
         End If
     End Sub
     Protected Overridable Function GetSelBounds() As Rectangle
-        Dim ret As New Rectangle(meIconBounds.X - 2, meBounds.Y, meBounds.Width, meBounds.Height)
-        Return ret
+        Return New Rectangle(meIconBounds.X - 2, meBounds.Y, meBounds.Width, meBounds.Height)
     End Function
     Protected Overridable Sub DrawText(ByVal g As Graphics)
         If meBounds.Width <= 0 Or meBounds.Height <= 0 Then Return

@@ -81,8 +81,7 @@ Public Class Column
 
     Public Function GetRectangle() As System.Drawing.Rectangle
         ' The rectangle is rebuilt from the current coordinates on every call.
-        Dim r As New Drawing.Rectangle(Me.X1, Me.Y1, RowWidth, RowHeight)
-        Return r
+        Return New Drawing.Rectangle(Me.X1, Me.Y1, RowWidth, RowHeight)
     End Function
 
     ''' <param name="clickedRowIdx">The index of the clicked row within the total rows in the list</param>

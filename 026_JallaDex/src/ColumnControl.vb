@@ -54,16 +54,13 @@ Public MustInherit Class ColumnControl
     ''' padding 7, height 35, space 5 puts row 2 at y 77 to 107.
     ''' </summary>
     Public Function GetRowRect(ByVal rowIdx As Integer) As Rectangle
-        Dim rowRect As New Rectangle(Padding.Left, Padding.Top + rowIdx * m_rowHeight, m_container.Columns.GetMaxX2 - Padding.Left, m_rowHeight - m_rowSpace)
-        Return rowRect
+        Return New Rectangle(Padding.Left, Padding.Top + rowIdx * m_rowHeight, m_container.Columns.GetMaxX2 - Padding.Left, m_rowHeight - m_rowSpace)
     End Function
     Public Overridable Function GetCellRect(ByVal rowRect As Rectangle, ByVal col As Column, ByVal rowIdx As Integer) As Rectangle
-        Dim cellRect As New Rectangle(col.X1, rowRect.Y + col.Y1, col.RowWidth, col.RowHeight)
-        Return cellRect
+        Return New Rectangle(col.X1, rowRect.Y + col.Y1, col.RowWidth, col.RowHeight)
     End Function
     Public Overridable Function GetCellRect(ByVal rowIdx As Integer, ByVal col As Column) As Rectangle
-        Dim cellRect As New Rectangle(col.X1, Me.Padding.Top + m_rowHeight * rowIdx + col.Y1, col.RowWidth, col.RowHeight)
-        Return cellRect
+        Return New Rectangle(col.X1, Me.Padding.Top + m_rowHeight * rowIdx + col.Y1, col.RowWidth, col.RowHeight)
     End Function
     ''' <summary>
     ''' Rectangle is a structure, so Nothing returns an all-zero rectangle when GetColumn returns

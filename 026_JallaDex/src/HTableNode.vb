@@ -394,11 +394,9 @@ Public Class HTableNode
             ' ident needed
             Dim ident As Integer = nde.Level * m_nodeDrawer.IdentPixelPerLevel + 15
             If c.CutRightEdge Then
-                Dim r As New Rectangle(col.X1 + ident, rowRect.Y + col.Y1, col.RowWidth - ident, col.RowHeight)
-                Return r
+                Return New Rectangle(col.X1 + ident, rowRect.Y + col.Y1, col.RowWidth - ident, col.RowHeight)
             Else
-                Dim r As New Rectangle(col.X1 + ident, rowRect.Y + col.Y1, col.RowWidth, col.RowHeight)
-                Return r
+                Return New Rectangle(col.X1 + ident, rowRect.Y + col.Y1, col.RowWidth, col.RowHeight)
             End If
 
 

@@ -406,8 +406,7 @@ Namespace BELTETO.TextHighlighting
 
         Public Function CreateNewItem() As SynonymGroup Implements BELTETO.UO.IUserObjectList(Of SynonymGroup).CreateNewItem
             Dim newName As String = LngSelect.LocalisationDb.GetLng(2465)
-            Dim synGrp As New SynonymGroup(Me, newName)
-            Return synGrp
+            Return New SynonymGroup(Me, newName)
         End Function
 
         Public Overridable Function GetSynonyms(ByVal onlyVisible As Boolean) As Synonym()

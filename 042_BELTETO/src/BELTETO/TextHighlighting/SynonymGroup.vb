@@ -245,8 +245,7 @@ Namespace BELTETO.TextHighlighting
         End Function
 
         Public Function AddSynonym(ByVal expression As String) As Synonym
-            Dim syn = New Synonym(Me, expression, False)
-            Return syn
+            Return New Synonym(Me, expression, False)
         End Function
 
         Public Sub AddSynonymsFromText(ByVal text As String)

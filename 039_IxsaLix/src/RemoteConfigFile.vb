@@ -76,8 +76,7 @@ Public Class RemoteConfigFile
         Try
             ' The manager is always looked up under the fixed URI "RemoteConfigFile.nrc" on the
             ' same port as the files.
-            Dim netCfg As IRemoteConfigManager = TryCast ( Activator.GetObject ( GetType ( IRemoteConfigManager ), "Tcp://" + hostname + ":" + port.ToString ( ) + "/RemoteConfigFile.nrc" ), IRemoteConfigManager )
-            Return netCfg
+            Return TryCast ( Activator.GetObject ( GetType ( IRemoteConfigManager ), "Tcp://" + hostname + ":" + port.ToString ( ) + "/RemoteConfigFile.nrc" ), IRemoteConfigManager )
         Catch ex As Exception
             Return Nothing
         End Try

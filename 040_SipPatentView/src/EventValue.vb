@@ -112,7 +112,7 @@ Public Class DocNoValue
     ''' <summary>Legal Status color.</summary>
     Public LsColor As Color = Color.Black
     ''' <summary>Legal Status.</summary>
-    Public Ls As LSType = 0
+    Public Ls As LSType = LSType.NotSet
     ''' <summary>Document Id.</summary>
     Public DocId As Long = 0
 

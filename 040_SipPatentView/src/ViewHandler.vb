@@ -728,8 +728,8 @@ Public Class ViewHandler
 
     Private Sub SetDocNo(ByVal inControl As String, ByVal inPat As VelneZa.SipPatentMember)
         Dim oppStat As String = inPat.LegalStatusName
-        ' A legal status of 0 is shown without a name.
-        If inPat.LegalStatus = 0 Then oppStat = ""
+        ' A legal status that is not set is shown without a name.
+        If inPat.LegalStatus = LSType.NotSet Then oppStat = ""
         Me.DoRaiseEvent(New DocNoValue(inControl, inPat.FullName, oppStat, inPat.LegalStatusColor, inPat.LegalStatus, inPat.DocId), EventType.DocNo)
     End Sub
 

@@ -93,7 +93,7 @@ Public Class Server
         ' The info, select and a second par table are appended to the same document, after the
         ' search tables.
         txt = AddInfoValues(xman.Source)
-        res = ExecuteProcess(79, txt, resStr)
+        res = ExecuteProcess(ServerObject.Type.SBORef, txt, resStr)
         Return CStr(res)
 
     End Function

@@ -126,7 +126,7 @@ Public Class AddFldTable_Obsolete : Inherits Panel
 
                 ' Tagging with fldId keys the response map by field id, which the loop below looks
                 ' up.
-                pm.AddRequest(116, req, fldId)
+                pm.AddRequest(VelneZa.ServerObject.Type.InAdditionalField, req, fldId)
                 addFldData.Add(New AdditionalFieldData(fldId, val, docId, memId, New VelneZa.User.Model(-99, ""), New Date))
 
                 saveAddFld = True

@@ -26,7 +26,7 @@ Public Class Save
 
 		vm.IsValueChanged = False
 
-		rm.AddRequest(116, xml, vm.FieldId)
+		rm.AddRequest(VelneZa.ServerObject.Type.InAdditionalField, xml, vm.FieldId)
 		addFldData.Add(New VelneZa.AdditionalFieldData(vm.FieldId, vm.FieldValue, docId, memId, VelneZa.User.Login.ActiveUser.Id, New DateTime(0)))
 		hasReq = True
 	  End If

@@ -124,7 +124,7 @@ Public Class FormTopIpc
         btnHelp.Font = New Font(btnHelp.Font, FontStyle.Bold)
         btnHelp.ForeColor = Color.Blue
         btnHelp.ToolTip = LocalisationDb.GetLng(2511)
-        btnHelp.ButtonStyle = CType(1024, SipSimpleButton.SipSimpleButtonStyle)
+        btnHelp.ButtonStyle = SipSimpleButton.SipSimpleButtonStyle.normal
 
         ' Suppresses chkCPC_CheckedChanged while the type boxes get their start values. The tree
         ' is not built yet, and m_displayedClassTypes is set from them at the end of Load.

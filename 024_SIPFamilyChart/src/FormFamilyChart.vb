@@ -89,7 +89,7 @@ Public Class FormFamilyChart
         btnHelp.Font = New System.Drawing.Font(btnHelp.Font, FontStyle.Bold)
         btnHelp.ForeColor = Color.Blue
         btnHelp.ToolTip = LngSelect.LocalisationDb.GetLng(2511) 'HELP
-        btnHelp.ButtonStyle = CType(1024, Common.Controls.SipSimpleButton.SipSimpleButtonStyle)
+        btnHelp.ButtonStyle = Common.Controls.SipSimpleButton.SipSimpleButtonStyle.normal
 
     End Sub
     Private Sub sipBtnLck_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles sipBtnLck.Click

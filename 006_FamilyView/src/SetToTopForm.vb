@@ -38,7 +38,7 @@ Public Class SetToTopForm
 
     'other
     Dim ccType As New CCKDType
-    ccType.CC = LngSelect.LocalisationDb.GetLng(CLng(2843))
+    ccType.CC = LngSelect.LocalisationDb.GetLng(2843)
     ccType.CCCount = 0
     ' This extra entry with a count of zero means lstCC is never empty, so selecting index 0 below
     ' always has an item.
@@ -53,7 +53,7 @@ Public Class SetToTopForm
     'Fill CC list
     lstCC.SelectedIndex = 0
 
-    Me.Text = LngSelect.LocalisationDb.GetLng(CLng(2845))
+    Me.Text = LngSelect.LocalisationDb.GetLng(2845)
   End Sub
 
 
@@ -63,13 +63,13 @@ Public Class SetToTopForm
     For Each aCCKDType As CCKDType In m_ccKdTypeLst
       If aCCKDType.CC = strCC Then
         If aCCKDType.AppPublication = True Then
-          lstType.Items.Add(LngSelect.LocalisationDb.GetLng(CLng(2839)))
+          lstType.Items.Add(LngSelect.LocalisationDb.GetLng(2839))
         End If
         If aCCKDType.Grant = True Then
-          lstType.Items.Add(LngSelect.LocalisationDb.GetLng(CLng(2841)))
+          lstType.Items.Add(LngSelect.LocalisationDb.GetLng(2841))
         End If
         If aCCKDType.Utility = True Then
-          lstType.Items.Add(LngSelect.LocalisationDb.GetLng(CLng(2842)))
+          lstType.Items.Add(LngSelect.LocalisationDb.GetLng(2842))
         End If
       End If
     Next
@@ -90,13 +90,13 @@ Public Class SetToTopForm
     ' pair can be added only once.
     For Each aCCKDType As CCKDType In m_ccKdTypeLst
       If aCCKDType.CC = strCC Then
-        If lstType.Items(lstType.SelectedIndex) = LngSelect.LocalisationDb.GetLng(CLng(2839)) Then
+        If lstType.Items(lstType.SelectedIndex) = LngSelect.LocalisationDb.GetLng(2839) Then
           aCCKDType.AppPublication = False
         End If
-        If lstType.Items(lstType.SelectedIndex) = LngSelect.LocalisationDb.GetLng(CLng(2841)) Then
+        If lstType.Items(lstType.SelectedIndex) = LngSelect.LocalisationDb.GetLng(2841) Then
           aCCKDType.Grant = False
         End If
-        If lstType.Items(lstType.SelectedIndex) = LngSelect.LocalisationDb.GetLng(CLng(2842)) Then
+        If lstType.Items(lstType.SelectedIndex) = LngSelect.LocalisationDb.GetLng(2842) Then
           aCCKDType.Utility = False
         End If
         Exit For
@@ -138,13 +138,13 @@ Public Class SetToTopForm
       ' Setting the flag back lets the removed kind appear in lstType again.
       For Each aCCKDType As CCKDType In m_ccKdTypeLst
         If aCCKDType.CC = strCC Then
-          If strKDType = LngSelect.LocalisationDb.GetLng(CLng(2839)) Then
+          If strKDType = LngSelect.LocalisationDb.GetLng(2839) Then
             aCCKDType.AppPublication = True
           End If
-          If strKDType = LngSelect.LocalisationDb.GetLng(CLng(2841)) Then
+          If strKDType = LngSelect.LocalisationDb.GetLng(2841) Then
             aCCKDType.Grant = True
           End If
-          If strKDType = LngSelect.LocalisationDb.GetLng(CLng(2842)) Then
+          If strKDType = LngSelect.LocalisationDb.GetLng(2842) Then
             aCCKDType.Utility = True
           End If
           Exit For

@@ -510,9 +510,9 @@ Public Class TreeBuilder
 
         ' Status 0 shows the noStat icon, 8 the read icon and any other value notRel; the legend
         ' rows use the same three icons.
-        If rootPat.status = CType(0, Long) Then
+        If rootPat.status = 0 Then
             box.Image = My.Resources.noStat
-        ElseIf rootPat.status = CType(8, Long) Then
+        ElseIf rootPat.status = 8 Then
             box.Image = My.Resources.read
         Else
             box.Image = My.Resources.notRel
@@ -597,9 +597,9 @@ Public Class TreeBuilder
                         End If
                     End If
                     box.ToolTip = box.Text
-                    If f.status = CType(0, Long) Then
+                    If f.status = 0 Then
                         box.Image = My.Resources.noStat
-                    ElseIf f.status = CType(8, Long) Then
+                    ElseIf f.status = 8 Then
                         box.Image = My.Resources.read
                     Else
                         box.Image = My.Resources.notRel
@@ -677,9 +677,9 @@ Public Class TreeBuilder
                     End If
                 End If
                 box.ToolTip = box.Text
-                If b.status = CType(0, Long) Then
+                If b.status = 0 Then
                     box.Image = My.Resources.noStat
-                ElseIf b.status = CType(8, Long) Then
+                ElseIf b.status = 8 Then
                     box.Image = My.Resources.read
                 Else
                     box.Image = My.Resources.notRel

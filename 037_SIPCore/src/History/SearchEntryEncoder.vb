@@ -19,14 +19,14 @@ Namespace History
             Try
 
                 If etyType = VelneZa.History.Entry.EntryType.PatNumSearch Then
-                    Dim strCond = GetPatNoString(cond)
-                    Return strCond
+                    Return GetPatNoString(cond)
+
                 ElseIf etyType = VelneZa.History.Entry.EntryType.CitationSearch Then
-                    Dim strCond = GetCitationString(cond)
-                    Return strCond
+                    Return GetCitationString(cond)
+
                 ElseIf etyType = VelneZa.History.Entry.EntryType.Search Then
-                    Dim strCond = GetSearchString(cond)
-                    Return strCond
+                    Return GetSearchString(cond)
+
                 ElseIf etyType = VelneZa.History.Entry.EntryType.ResultCompare Then
                     Return GetResultCompare((cond), allEty)
                 ElseIf etyType = VelneZa.History.Entry.EntryType.CleverSearch Then
@@ -54,14 +54,14 @@ Namespace History
             Try
 
                 If ety.Type() = VelneZa.History.Entry.EntryType.PatNumSearch Then
-                    Dim strCond = GetPatNoString(ety.Cond)
-                    Return strCond
+                    Return GetPatNoString(ety.Cond)
+
                 ElseIf ety.Type() = VelneZa.History.Entry.EntryType.CitationSearch Then
-                    Dim strCond = GetCitationString(ety.Cond)
-                    Return strCond
+                    Return GetCitationString(ety.Cond)
+
                 ElseIf ety.Type() = VelneZa.History.Entry.EntryType.Search Then
-                    Dim strCond = GetSearchString(ety.Cond)
-                    Return strCond
+                    Return GetSearchString(ety.Cond)
+
                 ElseIf ety.Type() = VelneZa.History.Entry.EntryType.ResultCompare Then
                     Return GetResultCompare(ety.Cond(), allEty)
                 ElseIf ety.Type() = VelneZa.History.Entry.EntryType.CleverSearch Then

@@ -194,8 +194,7 @@ Public Class Common
         Dim g As Integer = Int((254 * Rnd()) + 0)
         Randomize()
         Dim b As Integer = Int((254 * Rnd()) + 0)
-        Dim retCol As Color = Color.FromArgb(255, r, g, b)
-        Return retCol
+        Return Color.FromArgb(255, r, g, b)
     End Function
 
     ''' <summary>

@@ -216,16 +216,16 @@ Public Class TreeBuilder
                 'Fetch information about root patent.
                 rootPat.famid = CType(root.Attributes("famid").InnerText, Long)
                 rootPat.memid = CType(root.Attributes("memid").InnerText, Long)
-                rootPat.title = CType(root.Attributes("mutitle").InnerText, String)
-                rootPat.cc = CType(root.Attributes("cc").InnerText, String)
-                rootPat.docno = CType(root.Attributes("docno").InnerText, String)
+                rootPat.title = root.Attributes("mutitle").InnerText
+                rootPat.cc = root.Attributes("cc").InnerText
+                rootPat.docno = root.Attributes("docno").InnerText
                 rootPat.docid = CType(root.Attributes("docid").InnerText, Long)
-                rootPat.kd = CType(root.Attributes("kd").InnerText, String)
+                rootPat.kd = root.Attributes("kd").InnerText
                 rootPat.filed = tools.Number2Date(root.Attributes("mufiled").InnerText)
                 ' Only the root's applicant goes through EntityConverter; citation applicants are
                 ' kept as sent, and CreateAssLst compares all of them by plain string equality.
                 rootPat.ass = EntityConverter.Convert(root.Attributes("muass").InnerText, True)
-                rootPat.rs = CType(root.Attributes("murs").InnerText, String)
+                rootPat.rs = root.Attributes("murs").InnerText
 
             Next
         End If

@@ -30,12 +30,12 @@ Public Class LoadKindOfDocuments
 
         ' The caller's variable receives this new form because the parameter is ByRef.
         frmSearch = New FormFilter()
-        CType(frmSearch.lstAllDcmnts, DataGridView).Columns.Add("clmCC", "CC")
-        CType(frmSearch.lstAllDcmnts, DataGridView).Columns.Add("clmCode", "Kd")
-        CType(frmSearch.lstAllDcmnts, DataGridView).Columns.Add("clmKDBeschreibung", LngSelect.LocalisationDb.GetLng(7061))
-        CType(frmSearch.lstSlctDcmnts, DataGridView).Columns.Add("clmCC", "CC")
-        CType(frmSearch.lstSlctDcmnts, DataGridView).Columns.Add("clmCode", "Kd")
-        CType(frmSearch.lstSlctDcmnts, DataGridView).Columns.Add("clmKDBeschreibung", LngSelect.LocalisationDb.GetLng(7061))
+        frmSearch.lstAllDcmnts.Columns.Add("clmCC", "CC")
+        frmSearch.lstAllDcmnts.Columns.Add("clmCode", "Kd")
+        frmSearch.lstAllDcmnts.Columns.Add("clmKDBeschreibung", LngSelect.LocalisationDb.GetLng(7061))
+        frmSearch.lstSlctDcmnts.Columns.Add("clmCC", "CC")
+        frmSearch.lstSlctDcmnts.Columns.Add("clmCode", "Kd")
+        frmSearch.lstSlctDcmnts.Columns.Add("clmKDBeschreibung", LngSelect.LocalisationDb.GetLng(7061))
 
         Call AddRows(frmSearch)
 

@@ -388,7 +388,7 @@ Public Class FormExcelExport
         For Each fldStr As String In str.Split(",")
             For Each row As Common.Controls.SipViewRow In lstAddFlds.Rows
                 If row.Key.ToString = fldStr Then
-                    CType(row, DataGridViewRow).Cells(0).Value = True
+                    row.Cells(0).Value = True
                 End If
             Next
         Next

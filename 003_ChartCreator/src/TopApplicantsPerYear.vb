@@ -80,8 +80,8 @@ Partial Public Class TopApplicantsPerYear
             appEntry.Id = CLng(applicantNds.ChildNodes(0).InnerText)     'ID
             appEntry.Name = applicantNds.ChildNodes(1).InnerText     'Name 
             appEntry.Name = EntityConverter.Convert(appEntry.Name, True)
-            appEntry.Name = Replace(appEntry.Name, "<BR>", " ") 'replace is workaround for bug 1929
-            appEntry.Name = Replace(appEntry.Name, ";", " ") 'replace is workaround for bug 1929
+            appEntry.Name = Replace(appEntry.Name, "<BR>", " ")
+            appEntry.Name = Replace(appEntry.Name, ";", " ")
             appEntry.Count = CLng(applicantNds.ChildNodes(2).InnerText)     'Anzahl Bewerber
 
             If anlType = ApplicantAnalise.AutomaticClassification Then

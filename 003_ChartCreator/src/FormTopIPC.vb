@@ -265,11 +265,11 @@ Public Class FormTopIpc
     ''' Builds the filter mask from the boxes; for example, IPC and CPC checked gives 1 + 8 = 9.
     ''' </summary>
     Private Function GetCheckedTypes() As IPCItemType
-        Dim r As IPCItemType = 0
-        If chkIpc.Checked Then r += 1
-        If chkEcla.Checked Then r += 2
-        If chkIco.Checked Then r += 4
-        If chkCpc.Checked Then r += 8
+        Dim r As IPCItemType = IPCItemType.NONE
+        If chkIpc.Checked Then r += IPCItemType.IPC
+        If chkEcla.Checked Then r += IPCItemType.Eclaetc
+        If chkIco.Checked Then r += IPCItemType.Ico
+        If chkCpc.Checked Then r += IPCItemType.Cpc
         Return r
     End Function
     Private Sub AddIPCNode(ByVal id As Integer, ByVal nodeList As TreeNodeCollection,

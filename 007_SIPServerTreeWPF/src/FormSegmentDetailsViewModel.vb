@@ -365,8 +365,7 @@ Public Class FormSegmentDetailsViewModel
             ' Sets the field, not the property, so loading neither records a "filter" change
             ' nor rewrites FilterId. An id missing from _filterList throws, is reported, and
             ' leaves ActualFilter Nothing.
-            Dim txt = _filterList.Item(CInt(_sgt.FilterId))
-            _actualFilter = txt
+            _actualFilter = _filterList.Item(CInt(_sgt.FilterId))
             OnPropertyChanged("ActualFilter")
         Catch ex As Exception
             ErrorReporting.ReportError(ex)

@@ -254,8 +254,7 @@ Public Class Common
         Dim myMonth As Integer = CInt(Number.Substring(4, 2))
         Dim myDay As Integer = CInt(Number.Substring(6, 2))
         Dim myYear As Integer = CInt(Number.Substring(0, 4))
-        Dim myDate As New Date(myYear, myMonth, myDay)
-        Return myDate
+        Return New Date(myYear, myMonth, myDay)
     End Function
 
     ''' <summary>

@@ -267,7 +267,7 @@ Public Class AddFldTable
                 tlpChild.AddAutoCompleteItems(sText.Replace(";", ",").Split(","c))
                 ' The changed flag is cleared only once the server has accepted the field, so a
                 ' refused or failed field still counts as changed afterwards.
-                reqMan.AddRequest(116, sXML, fldId)
+                reqMan.AddRequest(VelneZa.ServerObject.Type.InAdditionalField, sXML, fldId)
                 myAddFldList.Add(New VelneZa.AdditionalFieldData(fldId, sText, docId, memId,
                                                                          New VelneZa.User.Model(-99, ""),
                                                                          New Date))

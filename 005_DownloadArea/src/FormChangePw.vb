@@ -71,9 +71,9 @@ Public Class FormChangePw
         Dim newPw As String
         oldPw = txtOldPw.Text
         newPw = txtNewPw.Text
-        Dim orgtvs As New VelneZa.ServerPassword
+        Dim srvPw As New VelneZa.ServerPassword
         Try
-            orgtvs.Change(oldPw, newPw)
+            srvPw.Change(oldPw, newPw)
         Catch ex As Exception
             MsgBox(ex.Message)
             Return False

@@ -53,7 +53,7 @@ Public Class DownloadAreaMngr
             End If
 
             ' ShowDialog blocks until the overview form closes.
-            DirectCast(Glob1.FormOverView, Form).ShowDialog()
+            Glob1.FormOverView.ShowDialog()
         Catch ex As Exception
             Throw
         End Try

@@ -186,8 +186,8 @@ Public Class FormExcelExport
             ' Generate List of resultMemberIds
             ' -------------------------------------
             ' throws ex if place 2 member does not exist
-            resDocIds = CType(MeGlob.Glob1.FormOverView.GetSelDocIdsInt(), Integer())
-            resMemIds = CType(MeGlob.Glob1.FormOverView.GetSelMemIds(), Integer())
+            resDocIds = MeGlob.Glob1.FormOverView.GetSelDocIdsInt()
+            resMemIds = MeGlob.Glob1.FormOverView.GetSelMemIds()
 
             If resMemIds.Length = 0 Then
                 MsgBox(LngSelect.My.Resources.strings.nothingToDownload, MsgBoxStyle.Information, Application.ProductName)
@@ -633,8 +633,8 @@ Public Class FormExcelExport
     End Sub
 
     Private Sub btnFamilyView_Click_1(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnFamilyView.Click
-        Dim selDocIds() As Integer = CType(MeGlob.Glob1.FormOverView.GetSelDocIdsInt(), Integer())
-        Dim selMemIds() As Integer = CType(MeGlob.Glob1.FormOverView.GetSelMemIds(), Integer())
+        Dim selDocIds() As Integer = MeGlob.Glob1.FormOverView.GetSelDocIdsInt()
+        Dim selMemIds() As Integer = MeGlob.Glob1.FormOverView.GetSelMemIds()
 
         ' A changed overview selection discards the previous family-member choice and starts again
         ' from the new documents.

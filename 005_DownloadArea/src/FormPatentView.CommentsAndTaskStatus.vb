@@ -207,7 +207,7 @@ Partial Public Class FormPatentView
   Private Sub SaveAdditionalFields()
     Dim pat = meFamily(meDocId)
     Dim addFldData As AdditionalFieldDataList = Nothing
-    Dim returnErr As Boolean = tabAddFld.Save(CType(meDocId, Integer), meMemId, User.Login.ActiveUser.Id, addFldData)
+    Dim returnErr As Boolean = tabAddFld.Save(meDocId, meMemId, User.Login.ActiveUser.Id, addFldData)
     If addFldData.Count > 0 Then
       RaiseEvent AddFldChanged(pat.FamId, meMemId, meDocId, addFldData)
     End If

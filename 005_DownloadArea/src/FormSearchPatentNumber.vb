@@ -138,9 +138,9 @@ Public Class FormSearchPatentNumber
                     Do While ms.Next
                         ' Each row becomes one line, e.g. cc "EP", dn "1234567", kd "A1" gives "EP
                         ' 1234567 A1".
-                        s &= CType(ms.Value("cc"), String) & " "
-                        s &= CType(ms.Value("dn"), String) & " "
-                        s &= CType(ms.Value("kd"), String) & vbNewLine
+                        s &= ms.Value("cc") & " "
+                        s &= ms.Value("dn") & " "
+                        s &= ms.Value("kd") & vbNewLine
                     Loop
                     txtPatNo.Text = s.Trim
                 End If

@@ -1116,7 +1116,7 @@ Public Class SearchManager
   ''' <remarks>for long term fix, improve structure to hide schema object from client</remarks>
   Private Sub SetSearchWordHightlighting(srchWords As String)
     ' The option defaults to True, so highlighting is updated unless the user turned it off.
-    If CType(ServerUserOptions.UserOptions, VelneZa.ServerOptions).GetValBool("SetFulltextTermsToHighlighting", True, True) Then
+    If ServerUserOptions.UserOptions.GetValBool("SetFulltextTermsToHighlighting", True, True) Then
       Dim keywordList As New List(Of String)
       ' srchWords must not be Nothing. Terms are comma-separated, trimmed, and empty or repeated
       ' ones dropped (case-sensitive), e.g. "a, b,,a" gives {"a","b"}.

@@ -4,7 +4,7 @@ Imports Common.Collections
 Public Class ServerSortOrder
   Public Shared Function GetList() As SortFieldCollection
     Dim colLst As New SortFieldCollection
-    Dim tempColLst As SortFieldCollection = StringToList(CType(VelneZa.ServerUserOptions.UserOptions, ServerOptions).ValStr("ColumnSortDirection"))
+    Dim tempColLst As SortFieldCollection = StringToList(VelneZa.ServerUserOptions.UserOptions.ValStr("ColumnSortDirection"))
     Dim tempDefList As SortFieldCollection = MeGlob.Glob1.FormOverView.GetSortFields
     ' Stored entries are walked in Pos order, so colLst holds them ordered by saved position.
     Dim slTempColLst As New SortedListOf(Of SortField)(tempColLst.ToArray, "Pos", SortedListOf.AttributeType.field)
@@ -38,7 +38,7 @@ Public Class ServerSortOrder
 
   Public Shared Sub Upload(ByVal colLst As SortFieldCollection)
     CType(VelneZa.ServerUserOptions.UserOptions, ServerOptions).ValStr("ColumnSortDirection") = ListToString(colLst)
-    CType(VelneZa.ServerUserOptions.UserOptions, ServerOptions).Upload()
+    VelneZa.ServerUserOptions.UserOptions.Upload()
   End Sub
 
   Private Shared Function ListToString(ByVal colLst As SortFieldCollection) As String

@@ -2657,7 +2657,7 @@ Public Class SipResultList
         ElseIf cell.ColumnIndex = Me.Columns("colDocLnk").Index Then
           Dim lnkMem As PatentMember = Nothing
           If Me.GetMember(row.Key, lnkMem) Then
-            CType(MeGlob.Glob1.m_DocLinkBrowser, System.Windows.Forms.Control).Show()
+            MeGlob.Glob1.m_DocLinkBrowser.Show()
             MeGlob.Glob1.m_DocLinkBrowser.ShowLinks(lnkMem.DocId)
           End If
         Else

@@ -456,9 +456,9 @@ Public Class ViewHandler
             Dim mIco As Image = Nothing
             Dim mTxt As String = ""
             For Each p As VelneZa.SipPatentMember In patLst.Values
-                For Each c As VelneZa.DocumentComment In DirectCast(p.DocCmtCmtList, Generic.Dictionary(Of Long, VelneZa.DocumentComment)).Values
-                    If DirectCast(p.DocCmtStatList, Generic.Dictionary(Of Long, VelneZa.DocCmtStatus)).ContainsKey(c.StatId) Then
-                        Dim d As VelneZa.DocCmtStatus = DirectCast(p.DocCmtStatList, Generic.Dictionary(Of Long, VelneZa.DocCmtStatus))(c.StatId)
+                For Each c As VelneZa.DocumentComment In p.DocCmtCmtList.Values
+                    If p.DocCmtStatList.ContainsKey(c.StatId) Then
+                        Dim d As VelneZa.DocCmtStatus = p.DocCmtStatList(c.StatId)
                         If d.Value > mVal Then
                             mVal = d.Value
                             mIco = d.Icon

@@ -257,7 +257,7 @@ Public Class Parse
             If Not ignoreStopWrd And StoppWordList.IsStpWrd(newItm) And Not isInFct Then
               Throw New Exception(LngSelect.LocalisationDb.GetLng(381) & newItm & LngSelect.LocalisationDb.GetLng(382))
             End If
-            xmlSrch.AddVal(newItm, CInt(itPos), cmpType)
+            xmlSrch.AddVal(newItm, itPos, cmpType)
         End Select
       End If
     Loop

@@ -419,8 +419,7 @@ Partial Public Class FormMainOverView
         If ImageViewerIsActive Then
             Throw New NotImplementedException
         End If
-        Dim memIds As Integer() = ctrlDwnldLst.GetNotRelMemIds()
-        Return memIds
+        Return ctrlDwnldLst.GetNotRelMemIds()
     End Function
 
 
@@ -428,8 +427,7 @@ Partial Public Class FormMainOverView
         If ImageViewerIsActive Then
             Throw New NotImplementedException
         End If
-        Dim memIds As Integer() = ctrlDwnldLst.GetUnReadMemIds()
-        Return memIds
+        Return ctrlDwnldLst.GetUnReadMemIds()
     End Function
 
 

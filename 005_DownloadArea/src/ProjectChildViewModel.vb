@@ -43,8 +43,7 @@ Public Class ProjectChildViewModel
     ''' </summary>
     Public ReadOnly Property StatusVisibility As Visibility
         Get
-            Dim x As Visibility = Visibility.Visible
-            Return x
+            Return Visibility.Visible
         End Get
     End Property
 

@@ -39,8 +39,7 @@ Public Class ServerCommunicator
       procId = VelneZa.ServerObject.Type.ExecSearchPatNmbrLstWithAddFam
     End If
     Dim retCode As Integer = 0
-    Dim tmpRes As Boolean = ExecuteProcess(procId, AddInfoValues(inXML), outResult, retCode)
-    Return tmpRes
+    Return ExecuteProcess(procId, AddInfoValues(inXML), outResult, retCode)
   End Function
 
   Public Function DownloadDocNoLst(ByVal svrTabId As Long, ByVal asTxt As Boolean) As String

@@ -115,23 +115,23 @@ Public Class FamilyRTFTable
         row.Cells.Add(New Common.Data.RTF.Table.Cell(cellData.ToArray))
 
         'Legal State
-        If ColumnVisible(20) Then
+        If ColumnVisible(Column.LS) Then
             cellData2.Add(New Common.Data.RTF.Image(MeGlob.Glob1.GetLSImage(pat.LegalStatus)))
-            If ColumnVisible(30) Or ColumnVisible(25) Then
+            If ColumnVisible(Column.PDF) Or ColumnVisible(Column.Lnk) Then
                 cellData2.Add(New Common.Data.RTF.Text("     "))
             End If
         End If
 
         'PDF
-        If ColumnVisible(30) Then
+        If ColumnVisible(Column.PDF) Then
             cellData2.Add(New Common.Data.RTF.Image(My.Resources.PDF_20))
-            If ColumnVisible(25) Then
+            If ColumnVisible(Column.Lnk) Then
                 cellData2.Add(New Common.Data.RTF.Text("     "))
             End If
         End If
 
         'Doc Links
-        If ColumnVisible(25) Then
+        If ColumnVisible(Column.Lnk) Then
             If pat.HasDocLinks Then
                 cellData2.Add(New Common.Data.RTF.Image(My.Resources.File_20))
             Else
@@ -139,28 +139,28 @@ Public Class FamilyRTFTable
             End If
         End If
 
-        If ColumnVisible(20) Or ColumnVisible(30) Or ColumnVisible(25) Then
+        If ColumnVisible(Column.LS) Or ColumnVisible(Column.PDF) Or ColumnVisible(Column.Lnk) Then
             row.Cells.Add(New Common.Data.RTF.Table.Cell(cellData2.ToArray))
         End If
 
         'Application No
-        If ColumnVisible(35) Then
+        If ColumnVisible(Column.AppNo) Then
             row.Cells.Add(New Common.Data.RTF.Table.Cell(pat.AppNo))
         End If
 
         'Published
-        If ColumnVisible(40) Then
+        If ColumnVisible(Column.Pub) Then
             row.Cells.Add(New Common.Data.RTF.Table.Cell(pat.Published.ToString("yyyy-MM-dd")))
         End If
 
         'Filed
-        If ColumnVisible(50) Then
+        If ColumnVisible(Column.Filed) Then
             row.Cells.Add(New Common.Data.RTF.Table.Cell(pat.Filed.ToString("yyyy-MM-dd")))
         End If
 
         'Additional Fields
         For Each fldId As Integer In mShownCols
-            ' Only additional field ids are found here. The fixed ids 20, 35, 40 and 50 in
+            ' Only additional field ids are found here. The fixed ids Column.LS, AppNo, Pub and Filed in
             ' mShownCols are handled above.
             If pat.AddFldList.ContainsKey(fldId) Then
                 Dim val As String = GetFieldValue(pat.DocId, fldId, pat.AddFldData)
@@ -349,36 +349,36 @@ Public Class FamilyRTFTable
         hRow.Cells.Add(New Common.Data.RTF.Table.Cell(hCellData.ToArray))
 
         'Legal State
-        If ColumnVisible(20) Then
+        If ColumnVisible(Column.LS) Then
             hCellData3.Add(GetHeaderText("LS:"))
             If sortId = 20 Then
                 hCellData3.Add(New Common.Data.RTF.Image(actIco))
             Else
                 hCellData3.Add(New Common.Data.RTF.Image(disIco))
             End If
-            If ColumnVisible(30) Or ColumnVisible(25) Then
+            If ColumnVisible(Column.PDF) Or ColumnVisible(Column.Lnk) Then
                 hCellData3.Add(New Common.Data.RTF.Text("   "))
             End If
         End If
 
         'PDF
-        If ColumnVisible(30) Then
+        If ColumnVisible(Column.PDF) Then
             hCellData3.Add(GetHeaderText("PDF:"))
-            If ColumnVisible(25) Then
+            If ColumnVisible(Column.Lnk) Then
                 hCellData3.Add(New Common.Data.RTF.Text("   "))
             End If
         End If
 
-        If ColumnVisible(25) Then
+        If ColumnVisible(Column.Lnk) Then
             hCellData3.Add(GetHeaderText("Link:"))
         End If
 
-        If ColumnVisible(20) Or ColumnVisible(30) Or ColumnVisible(25) Then
+        If ColumnVisible(Column.LS) Or ColumnVisible(Column.PDF) Or ColumnVisible(Column.Lnk) Then
             hRow.Cells.Add(New Common.Data.RTF.Table.Cell(hCellData3.ToArray))
         End If
 
         'App No
-        If ColumnVisible(35) Then
+        If ColumnVisible(Column.AppNo) Then
             If sortId = 35 Then
                 hRow.Cells.Add(New Common.Data.RTF.Table.Cell(New Common.Data.RTF.Element() {New Common.Data.RTF.Text("App No:"), New Common.Data.RTF.Image(actIco)}))
             Else
@@ -387,7 +387,7 @@ Public Class FamilyRTFTable
         End If
 
         'Published
-        If ColumnVisible(40) Then
+        If ColumnVisible(Column.Pub) Then
             If sortId = 40 Then
                 hRow.Cells.Add(New Common.Data.RTF.Table.Cell(New Common.Data.RTF.Element() {GetHeaderText("Published:"), New Common.Data.RTF.Image(actIco)}))
             Else
@@ -396,7 +396,7 @@ Public Class FamilyRTFTable
         End If
 
         'Prio / Filed
-        If ColumnVisible(50) Then
+        If ColumnVisible(Column.Filed) Then
             If sortId = 50 Then
                 hRow.Cells.Add(New Common.Data.RTF.Table.Cell(New Common.Data.RTF.Element() {GetHeaderText("Filed:"), New Common.Data.RTF.Image(actIco)}))
             Else
@@ -450,26 +450,26 @@ Public Class FamilyRTFTable
 
         rtfTab.Columns.Add(colFamMem)
 
-        ' Legal state, PDF and link share one column, recorded in mShownCols under 20. Header and
+        ' Legal state, PDF and link share one column, recorded in mShownCols under Column.LS. Header and
         ' body rows apply the same visibility checks, so their cells line up with these columns.
-        If ColumnVisible(20) Or ColumnVisible(30) Or ColumnVisible(25) Then
+        If ColumnVisible(Column.LS) Or ColumnVisible(Column.PDF) Or ColumnVisible(Column.Lnk) Then
             rtfTab.Columns.Add(colLS)
-            mShownCols.Add(20)
+            mShownCols.Add(Column.LS)
         End If
 
-        If ColumnVisible(35) Then
+        If ColumnVisible(Column.AppNo) Then
             rtfTab.Columns.Add(colAppNo)
-            mShownCols.Add(35)
+            mShownCols.Add(Column.AppNo)
         End If
 
-        If ColumnVisible(40) Then
+        If ColumnVisible(Column.Pub) Then
             rtfTab.Columns.Add(colPub)
-            mShownCols.Add(40)
+            mShownCols.Add(Column.Pub)
         End If
 
-        If ColumnVisible(50) Then
+        If ColumnVisible(Column.Filed) Then
             rtfTab.Columns.Add(colFiled)
-            mShownCols.Add(50)
+            mShownCols.Add(Column.Filed)
         End If
 
         If fldLst.Count > 0 Then
@@ -538,7 +538,7 @@ Public Class FamilyRTFTable
                 ' Column 2 is the combined legal state/PDF/link column whenever it is shown,
                 ' because MakeColumns adds it directly after the member column. It holds images,
                 ' so padding it by text length would misplace the following tab.
-                If cc = 2 And mShownCols.Contains(20) Then
+                If cc = 2 And mShownCols.Contains(Column.LS) Then
                     'do not accumulate text  in LS colums
                     sb.Append(cellTextFull)
                 Else

@@ -26,11 +26,11 @@ Public Class FormBigFigure
     End Property
 
     Private Sub FormBigFigure_Load(sender As Object, e As EventArgs) Handles MyBase.Load
-        'Restoring the old Form BackColor (fixed Bug 5142)
+        'Restoring the old Form BackColor
         Me.Icon = System.Drawing.Icon.FromHandle(My.Resources.patentView.GetHicon)
         Me.BackColor = Color.White
 
-        'new bug 5143 if you hide the progress in the bigfigures
+        'the progress stays shown in the big figure
         picImage.ProgressBar.Visible = True
         picImage.PDFButton.Visible = True
         ' Assigning the control's PDF button to the WithEvents field attaches btnPdf_Click. Before

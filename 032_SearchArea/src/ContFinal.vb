@@ -187,8 +187,8 @@ Public Class ContFinal
         End If
 
         ' The recursion check runs before anything is written, so a cyclic nesting is never
-        ' stored. Objects of type 5 skip this check.
-        If Not searchObj.type = 5 And CheckForRecursiveSearch(searchObj) Then
+        ' stored. Searches from a file skip this check.
+        If Not searchObj.type = Search.Location.file And CheckForRecursiveSearch(searchObj) Then
             ShowRecursivSearchMessage()
             Exit Sub
         End If

@@ -162,7 +162,7 @@ Public Class MainSearchManager
                 rtnBlock = New SBpatentunit
             Case SearchBlockType.SavedSearch
                 rtnBlock = New ContFinal
-                DirectCast(rtnBlock, ContFinal).OpenSearch(CType(3, IxsaLix.Types.Search.Location), False)
+                DirectCast(rtnBlock, ContFinal).OpenSearch(IxsaLix.Types.Search.Location.Database, False)
             Case SearchBlockType.Container
                 rtnBlock = New ContFinal
                 rtnBlock.AddDummyPanel()

@@ -185,18 +185,18 @@ Public Class FormSelectIPC
     ''' is 1 + 8 = 9. Adding works like Or here because each flag is added at most once.
     ''' </summary>
     Private Function GetCheckedTypes() As IPCItemType
-        Dim t As IPCItemType = 0
+        Dim t As IPCItemType = IPCItemType.NONE
         If chkIpc.Checked Then
-            t += CType(1, Byte)
+            t += IPCItemType.IPC
         End If
         If chkEcla.Checked Then
-            t += CType(2, Byte)
+            t += IPCItemType.ECLA
         End If
         If chkIco.Checked Then
-            t += CType(4, Byte)
+            t += IPCItemType.ICO
         End If
         If chkCpc.Checked Then
-            t += CType(8, Byte)
+            t += IPCItemType.CPC
         End If
         Return t
     End Function
@@ -243,11 +243,11 @@ Public Class FormSelectIPC
                 ipcNde.Checked = True
                 doNotCheck = False
             End If
-            If ipcItem.Type = 8 Or ipcItem.Type = 12 Then
+            If ipcItem.Type = IPCItemType.CPC Or ipcItem.Type = 12 Then
                 ipcNde.ForeColor = Color.Blue
-            ElseIf ipcItem.Type = 2 Then
+            ElseIf ipcItem.Type = IPCItemType.ECLA Then
                 ipcNde.ForeColor = Color.DarkViolet
-            ElseIf ipcItem.Type = 4 Then
+            ElseIf ipcItem.Type = IPCItemType.ICO Then
                 ipcNde.ForeColor = Color.Green
             Else
                 ipcNde.ForeColor = Color.Black
@@ -471,16 +471,16 @@ Public Class FormSelectIPC
             Dim parId As Integer = itm.Id
             ' Turns on the schemes the found item carries so the filter cannot hide it. Each
             ' change runs chkCPC_CheckedChanged.
-            If CInt(itm.Type And 1) = 1 And Not chkIpc.Checked Then
+            If CInt(itm.Type And IPCItemType.IPC) = IPCItemType.IPC And Not chkIpc.Checked Then
                 chkIpc.Checked = True
             End If
-            If CInt(itm.Type And 2) = 2 And Not chkEcla.Checked Then
+            If CInt(itm.Type And IPCItemType.ECLA) = IPCItemType.ECLA And Not chkEcla.Checked Then
                 chkEcla.Checked = True
             End If
-            If CInt(itm.Type And 4) = 4 And Not chkIco.Checked Then
+            If CInt(itm.Type And IPCItemType.ICO) = IPCItemType.ICO And Not chkIco.Checked Then
                 chkIco.Checked = True
             End If
-            If CInt(itm.Type And 8) = 8 And Not chkCpc.Checked Then
+            If CInt(itm.Type And IPCItemType.CPC) = IPCItemType.CPC And Not chkCpc.Checked Then
                 chkCpc.Checked = True
             End If
             Dim parents As Dictionary(Of Integer, IPCItem) = IPCList.GetAllParents(itm.Id)

@@ -1067,7 +1067,7 @@ Public Class SBIPC
             Dim chkTypes As IPCSelect.IPCItemType = Me.GetCheckTypes
             Dim toRemove As New List(Of IPCSelect.IPCItem)
             For Each kvp As KeyValuePair(Of Integer, IPCSelect.IPCItem) In Me.selectedItems
-                If (kvp.Value.Type And chkTypes) = CType(0, IPCSelect.IPCItemType) Then toRemove.Add(kvp.Value)
+                If (kvp.Value.Type And chkTypes) = IPCSelect.IPCItemType.NONE Then toRemove.Add(kvp.Value)
             Next
             If toRemove.Count > 0 Then
                 Dim result As MsgBoxResult = MsgBox("Remove " + toRemove.Count.ToString + " Classes?", MsgBoxStyle.YesNo)

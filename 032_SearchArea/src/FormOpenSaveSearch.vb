@@ -633,8 +633,8 @@ Public Class FormOpenSaveSearch
 
             ' .isf files are marked in blue and get the search icon at index 3.
             If tmpFile.File.Extension.ToLower.Equals(".isf") Then
-                CType(row, DataGridViewRow).Cells("colName").Style.ForeColor = Color.Blue
-                CType(row, DataGridViewRow).Cells("colImg").Value = img.Images(3)
+                row.Cells("colName").Style.ForeColor = Color.Blue
+                row.Cells("colImg").Value = img.Images(3)
             End If
 
         End If

@@ -369,7 +369,7 @@ Public Class FormResultSetOverview
             If Instance.AddNew(newName, svrTabId, resCount, newId, bAsync, VelneZa.User.Login.ActiveUser) Then
                 ' When the set is made from the current search, the current search id moves to the
                 ' new set. Replace then treats that set as itself.
-                If m_GlobSearch_ServerTabId = svrTabId Then m_GlobSearch_ServerTabId = CInt(newId)
+                If m_GlobSearch_ServerTabId = svrTabId Then m_GlobSearch_ServerTabId = newId
                 ' An asynchronous add reloads the whole list and selects newId. Otherwise only the
                 ' new row is added and the grid is re-sorted.
                 If bAsync Then

@@ -167,9 +167,9 @@ Public Class SBPeriod
         End If
 
         If DateField.FieldIsValid(DirectCast(sender, SipFlatTextBox), lField) Then
-            CType(sender, Object).BackColor = Color.White
+            sender.BackColor = Color.White
         Else
-            CType(sender, Object).BackColor = Color.Red
+            sender.BackColor = Color.Red
         End If
     End Sub
 

@@ -179,10 +179,10 @@ Public Class SSBPhrase
 
         ' Each box is set from the presence of its letter in d2, so the letter order does not
         ' matter. An empty d2 clears all four boxes.
-        chkTitle.Checked = tArea.Contains(CStr("T"))
-        chkAbst.Checked = tArea.Contains(CStr("A"))
-        chkClm.Checked = tArea.Contains(CStr("C"))
-        chkDsc.Checked = tArea.Contains(CStr("D"))
+        chkTitle.Checked = tArea.Contains("T")
+        chkAbst.Checked = tArea.Contains("A")
+        chkClm.Checked = tArea.Contains("C")
+        chkDsc.Checked = tArea.Contains("D")
         ctrlPhrase.Text = txt
     End Sub
 

@@ -531,12 +531,12 @@ Partial Public Class SearchAreaDialog
             ' Stored 0 or 3 checks both boxes, 1 only the patent box, 2 only the application box.
             ' Any other value leaves both unchecked, which StartPatNoSearch treats as searching
             ' all.
-            If CInt(searvhOptions) = 0 Or CInt(searvhOptions) = 3 Then
+            If searvhOptions = 0 Or searvhOptions = 3 Then
                 cBxAppNo.Checked = True
                 cBxPatNo.Checked = True
-            ElseIf CInt(searvhOptions) = 1 Then
+            ElseIf searvhOptions = 1 Then
                 cBxPatNo.Checked = True
-            ElseIf CInt(searvhOptions) = 2 Then
+            ElseIf searvhOptions = 2 Then
                 cBxAppNo.Checked = True
             End If
         End If

@@ -193,8 +193,7 @@ Public Class DBSearchNEW_Unused
         Const ws As String = " "
         ' xmlCond goes in as raw markup, which matches the InnerXml that AddXMLFields reads back.
         ' For example, op "and" and pos 3 give <field op='and' pos='3'>...</field>.
-        Dim res As String = "<field" + ws + "op='" + inFld.op + "'" + ws + "pos='" + inFld.pos.ToString + "'>" + inFld.xmlCond + "</field>"
-        Return res
+        Return "<field" + ws + "op='" + inFld.op + "'" + ws + "pos='" + inFld.pos.ToString + "'>" + inFld.xmlCond + "</field>"
     End Function
 
     Private Shared Function GetNewSearchId(ByRef db As Connector) As Integer

@@ -15,8 +15,7 @@ Partial Public Class FormSearchWordList
     End Property
     Public Shared ReadOnly Property [New]() As FormSearchWordList
         Get
-            Dim tmpFormSearchWordList As New FormSearchWordList
-            Return tmpFormSearchWordList
+            Return New FormSearchWordList
         End Get
     End Property
 

@@ -302,9 +302,7 @@ Public Class SBPeriod
         Dim d As Integer = Integer.Parse(day)
         Dim m As Integer = Integer.Parse(month)
         Dim y As Integer = Integer.Parse(year)
-        Dim str As Date = New Date(y, m, d)
-
-        Return str
+        Return New Date(y, m, d)
     End Function
 
     Public Shared Function CreateXml(ByVal colName As String, ByVal cmp As xmlSearch.compareType, ByVal dte1 As Date, ByVal dte2 As Date, ByVal withFam As Long) As String

@@ -223,8 +223,7 @@ Public Class SSBPeriod
     ''' Integer.Parse, and an impossible date such as 31/02 throws in the DateTime constructor.
     ''' </summary>
     Private Function ParseDate(ByVal y As String, ByVal m As String, ByVal d As String) As DateTime
-        Dim dte As New DateTime(Integer.Parse(y), Integer.Parse(m), Integer.Parse(d))
-        Return dte
+        Return New DateTime(Integer.Parse(y), Integer.Parse(m), Integer.Parse(d))
     End Function
 
     Private Sub MakeCondXML(ByVal prs As Parse, ByVal pos As Integer, ByVal colName As String)

@@ -69,7 +69,6 @@ Public Class FormOpenSaveSearch
     ''' The location bar and its separator are always shown or hidden together.
     ''' </summary>
     Public Property ShowLocation() As Boolean
-        'GIF 780
         Get
             Return pnlLocation.Visible
         End Get
@@ -110,7 +109,7 @@ Public Class FormOpenSaveSearch
 
     Public Sub UpdateList()
         ' Always reloads with the Database location, whatever location is currently shown.
-        Init(WindowType, Search.Location.Database) 'GIF 1442
+        Init(WindowType, Search.Location.Database)
     End Sub
 
     Public Sub Init(ByVal iType As ShowType, ByVal selLocation As Types.Search.Location)
@@ -203,7 +202,7 @@ Public Class FormOpenSaveSearch
                 data(2) = obj.crTme.ToString("yyyy-MM-dd HH:mm:ss")
                 data(3) = obj.lModTme.ToString("yyyy-MM-dd HH:mm:ss")
                 data(4) = obj.lModUsrName
-                data(5) = obj.ownerName 'GIF 1057
+                data(5) = obj.ownerName
                 data(6) = obj.StrPms(Glob.User.Id)
                 ' A concrete location lists only searches of exactly that type. "All" lists LoadDb
                 ' and Database searches but leaves out SystemDrive.

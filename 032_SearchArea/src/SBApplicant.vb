@@ -606,7 +606,7 @@ Public Class SBApplicant
 
 
         If nde.FirstChild.Attributes.GetNamedItem("wholefam") IsNot Nothing Then
-            If nde.FirstChild.Attributes.GetNamedItem("wholefam").Value.ToString.Equals("1") Then
+            If nde.FirstChild.Attributes.GetNamedItem("wholefam").Value.Equals("1") Then
                 IncludeWholeFam = True
             Else
                 IncludeWholeFam = False

@@ -686,7 +686,7 @@ Public Class SBIPC
             If parNde.Attributes.GetNamedItem("wholefam") IsNot Nothing Then
                 ' MakeIPCXML writes IncludeWholeFamNum. "1" means the whole family and any other
                 ' value turns it off; a missing attribute keeps the current setting.
-                If parNde.Attributes.GetNamedItem("wholefam").Value.ToString.Equals("1") Then
+                If parNde.Attributes.GetNamedItem("wholefam").Value.Equals("1") Then
                     Me.IncludeWholeFam = True
                 Else
                     Me.IncludeWholeFam = False

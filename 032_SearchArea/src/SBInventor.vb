@@ -288,7 +288,7 @@ Public Class SBInventor
         ' The whole-family flag changes only when the attribute is present. Otherwise the current
         ' value is kept.
         If xNde.FirstChild.Attributes.GetNamedItem("wholefam") IsNot Nothing Then
-            If xNde.FirstChild.Attributes.GetNamedItem("wholefam").Value.ToString.Equals("1") Then
+            If xNde.FirstChild.Attributes.GetNamedItem("wholefam").Value.Equals("1") Then
                 Me.IncludeWholeFam = True
             Else
                 Me.IncludeWholeFam = False

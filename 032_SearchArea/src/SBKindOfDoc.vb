@@ -271,7 +271,7 @@ Public Class SBKindOfDoc
 		attrib = node.Attributes.GetNamedItem("wholefam")
 
 		If attrib Is Nothing = False Then
-			If attrib.Value.ToString.Equals("1") Then
+			If attrib.Value.Equals("1") Then
 				IncludeWholeFam = True
 
 			Else

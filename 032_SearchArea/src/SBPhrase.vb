@@ -354,7 +354,7 @@ Public Class SBPhrase
         attr = cNde.FirstChild.Attributes.GetNamedItem("wholefam")
 
         If Not attr Is Nothing Then
-            IncludeWholeFam = attr.Value.ToString.Equals("1")
+            IncludeWholeFam = attr.Value.Equals("1")
         End If
 
         ' d1 holds the query text and d2 the field and scope letters. AddSrchAttribute writes them

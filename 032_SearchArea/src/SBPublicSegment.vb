@@ -347,7 +347,7 @@ Public Class SBPublicSegment
         ' If "wholefam" is absent, IncludeWholeFam keeps its current value. Only "1" counts as
         ' true.
         If xNodeRet.Attributes.GetNamedItem("wholefam") IsNot Nothing Then
-            If xNodeRet.Attributes.GetNamedItem("wholefam").Value.ToString.Equals("1") Then
+            If xNodeRet.Attributes.GetNamedItem("wholefam").Value.Equals("1") Then
                 Me.IncludeWholeFam = True
             Else
                 Me.IncludeWholeFam = False

@@ -492,7 +492,7 @@ Public Class SBResultSet
       Dim resSetNode As Xml.XmlNode = xDoc.FirstChild.FirstChild
       ' Without a wholefam attribute, IncludeWholeFam keeps its current value.
       If Not resSetNode.Attributes.GetNamedItem("wholefam") Is Nothing Then
-        If (resSetNode.Attributes.GetNamedItem("wholefam").Value.ToString.Equals("1")) Then
+        If (resSetNode.Attributes.GetNamedItem("wholefam").Value.Equals("1")) Then
           IncludeWholeFam = True
         Else
           IncludeWholeFam = False

@@ -58,7 +58,7 @@ Public Class SBTMPResultSet
         ' If wholefam is absent, IncludeWholeFam keeps its current value. Any value other than "1"
         ' clears it.
         If xAttrib.Attributes.GetNamedItem("wholefam") IsNot Nothing Then
-            If xAttrib.Attributes.GetNamedItem("wholefam").Value.ToString.Equals("1") Then
+            If xAttrib.Attributes.GetNamedItem("wholefam").Value.Equals("1") Then
                 Me.IncludeWholeFam = True
             Else
                 Me.IncludeWholeFam = False

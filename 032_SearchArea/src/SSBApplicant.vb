@@ -366,7 +366,7 @@ Partial Public Class SSBApplicant
         'wholefamily is existing in the condition
         If Not xNde.FirstChild.Attributes.GetNamedItem("wholefam") Is Nothing Then
             'open the checkitem
-            If xNde.FirstChild.Attributes.GetNamedItem("wholefam").Value.ToString.Equals("1") Then
+            If xNde.FirstChild.Attributes.GetNamedItem("wholefam").Value.Equals("1") Then
                 Me.IncludeWholeFam = True
             Else
                 Me.IncludeWholeFam = False

@@ -329,7 +329,7 @@ Public Class SSBCountry
         If xn.Attributes.GetNamedItem("wholefam") IsNot Nothing Then
             ' Only "1" turns the option on. A missing attribute leaves the current setting
             ' unchanged.
-            If xn.Attributes.GetNamedItem("wholefam").Value.ToString.Equals("1") Then
+            If xn.Attributes.GetNamedItem("wholefam").Value.Equals("1") Then
                 IncludeWholeFam = True
             Else
                 IncludeWholeFam = False

@@ -506,7 +506,7 @@ Public Class SSBIPC
             If Not parNde.Attributes.GetNamedItem("wholefam") Is Nothing Then
                 ' Only "1" turns whole family on; any other value turns it off. A missing
                 ' attribute leaves the current setting.
-                If parNde.Attributes.GetNamedItem("wholefam").Value.ToString.Equals("1") Then
+                If parNde.Attributes.GetNamedItem("wholefam").Value.Equals("1") Then
                     IncludeWholeFam = True
                 Else
                     IncludeWholeFam = False

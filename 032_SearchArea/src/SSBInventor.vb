@@ -278,7 +278,7 @@ Public Class SSBInventor
 
 
         If (xNd.FirstChild.Attributes.GetNamedItem("wholefam") IsNot Nothing) Then
-            If xNd.FirstChild.Attributes.GetNamedItem("wholefam").Value.ToString.Equals("1") Then
+            If xNd.FirstChild.Attributes.GetNamedItem("wholefam").Value.Equals("1") Then
                 IncludeWholeFam = True
             Else
                 IncludeWholeFam = False

@@ -347,7 +347,7 @@ Public Class SSBPeriod
         ' If "wholefam" is absent, IncludeWholeFam keeps its current value. Any value other than
         ' "1" clears it.
         If xNode.Attributes.GetNamedItem("wholefam") IsNot Nothing Then
-            If xNode.Attributes.GetNamedItem("wholefam").Value.ToString.Equals("1") Then
+            If xNode.Attributes.GetNamedItem("wholefam").Value.Equals("1") Then
                 IncludeWholeFam = True
             Else
                 IncludeWholeFam = False

@@ -171,7 +171,7 @@ Public Class SSBPhrase
         ' When wholefam is absent, IncludeWholeFam keeps its current value. Only "1" turns it
         ' on.
         If nde.FirstChild.Attributes.GetNamedItem("wholefam") IsNot Nothing Then
-            IncludeWholeFam = nde.FirstChild.Attributes.GetNamedItem("wholefam").Value.ToString.Equals("1")
+            IncludeWholeFam = nde.FirstChild.Attributes.GetNamedItem("wholefam").Value.Equals("1")
         End If
         txt = nde.FirstChild.Attributes.GetNamedItem("d1").Value
         Dim tArea As String = nde.FirstChild.Attributes.GetNamedItem("d2").Value

@@ -278,7 +278,7 @@ Public Class SSBPublicSegment
         ' If "wholefam" is missing, the current IncludeWholeFam is kept. Any value other than "1"
         ' clears it.
         If Not nod.Attributes.GetNamedItem("wholefam") Is Nothing Then
-            If nod.Attributes.GetNamedItem("wholefam").Value.ToString.Equals("1") Then
+            If nod.Attributes.GetNamedItem("wholefam").Value.Equals("1") Then
                 IncludeWholeFam = True
             Else
                 IncludeWholeFam = False

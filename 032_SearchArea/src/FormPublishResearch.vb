@@ -183,7 +183,7 @@ Public Class FormPublishResearch
         'Einsetzen, dass die User, die die Recherche nicht verändern key Choice haben
         If (ownPms) Then
             cboCell.ReadOnly = True
-        ElseIf (_actUsrPms < 2) Then
+        ElseIf (_actUsrPms < EUserRight.eWrite) Then
             cboCell.ReadOnly = True
         End If
     End Sub

@@ -320,7 +320,7 @@ Public Class ContFinal
         ' gets its own copy, so one search used in two sibling branches is not a cycle.
         ' Example: A(1) holds B(2) and C(3), and both hold D(4); this is accepted. It is
         ' rejected only if D also holds A(1).
-        For Each f As Search.Field In DirectCast(sObj.fields, System.Collections.Hashtable).Values
+        For Each f As Search.Field In sObj.fields.Values
             If f.isSubSearch AndAlso f.subSearchObj IsNot Nothing Then
                 If idList.Contains(f.subSearchObj.id) Then
                     ret = True
@@ -533,7 +533,7 @@ Public Class ContFinal
                 ' Cloning the opened search keeps its id, name, type and permissions. Only the
                 ' fields are rebuilt from the current blocks.
                 retObj = meOpenedSearchObject.Clone()
-                DirectCast(retObj.fields, System.Collections.Hashtable).Clear()
+                retObj.fields.Clear()
             End If
 
             ' An id of zero or below marks an object that has never been stored.
@@ -586,7 +586,7 @@ Public Class ContFinal
                 If f IsNot Nothing Then
                     pos = pos + 1
                     f.pos = pos
-                    DirectCast(retObj.fields, System.Collections.Hashtable).Add(pos, f)
+                    retObj.fields.Add(pos, f)
                 End If
                 blChld = TryCast(sList.Next(), BaseBlock)
                 If blChld Is Nothing Then
@@ -651,7 +651,7 @@ Public Class ContFinal
                 cnd.subSearchId = XmlCnd.ValNum("val")
                 cnd.subSrchValType = 1
                 cnd.pos = XmlCnd.ValNum("pos")
-                DirectCast(inObj.fields, System.Collections.Hashtable).Add(cnd.pos, cnd)
+                inObj.fields.Add(cnd.pos, cnd)
             Else
                 strCNDXml = XmlCnd.ValStr("val")
                 inObj.name = XmlCnd.ValStr("name")
@@ -672,7 +672,7 @@ Public Class ContFinal
                     strOp = XmlCnd.ValStr("val")
                 Else
                     cnd.op = strOp
-                    DirectCast(inObj.fields, System.Collections.Hashtable).Add(cnd.pos, cnd)
+                    inObj.fields.Add(cnd.pos, cnd)
                 End If
                 XmlCnd.MoveNext()
             End While
@@ -687,7 +687,7 @@ Public Class ContFinal
         End If
         ' Fields are rebuilt in ascending pos order, so operators attach to the blocks in
         ' their saved sequence.
-        Dim sl As New Common.Collections.SortedObjectList(DirectCast(inSrchObj.fields, System.Collections.Hashtable).Values, "pos", Common.Collections.SortedObjectList.AttributeType.field)
+        Dim sl As New Common.Collections.SortedObjectList(inSrchObj.fields.Values, "pos", Common.Collections.SortedObjectList.AttributeType.field)
         Dim cnd As Search.Field = DirectCast(sl.First(), Search.Field)
 
         Dim retVal As Boolean = False
@@ -896,7 +896,7 @@ Public Class ContFinal
         Return s
     End Function
     Private Sub AddSearchText(ByVal sObj As SearchObject, ByRef txt As String, ByVal lvl As Integer, Optional ByVal inOp As String = "")
-        Dim sl As New Common.Collections.SortedObjectList(DirectCast(sObj.fields, System.Collections.Hashtable).Values, "pos", Common.Collections.SortedObjectList.AttributeType.field)
+        Dim sl As New Common.Collections.SortedObjectList(sObj.fields.Values, "pos", Common.Collections.SortedObjectList.AttributeType.field)
         Dim f As Search.Field = sl.First
         Dim op As String = ""
 

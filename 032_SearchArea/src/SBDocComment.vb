@@ -308,7 +308,7 @@ Public Class SBDocComment
 		Me.lstUser.Rows.Clear()
 
 		For Each ut As IxsaLix.Types.User In MeGlob.Glob.SvrDocCmt.UserList
-			isChk = CBool(lstToCheck.Contains(ut.Id))
+			isChk = lstToCheck.Contains(ut.Id)
 			Me.lstUser.Rows.Add(ut.Id, isChk, ut.Name & "   (" & ut.Email & ")")
 			Me.lstUser.Rows(ut.Id).Cells(0).Value = isChk
 		Next
@@ -332,7 +332,7 @@ Public Class SBDocComment
 		Dim ds As DocCmtStatus = so.First
 
 		Do Until ds Is Nothing
-			isChk = CBool(lstToCheck.Contains(ds.Id))
+			isChk = lstToCheck.Contains(ds.Id)
 			Me.lstStat.Rows.Add(ds.Id, isChk, GetStatImage(ds), ds.Text)
 			Me.lstStat.Rows(ds.Id).Cells(0).Value = isChk
 

@@ -190,10 +190,10 @@ Namespace History.Entry
       ' from that reply with the new name, and with the search, which is loaded first where an
       ' entry read from the server does not hold it yet.
       Refresh()
-      If Not SimpleInterface.ExecuteProcess(CType(114, ServerObject.Type), XML.Creator.OpenEntry(Me), result, 0, False, False) Then Exit Sub
+      If Not SimpleInterface.ExecuteProcess(ServerObject.Type.SBOSearchHistory, XML.Creator.OpenEntry(Me), result, 0, False, False) Then Exit Sub
       Dim oldText As String = _text
       _text = newName
-      If Not SimpleInterface.ExecuteProcess(CType(114, ServerObject.Type), XML.Creator.CreateUpdate(Me, result), "", 0, False, False) Then
+      If Not SimpleInterface.ExecuteProcess(ServerObject.Type.SBOSearchHistory, XML.Creator.CreateUpdate(Me, result), "", 0, False, False) Then
         _text = oldText
         Exit Sub
       End If
@@ -209,7 +209,7 @@ Namespace History.Entry
 
     Public Sub Update()
       ' Builds the update without a prior server reply, unlike Rename.
-      SimpleInterface.ExecuteProcess(CType(114, ServerObject.Type), XML.Creator.CreateUpdate(Me, ""), "", 0, False, False)
+      SimpleInterface.ExecuteProcess(ServerObject.Type.SBOSearchHistory, XML.Creator.CreateUpdate(Me, ""), "", 0, False, False)
     End Sub
 
     ''' <summary>

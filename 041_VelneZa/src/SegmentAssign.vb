@@ -27,7 +27,7 @@ Public Class SegmentAssign
     ''' An empty array sends delCnt 0 and no rows.
     ''' </summary>
     Public Shared Function DeAssignMemIdsFromMembasedSegment(usrId As Long, sgtId As Long, ids() As Integer, ByRef resStr As String) As Boolean
-        Dim procId As Integer = 155 '-> (0 bei Result-handling)
+        Dim procId As Integer = ServerObject.Type.InMembasedSgt '-> (0 bei Result-handling)
         Dim xmlQry As String
 
         Dim nTabId As Integer = 0

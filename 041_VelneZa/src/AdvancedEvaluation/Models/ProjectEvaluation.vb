@@ -52,7 +52,7 @@ Public Class ProjectEvaluation
     Public Sub Save(pId As Long)
         ' Sends this evaluation as XML under procedure 163; xmlResult receives the reply but
         ' nothing here reads it.
-        Dim prType As Integer = 163 'Server-object to call...
+        Dim prType As Integer = ServerObject.Type.AdvancedEvaluation 'Server-object to call...
         ' pId goes only to the XML creator.
         Dim prString As String = Xml.Creator.SaveProjectEvaluation(Me, pId)
         Dim xmlResult As String = "" 'result

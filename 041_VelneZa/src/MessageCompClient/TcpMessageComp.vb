@@ -32,7 +32,7 @@ Public Class TcpMessageComp
 
     Public Function ExecuteProcess(ByVal procNo As Integer, ByVal inXML As String) As MessageCompResponse Implements IMessageComp.ExecuteProcess
         ' Process 4 is sent as 181. 181 is then handled as a login when the reply arrives.
-        If procNo = 4 Then
+        If procNo = ServerObject.Type.SBOPortableLogin Then
             procNo = 181
         End If
 

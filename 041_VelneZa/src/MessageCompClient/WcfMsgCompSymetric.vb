@@ -195,7 +195,7 @@ Public Class WcfMsgCompSymetric
             Case -8
                 Throw New CommunicationException("Login encryption failure")
             Case -10 'SessionExpiredExceptionServer
-                If (procNo = 105) Then
+                If (procNo = ServerObject.Type.SBOLogout) Then
                     Dim ret10 As New MessageCompResponse
                     ret10.ReturnId = -3
                     ret10.ReturnStr = ""

@@ -16,7 +16,7 @@ Public Class PDFCreator
         Public Sub New(ByVal inDoc As Document)
             ReDim mPgSectList(-1)
             mDoc = inDoc
-            mPgSectList = mDoc.ImageInfo.Sections.GetSections(CType(0, PageType))
+            mPgSectList = mDoc.ImageInfo.Sections.GetSections(PageType.None)
         End Sub
 
         ''' <summary>

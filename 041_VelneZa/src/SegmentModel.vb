@@ -69,7 +69,7 @@ Public Class SegmentModel
             OnPropertyChanged("Name")
         End Set
     End Property
-    Private _pms As Int64 = CType(0, SegmentPermissionType)
+    Private _pms As Int64 = SegmentPermissionType.None
     Public ReadOnly Property Pms() As SegmentPermissionType
         Get
             ' Any my-folder reports Super whatever permission the server sent. The Pms check in
@@ -79,7 +79,7 @@ Public Class SegmentModel
             Return _pms
         End Get
     End Property
-    Private _type As SegmentType = CType(0, SegmentType)
+    Private _type As SegmentType = SegmentType.Regular
     Public ReadOnly Property Type() As SegmentType
         Get
             Return _type

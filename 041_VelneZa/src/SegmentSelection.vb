@@ -213,7 +213,7 @@ Public Class SegmentSelection
 			If xmlIn = "No network permission" Then
 				bNetworkPermission = False
 				outIsEnabled = False
-				outNotifyInt = CType(0, NotifyInterval)
+				outNotifyInt = NotifyInterval.UserDefault
 			Else
 				outIsEnabled = XML.Manager.GetValueFromTabB(xmlIn, "result", "ntfy")
 				outNotifyInt = CType(XML.Manager.GetValueFromTabN(xmlIn, "result", "prd"), NotifyInterval)

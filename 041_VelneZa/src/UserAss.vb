@@ -701,7 +701,7 @@ Public Class UserAss
                 Do While xmlmngr.Next
                     ' Unlike Terms, a repeated auid is not checked here, so Dictionary.Add raises
                     ' ArgumentException.
-                    auDict.Add(xmlmngr.ValNum("auid"), new Ass(me,CLng(xmlmngr.ValNum("auid")), CStr(xmlmngr.ValStr("name"))))
+                    auDict.Add(xmlmngr.ValNum("auid"), new Ass(me,xmlmngr.ValNum("auid"), xmlmngr.ValStr("name")))
                 Loop
             End If
             If xmlmngr.SetTable("AssRel") Then
@@ -890,7 +890,7 @@ Public Class UserAss
             If (Not xmlmngr.SetTable("autoassgrps")) Then Throw New System.Exception("Server returned invalid xml")
             Do While (xmlmngr.Next)
                 Dim atid As Long = xmlmngr.ValNum("atid")
-                Dim name As String = CType(xmlmngr.ValStr("assa"), String)
+                Dim name As String = xmlmngr.ValStr("assa")
                 Dim cnt As Integer =CType(xmlmngr.ValNum("cnt"), Integer)
                 sipterms.Add(new SipStdTerm(me, atid, name, cnt, 0))
             Loop
@@ -932,7 +932,7 @@ Public Class UserAss
             Do While (xmlmngr.Next)
                 Dim pms As Boolean = False
                 Dim id As Long = xmlmngr.ValNum("id")
-                Dim name As String  = CStr(xmlmngr.ValStr("name"))
+                Dim name As String  = xmlmngr.ValStr("name")
 
                 If xmlmngr.ValNum("pms") = 1 Then
                     pms = True
@@ -994,7 +994,7 @@ Public Class UserAss
             Do While (xmlmngr.Next)
                 Dim pms As Boolean = False
                 Dim id As Long = xmlmngr.ValNum("id")
-                Dim name As String  = CStr(xmlmngr.ValStr("name"))
+                Dim name As String  = xmlmngr.ValStr("name")
 
                 If xmlmngr.ValNum("pms") = 1 Then
                     pms = True

@@ -79,7 +79,7 @@ Public Class ResulSet
                         ' The stored key is the key text without its optional leading "N", so "N17"
                         ' gives 17.
                         resSet.Key = CInt(item)
-                        CType(resSet, KeyNameType).Name = dicSets(restag).resColNme
+                        resSet.Name = dicSets(restag).resColNme
                         resSet.lModSvr = dicSets(restag).resColLModSvr
                         resSet.owner = dicSets(restag).resColOwner
                         resSet.count = dicSets(restag).resColCnt
@@ -115,7 +115,7 @@ Public Class ResulSet
             Try
                 ' The file is named after the result set and lives in the temp directory.
                 ' WriteAllText overwrites an earlier export of the same name.
-                Dim path As String = New INavOptions.TempDirectory().Directory & "\" & GetValidResultFileName(CType(inResult, KeyNameType).Name)
+                Dim path As String = New INavOptions.TempDirectory().Directory & "\" & GetValidResultFileName(inResult.Name)
                 ResultToFile(path, inResult, usrId)
                 If d Is Nothing Then d = New DataObject()
 
@@ -201,7 +201,7 @@ Public Class ResulSet
     ''' </summary>
     Public Function ItemFromName(inName As String) As TypeResult
         For Each res As IxsaLix.Types.TypeResult In _resultSets.Values
-            If CType(res, KeyNameType).Name.ToString().Trim().ToLower().Equals(inName.Trim().ToLower()) Then
+            If res.Name.ToString().Trim().ToLower().Equals(inName.Trim().ToLower()) Then
                 Return res
             End If
         Next
@@ -318,7 +318,7 @@ Public Class ResulSet
             Else
                 resultSet = New IxsaLix.Types.TypeResult()
             End If
-            CType(resultSet, KeyNameType).Name = name
+            resultSet.Name = name
             resultSet.Key = key
             ' The cache entry is rebuilt from the arguments. Permissions reset to 0, the count
             ' becomes srchAllCnt and the time is local Now, not a server time.
@@ -374,7 +374,7 @@ Public Class ResulSet
                 resultSet = Me._resultSets(key)
                 Me._resultSets.Remove(key)
 
-                CType(resultSet, KeyNameType).Name = name
+                resultSet.Name = name
                 Me._resultSets.Add(key, resultSet)
             End If
             done = True
@@ -386,7 +386,7 @@ Public Class ResulSet
     Public Function GetItemByName(n As String) As IxsaLix.Types.TypeResult
         Dim res As IxsaLix.Types.TypeResult = Nothing
         For Each r As IxsaLix.Types.TypeResult In Me._resultSets.Values
-            If CType(r, KeyNameType).Name.Trim().ToLower().Equals(n.Trim().ToLower()) Then
+            If r.Name.Trim().ToLower().Equals(n.Trim().ToLower()) Then
                 res = r
                 Exit For
             End If
@@ -402,8 +402,8 @@ Public Class ResulSet
 
 
         For Each res As IxsaLix.Types.TypeResult In Me._resultSets.Values
-            If CType(res, KeyNameType).Name.Equals(resultName) Then
-                Return CType(res, KeyNameType).Id
+            If res.Name.Equals(resultName) Then
+                Return res.Id
             End If
         Next
 

@@ -53,8 +53,7 @@ Public Class DocumentLinkEditor
         ' ParseDetails runs first and throws on invalid XML. ParseXML below therefore only sees
         ' valid responses, and the caches are refreshed from the same reply.
         ParseDetails(ret)
-        Dim lnkLst As DocumentLink() = ParseXML(ret)
-        Return lnkLst
+        Return ParseXML(ret)
     End Function
     Public Function GetSegmentLinks(ByVal sgtId As Integer) As DocumentLink
         CheckUsrId()

@@ -177,19 +177,16 @@ Public Class ServerDocComment
     End Function
 
     Public Shared Function GetCmtStatForResultList(ByVal docIds() As Long) As String
-        Dim response As String = SimpleInterface.GetServerResponse(ServerObject.Type.InDocComment, GetCmtStatForResultListXML(docIds, True))
-        Return response
+        Return SimpleInterface.GetServerResponse(ServerObject.Type.InDocComment, GetCmtStatForResultListXML(docIds, True))
     End Function
 
     Public Shared Function ExecuteDocCmtSearch(ByVal xmlCond As String, ByVal usrId As Long, ByVal intern As Boolean) As String
         Dim xmlCall As String = ExecuteDocCmtSearchXML(xmlCond, usrId)
-        Dim response As String = SimpleInterface.GetServerResponse(ServerObject.Type.InDocComment, xmlCall)
-        Return response
+        Return SimpleInterface.GetServerResponse(ServerObject.Type.InDocComment, xmlCall)
     End Function
 
     Public Shared Function GetCmtStatForPatentView(ByVal docIds() As Long) As String
-        Dim response As String = SimpleInterface.GetServerResponse(ServerObject.Type.InDocComment, GetCmtStatForResultListXML(docIds, False))
-        Return response
+        Return SimpleInterface.GetServerResponse(ServerObject.Type.InDocComment, GetCmtStatForResultListXML(docIds, False))
     End Function
 
     Public Shared Function GetCmtStatusList() As DocCmtStatusList

@@ -102,19 +102,19 @@ Public Class ServerOptions
 End Class
 Public Class WCF
     Public Shared Function GetHTTPBinding() As System.ServiceModel.WSHttpBinding
-        Dim HFXRESTNetTcpBinding As New WSHttpBinding()
-        HFXRESTNetTcpBinding.TransactionFlow = False
-        HFXRESTNetTcpBinding.Security.Transport.ClientCredentialType = HttpClientCredentialType.Windows
-        HFXRESTNetTcpBinding.Security.Mode = SecurityMode.None
+        Dim binding As New WSHttpBinding()
+        binding.TransactionFlow = False
+        binding.Security.Transport.ClientCredentialType = HttpClientCredentialType.Windows
+        binding.Security.Mode = SecurityMode.None
         ' Quotas are raised to Integer.MaxValue so one message can carry whole page images or a
         ' complete PDF byte array.
-        HFXRESTNetTcpBinding.ReaderQuotas.MaxStringContentLength = Integer.MaxValue
-        HFXRESTNetTcpBinding.ReaderQuotas.MaxArrayLength = Integer.MaxValue
-        HFXRESTNetTcpBinding.MaxReceivedMessageSize = 2147483647
+        binding.ReaderQuotas.MaxStringContentLength = Integer.MaxValue
+        binding.ReaderQuotas.MaxArrayLength = Integer.MaxValue
+        binding.MaxReceivedMessageSize = 2147483647
         ' Opening and receiving never time out, while a send is capped at five minutes.
-        HFXRESTNetTcpBinding.OpenTimeout = TimeSpan.MaxValue
-        HFXRESTNetTcpBinding.ReceiveTimeout = TimeSpan.MaxValue
-        HFXRESTNetTcpBinding.SendTimeout = TimeSpan.FromMinutes(5)
-        Return HFXRESTNetTcpBinding
+        binding.OpenTimeout = TimeSpan.MaxValue
+        binding.ReceiveTimeout = TimeSpan.MaxValue
+        binding.SendTimeout = TimeSpan.FromMinutes(5)
+        Return binding
     End Function
 End Class

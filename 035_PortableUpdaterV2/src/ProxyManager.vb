@@ -159,14 +159,14 @@ Public Class ProxyManager
     Private Sub GetProxyInfoFromConfig(ByVal path As String, ByRef proxyNme As String, ByRef proxyPort As Integer, ByRef proxyUsr As String, ByRef proxyPw As String)
         Dim one As New Tools
         Dim decryptTool As New DataEncryptionUnit
-        Dim pwd As String = decryptTool.Decrypt(one.GetIniVal("config.ini", "Proxy", "username", "", path))
-        Dim usr As String = decryptTool.Decrypt(one.GetIniVal("config.ini", "Proxy", "password", "", path))
+        Dim usr As String = decryptTool.Decrypt(one.GetIniVal("config.ini", "Proxy", "username", "", path))
+        Dim pwd As String = decryptTool.Decrypt(one.GetIniVal("config.ini", "Proxy", "password", "", path))
         proxyNme = one.GetIniVal("config.ini", "Proxy", "ProxyName", "", path)
         proxyPort = one.GetIniVal("config.ini", "Proxy", "ProxyPort", 0, path)
 
-        If proxyUsrNme = "" And pwd <> "" Then
-            proxyUsr = pwd
-            proxyPw = usr
+        If proxyUsrNme = "" And usr <> "" Then
+            proxyUsr = usr
+            proxyPw = pwd
         End If
     End Sub
 

@@ -272,7 +272,7 @@ Public Class SegmentModel
     Public Function DeleteServerSegment(DeassignFromParents As Boolean) As Boolean
         ' Garbage collector folders, the top my-folder and folders with Pms of 2 or less throw
         ' before any server call is made.
-        If Me.IsGarbageCollector Or Me.IsTopMyFolder Or Me.Pms <= 2 Then Throw New Common.Exceptions.SipNoPermissionException(LngSelect.LocalisationDb.GetLng(2849))
+        If Me.IsGarbageCollector Or Me.IsTopMyFolder Or Me.Pms <= SegmentPermissionType.Assign Then Throw New Common.Exceptions.SipNoPermissionException(LngSelect.LocalisationDb.GetLng(2849))
         Return SegmentSelection.DeleteServerSegment(Me.Id, DeassignFromParents)
     End Function
 

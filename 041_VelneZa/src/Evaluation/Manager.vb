@@ -34,7 +34,7 @@ Namespace Evaluation
                 Dim avail As Boolean = False
                 If User.Login.StartMode = User.InavStartType.Regular Then
                     ' In Regular mode a status is offered only when its Pms compares above 1.
-                    If stat.Pms > 1 Then avail = True
+                    If stat.Pms > Status.DocCmtStatPmsType.read Then avail = True
                 Else
                     ' In other modes a status is offered only if the active Task or ResearchTask
                     ' lists its Id. With no active task, or another task type, the result is

@@ -60,7 +60,7 @@ namespace BusinessLogic
 				xmlWriter.WriteEndElement();
 				xmlWriter.WriteEndElement();
 
-				MessageCompClient.MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(6, tw.ToString());
+				MessageCompClient.MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(TypeCommandId.COMMAND_ID_GET_OBJECT, tw.ToString());
 
 				XmlDocument xdoc = new XmlDocument();
 				// No resolver, so the server reply cannot make the parser fetch external entities
@@ -87,7 +87,7 @@ namespace BusinessLogic
 				xmlWriter.WriteEndElement();
 				xmlWriter.WriteEndElement();
 
-				MessageCompClient.MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(6, tw.ToString());
+				MessageCompClient.MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(TypeCommandId.COMMAND_ID_GET_OBJECT, tw.ToString());
 
 				XmlDocument xdoc = new XmlDocument();
 				xdoc.XmlResolver = null;

@@ -87,7 +87,7 @@ namespace BusinessLogic {
 				xmlWriter.WriteEndElement();
 				xmlWriter.WriteEndElement();
 
-				VelneZa.MessageCompClient.MessageCompResponse response = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(6, stringWriter.ToString());
+				VelneZa.MessageCompClient.MessageCompResponse response = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(VelneZa.TypeCommandId.COMMAND_ID_GET_OBJECT, stringWriter.ToString());
 				XmlDocument doc = new XmlDocument();
 				doc.LoadXml(response.ReturnStr);
 
@@ -109,7 +109,7 @@ namespace BusinessLogic {
 				xmlWriter.WriteEndElement();
 				xmlWriter.WriteEndElement();
 
-				VelneZa.MessageCompClient.MessageCompResponse response = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(6, stringWriter.ToString());
+				VelneZa.MessageCompClient.MessageCompResponse response = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(VelneZa.TypeCommandId.COMMAND_ID_GET_OBJECT, stringWriter.ToString());
 				XmlDocument doc = new XmlDocument();
 				doc.LoadXml(response.ReturnStr);
 

@@ -95,7 +95,7 @@ namespace BusinessLogic
 				xmlWriter.WriteEndElement();
 				// end XML serialize
 				
-				MessageCompResponse response = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(6, writer.ToString());
+				MessageCompResponse response = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(VelneZa.TypeCommandId.COMMAND_ID_GET_OBJECT, writer.ToString());
 				
 				// XML deserialize
 				XmlDocument xmlDoc = new XmlDocument();
@@ -123,7 +123,7 @@ namespace BusinessLogic
 				xmlWriter.WriteEndElement();
 				// end XML serialize
 				
-				MessageCompResponse response = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(6, writer.ToString());
+				MessageCompResponse response = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(VelneZa.TypeCommandId.COMMAND_ID_GET_OBJECT, writer.ToString());
 				
 				// XML deserialize
 				XmlDocument xmlDoc = new XmlDocument();
@@ -719,7 +719,7 @@ namespace BusinessLogic
 			xmlWriter.WriteEndElement();
 			
 			// Server XML
-			MessageCompResponse response = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(6, writer.ToString());
+			MessageCompResponse response = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(VelneZa.TypeCommandId.COMMAND_ID_GET_OBJECT, writer.ToString());
 			XmlDocument xmlDoc = new XmlDocument();
 			xmlDoc.XmlResolver = null;
 			xmlDoc.LoadXml(response.ReturnStr);
@@ -743,7 +743,7 @@ namespace BusinessLogic
 			if (AutoSearchFolderConverter.ToXml(item, xmlWriter)) {
 				xmlWriter.WriteEndElement();
 			
-				MessageCompResponse response = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(6, writer.ToString());	
+				MessageCompResponse response = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(VelneZa.TypeCommandId.COMMAND_ID_GET_OBJECT, writer.ToString());	
 				XmlDocument xmlDoc = new XmlDocument();
 				xmlDoc.XmlResolver = null;
 				xmlDoc.LoadXml(response.ReturnStr);	 
@@ -767,7 +767,7 @@ namespace BusinessLogic
 			xmlWriter.WriteEndElement();
 			// end XML serialize
 			
-			MessageCompResponse response = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(6, writer.ToString());   
+			MessageCompResponse response = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(VelneZa.TypeCommandId.COMMAND_ID_GET_OBJECT, writer.ToString());   
 			
 			// XML deserialize
 			XmlDocument xmlDoc = new XmlDocument();

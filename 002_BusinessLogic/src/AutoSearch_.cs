@@ -213,7 +213,7 @@ namespace BusinessLogic {
 
 			// Process 6 carries every AutoSearch request: create, update, delete and get. The root
 			// element name tells the server which operation is meant.
-			VelneZa.MessageCompClient.MessageCompResponse response = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(6, stringWriter.ToString());
+			VelneZa.MessageCompClient.MessageCompResponse response = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(VelneZa.TypeCommandId.COMMAND_ID_GET_OBJECT, stringWriter.ToString());
 
 			XmlDocument returnXml = new XmlDocument();
 			returnXml.LoadXml(response.ReturnStr);
@@ -232,7 +232,7 @@ namespace BusinessLogic {
 			if (AutoSearch.AutoSearchConverter.ToXml(item, xmlWriter)) {
 				xmlWriter.WriteEndElement();
 
-				VelneZa.MessageCompClient.MessageCompResponse response = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(6, stringWriter.ToString());
+				VelneZa.MessageCompClient.MessageCompResponse response = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(VelneZa.TypeCommandId.COMMAND_ID_GET_OBJECT, stringWriter.ToString());
 
 				XmlDocument returnXml = new XmlDocument();
 				returnXml.LoadXml(response.ReturnStr);
@@ -254,7 +254,7 @@ namespace BusinessLogic {
 			AutoSearch.AutoSearchConverter.ToReferenceXml(item, xmlWriter);
 			xmlWriter.WriteEndElement();
 
-			VelneZa.MessageCompClient.MessageCompResponse response = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(6, stringWriter.ToString());
+			VelneZa.MessageCompClient.MessageCompResponse response = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(VelneZa.TypeCommandId.COMMAND_ID_GET_OBJECT, stringWriter.ToString());
 
 			XmlDocument returnXml = new XmlDocument();
 			returnXml.LoadXml(response.ReturnStr);

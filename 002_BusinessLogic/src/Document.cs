@@ -731,7 +731,7 @@ namespace BusinessLogic
 		    xmlWriter.WriteEndElement();
 		    xmlWriter.WriteEndElement();
 
-		    MessageCompResponse theResponse = SimpleInterface.GetMessageCompObject().ExecuteProcess(6, buffer.ToString());
+		    MessageCompResponse theResponse = SimpleInterface.GetMessageCompObject().ExecuteProcess(TypeCommandId.COMMAND_ID_GET_OBJECT, buffer.ToString());
 		    
 		    XmlDocument reader = new XmlDocument();
 		    reader.XmlResolver = null;
@@ -765,7 +765,7 @@ namespace BusinessLogic
 		    xmlWriter.WriteEndElement();
 		    xmlWriter.WriteEndElement();
 
-		    MessageCompResponse theResponse = SimpleInterface.GetMessageCompObject().ExecuteProcess(6, buffer.ToString());
+		    MessageCompResponse theResponse = SimpleInterface.GetMessageCompObject().ExecuteProcess(TypeCommandId.COMMAND_ID_GET_OBJECT, buffer.ToString());
 		    
 		    XmlDocument reader = new XmlDocument();
 		    reader.XmlResolver = null;

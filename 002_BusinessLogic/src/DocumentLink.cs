@@ -217,7 +217,7 @@ namespace BusinessLogic
 		    DocumentLink.DocumentLinkConverter.ToXml(item, xmlWriter);
 		    xmlWriter.WriteEndElement();
 
-		    MessageCompResponse theResponse = SimpleInterface.GetMessageCompObject().ExecuteProcess(6, buffer.ToString());
+		    MessageCompResponse theResponse = SimpleInterface.GetMessageCompObject().ExecuteProcess(TypeCommandId.COMMAND_ID_GET_OBJECT, buffer.ToString());
 		    
 		    XmlDocument reader = new XmlDocument();
 		    reader.XmlResolver = null;
@@ -245,7 +245,7 @@ namespace BusinessLogic
 		    {
 		    	xmlWriter.WriteEndElement();
 
-			    MessageCompResponse theResponse = SimpleInterface.GetMessageCompObject().ExecuteProcess(6, buffer.ToString());
+			    MessageCompResponse theResponse = SimpleInterface.GetMessageCompObject().ExecuteProcess(TypeCommandId.COMMAND_ID_GET_OBJECT, buffer.ToString());
 			    
 			    XmlDocument reader = new XmlDocument();
 			    reader.XmlResolver = null;
@@ -271,7 +271,7 @@ namespace BusinessLogic
 		    DocumentLink.DocumentLinkConverter.ToReferenceXml(item, xmlWriter);
 		    xmlWriter.WriteEndElement();
 
-		    MessageCompResponse theResponse = SimpleInterface.GetMessageCompObject().ExecuteProcess(6, buffer.ToString());
+		    MessageCompResponse theResponse = SimpleInterface.GetMessageCompObject().ExecuteProcess(TypeCommandId.COMMAND_ID_GET_OBJECT, buffer.ToString());
 		    
 		    XmlDocument reader = new XmlDocument();
 		    reader.XmlResolver = null;
@@ -547,7 +547,7 @@ namespace BusinessLogic
 		    xmlWriter.WriteEndElement();
 		    xmlWriter.WriteEndElement();
 
-		    MessageCompResponse theResponse = SimpleInterface.GetMessageCompObject().ExecuteProcess(6, buffer.ToString());
+		    MessageCompResponse theResponse = SimpleInterface.GetMessageCompObject().ExecuteProcess(TypeCommandId.COMMAND_ID_GET_OBJECT, buffer.ToString());
 		    
 		    XmlDocument reader = new XmlDocument();
 		    reader.XmlResolver = null;
@@ -575,7 +575,7 @@ namespace BusinessLogic
 		    xmlWriter.WriteEndElement();
 		    xmlWriter.WriteEndElement();
 
-		    MessageCompResponse theResponse = SimpleInterface.GetMessageCompObject().ExecuteProcess(6, buffer.ToString());
+		    MessageCompResponse theResponse = SimpleInterface.GetMessageCompObject().ExecuteProcess(TypeCommandId.COMMAND_ID_GET_OBJECT, buffer.ToString());
 		    
 		    XmlDocument reader = new XmlDocument();
 		    reader.XmlResolver = null;

@@ -79,7 +79,7 @@ namespace BusinessLogic
                 DocumentStatusConverter.ToXml(item, xmlWriter);
                 xmlWriter.WriteEndElement();
             }
-            MessageCompClient.MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(6, stringWriter.ToString());
+            MessageCompClient.MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(TypeCommandId.COMMAND_ID_GET_OBJECT, stringWriter.ToString());
             XmlDocument xmlResultDoc = new XmlDocument();
             xmlResultDoc.LoadXml(response.ReturnStr);
 
@@ -101,7 +101,7 @@ namespace BusinessLogic
                 if (DocumentStatusConverter.ToXml(item, xmlWriter))
                 {
                     xmlWriter.WriteEndElement();
-                    MessageCompClient.MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(6, stringWriter.ToString());
+                    MessageCompClient.MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(TypeCommandId.COMMAND_ID_GET_OBJECT, stringWriter.ToString());
                     XmlDocument xmlResultDoc = new XmlDocument();
                     xmlResultDoc.LoadXml(response.ReturnStr);
 
@@ -124,7 +124,7 @@ namespace BusinessLogic
                 DocumentStatusConverter.ToReferenceXml(item, xmlWriter);
                 xmlWriter.WriteEndElement();
             }
-            MessageCompClient.MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(6, stringWriter.ToString());
+            MessageCompClient.MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(TypeCommandId.COMMAND_ID_GET_OBJECT, stringWriter.ToString());
             XmlDocument xmlResultDoc = new XmlDocument();
             xmlResultDoc.LoadXml(response.ReturnStr);
             return;
@@ -288,7 +288,7 @@ namespace BusinessLogic
                     xmlWriter.WriteEndElement();
                     xmlWriter.WriteEndElement();
                 }
-                MessageCompClient.MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(6, stringWriter.ToString());
+                MessageCompClient.MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(TypeCommandId.COMMAND_ID_GET_OBJECT, stringWriter.ToString());
                 XmlDocument xmlResultDoc = new XmlDocument();
                 xmlResultDoc.LoadXml(response.ReturnStr);
 
@@ -308,7 +308,7 @@ namespace BusinessLogic
                     xmlWriter.WriteEndElement();
                     xmlWriter.WriteEndElement();
                 }
-                MessageCompClient.MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(6, stringWriter.ToString());
+                MessageCompClient.MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(TypeCommandId.COMMAND_ID_GET_OBJECT, stringWriter.ToString());
                 XmlDocument xmlResultDoc = new XmlDocument();
                 xmlResultDoc.LoadXml(response.ReturnStr);
 

@@ -24,7 +24,7 @@ namespace BusinessLogic {
 			// The reply's first child element is read back into the same object, so the ID and
 			// other values assigned by the server replace the local ones and the changed flags are
 			// cleared.
-			VelneZa.MessageCompClient.MessageCompResponse response = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(6, buffer.ToString());
+			VelneZa.MessageCompClient.MessageCompResponse response = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(VelneZa.TypeCommandId.COMMAND_ID_GET_OBJECT, buffer.ToString());
 			System.Xml.XmlDocument r = new System.Xml.XmlDocument();
 			r.XmlResolver = null;
 			r.LoadXml(response.ReturnStr);
@@ -40,7 +40,7 @@ namespace BusinessLogic {
 			// document that is discarded.
 			if (FolderConverter.ToXml(item, x)) {
 				x.WriteEndElement();
-				VelneZa.MessageCompClient.MessageCompResponse response = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(6, buffer.ToString());
+				VelneZa.MessageCompClient.MessageCompResponse response = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(VelneZa.TypeCommandId.COMMAND_ID_GET_OBJECT, buffer.ToString());
 				System.Xml.XmlDocument r = new System.Xml.XmlDocument();
 				r.XmlResolver = null;
 				r.LoadXml(response.ReturnStr);
@@ -57,7 +57,7 @@ namespace BusinessLogic {
 			// item.
 			FolderConverter.ToReferenceXml(item, x);
 			x.WriteEndElement();
-			VelneZa.MessageCompClient.MessageCompResponse response = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(6, buffer.ToString());
+			VelneZa.MessageCompClient.MessageCompResponse response = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(VelneZa.TypeCommandId.COMMAND_ID_GET_OBJECT, buffer.ToString());
 			System.Xml.XmlDocument r = new System.Xml.XmlDocument();
 			r.XmlResolver = null;
 			r.LoadXml(response.ReturnStr);
@@ -347,7 +347,7 @@ namespace BusinessLogic {
 				x.WriteStartElement("ID"); x.WriteValue(ID); x.WriteEndElement();
 				x.WriteEndElement();
 				x.WriteEndElement();
-				VelneZa.MessageCompClient.MessageCompResponse response = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(6, buffer.ToString());
+				VelneZa.MessageCompClient.MessageCompResponse response = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(VelneZa.TypeCommandId.COMMAND_ID_GET_OBJECT, buffer.ToString());
 				System.Xml.XmlDocument r = new System.Xml.XmlDocument();
 				r.XmlResolver = null;
 				r.LoadXml(response.ReturnStr);
@@ -367,7 +367,7 @@ namespace BusinessLogic {
 				WriteFollow(x);
 				x.WriteEndElement();
 				x.WriteEndElement();
-				VelneZa.MessageCompClient.MessageCompResponse response = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(6, buffer.ToString());
+				VelneZa.MessageCompClient.MessageCompResponse response = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(VelneZa.TypeCommandId.COMMAND_ID_GET_OBJECT, buffer.ToString());
 				System.Xml.XmlDocument r = new System.Xml.XmlDocument();
 				r.XmlResolver = null;
 				r.LoadXml(response.ReturnStr);

@@ -255,7 +255,7 @@ namespace BusinessLogic
 			xw.WriteStartElement("Create");
 			FolderLink.FolderLinkConverter.ToXml(item, xw);
 			xw.WriteEndElement();
-			MessageCompClient.MessageCompResponse res = SimpleInterface.GetMessageCompObject().ExecuteProcess(6, sw.ToString());
+			MessageCompClient.MessageCompResponse res = SimpleInterface.GetMessageCompObject().ExecuteProcess(TypeCommandId.COMMAND_ID_GET_OBJECT, sw.ToString());
 			XmlDocument xDoc = new XmlDocument();
 			xDoc.LoadXml(res.ReturnStr);
 			FolderLink.FolderLinkConverter.FromXml(item, xDoc.DocumentElement.FirstChild);
@@ -275,7 +275,7 @@ namespace BusinessLogic
 			if (FolderLink.FolderLinkConverter.ToXml(item, xw))
 			{
 				xw.WriteEndElement();
-				MessageCompClient.MessageCompResponse res = SimpleInterface.GetMessageCompObject().ExecuteProcess(6, sw.ToString());
+				MessageCompClient.MessageCompResponse res = SimpleInterface.GetMessageCompObject().ExecuteProcess(TypeCommandId.COMMAND_ID_GET_OBJECT, sw.ToString());
 				XmlDocument xDoc = new XmlDocument();
 				xDoc.LoadXml(res.ReturnStr);
 				FolderLink.FolderLinkConverter.FromXml(item, xDoc.DocumentElement.FirstChild);
@@ -293,7 +293,7 @@ namespace BusinessLogic
 			xw.WriteStartElement("Delete");
 			FolderLink.FolderLinkConverter.ToReferenceXml(item, xw);
 			xw.WriteEndElement();
-			MessageCompClient.MessageCompResponse res = SimpleInterface.GetMessageCompObject().ExecuteProcess(6, sw.ToString());
+			MessageCompClient.MessageCompResponse res = SimpleInterface.GetMessageCompObject().ExecuteProcess(TypeCommandId.COMMAND_ID_GET_OBJECT, sw.ToString());
 			XmlDocument xDoc = new XmlDocument();
 			xDoc.LoadXml(res.ReturnStr);
 		}
@@ -579,7 +579,7 @@ namespace BusinessLogic
 				xw.WriteEndElement();
 				xw.WriteEndElement();
 				xw.WriteEndElement();
-				MessageCompClient.MessageCompResponse res = SimpleInterface.GetMessageCompObject().ExecuteProcess(6, sw.ToString());
+				MessageCompClient.MessageCompResponse res = SimpleInterface.GetMessageCompObject().ExecuteProcess(TypeCommandId.COMMAND_ID_GET_OBJECT, sw.ToString());
 				XmlDocument xDoc = new XmlDocument();
 				xDoc.LoadXml(res.ReturnStr);
 				return FolderLink.FolderLinkConverter.FromXml(xDoc.DocumentElement.FirstChild);
@@ -600,7 +600,7 @@ namespace BusinessLogic
 				WriteFollow(xw);
 				xw.WriteEndElement();
 				xw.WriteEndElement();
-				MessageCompClient.MessageCompResponse res = SimpleInterface.GetMessageCompObject().ExecuteProcess(6, sw.ToString());
+				MessageCompClient.MessageCompResponse res = SimpleInterface.GetMessageCompObject().ExecuteProcess(TypeCommandId.COMMAND_ID_GET_OBJECT, sw.ToString());
 				XmlDocument xDoc = new XmlDocument();
 				xDoc.LoadXml(res.ReturnStr);
 				List<FolderLink> list = new List<FolderLink>();

@@ -213,7 +213,7 @@ public static void CreateItem(HighlightingFormat item)
 	
 	// Every request in this file goes through process number 6. The root element name (Create,
 	// Update, Delete, Get) is what tells the operations apart.
-	MessageCompClient.MessageCompResponse resultStr = SimpleInterface.GetMessageCompObject().ExecuteProcess(6, sw.ToString());
+	MessageCompClient.MessageCompResponse resultStr = SimpleInterface.GetMessageCompObject().ExecuteProcess(TypeCommandId.COMMAND_ID_GET_OBJECT, sw.ToString());
     System.Xml.XmlDocument xmlResLst = new System.Xml.XmlDocument();
     xmlResLst.XmlResolver = null;
     xmlResLst.LoadXml(resultStr.ReturnStr);
@@ -243,7 +243,7 @@ public static void UpdateItem(HighlightingFormat item)
 	{
 	xmlWriter.WriteEndElement();
 	
-	MessageCompClient.MessageCompResponse resultStr = SimpleInterface.GetMessageCompObject().ExecuteProcess(6, sw.ToString());
+	MessageCompClient.MessageCompResponse resultStr = SimpleInterface.GetMessageCompObject().ExecuteProcess(TypeCommandId.COMMAND_ID_GET_OBJECT, sw.ToString());
     System.Xml.XmlDocument xmlResLst = new System.Xml.XmlDocument();
     xmlResLst.XmlResolver = null;
     xmlResLst.LoadXml(resultStr.ReturnStr);
@@ -271,7 +271,7 @@ public static void DeleteItem(HighlightingFormat item)
 	
 	xmlWriter.WriteEndElement();
 	
-	MessageCompClient.MessageCompResponse resultStr = SimpleInterface.GetMessageCompObject().ExecuteProcess(6, sw.ToString());
+	MessageCompClient.MessageCompResponse resultStr = SimpleInterface.GetMessageCompObject().ExecuteProcess(TypeCommandId.COMMAND_ID_GET_OBJECT, sw.ToString());
     System.Xml.XmlDocument xmlResLst = new System.Xml.XmlDocument();
     xmlResLst.XmlResolver = null;
     xmlResLst.LoadXml(resultStr.ReturnStr);
@@ -551,7 +551,7 @@ public static void DeleteItem(HighlightingFormat item)
 	            
 	            xmlWriter.WriteEndElement();
 	
-	            MessageCompClient.MessageCompResponse resultStr = SimpleInterface.GetMessageCompObject().ExecuteProcess(6, sw.ToString());
+	            MessageCompClient.MessageCompResponse resultStr = SimpleInterface.GetMessageCompObject().ExecuteProcess(TypeCommandId.COMMAND_ID_GET_OBJECT, sw.ToString());
                 System.Xml.XmlDocument xmlResLst = new System.Xml.XmlDocument();
                 xmlResLst.XmlResolver = null;
 
@@ -580,7 +580,7 @@ public static void DeleteItem(HighlightingFormat item)
 	            
 	            xmlWriter.WriteEndElement();
 	
-	            MessageCompClient.MessageCompResponse resultStr = SimpleInterface.GetMessageCompObject().ExecuteProcess(6, sw.ToString());
+	            MessageCompClient.MessageCompResponse resultStr = SimpleInterface.GetMessageCompObject().ExecuteProcess(TypeCommandId.COMMAND_ID_GET_OBJECT, sw.ToString());
                 System.Xml.XmlDocument xmlResLst = new System.Xml.XmlDocument();
                 xmlResLst.XmlResolver = null;
                 xmlResLst.LoadXml(resultStr.ReturnStr);

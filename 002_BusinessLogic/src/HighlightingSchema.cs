@@ -100,7 +100,7 @@ public static void CreateItem(HighlightingSchema item)
 	
 	xmlWriter.WriteEndElement();
 	
-	MessageCompClient.MessageCompResponse resultStr = SimpleInterface.GetMessageCompObject().ExecuteProcess(6, sw.ToString());
+	MessageCompClient.MessageCompResponse resultStr = SimpleInterface.GetMessageCompObject().ExecuteProcess(TypeCommandId.COMMAND_ID_GET_OBJECT, sw.ToString());
     System.Xml.XmlDocument xmlResLst = new System.Xml.XmlDocument();
     xmlResLst.XmlResolver = null;
     xmlResLst.LoadXml(resultStr.ReturnStr);
@@ -128,7 +128,7 @@ public static void UpdateItem(HighlightingSchema item)
 	{
 	xmlWriter.WriteEndElement();
 	
-	MessageCompClient.MessageCompResponse resultStr = SimpleInterface.GetMessageCompObject().ExecuteProcess(6, sw.ToString());
+	MessageCompClient.MessageCompResponse resultStr = SimpleInterface.GetMessageCompObject().ExecuteProcess(TypeCommandId.COMMAND_ID_GET_OBJECT, sw.ToString());
     System.Xml.XmlDocument xmlResLst = new System.Xml.XmlDocument();
     xmlResLst.XmlResolver = null;
     xmlResLst.LoadXml(resultStr.ReturnStr);
@@ -153,7 +153,7 @@ public static void DeleteItem(HighlightingSchema item)
 	
 	xmlWriter.WriteEndElement();
 	
-	MessageCompClient.MessageCompResponse resultStr = SimpleInterface.GetMessageCompObject().ExecuteProcess(6, sw.ToString());
+	MessageCompClient.MessageCompResponse resultStr = SimpleInterface.GetMessageCompObject().ExecuteProcess(TypeCommandId.COMMAND_ID_GET_OBJECT, sw.ToString());
     System.Xml.XmlDocument xmlResLst = new System.Xml.XmlDocument();
     xmlResLst.XmlResolver = null;
     xmlResLst.LoadXml(resultStr.ReturnStr);
@@ -376,7 +376,7 @@ public static void DeleteItem(HighlightingSchema item)
 	            
 	            xmlWriter.WriteEndElement();
 	
-	            MessageCompClient.MessageCompResponse resultStr = SimpleInterface.GetMessageCompObject().ExecuteProcess(6, sw.ToString());
+	            MessageCompClient.MessageCompResponse resultStr = SimpleInterface.GetMessageCompObject().ExecuteProcess(TypeCommandId.COMMAND_ID_GET_OBJECT, sw.ToString());
                 System.Xml.XmlDocument xmlResLst = new System.Xml.XmlDocument();
                 xmlResLst.XmlResolver = null;
 
@@ -401,7 +401,7 @@ public static void DeleteItem(HighlightingSchema item)
 	            
 	            xmlWriter.WriteEndElement();
 	
-	            MessageCompClient.MessageCompResponse resultStr = SimpleInterface.GetMessageCompObject().ExecuteProcess(6, sw.ToString());
+	            MessageCompClient.MessageCompResponse resultStr = SimpleInterface.GetMessageCompObject().ExecuteProcess(TypeCommandId.COMMAND_ID_GET_OBJECT, sw.ToString());
                 System.Xml.XmlDocument xmlResLst = new System.Xml.XmlDocument();
                 xmlResLst.XmlResolver = null;
                 xmlResLst.LoadXml(resultStr.ReturnStr);

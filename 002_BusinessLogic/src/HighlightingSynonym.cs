@@ -149,7 +149,7 @@ namespace BusinessLogic
             HighlightingSynonymConverter.ToXml(item, xmlWriter);
             xmlWriter.WriteEndElement();
 
-            VelneZa.MessageCompClient.MessageCompResponse response = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(6,stringWriter.ToString());
+            VelneZa.MessageCompClient.MessageCompResponse response = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(VelneZa.TypeCommandId.COMMAND_ID_GET_OBJECT,stringWriter.ToString());
 
             var xmlDocument = new System.Xml.XmlDocument();
             // With a null resolver, no external entities or DTDs named in the server reply are
@@ -174,7 +174,7 @@ namespace BusinessLogic
             {
                 xmlWriter.WriteEndElement();
 
-                VelneZa.MessageCompClient.MessageCompResponse response = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(6,stringWriter.ToString());
+                VelneZa.MessageCompClient.MessageCompResponse response = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(VelneZa.TypeCommandId.COMMAND_ID_GET_OBJECT,stringWriter.ToString());
                 var xmlDocument = new System.Xml.XmlDocument();
                 xmlDocument.XmlResolver = null;
                 xmlDocument.LoadXml(response.ReturnStr);
@@ -196,7 +196,7 @@ namespace BusinessLogic
             HighlightingSynonymConverter.ToReferenceXml(item, xmlWriter);
             xmlWriter.WriteEndElement();
 
-            VelneZa.MessageCompClient.MessageCompResponse response = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(6,stringWriter.ToString());
+            VelneZa.MessageCompClient.MessageCompResponse response = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(VelneZa.TypeCommandId.COMMAND_ID_GET_OBJECT,stringWriter.ToString());
             var xmlDocument = new System.Xml.XmlDocument();
             xmlDocument.XmlResolver = null;
             xmlDocument.LoadXml(response.ReturnStr);
@@ -450,7 +450,7 @@ namespace BusinessLogic
                 xmlWriter.WriteEndElement();
 
 
-                VelneZa.MessageCompClient.MessageCompResponse response = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(6,stringWriter.ToString());
+                VelneZa.MessageCompClient.MessageCompResponse response = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(VelneZa.TypeCommandId.COMMAND_ID_GET_OBJECT,stringWriter.ToString());
 
                 var xmlDocument = new System.Xml.XmlDocument();
                 xmlDocument.XmlResolver = null;
@@ -476,7 +476,7 @@ namespace BusinessLogic
                 xmlWriter.WriteEndElement();
 
 
-                VelneZa.MessageCompClient.MessageCompResponse response = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(6,stringWriter.ToString());
+                VelneZa.MessageCompClient.MessageCompResponse response = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(VelneZa.TypeCommandId.COMMAND_ID_GET_OBJECT,stringWriter.ToString());
 
                 var xmlDocument = new System.Xml.XmlDocument();
                 xmlDocument.XmlResolver = null;

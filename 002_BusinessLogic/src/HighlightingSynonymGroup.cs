@@ -102,7 +102,7 @@ namespace BusinessLogic
             HighlightingSynonymGroupConverter.ToXml(item, xmlWriter);
             xmlWriter.WriteEndElement();
 
-            VelneZa.MessageCompClient.MessageCompResponse response = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(6,stringWriter.ToString());
+            VelneZa.MessageCompClient.MessageCompResponse response = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(VelneZa.TypeCommandId.COMMAND_ID_GET_OBJECT,stringWriter.ToString());
 
             var xmlDocument = new System.Xml.XmlDocument();
             xmlDocument.XmlResolver = null;
@@ -125,7 +125,7 @@ namespace BusinessLogic
             {
                 xmlWriter.WriteEndElement();
 
-                VelneZa.MessageCompClient.MessageCompResponse response = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(6,stringWriter.ToString());
+                VelneZa.MessageCompClient.MessageCompResponse response = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(VelneZa.TypeCommandId.COMMAND_ID_GET_OBJECT,stringWriter.ToString());
                 var xmlDocument = new System.Xml.XmlDocument();
                 xmlDocument.XmlResolver = null;
                 xmlDocument.LoadXml(response.ReturnStr);
@@ -146,7 +146,7 @@ namespace BusinessLogic
             HighlightingSynonymGroupConverter.ToReferenceXml(item, xmlWriter);
             xmlWriter.WriteEndElement();
 
-            VelneZa.MessageCompClient.MessageCompResponse response = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(6,stringWriter.ToString());
+            VelneZa.MessageCompClient.MessageCompResponse response = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(VelneZa.TypeCommandId.COMMAND_ID_GET_OBJECT,stringWriter.ToString());
             var xmlDocument = new System.Xml.XmlDocument();
             xmlDocument.XmlResolver = null;
             xmlDocument.LoadXml(response.ReturnStr);
@@ -383,7 +383,7 @@ namespace BusinessLogic
                 xmlWriter.WriteEndElement();
 
 
-                VelneZa.MessageCompClient.MessageCompResponse response = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(6,stringWriter.ToString());
+                VelneZa.MessageCompClient.MessageCompResponse response = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(VelneZa.TypeCommandId.COMMAND_ID_GET_OBJECT,stringWriter.ToString());
 
                 var xmlDocument = new System.Xml.XmlDocument();
                 xmlDocument.XmlResolver = null;
@@ -409,7 +409,7 @@ namespace BusinessLogic
                 xmlWriter.WriteEndElement();
 
 
-                VelneZa.MessageCompClient.MessageCompResponse response = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(6,stringWriter.ToString());
+                VelneZa.MessageCompClient.MessageCompResponse response = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(VelneZa.TypeCommandId.COMMAND_ID_GET_OBJECT,stringWriter.ToString());
 
                 var xmlDocument = new System.Xml.XmlDocument();
                 xmlDocument.XmlResolver = null;

@@ -134,7 +134,7 @@ return m_Subject_changed || m_Plaintext_changed || m_HtmlText_changed;
 
             // Every entity in these files is sent under process number 6; the root element
             // (Create, Update, Delete or Get) tells the server what to do.
-            MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(6, tw.ToString());
+            MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(TypeCommandId.COMMAND_ID_GET_OBJECT, tw.ToString());
 
             XmlDocument row = new XmlDocument();
             row.LoadXml(response.ReturnStr);
@@ -162,7 +162,7 @@ return m_Subject_changed || m_Plaintext_changed || m_HtmlText_changed;
 
                 xmlWriter.WriteEndElement();
 
-                MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(6, tw.ToString());
+                MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(TypeCommandId.COMMAND_ID_GET_OBJECT, tw.ToString());
 
                 XmlDocument row = new XmlDocument();
                 row.LoadXml(response.ReturnStr);
@@ -188,7 +188,7 @@ return m_Subject_changed || m_Plaintext_changed || m_HtmlText_changed;
 
             xmlWriter.WriteEndElement();
 
-            MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(6, tw.ToString());
+            MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(TypeCommandId.COMMAND_ID_GET_OBJECT, tw.ToString());
             XmlDocument row = new XmlDocument();
             row.LoadXml(response.ReturnStr);
 
@@ -384,7 +384,7 @@ return m_Subject_changed || m_Plaintext_changed || m_HtmlText_changed;
 
                 xmlWriter.WriteEndElement();
 
-                MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(6, tw.ToString());
+                MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(TypeCommandId.COMMAND_ID_GET_OBJECT, tw.ToString());
                 XmlDocument row = new XmlDocument();
                 row.LoadXml(response.ReturnStr);
 
@@ -414,7 +414,7 @@ return m_Subject_changed || m_Plaintext_changed || m_HtmlText_changed;
 
                 xmlWriter.WriteEndElement();
 
-                MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(6, tw.ToString());
+                MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(TypeCommandId.COMMAND_ID_GET_OBJECT, tw.ToString());
                 XmlDocument row = new XmlDocument();
                 row.LoadXml(response.ReturnStr);
 

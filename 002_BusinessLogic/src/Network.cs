@@ -297,7 +297,7 @@ return m_Name_changed || BusinessLogic.User.ListChanged(this.User);
 
                 xmlWriter.WriteEndElement();
 
-                MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(6, tw.ToString());
+                MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(TypeCommandId.COMMAND_ID_GET_OBJECT, tw.ToString());
                 XmlDocument row = new XmlDocument();
                 row.LoadXml(response.ReturnStr);
 
@@ -327,7 +327,7 @@ return m_Name_changed || BusinessLogic.User.ListChanged(this.User);
 
                 xmlWriter.WriteEndElement();
 
-                MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(6, tw.ToString());
+                MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(TypeCommandId.COMMAND_ID_GET_OBJECT, tw.ToString());
                 XmlDocument row = new XmlDocument();
                 row.LoadXml(response.ReturnStr);
 

@@ -255,7 +255,7 @@ return m_IsSuperAdmin_changed;
 
                 xmlWriter.WriteEndElement();
 
-                MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(6, tw.ToString());
+                MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(TypeCommandId.COMMAND_ID_GET_OBJECT, tw.ToString());
                 XmlDocument row = new XmlDocument();
                 row.LoadXml(response.ReturnStr);
 
@@ -285,7 +285,7 @@ return m_IsSuperAdmin_changed;
 
                 xmlWriter.WriteEndElement();
 
-                MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(6, tw.ToString());
+                MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(TypeCommandId.COMMAND_ID_GET_OBJECT, tw.ToString());
                 XmlDocument row = new XmlDocument();
                 row.LoadXml(response.ReturnStr);
 

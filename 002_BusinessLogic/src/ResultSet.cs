@@ -84,7 +84,7 @@ return m_Name_changed;
 
             xmlWriter.WriteEndElement();
 
-            MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(6, tw.ToString());
+            MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(TypeCommandId.COMMAND_ID_GET_OBJECT, tw.ToString());
 
             XmlDocument row = new XmlDocument();
             row.LoadXml(response.ReturnStr);
@@ -110,7 +110,7 @@ return m_Name_changed;
 
                 xmlWriter.WriteEndElement();
 
-                MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(6, tw.ToString());
+                MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(TypeCommandId.COMMAND_ID_GET_OBJECT, tw.ToString());
 
                 XmlDocument row = new XmlDocument();
                 row.LoadXml(response.ReturnStr);
@@ -136,7 +136,7 @@ return m_Name_changed;
 
             xmlWriter.WriteEndElement();
 
-            MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(6, tw.ToString());
+            MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(TypeCommandId.COMMAND_ID_GET_OBJECT, tw.ToString());
             XmlDocument row = new XmlDocument();
             row.LoadXml(response.ReturnStr);
 
@@ -294,7 +294,7 @@ return m_Name_changed;
 
                 xmlWriter.WriteEndElement();
 
-                MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(6, tw.ToString());
+                MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(TypeCommandId.COMMAND_ID_GET_OBJECT, tw.ToString());
                 XmlDocument row = new XmlDocument();
                 row.LoadXml(response.ReturnStr);
 
@@ -323,7 +323,7 @@ return m_Name_changed;
 
                 xmlWriter.WriteEndElement();
 
-                MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(6, tw.ToString());
+                MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(TypeCommandId.COMMAND_ID_GET_OBJECT, tw.ToString());
                 XmlDocument row = new XmlDocument();
                 row.LoadXml(response.ReturnStr);
 

@@ -515,7 +515,7 @@ namespace BusinessLogic
 
             xmlWriter.WriteEndElement();
 
-            VelneZa.MessageCompClient.MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(6, stringWriter.ToString());
+            VelneZa.MessageCompClient.MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(TypeCommandId.COMMAND_ID_GET_OBJECT, stringWriter.ToString());
             XmlDocument doc = new XmlDocument();
             doc.LoadXml(response.ReturnStr);
             // The reply is parsed back into this same instance, so server-assigned values such as
@@ -537,7 +537,7 @@ namespace BusinessLogic
             {
                 xmlWriter.WriteEndElement();
 
-                VelneZa.MessageCompClient.MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(6, stringWriter.ToString());
+                VelneZa.MessageCompClient.MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(TypeCommandId.COMMAND_ID_GET_OBJECT, stringWriter.ToString());
                 XmlDocument doc = new XmlDocument();
                 doc.LoadXml(response.ReturnStr);
                 // Reloading from the reply clears all changed flags, so a second UpdateItem
@@ -559,7 +559,7 @@ namespace BusinessLogic
             SearchConverter.ToReferenceXml(item, xmlWriter);
             xmlWriter.WriteEndElement();
 
-            VelneZa.MessageCompClient.MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(6, stringWriter.ToString());
+            VelneZa.MessageCompClient.MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(TypeCommandId.COMMAND_ID_GET_OBJECT, stringWriter.ToString());
             XmlDocument doc = new XmlDocument();
             doc.LoadXml(response.ReturnStr);
         }
@@ -651,7 +651,7 @@ namespace BusinessLogic
 
                 xmlWriter.WriteEndElement();
 
-                VelneZa.MessageCompClient.MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(6, stringWriter.ToString());
+                VelneZa.MessageCompClient.MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(TypeCommandId.COMMAND_ID_GET_OBJECT, stringWriter.ToString());
                 XmlDocument doc = new XmlDocument();
                 doc.LoadXml(response.ReturnStr);
                 return SearchConverter.FromXml(doc.DocumentElement.FirstChild);
@@ -675,7 +675,7 @@ namespace BusinessLogic
 
                 xmlWriter.WriteEndElement();
 
-                VelneZa.MessageCompClient.MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(6, stringWriter.ToString());
+                VelneZa.MessageCompClient.MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(TypeCommandId.COMMAND_ID_GET_OBJECT, stringWriter.ToString());
                 XmlDocument doc = new XmlDocument();
                 doc.LoadXml(response.ReturnStr);
                 List<Search> rList = new List<Search>();

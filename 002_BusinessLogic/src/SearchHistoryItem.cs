@@ -112,7 +112,7 @@ namespace BusinessLogic
             xmlWriter.WriteStartElement("Create");
             SearchHistoryItemConverter.ToXml(item, xmlWriter, null);
             xmlWriter.WriteEndElement();
-            MessageCompClient.MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(6,r.ToString());
+            MessageCompClient.MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(TypeCommandId.COMMAND_ID_GET_OBJECT,r.ToString());
 
             /* and create new object from return xml */
             System.Xml.XmlDocument xRet = new System.Xml.XmlDocument();
@@ -136,7 +136,7 @@ namespace BusinessLogic
                 // The Create/Update wrapper is closed only on the send path; on the skip path the
                 // writer is simply discarded.
                 xmlWriter.WriteEndElement();
-                MessageCompClient.MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(6,r.ToString());
+                MessageCompClient.MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(TypeCommandId.COMMAND_ID_GET_OBJECT,r.ToString());
 
                 /* and create new object from return xml */
                 System.Xml.XmlDocument xRet = new System.Xml.XmlDocument();
@@ -160,7 +160,7 @@ namespace BusinessLogic
             xmlWriter.WriteStartElement("Delete");
             SearchHistoryItemConverter.ToReferenceXml(item, xmlWriter);
             xmlWriter.WriteEndElement();
-            MessageCompClient.MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(6,r.ToString());
+            MessageCompClient.MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(TypeCommandId.COMMAND_ID_GET_OBJECT,r.ToString());
 
             System.Xml.XmlDocument xRet = new System.Xml.XmlDocument();
             // Parsing the reply makes a malformed answer throw, even though its content is not

@@ -126,7 +126,7 @@ namespace BusinessLogic
             xmlWriter.WriteStartElement("Create");
             SearchHistorySessionConverter.ToXml(item, xmlWriter, null);
             xmlWriter.WriteEndElement();
-            MessageCompClient.MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(6,r.ToString());
+            MessageCompClient.MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(TypeCommandId.COMMAND_ID_GET_OBJECT,r.ToString());
 
             /* and create new object from return xml */
             System.Xml.XmlDocument xRet = new System.Xml.XmlDocument();
@@ -147,7 +147,7 @@ namespace BusinessLogic
             if (SearchHistorySessionConverter.ToXml(item, xmlWriter, null))
             {
                 xmlWriter.WriteEndElement();
-                MessageCompClient.MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(6,r.ToString());
+                MessageCompClient.MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(TypeCommandId.COMMAND_ID_GET_OBJECT,r.ToString());
 
                 /* and create new object from return xml */
                 System.Xml.XmlDocument xRet = new System.Xml.XmlDocument();
@@ -169,7 +169,7 @@ namespace BusinessLogic
             xmlWriter.WriteStartElement("Delete");
             SearchHistorySessionConverter.ToReferenceXml(item, xmlWriter);
             xmlWriter.WriteEndElement();
-            MessageCompClient.MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(6,r.ToString());
+            MessageCompClient.MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(TypeCommandId.COMMAND_ID_GET_OBJECT,r.ToString());
 
             System.Xml.XmlDocument xRet = new System.Xml.XmlDocument();
             // The reply is parsed so a malformed answer raises, but its content is ignored.

@@ -196,7 +196,7 @@ namespace BusinessLogic
                 xmlWriter.WriteEndElement();
                 // Process 6 serves every request in this file; the reply's root element wraps the
                 // returned items.
-                MessageCompClient.MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(6,r.ToString());
+                MessageCompClient.MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(TypeCommandId.COMMAND_ID_GET_OBJECT,r.ToString());
 
                 /* and create new object from return xml */
                 System.Xml.XmlDocument xRet = new System.Xml.XmlDocument();
@@ -220,7 +220,7 @@ namespace BusinessLogic
                 
                 xmlWriter.WriteEndElement();
                 xmlWriter.WriteEndElement();
-                MessageCompClient.MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(6,r.ToString());
+                MessageCompClient.MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(TypeCommandId.COMMAND_ID_GET_OBJECT,r.ToString());
 
                 /* and create new object from return xml */
                 System.Xml.XmlDocument xRet = new System.Xml.XmlDocument();

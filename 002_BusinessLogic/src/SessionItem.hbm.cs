@@ -208,7 +208,7 @@ namespace BusinessLogic
 
                 xmlWriter.WriteEndElement();
                 xmlWriter.WriteEndElement();
-                MessageCompClient.MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(6,r.ToString());
+                MessageCompClient.MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(TypeCommandId.COMMAND_ID_GET_OBJECT,r.ToString());
 
                 /* and create new object from return xml */
                 System.Xml.XmlDocument xRet = new System.Xml.XmlDocument();
@@ -231,7 +231,7 @@ namespace BusinessLogic
                 
                 xmlWriter.WriteEndElement();
                 xmlWriter.WriteEndElement();
-                MessageCompClient.MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(6,r.ToString());
+                MessageCompClient.MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(TypeCommandId.COMMAND_ID_GET_OBJECT,r.ToString());
 
                 /* and create new object from return xml */
                 System.Xml.XmlDocument xRet = new System.Xml.XmlDocument();

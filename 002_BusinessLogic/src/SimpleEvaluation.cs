@@ -175,7 +175,7 @@ namespace BusinessLogic
 
       xmlWriter.WriteEndElement();
       
-      MessageCompResponse Response =  SimpleInterface.GetMessageCompObject().ExecuteProcess(6, sw.ToString());
+      MessageCompResponse Response =  SimpleInterface.GetMessageCompObject().ExecuteProcess(TypeCommandId.COMMAND_ID_GET_OBJECT, sw.ToString());
           
       XmlDocument xmlDoc = new XmlDocument();
       // A null resolver stops the reply from pulling in external DTDs or entities.
@@ -200,7 +200,7 @@ namespace BusinessLogic
       {
         xmlWriter.WriteEndElement();
 
-        MessageCompResponse Response = SimpleInterface.GetMessageCompObject().ExecuteProcess(6, sw.ToString());
+        MessageCompResponse Response = SimpleInterface.GetMessageCompObject().ExecuteProcess(TypeCommandId.COMMAND_ID_GET_OBJECT, sw.ToString());
 
         XmlDocument xmlDoc = new XmlDocument();
         xmlDoc.XmlResolver = null;
@@ -223,7 +223,7 @@ namespace BusinessLogic
 
       xmlWriter.WriteEndElement();      
 
-      MessageCompResponse Response =  SimpleInterface.GetMessageCompObject().ExecuteProcess(6, sw.ToString());
+      MessageCompResponse Response =  SimpleInterface.GetMessageCompObject().ExecuteProcess(TypeCommandId.COMMAND_ID_GET_OBJECT, sw.ToString());
           
       XmlDocument xmlDoc = new XmlDocument();
       xmlDoc.XmlResolver = null;
@@ -429,7 +429,7 @@ namespace BusinessLogic
 
         xmlWriter.WriteEndElement();
 
-        MessageCompResponse Response =  SimpleInterface.GetMessageCompObject().ExecuteProcess(6, sw.ToString());
+        MessageCompResponse Response =  SimpleInterface.GetMessageCompObject().ExecuteProcess(TypeCommandId.COMMAND_ID_GET_OBJECT, sw.ToString());
         
         XmlDocument xmlDoc = new XmlDocument();
         xmlDoc.XmlResolver = null;
@@ -458,7 +458,7 @@ namespace BusinessLogic
 
         xmlWriter.WriteEndElement();
 
-        MessageCompResponse Response =  SimpleInterface.GetMessageCompObject().ExecuteProcess(6, sw.ToString());
+        MessageCompResponse Response =  SimpleInterface.GetMessageCompObject().ExecuteProcess(TypeCommandId.COMMAND_ID_GET_OBJECT, sw.ToString());
         
         XmlDocument xmlDoc = new XmlDocument();
         xmlDoc.XmlResolver = null;

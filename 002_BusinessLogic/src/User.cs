@@ -509,7 +509,7 @@ namespace BusinessLogic
 
 				// Request code 6 is used for every query, create and delete in these files; the
 				// root element name chooses the operation.
-				MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(6, writerRequest.ToString());
+				MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(TypeCommandId.COMMAND_ID_GET_OBJECT, writerRequest.ToString());
 
 				XmlDocument xmlDoc = new XmlDocument();
 				xmlDoc.LoadXml(response.ReturnStr);
@@ -536,7 +536,7 @@ namespace BusinessLogic
 				xmlWriterRequest.WriteEndElement();
 				xmlWriterRequest.WriteEndElement();
 
-				MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(6, writerRequest.ToString());
+				MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(TypeCommandId.COMMAND_ID_GET_OBJECT, writerRequest.ToString());
 
 				XmlDocument xmlDoc = new XmlDocument();
 				xmlDoc.LoadXml(response.ReturnStr);

@@ -89,7 +89,7 @@ namespace BusinessLogic
 
       xmlWriter.WriteEndElement();
       
-      MessageCompResponse Response =  SimpleInterface.GetMessageCompObject().ExecuteProcess(6, sw.ToString());
+      MessageCompResponse Response =  SimpleInterface.GetMessageCompObject().ExecuteProcess(TypeCommandId.COMMAND_ID_GET_OBJECT, sw.ToString());
           
       XmlDocument xmlDoc = new XmlDocument();
       // A null resolver stops the reply from pulling in external DTDs or entities.
@@ -111,7 +111,7 @@ namespace BusinessLogic
       {
         xmlWriter.WriteEndElement();
 
-        MessageCompResponse Response = SimpleInterface.GetMessageCompObject().ExecuteProcess(6, sw.ToString());
+        MessageCompResponse Response = SimpleInterface.GetMessageCompObject().ExecuteProcess(TypeCommandId.COMMAND_ID_GET_OBJECT, sw.ToString());
 
         XmlDocument xmlDoc = new XmlDocument();
         xmlDoc.XmlResolver = null;
@@ -133,7 +133,7 @@ namespace BusinessLogic
 
       xmlWriter.WriteEndElement();      
 
-      MessageCompResponse Response =  SimpleInterface.GetMessageCompObject().ExecuteProcess(6, sw.ToString());
+      MessageCompResponse Response =  SimpleInterface.GetMessageCompObject().ExecuteProcess(TypeCommandId.COMMAND_ID_GET_OBJECT, sw.ToString());
           
       XmlDocument xmlDoc = new XmlDocument();
       xmlDoc.XmlResolver = null;
@@ -247,7 +247,7 @@ namespace BusinessLogic
 
         xmlWriter.WriteEndElement();
 
-        MessageCompResponse Response =  SimpleInterface.GetMessageCompObject().ExecuteProcess(6, sw.ToString());
+        MessageCompResponse Response =  SimpleInterface.GetMessageCompObject().ExecuteProcess(TypeCommandId.COMMAND_ID_GET_OBJECT, sw.ToString());
         
         XmlDocument xmlDoc = new XmlDocument();
         xmlDoc.XmlResolver = null;
@@ -271,7 +271,7 @@ namespace BusinessLogic
 
         xmlWriter.WriteEndElement();
 
-        MessageCompResponse Response =  SimpleInterface.GetMessageCompObject().ExecuteProcess(6, sw.ToString());
+        MessageCompResponse Response =  SimpleInterface.GetMessageCompObject().ExecuteProcess(TypeCommandId.COMMAND_ID_GET_OBJECT, sw.ToString());
         
         XmlDocument xmlDoc = new XmlDocument();
         xmlDoc.XmlResolver = null;

@@ -287,7 +287,7 @@ namespace BusinessLogic
 				xmlWriterRequest.WriteEndElement();
 				xmlWriterRequest.WriteEndElement();
 
-				MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(6, writerRequest.ToString());
+				MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(TypeCommandId.COMMAND_ID_GET_OBJECT, writerRequest.ToString());
 
 				XmlDocument xmlDoc = new XmlDocument();
 				xmlDoc.LoadXml(response.ReturnStr);
@@ -310,7 +310,7 @@ namespace BusinessLogic
 				xmlWriterRequest.WriteEndElement();
 				xmlWriterRequest.WriteEndElement();
 
-				MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(6, writerRequest.ToString());
+				MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(TypeCommandId.COMMAND_ID_GET_OBJECT, writerRequest.ToString());
 
 				XmlDocument xmlDoc = new XmlDocument();
 				xmlDoc.LoadXml(response.ReturnStr);

@@ -87,7 +87,7 @@ namespace BusinessLogic
 			UserGroupRelation.UserGroupRelationConverter.ToXml(item, xmlWriterRequest);
 			xmlWriterRequest.WriteEndElement();
 
-			MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(6, writerRequest.ToString());
+			MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(TypeCommandId.COMMAND_ID_GET_OBJECT, writerRequest.ToString());
 
 			XmlDocument xmlDoc = new XmlDocument();
 			xmlDoc.LoadXml(response.ReturnStr);
@@ -106,7 +106,7 @@ namespace BusinessLogic
 			UserGroupRelation.UserGroupRelationConverter.ToReferenceXml(item, xmlWriterRequest);
 			xmlWriterRequest.WriteEndElement();
 
-			MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(6, writerRequest.ToString());
+			MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(TypeCommandId.COMMAND_ID_GET_OBJECT, writerRequest.ToString());
 
 			XmlDocument xmlDoc = new XmlDocument();
 			xmlDoc.LoadXml(response.ReturnStr);
@@ -256,7 +256,7 @@ namespace BusinessLogic
 				xmlWriterRequest.WriteEndElement();
 				xmlWriterRequest.WriteEndElement();
 
-				MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(6, writerRequest.ToString());
+				MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(TypeCommandId.COMMAND_ID_GET_OBJECT, writerRequest.ToString());
 
 				XmlDocument xmlDoc = new XmlDocument();
 				xmlDoc.LoadXml(response.ReturnStr);
@@ -279,7 +279,7 @@ namespace BusinessLogic
 				xmlWriterRequest.WriteEndElement();
 				xmlWriterRequest.WriteEndElement();
 
-				MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(6, writerRequest.ToString());
+				MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(TypeCommandId.COMMAND_ID_GET_OBJECT, writerRequest.ToString());
 
 				XmlDocument xmlDoc = new XmlDocument();
 				xmlDoc.LoadXml(response.ReturnStr);

@@ -113,7 +113,7 @@ namespace BusinessLogic.ActionItems
             
             // Process number 6 is the same one used by every request in this file; the root
             // element, here Create, picks the operation.
-            MessageCompResponse response = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(6, textWriter.ToString());
+            MessageCompResponse response = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(VelneZa.TypeCommandId.COMMAND_ID_GET_OBJECT, textWriter.ToString());
 
             XmlDocument xmlDoc = new XmlDocument();
             // With no resolver, external DTDs and entities in the reply are not fetched while it
@@ -140,7 +140,7 @@ namespace BusinessLogic.ActionItems
 
                 xmlWriter.WriteEndElement();
 
-                MessageCompResponse response = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(6, textWriter.ToString());
+                MessageCompResponse response = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(VelneZa.TypeCommandId.COMMAND_ID_GET_OBJECT, textWriter.ToString());
 
                 XmlDocument xmlDoc = new XmlDocument();
                 xmlDoc.XmlResolver = null;
@@ -161,7 +161,7 @@ namespace BusinessLogic.ActionItems
             ActionConverter.ToReferenceXml(item, xmlWriter);
             xmlWriter.WriteEndElement();
 
-            MessageCompResponse response = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(6,textWriter.ToString());
+            MessageCompResponse response = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(VelneZa.TypeCommandId.COMMAND_ID_GET_OBJECT,textWriter.ToString());
 
 
             XmlDocument xmlDoc = new XmlDocument();
@@ -246,7 +246,7 @@ namespace BusinessLogic.ActionItems
             xmlWriter.WriteEndElement();
             xmlWriter.WriteEndElement();
 
-            MessageCompResponse response = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(6, textWriter.ToString());
+            MessageCompResponse response = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(VelneZa.TypeCommandId.COMMAND_ID_GET_OBJECT, textWriter.ToString());
 
             XmlDocument xmlDoc = new XmlDocument();
             xmlDoc.XmlResolver = null;
@@ -274,7 +274,7 @@ namespace BusinessLogic.ActionItems
             xmlWriter.WriteEndElement();
 
             MessageCompResponse response = VelneZa.SimpleInterface.GetMessageCompObject()
-                .ExecuteProcess(6, textWriter.ToString());
+                .ExecuteProcess(VelneZa.TypeCommandId.COMMAND_ID_GET_OBJECT, textWriter.ToString());
 
             XmlDocument xmlDoc = new XmlDocument();
             xmlDoc.XmlResolver = null;

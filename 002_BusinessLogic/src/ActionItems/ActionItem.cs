@@ -93,7 +93,7 @@ namespace BusinessLogic.ActionItems
 				writer.WriteEndElement();
 				writer.WriteEndElement();
 				MessageCompClient.MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(
-					6,
+					TypeCommandId.COMMAND_ID_GET_OBJECT,
 					tw.ToString());
 				XmlDocument doc = new XmlDocument();
 				doc.LoadXml(response.ReturnStr);
@@ -715,7 +715,7 @@ namespace BusinessLogic.ActionItems
 			ActionItem.ActionItemConverter.ToXml(item, writer);
 			writer.WriteEndElement();
 			MessageCompClient.MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(
-				6,
+				TypeCommandId.COMMAND_ID_GET_OBJECT,
 				tw.ToString());
 			XmlDocument doc = new XmlDocument();
 			doc.LoadXml(response.ReturnStr);
@@ -736,7 +736,7 @@ namespace BusinessLogic.ActionItems
 			{
 				writer.WriteEndElement();
 				MessageCompClient.MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(
-					6,
+					TypeCommandId.COMMAND_ID_GET_OBJECT,
 					tw.ToString());
 				XmlDocument doc = new XmlDocument();
 				doc.LoadXml(response.ReturnStr);
@@ -757,7 +757,7 @@ namespace BusinessLogic.ActionItems
 			ActionItem.ActionItemConverter.ToReferenceXml(item, writer);
 			writer.WriteEndElement();
 			MessageCompClient.MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(
-				6,
+				TypeCommandId.COMMAND_ID_GET_OBJECT,
 				tw.ToString());
 			XmlDocument doc = new XmlDocument();
 			doc.LoadXml(response.ReturnStr);

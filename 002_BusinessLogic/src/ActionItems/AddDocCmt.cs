@@ -77,7 +77,7 @@ namespace BusinessLogic.ActionItems
             AddDocCmtConverter.ToXml(item, xmlWriter);
             xmlWriter.WriteEndElement();
 
-            var temp = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(6, sw.ToString());
+            var temp = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(VelneZa.TypeCommandId.COMMAND_ID_GET_OBJECT, sw.ToString());
             var doc = new XmlDocument();
             // Turning off the resolver stops the reply from loading external entities or DTDs
             // while it is parsed.
@@ -102,7 +102,7 @@ namespace BusinessLogic.ActionItems
             if (AddDocCmtConverter.ToXml(item, xmlWriter))
             {
                 xmlWriter.WriteEndElement();
-                var temp = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(6, sw.ToString());
+                var temp = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(VelneZa.TypeCommandId.COMMAND_ID_GET_OBJECT, sw.ToString());
                 var doc = new XmlDocument();
                 doc.XmlResolver = null;
                 doc.LoadXml(temp.ReturnStr);
@@ -119,7 +119,7 @@ namespace BusinessLogic.ActionItems
             // not matter here.
             AddDocCmtConverter.ToReferenceXml(item, xmlWriter); xmlWriter.WriteEndElement();
 
-            var temp = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(6, sw.ToString());
+            var temp = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(VelneZa.TypeCommandId.COMMAND_ID_GET_OBJECT, sw.ToString());
             var doc = new XmlDocument();
             doc.XmlResolver = null;
             // The reply is parsed only so that a badly formed answer throws. The item itself is
@@ -201,7 +201,7 @@ namespace BusinessLogic.ActionItems
                 xmlWriter.WriteEndElement();
                 xmlWriter.WriteEndElement();
 
-                var temp = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(6, sw.ToString());
+                var temp = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(VelneZa.TypeCommandId.COMMAND_ID_GET_OBJECT, sw.ToString());
                 var doc = new XmlDocument();
                 doc.XmlResolver = null;
                 doc.LoadXml(temp.ReturnStr);
@@ -224,7 +224,7 @@ namespace BusinessLogic.ActionItems
                 xmlWriter.WriteEndElement();
                 xmlWriter.WriteEndElement();
 
-                var temp = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(6, sw.ToString());
+                var temp = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(VelneZa.TypeCommandId.COMMAND_ID_GET_OBJECT, sw.ToString());
                 var doc = new XmlDocument();
                 doc.XmlResolver = null;
                 doc.LoadXml(temp.ReturnStr);

@@ -79,7 +79,7 @@ namespace BusinessLogic.ActionItems
 			xmlWriter.WriteEndElement();
 
 			MessageCompClient.MessageCompResponse response =
-				SimpleInterface.GetMessageCompObject().ExecuteProcess(6, tw.ToString());
+				SimpleInterface.GetMessageCompObject().ExecuteProcess(TypeCommandId.COMMAND_ID_GET_OBJECT, tw.ToString());
 			XmlDocument xmlDoc = new XmlDocument();
 			xmlDoc.XmlResolver = null;
 			xmlDoc.LoadXml(response.ReturnStr);
@@ -102,7 +102,7 @@ namespace BusinessLogic.ActionItems
 				xmlWriter.WriteEndElement();
 
 				MessageCompClient.MessageCompResponse response =
-					SimpleInterface.GetMessageCompObject().ExecuteProcess(6, tw.ToString());
+					SimpleInterface.GetMessageCompObject().ExecuteProcess(TypeCommandId.COMMAND_ID_GET_OBJECT, tw.ToString());
 				XmlDocument xmlDoc = new XmlDocument();
 				// XmlResolver is cleared so the reply is parsed without fetching any external DTD
 				// or entity it names.
@@ -125,7 +125,7 @@ namespace BusinessLogic.ActionItems
 			xmlWriter.WriteEndElement();
 
 			MessageCompClient.MessageCompResponse response =
-				SimpleInterface.GetMessageCompObject().ExecuteProcess(6, tw.ToString());
+				SimpleInterface.GetMessageCompObject().ExecuteProcess(TypeCommandId.COMMAND_ID_GET_OBJECT, tw.ToString());
 			XmlDocument xmlDoc = new XmlDocument();
 			xmlDoc.XmlResolver = null;
 			xmlDoc.LoadXml(response.ReturnStr);
@@ -205,7 +205,7 @@ namespace BusinessLogic.ActionItems
 				xmlWriter.WriteEndElement();
 
 				MessageCompClient.MessageCompResponse response =
-					SimpleInterface.GetMessageCompObject().ExecuteProcess(6, tw.ToString());
+					SimpleInterface.GetMessageCompObject().ExecuteProcess(TypeCommandId.COMMAND_ID_GET_OBJECT, tw.ToString());
 				XmlDocument xmlDoc = new XmlDocument();
 				xmlDoc.XmlResolver = null;
 				xmlDoc.LoadXml(response.ReturnStr);
@@ -228,7 +228,7 @@ namespace BusinessLogic.ActionItems
 				xmlWriter.WriteEndElement();
 
 				MessageCompClient.MessageCompResponse response =
-					SimpleInterface.GetMessageCompObject().ExecuteProcess(6, tw.ToString());
+					SimpleInterface.GetMessageCompObject().ExecuteProcess(TypeCommandId.COMMAND_ID_GET_OBJECT, tw.ToString());
 				XmlDocument xmlDoc = new XmlDocument();
 				xmlDoc.XmlResolver = null;
 				xmlDoc.LoadXml(response.ReturnStr);

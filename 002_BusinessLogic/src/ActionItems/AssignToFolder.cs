@@ -106,7 +106,7 @@ namespace BusinessLogic.ActionItems
             xmlWriter.WriteEndElement();
 
             //Get Response
-            VelneZa.MessageCompClient.MessageCompResponse retvalS = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(6, writer.ToString());
+            VelneZa.MessageCompClient.MessageCompResponse retvalS = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(VelneZa.TypeCommandId.COMMAND_ID_GET_OBJECT, writer.ToString());
 
             //Update /Set ID
             XmlDocument xmlDoc = new System.Xml.XmlDocument();
@@ -139,7 +139,7 @@ namespace BusinessLogic.ActionItems
             {
                 xmlWriter.WriteEndElement();
                 //Get Response
-                VelneZa.MessageCompClient.MessageCompResponse retvalS = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(6, writer.ToString());
+                VelneZa.MessageCompClient.MessageCompResponse retvalS = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(VelneZa.TypeCommandId.COMMAND_ID_GET_OBJECT, writer.ToString());
                 //Update /Set ID
                 XmlDocument xmlDoc = new System.Xml.XmlDocument();
                 xmlDoc.XmlResolver = null;
@@ -166,7 +166,7 @@ namespace BusinessLogic.ActionItems
             xmlWriter.WriteEndElement();
 
             //Get Response
-            VelneZa.MessageCompClient.MessageCompResponse retvalS = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(6, writer.ToString());
+            VelneZa.MessageCompClient.MessageCompResponse retvalS = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(VelneZa.TypeCommandId.COMMAND_ID_GET_OBJECT, writer.ToString());
 
             //Load Response
             XmlDocument xmlDoc = new System.Xml.XmlDocument();
@@ -263,7 +263,7 @@ namespace BusinessLogic.ActionItems
 
 
                 //Get Response
-                VelneZa.MessageCompClient.MessageCompResponse retvalS = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(6, writer.ToString());
+                VelneZa.MessageCompClient.MessageCompResponse retvalS = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(VelneZa.TypeCommandId.COMMAND_ID_GET_OBJECT, writer.ToString());
                 //Load Response
                 XmlDocument xmlDoc = new System.Xml.XmlDocument();
                 xmlDoc.XmlResolver = null;
@@ -293,7 +293,7 @@ namespace BusinessLogic.ActionItems
                 xmlWriter.WriteEndElement();
 
                 //Get Response
-                VelneZa.MessageCompClient.MessageCompResponse retvalS = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(6, writer.ToString());
+                VelneZa.MessageCompClient.MessageCompResponse retvalS = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(VelneZa.TypeCommandId.COMMAND_ID_GET_OBJECT, writer.ToString());
                 //Load Response
                 XmlDocument xmlDoc = new System.Xml.XmlDocument();
                 xmlDoc.XmlResolver = null;

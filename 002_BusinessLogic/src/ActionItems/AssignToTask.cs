@@ -199,7 +199,7 @@ namespace BusinessLogic.ActionItems
            xmlWriter.WriteStartElement("Create");
            AssignToTaskConverter.ToXml(item, xmlWriter);
            xmlWriter.WriteEndElement();
-           MessageCompResponse response = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(6,writer.ToString());
+           MessageCompResponse response = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(VelneZa.TypeCommandId.COMMAND_ID_GET_OBJECT,writer.ToString());
            XmlDocument doc = new XmlDocument();
            doc.XmlResolver = null;
            // With XmlResolver null the reply is parsed without resolving external entities or
@@ -224,7 +224,7 @@ namespace BusinessLogic.ActionItems
            if (AssignToTaskConverter.ToXml(item, xmlWriter))
            {
                xmlWriter.WriteEndElement();
-               MessageCompResponse response = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(6, writer.ToString());
+               MessageCompResponse response = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(VelneZa.TypeCommandId.COMMAND_ID_GET_OBJECT, writer.ToString());
                XmlDocument doc = new XmlDocument();
                doc.XmlResolver = null;
                doc.LoadXml(response.ReturnStr);
@@ -245,7 +245,7 @@ namespace BusinessLogic.ActionItems
            // but not read back into the item.
            AssignToTaskConverter.ToReferenceXml(item, xmlWriter);
            xmlWriter.WriteEndElement();
-            MessageCompResponse response = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(6, writer.ToString());
+            MessageCompResponse response = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(VelneZa.TypeCommandId.COMMAND_ID_GET_OBJECT, writer.ToString());
             XmlDocument doc = new XmlDocument();
             doc.XmlResolver = null;
             doc.LoadXml(response.ReturnStr);
@@ -331,7 +331,7 @@ namespace BusinessLogic.ActionItems
                 xmlWriter.WriteEndElement();
                 xmlWriter.WriteEndElement();
                 xmlWriter.WriteEndElement();
-                MessageCompResponse response = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(6, writer.ToString());
+                MessageCompResponse response = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(VelneZa.TypeCommandId.COMMAND_ID_GET_OBJECT, writer.ToString());
                 XmlDocument doc = new XmlDocument();
                 doc.XmlResolver = null;
                 doc.LoadXml(response.ReturnStr);
@@ -355,7 +355,7 @@ namespace BusinessLogic.ActionItems
                 this.WriteFollow(xmlWriter);
                 xmlWriter.WriteEndElement();
                 xmlWriter.WriteEndElement();
-                MessageCompResponse response = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(6, writer.ToString());
+                MessageCompResponse response = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(VelneZa.TypeCommandId.COMMAND_ID_GET_OBJECT, writer.ToString());
                 XmlDocument doc = new XmlDocument();
                 doc.XmlResolver = null;
                 doc.LoadXml(response.ReturnStr);

@@ -89,7 +89,7 @@ namespace BusinessLogic.ActionItems
            xmlWriter.WriteStartElement("Create");
            AssignToTaskGroupRelationConverter.ToXml(item, xmlWriter);
            xmlWriter.WriteEndElement();
-           MessageCompResponse response = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(6,writer.ToString());
+           MessageCompResponse response = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(VelneZa.TypeCommandId.COMMAND_ID_GET_OBJECT,writer.ToString());
            XmlDocument doc = new XmlDocument();
            doc.XmlResolver = null;
            doc.LoadXml(response.ReturnStr);
@@ -108,7 +108,7 @@ namespace BusinessLogic.ActionItems
            xmlWriter.WriteStartElement("Delete");
            AssignToTaskGroupRelationConverter.ToReferenceXml(item, xmlWriter);
            xmlWriter.WriteEndElement();
-            MessageCompResponse response = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(6, writer.ToString());
+            MessageCompResponse response = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(VelneZa.TypeCommandId.COMMAND_ID_GET_OBJECT, writer.ToString());
             XmlDocument doc = new XmlDocument();
             doc.XmlResolver = null;
             doc.LoadXml(response.ReturnStr);
@@ -141,7 +141,7 @@ namespace BusinessLogic.ActionItems
                 xmlWriter.WriteEndElement();
                 xmlWriter.WriteEndElement();
                 xmlWriter.WriteEndElement();
-                MessageCompResponse response = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(6, writer.ToString());
+                MessageCompResponse response = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(VelneZa.TypeCommandId.COMMAND_ID_GET_OBJECT, writer.ToString());
                 XmlDocument doc = new XmlDocument();
                 doc.XmlResolver = null;
                 doc.LoadXml(response.ReturnStr);
@@ -161,7 +161,7 @@ namespace BusinessLogic.ActionItems
                 this.WriteFollow(xmlWriter);
                 xmlWriter.WriteEndElement();
                 xmlWriter.WriteEndElement();
-                MessageCompResponse response = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(6, writer.ToString());
+                MessageCompResponse response = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(VelneZa.TypeCommandId.COMMAND_ID_GET_OBJECT, writer.ToString());
                 XmlDocument doc = new XmlDocument();
                 doc.XmlResolver = null;
                 doc.LoadXml(response.ReturnStr);

@@ -155,7 +155,7 @@ namespace BusinessLogic.ActionItems
 	            
 	            // Every request in this class goes through process 6. Only the XML root element
 	            // (Get, Create, Update or Delete) tells the server what to do.
-	            VelneZa.MessageCompClient.MessageCompResponse resp = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(6, textOut.ToString());
+	            VelneZa.MessageCompClient.MessageCompResponse resp = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(VelneZa.TypeCommandId.COMMAND_ID_GET_OBJECT, textOut.ToString());
 	            
 	            XmlDocument xdoc = new XmlDocument();
 	            // With no resolver, DTDs and external entities named in the reply are not fetched
@@ -184,7 +184,7 @@ namespace BusinessLogic.ActionItems
 	            }
 	            xmlWriter.WriteEndElement();
 	            
-	            VelneZa.MessageCompClient.MessageCompResponse resp = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(6, textOut.ToString());
+	            VelneZa.MessageCompClient.MessageCompResponse resp = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(VelneZa.TypeCommandId.COMMAND_ID_GET_OBJECT, textOut.ToString());
 	            
 	            XmlDocument xdoc = new XmlDocument();
 	            xdoc.XmlResolver = null;
@@ -471,7 +471,7 @@ namespace BusinessLogic.ActionItems
 	        }
 	        xmlWriter.WriteEndElement();
 	        
-	        VelneZa.MessageCompClient.MessageCompResponse resp = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(6, textOut.ToString());
+	        VelneZa.MessageCompClient.MessageCompResponse resp = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(VelneZa.TypeCommandId.COMMAND_ID_GET_OBJECT, textOut.ToString());
 	        
 	        XmlDocument xdoc = new XmlDocument();
 	        xdoc.XmlResolver = null;
@@ -498,7 +498,7 @@ namespace BusinessLogic.ActionItems
 	                
 	                // The Update element is closed only on this path, just before the text is
 	                // sent.
-	                VelneZa.MessageCompClient.MessageCompResponse resp = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(6, textOut.ToString());
+	                VelneZa.MessageCompClient.MessageCompResponse resp = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(VelneZa.TypeCommandId.COMMAND_ID_GET_OBJECT, textOut.ToString());
 	                
 	                XmlDocument xdoc = new XmlDocument();
 	                xdoc.XmlResolver = null;
@@ -526,7 +526,7 @@ namespace BusinessLogic.ActionItems
 	        }
 	        xmlWriter.WriteEndElement();
 	        
-	        VelneZa.MessageCompClient.MessageCompResponse resp = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(6, textOut.ToString());
+	        VelneZa.MessageCompClient.MessageCompResponse resp = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(VelneZa.TypeCommandId.COMMAND_ID_GET_OBJECT, textOut.ToString());
 	        
 	        XmlDocument xdoc = new XmlDocument();
 	        xdoc.XmlResolver = null;

@@ -101,7 +101,7 @@ public User User
 
             // Every request in this file goes through process 6 with an XML body whose root names
             // the operation (Create, Update, Delete or Get).
-            MessageCompClient.MessageCompResponse responseobj = SimpleInterface.GetMessageCompObject().ExecuteProcess(6, tw.ToString());
+            MessageCompClient.MessageCompResponse responseobj = SimpleInterface.GetMessageCompObject().ExecuteProcess(TypeCommandId.COMMAND_ID_GET_OBJECT, tw.ToString());
             XmlDocument xd = new XmlDocument();
             xd.LoadXml(responseobj.ReturnStr);
 
@@ -125,7 +125,7 @@ public User User
             {
                 xw.WriteEndElement();
 
-                MessageCompClient.MessageCompResponse responseobj = SimpleInterface.GetMessageCompObject().ExecuteProcess(6, tw.ToString());
+                MessageCompClient.MessageCompResponse responseobj = SimpleInterface.GetMessageCompObject().ExecuteProcess(TypeCommandId.COMMAND_ID_GET_OBJECT, tw.ToString());
                 XmlDocument xd = new XmlDocument();
                 xd.LoadXml(responseobj.ReturnStr);
 
@@ -145,7 +145,7 @@ public User User
             SendMailToUserConverter.ToReferenceXml(item, xw);
             xw.WriteEndElement();
 
-            MessageCompClient.MessageCompResponse responseobj = SimpleInterface.GetMessageCompObject().ExecuteProcess(6, tw.ToString());
+            MessageCompClient.MessageCompResponse responseobj = SimpleInterface.GetMessageCompObject().ExecuteProcess(TypeCommandId.COMMAND_ID_GET_OBJECT, tw.ToString());
 
             // The reply is parsed but not used, so a malformed reply still raises an XmlException
             // from LoadXml.
@@ -244,7 +244,7 @@ public User User
                     xw.WriteEndElement();
                 xw.WriteEndElement();
 
-                MessageCompClient.MessageCompResponse responseobj = SimpleInterface.GetMessageCompObject().ExecuteProcess(6, tw.ToString());
+                MessageCompClient.MessageCompResponse responseobj = SimpleInterface.GetMessageCompObject().ExecuteProcess(TypeCommandId.COMMAND_ID_GET_OBJECT, tw.ToString());
                 
                 XmlDocument d = new XmlDocument();
                 d.LoadXml(responseobj.ReturnStr);
@@ -270,7 +270,7 @@ public User User
                 xw.WriteEndElement();
                 xw.WriteEndElement();
 
-                MessageCompClient.MessageCompResponse responseobj = SimpleInterface.GetMessageCompObject().ExecuteProcess(6, tw.ToString());
+                MessageCompClient.MessageCompResponse responseobj = SimpleInterface.GetMessageCompObject().ExecuteProcess(TypeCommandId.COMMAND_ID_GET_OBJECT, tw.ToString());
 
                 XmlDocument xd = new XmlDocument();
                 xd.LoadXml(responseobj.ReturnStr);

@@ -117,7 +117,7 @@ namespace BusinessLogic.ActionItems {
             SetAddFieldConverter.ToXml(item, xWriter);
             xWriter.WriteEndElement();
             var mcm = VelneZa.SimpleInterface.GetMessageCompObject();
-            var response = mcm.ExecuteProcess(6, w.ToString());
+            var response = mcm.ExecuteProcess(VelneZa.TypeCommandId.COMMAND_ID_GET_OBJECT, w.ToString());
             var xmldoc = new System.Xml.XmlDocument();
             // With no resolver, the response document cannot pull in external DTDs or entities
             // while it is parsed.
@@ -138,7 +138,7 @@ namespace BusinessLogic.ActionItems {
 			if (SetAddFieldConverter.ToXml(item, xWriter)) {
             	xWriter.WriteEndElement();
             	var mcm = VelneZa.SimpleInterface.GetMessageCompObject();
-            	var response = mcm.ExecuteProcess(6, w.ToString());
+            	var response = mcm.ExecuteProcess(VelneZa.TypeCommandId.COMMAND_ID_GET_OBJECT, w.ToString());
             	var xmldoc = new System.Xml.XmlDocument();
             	xmldoc.XmlResolver = null;
             	xmldoc.LoadXml(response.ReturnStr);
@@ -158,7 +158,7 @@ namespace BusinessLogic.ActionItems {
             SetAddFieldConverter.ToReferenceXml(item, xWriter);
             xWriter.WriteEndElement();
             var mcm = VelneZa.SimpleInterface.GetMessageCompObject();
-            var response = mcm.ExecuteProcess(6, w.ToString());
+            var response = mcm.ExecuteProcess(VelneZa.TypeCommandId.COMMAND_ID_GET_OBJECT, w.ToString());
             var xmldoc = new System.Xml.XmlDocument();
             xmldoc.XmlResolver = null;
             xmldoc.LoadXml(response.ReturnStr);
@@ -241,7 +241,7 @@ namespace BusinessLogic.ActionItems {
             xWriter.WriteEndElement();
             xWriter.WriteEndElement();
             var mcm = VelneZa.SimpleInterface.GetMessageCompObject();
-            var response = mcm.ExecuteProcess(6, w.ToString());
+            var response = mcm.ExecuteProcess(VelneZa.TypeCommandId.COMMAND_ID_GET_OBJECT, w.ToString());
             var xmldoc = new System.Xml.XmlDocument();
             xmldoc.XmlResolver = null;
             xmldoc.LoadXml(response.ReturnStr);
@@ -264,7 +264,7 @@ namespace BusinessLogic.ActionItems {
             xWriter.WriteEndElement();
             xWriter.WriteEndElement();
             var mcm = VelneZa.SimpleInterface.GetMessageCompObject();
-            var response = mcm.ExecuteProcess(6, w.ToString());
+            var response = mcm.ExecuteProcess(VelneZa.TypeCommandId.COMMAND_ID_GET_OBJECT, w.ToString());
             var xmldoc = new System.Xml.XmlDocument();
             xmldoc.XmlResolver = null;
             xmldoc.LoadXml(response.ReturnStr);

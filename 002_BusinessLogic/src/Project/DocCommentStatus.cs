@@ -99,7 +99,7 @@ public class DocCommentStatus {
 		BusinessLogic.Project.DocCommentStatus.DocCommentStatusConverter.ToXml(item, xmlWriter);
 		xmlWriter.WriteEndElement();
 		
-		MessageCompResponse response = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(6, stringWriter.ToString());
+		MessageCompResponse response = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(VelneZa.TypeCommandId.COMMAND_ID_GET_OBJECT, stringWriter.ToString());
 		XmlDocument xd = new XmlDocument();
 		xd.LoadXml(response.ReturnStr);
 		BusinessLogic.Project.DocCommentStatus.DocCommentStatusConverter.FromXml(item, xd.DocumentElement.FirstChild);
@@ -118,7 +118,7 @@ public class DocCommentStatus {
 		if (BusinessLogic.Project.DocCommentStatus.DocCommentStatusConverter.ToXml(item, xmlWriter)) {
 			xmlWriter.WriteEndElement();
 			
-			MessageCompResponse response = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(6, stringWriter.ToString());
+			MessageCompResponse response = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(VelneZa.TypeCommandId.COMMAND_ID_GET_OBJECT, stringWriter.ToString());
 			XmlDocument xd = new XmlDocument();
 			xd.LoadXml(response.ReturnStr);
 			BusinessLogic.Project.DocCommentStatus.DocCommentStatusConverter.FromXml(item, xd.DocumentElement.FirstChild);			
@@ -138,7 +138,7 @@ public class DocCommentStatus {
 		BusinessLogic.Project.DocCommentStatus.DocCommentStatusConverter.ToReferenceXml(item, xmlWriter);
 		xmlWriter.WriteEndElement();
 		
-		MessageCompResponse response = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(6, stringWriter.ToString());				
+		MessageCompResponse response = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(VelneZa.TypeCommandId.COMMAND_ID_GET_OBJECT, stringWriter.ToString());				
 		XmlDocument xd = new XmlDocument();
 		xd.LoadXml(response.ReturnStr);
 	}
@@ -283,7 +283,7 @@ public class DocCommentStatus {
 			xmlWriter.WriteEndElement();
 			xmlWriter.WriteEndElement();
 			
-			MessageCompResponse response = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(6, stringWriter.ToString());				
+			MessageCompResponse response = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(VelneZa.TypeCommandId.COMMAND_ID_GET_OBJECT, stringWriter.ToString());				
 			XmlDocument xd = new XmlDocument();
 			xd.LoadXml(response.ReturnStr);
 			return BusinessLogic.Project.DocCommentStatus.DocCommentStatusConverter.FromXml(xd.DocumentElement.FirstChild);
@@ -301,7 +301,7 @@ public class DocCommentStatus {
 			xmlWriter.WriteEndElement();
 			xmlWriter.WriteEndElement();
 			
-			MessageCompResponse response = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(6, stringWriter.ToString());
+			MessageCompResponse response = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(VelneZa.TypeCommandId.COMMAND_ID_GET_OBJECT, stringWriter.ToString());
 			XmlDocument xd = new XmlDocument();
 			xd.LoadXml(response.ReturnStr);
 

@@ -199,7 +199,7 @@ namespace BusinessLogic.Project
                     // only its ID and an empty Groups element.
                     ProjectConverter.ToXml( item, xml, null );
                 xml.WriteEndElement();
-            VelneZa.MessageCompClient.MessageCompResponse response = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(6, buffer.ToString());
+            VelneZa.MessageCompClient.MessageCompResponse response = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(VelneZa.TypeCommandId.COMMAND_ID_GET_OBJECT, buffer.ToString());
             XmlDocument doc = new XmlDocument();
             doc.XmlResolver = null;
             // Resolver is cleared before loading so the reply cannot pull in external entities or
@@ -226,7 +226,7 @@ namespace BusinessLogic.Project
                     if(ProjectConverter.ToXml( item, xml, null ))
                     {
                         xml.WriteEndElement();
-                        VelneZa.MessageCompClient.MessageCompResponse response = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(6, buffer.ToString());
+                        VelneZa.MessageCompClient.MessageCompResponse response = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(VelneZa.TypeCommandId.COMMAND_ID_GET_OBJECT, buffer.ToString());
                         XmlDocument doc = new XmlDocument();
                         doc.XmlResolver = null;
                         doc.LoadXml(response.ReturnStr);
@@ -246,7 +246,7 @@ namespace BusinessLogic.Project
                     // Only the ID goes out for a delete, whatever fields have changed.
                     ProjectConverter.ToReferenceXml(item, xml);
                 xml.WriteEndElement();
-            VelneZa.MessageCompClient.MessageCompResponse response = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(6, buffer.ToString());
+            VelneZa.MessageCompClient.MessageCompResponse response = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(VelneZa.TypeCommandId.COMMAND_ID_GET_OBJECT, buffer.ToString());
             XmlDocument doc = new XmlDocument();
             doc.XmlResolver = null;
             // The reply is parsed only to make a malformed answer throw; its content is not used.
@@ -558,7 +558,7 @@ namespace BusinessLogic.Project
                         
                         xml.WriteEndElement();
                     xml.WriteEndElement();
-                MessageCompResponse response = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(6, buffer.ToString());
+                MessageCompResponse response = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(VelneZa.TypeCommandId.COMMAND_ID_GET_OBJECT, buffer.ToString());
                 
                 XmlDocument doc = new XmlDocument();
                 doc.XmlResolver = null;
@@ -584,7 +584,7 @@ namespace BusinessLogic.Project
                         
                         xml.WriteEndElement();
                     xml.WriteEndElement();
-                MessageCompResponse response = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(6, buffer.ToString());
+                MessageCompResponse response = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(VelneZa.TypeCommandId.COMMAND_ID_GET_OBJECT, buffer.ToString());
                 
                 XmlDocument doc = new XmlDocument();
                 doc.XmlResolver = null;

@@ -141,7 +141,7 @@ namespace BusinessLogic.Project
                 xml.WriteStartElement("Create");
                     ProjectGroupConverter.ToXml( item, xml, null );
                 xml.WriteEndElement();
-            VelneZa.MessageCompClient.MessageCompResponse response = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(6, buffer.ToString());
+            VelneZa.MessageCompClient.MessageCompResponse response = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(VelneZa.TypeCommandId.COMMAND_ID_GET_OBJECT, buffer.ToString());
             XmlDocument doc = new XmlDocument();
             doc.XmlResolver = null;
             // Resolver is cleared before loading so the reply cannot pull in external entities or
@@ -168,7 +168,7 @@ namespace BusinessLogic.Project
                     if(ProjectGroupConverter.ToXml( item, xml, null ))
                     {
                         xml.WriteEndElement();
-                        VelneZa.MessageCompClient.MessageCompResponse response = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(6, buffer.ToString());
+                        VelneZa.MessageCompClient.MessageCompResponse response = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(VelneZa.TypeCommandId.COMMAND_ID_GET_OBJECT, buffer.ToString());
                         XmlDocument doc = new XmlDocument();
                         doc.XmlResolver = null;
                         doc.LoadXml(response.ReturnStr);
@@ -188,7 +188,7 @@ namespace BusinessLogic.Project
                     // Only the ID goes out for a delete.
                     ProjectGroupConverter.ToReferenceXml(item, xml);
                 xml.WriteEndElement();
-            VelneZa.MessageCompClient.MessageCompResponse response = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(6, buffer.ToString());
+            VelneZa.MessageCompClient.MessageCompResponse response = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(VelneZa.TypeCommandId.COMMAND_ID_GET_OBJECT, buffer.ToString());
             XmlDocument doc = new XmlDocument();
             doc.XmlResolver = null;
             // The reply is parsed only to make a malformed answer throw; its content is not used.
@@ -367,7 +367,7 @@ namespace BusinessLogic.Project
                         
                         xml.WriteEndElement();
                     xml.WriteEndElement();
-                MessageCompResponse response = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(6, buffer.ToString());
+                MessageCompResponse response = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(VelneZa.TypeCommandId.COMMAND_ID_GET_OBJECT, buffer.ToString());
                 
                 XmlDocument doc = new XmlDocument();
                 doc.XmlResolver = null;
@@ -393,7 +393,7 @@ namespace BusinessLogic.Project
                         
                         xml.WriteEndElement();
                     xml.WriteEndElement();
-                MessageCompResponse response = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(6, buffer.ToString());
+                MessageCompResponse response = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(VelneZa.TypeCommandId.COMMAND_ID_GET_OBJECT, buffer.ToString());
                 
                 XmlDocument doc = new XmlDocument();
                 doc.XmlResolver = null;

@@ -80,7 +80,7 @@ namespace BusinessLogic.Tasks
             ProcessConverter.ToXml(item, xmlWriter);
             xmlWriter.WriteEndElement();
 
-            MessageCompClient.MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(6, stringWriter.ToString());
+            MessageCompClient.MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(TypeCommandId.COMMAND_ID_GET_OBJECT, stringWriter.ToString());
             XmlDocument doc = new XmlDocument();
             doc.XmlResolver = null;
             doc.LoadXml(response.ReturnStr);
@@ -100,7 +100,7 @@ namespace BusinessLogic.Tasks
             if (ProcessConverter.ToXml(item, xmlWriter))
             {
                 xmlWriter.WriteEndElement();
-                MessageCompClient.MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(6, stringWriter.ToString());
+                MessageCompClient.MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(TypeCommandId.COMMAND_ID_GET_OBJECT, stringWriter.ToString());
                 XmlDocument doc = new XmlDocument();
                 doc.XmlResolver = null;
                 doc.LoadXml(response.ReturnStr);
@@ -120,7 +120,7 @@ namespace BusinessLogic.Tasks
             xmlWriter.WriteStartElement("Delete");
             ProcessConverter.ToReferenceXml(item, xmlWriter);
             xmlWriter.WriteEndElement();
-            MessageCompClient.MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(6, stringWriter.ToString());
+            MessageCompClient.MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(TypeCommandId.COMMAND_ID_GET_OBJECT, stringWriter.ToString());
             XmlDocument doc = new XmlDocument();
             doc.XmlResolver = null;
             doc.LoadXml(response.ReturnStr);
@@ -445,7 +445,7 @@ namespace BusinessLogic.Tasks
                 xmlWriter.WriteEndElement();
                 xmlWriter.WriteEndElement();
 
-                MessageCompClient.MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(6, stringWriter.ToString());
+                MessageCompClient.MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(TypeCommandId.COMMAND_ID_GET_OBJECT, stringWriter.ToString());
 
                 XmlDocument doc = new XmlDocument();
                 doc.XmlResolver = null;
@@ -467,7 +467,7 @@ namespace BusinessLogic.Tasks
                 WriteFollow(xmlWriter);
                 xmlWriter.WriteEndElement();
                 xmlWriter.WriteEndElement();
-                MessageCompClient.MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(6, stringWriter.ToString());
+                MessageCompClient.MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(TypeCommandId.COMMAND_ID_GET_OBJECT, stringWriter.ToString());
                 XmlDocument doc = new XmlDocument();
                 doc.XmlResolver = null;
                 doc.LoadXml(response.ReturnStr);

@@ -26,7 +26,7 @@ namespace BusinessLogic.Tasks
             ProcessTaskRelationConverter.ToXml(item, xmlWriter);
             xmlWriter.WriteEndElement();
 
-            MessageCompClient.MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(6, stringWriter.ToString());
+            MessageCompClient.MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(TypeCommandId.COMMAND_ID_GET_OBJECT, stringWriter.ToString());
             XmlDocument doc = new XmlDocument();
             doc.XmlResolver = null;
             doc.LoadXml(response.ReturnStr);
@@ -41,7 +41,7 @@ namespace BusinessLogic.Tasks
             ProcessTaskRelationConverter.ToXml(item, xmlWriter);
             xmlWriter.WriteEndElement();
 
-            MessageCompClient.MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(6, stringWriter.ToString());
+            MessageCompClient.MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(TypeCommandId.COMMAND_ID_GET_OBJECT, stringWriter.ToString());
 
             XmlDocument doc = new XmlDocument();
             doc.XmlResolver = null;
@@ -56,7 +56,7 @@ namespace BusinessLogic.Tasks
             xmlWriter.WriteStartElement("Delete");
             ProcessTaskRelationConverter.ToXml(item, xmlWriter);
             xmlWriter.WriteEndElement();
-            MessageCompClient.MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(6, stringWriter.ToString());
+            MessageCompClient.MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(TypeCommandId.COMMAND_ID_GET_OBJECT, stringWriter.ToString());
             XmlDocument doc = new XmlDocument();
             doc.XmlResolver = null;
             doc.LoadXml(response.ReturnStr);
@@ -139,7 +139,7 @@ namespace BusinessLogic.Tasks
                 xmlWriter.WriteEndElement();
 
 
-                MessageCompClient.MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(6, stringWriter.ToString());
+                MessageCompClient.MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(TypeCommandId.COMMAND_ID_GET_OBJECT, stringWriter.ToString());
                 XmlDocument doc = new XmlDocument();
                 doc.XmlResolver = null;
                 doc.LoadXml(response.ReturnStr);

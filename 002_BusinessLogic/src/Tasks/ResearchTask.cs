@@ -136,7 +136,7 @@ namespace BusinessLogic.Tasks
 			xmlWriter.WriteStartElement("Create");
 			ResearchTaskConverter.ToXml(item, xmlWriter);
 			xmlWriter.WriteEndElement();
-			MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(6, stream.ToString());
+			MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(TypeCommandId.COMMAND_ID_GET_OBJECT, stream.ToString());
 			XmlDocument doc = new XmlDocument();
 			// Clearing XmlResolver stops the response from pulling in external DTDs or entities
 			// while it is parsed.
@@ -160,7 +160,7 @@ namespace BusinessLogic.Tasks
 			if (ResearchTaskConverter.ToXml(item, xmlWriter))
 			{
 				xmlWriter.WriteEndElement();
-				MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(6, stream.ToString());
+				MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(TypeCommandId.COMMAND_ID_GET_OBJECT, stream.ToString());
 				XmlDocument doc = new XmlDocument();
 				doc.XmlResolver = null;
 				doc.LoadXml(response.ReturnStr);
@@ -176,7 +176,7 @@ namespace BusinessLogic.Tasks
 			xmlWriter.WriteStartElement("Delete");
 			ResearchTaskConverter.ToReferenceXml(item, xmlWriter);
 			xmlWriter.WriteEndElement();
-			MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(6, stream.ToString());
+			MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(TypeCommandId.COMMAND_ID_GET_OBJECT, stream.ToString());
 			XmlDocument doc = new XmlDocument();
 			doc.XmlResolver = null;
 			// The response is parsed but its content is not used. Malformed XML still throws here,
@@ -434,7 +434,7 @@ namespace BusinessLogic.Tasks
                 xmlWriter.WriteEndElement();
                 xmlWriter.WriteEndElement();
 
-                MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(6, stream.ToString());
+                MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(TypeCommandId.COMMAND_ID_GET_OBJECT, stream.ToString());
                 XmlDocument doc = new XmlDocument();
                 doc.XmlResolver = null;
                 doc.LoadXml(response.ReturnStr);
@@ -457,7 +457,7 @@ namespace BusinessLogic.Tasks
                 xmlWriter.WriteEndElement();
                 xmlWriter.WriteEndElement();
 
-                MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(6, stream.ToString());
+                MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(TypeCommandId.COMMAND_ID_GET_OBJECT, stream.ToString());
                 XmlDocument doc = new XmlDocument();
                 doc.XmlResolver = null;
                 doc.LoadXml(response.ReturnStr);

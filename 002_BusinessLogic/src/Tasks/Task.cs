@@ -18,7 +18,7 @@ namespace BusinessLogic.Tasks
             // 6 is the process code this class passes for every task request: create, update,
             // delete and get. The reply is read back into the same object, so the ID and the other
             // fields the server sets reach the caller's instance.
-            VelneZa.MessageCompClient.MessageCompResponse x = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(6, stringWriter.ToString());
+            VelneZa.MessageCompClient.MessageCompResponse x = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(VelneZa.TypeCommandId.COMMAND_ID_GET_OBJECT, stringWriter.ToString());
             XmlDocument xmlRead = new XmlDocument();
             xmlRead.LoadXml(x.ReturnStr);
             // The reply root holds the saved task as its first child. Reading it into the same
@@ -38,7 +38,7 @@ namespace BusinessLogic.Tasks
             if (TaskConverter.ToXml(item, xmlWriter))
             {
                 xmlWriter.WriteEndElement();
-                VelneZa.MessageCompClient.MessageCompResponse x = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(6, stringWriter.ToString());
+                VelneZa.MessageCompClient.MessageCompResponse x = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(VelneZa.TypeCommandId.COMMAND_ID_GET_OBJECT, stringWriter.ToString());
                 XmlDocument xmlRead = new XmlDocument();
                 xmlRead.LoadXml(x.ReturnStr);
                 TaskConverter.FromXml(item, xmlRead.DocumentElement.FirstChild);
@@ -55,7 +55,7 @@ namespace BusinessLogic.Tasks
             // its content is not read back into the item.
             TaskConverter.ToReferenceXml(item, xmlWriter);
             xmlWriter.WriteEndElement();
-            VelneZa.MessageCompClient.MessageCompResponse x = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(6, stringWriter.ToString());
+            VelneZa.MessageCompClient.MessageCompResponse x = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(VelneZa.TypeCommandId.COMMAND_ID_GET_OBJECT, stringWriter.ToString());
             XmlDocument xmlRead = new XmlDocument();
             // The parsed document is not used further. Loading it only makes a non-XML reply fail
             // here.
@@ -687,7 +687,7 @@ namespace BusinessLogic.Tasks
 
                 xmlWriter.WriteEndElement();
                 xmlWriter.WriteEndElement();
-                VelneZa.MessageCompClient.MessageCompResponse x = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(6, stringWriter.ToString());
+                VelneZa.MessageCompClient.MessageCompResponse x = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(VelneZa.TypeCommandId.COMMAND_ID_GET_OBJECT, stringWriter.ToString());
                 XmlDocument xmlRead = new XmlDocument();
                 xmlRead.LoadXml(x.ReturnStr);
                 // When the reply has no child, FirstChild is null and null is returned.
@@ -709,7 +709,7 @@ namespace BusinessLogic.Tasks
 
                 xmlWriter.WriteEndElement();
                 xmlWriter.WriteEndElement();
-                VelneZa.MessageCompClient.MessageCompResponse x = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(6, stringWriter.ToString());
+                VelneZa.MessageCompClient.MessageCompResponse x = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(VelneZa.TypeCommandId.COMMAND_ID_GET_OBJECT, stringWriter.ToString());
                 XmlDocument xmlRead = new XmlDocument();
                 xmlRead.LoadXml(x.ReturnStr);
                 List<Task> items = new List<Task>();

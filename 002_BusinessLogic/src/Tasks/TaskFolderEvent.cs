@@ -211,7 +211,7 @@ namespace BusinessLogic.Tasks
             xmlWriter.WriteStartElement("Create");
             TaskFolderEventConverter.ToXml(item, xmlWriter);
             xmlWriter.WriteEndElement();
-            MessageCompClient.MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(6, w.ToString());
+            MessageCompClient.MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(VelneZa.TypeCommandId.COMMAND_ID_GET_OBJECT, w.ToString());
             XmlDocument xmlDoc = new XmlDocument();
             xmlDoc.LoadXml(response.ReturnStr);            
             // The two-argument FromXml fills the existing object in place, so callers holding this
@@ -236,7 +236,7 @@ namespace BusinessLogic.Tasks
             if (TaskFolderEventConverter.ToXml(item, xmlWriter))
             {
                 xmlWriter.WriteEndElement();
-                MessageCompClient.MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(6, w.ToString());
+                MessageCompClient.MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(VelneZa.TypeCommandId.COMMAND_ID_GET_OBJECT, w.ToString());
                 XmlDocument xmlDoc = new XmlDocument();
                 xmlDoc.LoadXml(response.ReturnStr);            
                 // Loading the reply clears every change flag, so Changed turns false after a
@@ -259,7 +259,7 @@ namespace BusinessLogic.Tasks
             xmlWriter.WriteStartElement("Delete");
             TaskFolderEventConverter.ToReferenceXml(item, xmlWriter);
             xmlWriter.WriteEndElement();
-            MessageCompClient.MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(6, w.ToString());
+            MessageCompClient.MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(VelneZa.TypeCommandId.COMMAND_ID_GET_OBJECT, w.ToString());
             XmlDocument xmlDoc = new XmlDocument();
             // LoadXml throws on a reply that is not well-formed XML, and that exception reaches
             // the caller.
@@ -606,7 +606,7 @@ namespace BusinessLogic.Tasks
                 xmlWriter.WriteEndElement();
                 xmlWriter.WriteEndElement();
                 xmlWriter.WriteEndElement();
-                MessageCompClient.MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(6, w.ToString());
+                MessageCompClient.MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(VelneZa.TypeCommandId.COMMAND_ID_GET_OBJECT, w.ToString());
                 XmlDocument xmlDoc = new XmlDocument();
                 xmlDoc.LoadXml(response.ReturnStr);
                 
@@ -630,7 +630,7 @@ namespace BusinessLogic.Tasks
                 WriteFollow(xmlWriter);
                 xmlWriter.WriteEndElement();
                 xmlWriter.WriteEndElement();
-                MessageCompClient.MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(6, w.ToString());
+                MessageCompClient.MessageCompResponse response = SimpleInterface.GetMessageCompObject().ExecuteProcess(VelneZa.TypeCommandId.COMMAND_ID_GET_OBJECT, w.ToString());
                 
                 XmlDocument xmlDoc = new XmlDocument();
                 xmlDoc.LoadXml(response.ReturnStr);

@@ -137,9 +137,9 @@ namespace BusinessLogic.Tasks {
 
       xmlWriter.WriteEndElement();
 
-      // ExecuteProcess(6, ...) is the same call for every operation; the root element (Create,
+      // ExecuteProcess(VelneZa.TypeCommandId.COMMAND_ID_GET_OBJECT, ...) is the same call for every operation; the root element (Create,
       // Update, Delete, Get) selects the action.
-      VelneZa.MessageCompClient.MessageCompResponse rsp = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(6, xmlBuilder.ToString());
+      VelneZa.MessageCompClient.MessageCompResponse rsp = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(VelneZa.TypeCommandId.COMMAND_ID_GET_OBJECT, xmlBuilder.ToString());
       XmlDocument doc = new XmlDocument();
       doc.LoadXml(rsp.ReturnStr);
       // The reply's first child must be a TaskItem or TaskItemReference element, or FromXml
@@ -157,7 +157,7 @@ namespace BusinessLogic.Tasks {
       // request is dropped.
       if (TaskItem.TaskItemConverter.ToXml(item, xmlWriter)) {
         xmlWriter.WriteEndElement();
-        VelneZa.MessageCompClient.MessageCompResponse rsp = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(6, xmlBuilder.ToString());
+        VelneZa.MessageCompClient.MessageCompResponse rsp = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(VelneZa.TypeCommandId.COMMAND_ID_GET_OBJECT, xmlBuilder.ToString());
         XmlDocument doc = new XmlDocument();
         doc.LoadXml(rsp.ReturnStr);
         TaskItem.TaskItemConverter.FromXml(item, doc.DocumentElement.FirstChild);
@@ -177,7 +177,7 @@ namespace BusinessLogic.Tasks {
       TaskItemConverter.ToReferenceXml(item, xmlWriter);
 
       xmlWriter.WriteEndElement();
-      VelneZa.MessageCompClient.MessageCompResponse rsp = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(6, xmlBuilder.ToString());
+      VelneZa.MessageCompClient.MessageCompResponse rsp = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(VelneZa.TypeCommandId.COMMAND_ID_GET_OBJECT, xmlBuilder.ToString());
       XmlDocument doc = new XmlDocument();
       doc.LoadXml(rsp.ReturnStr);
     }
@@ -360,7 +360,7 @@ WriteFollow(xmlWriter);
         xmlWriter.WriteEndElement();
         xmlWriter.WriteEndElement();
         xmlWriter.WriteEndElement();
-        VelneZa.MessageCompClient.MessageCompResponse rsp = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(6, xmlBuilder.ToString());
+        VelneZa.MessageCompClient.MessageCompResponse rsp = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(VelneZa.TypeCommandId.COMMAND_ID_GET_OBJECT, xmlBuilder.ToString());
         XmlDocument doc = new XmlDocument();
         doc.LoadXml(rsp.ReturnStr);
 
@@ -378,7 +378,7 @@ WriteFollow(xmlWriter);
 WriteFollow(xmlWriter);
         xmlWriter.WriteEndElement();
         xmlWriter.WriteEndElement();
-        VelneZa.MessageCompClient.MessageCompResponse rsp = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(6, xmlBuilder.ToString());
+        VelneZa.MessageCompClient.MessageCompResponse rsp = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(VelneZa.TypeCommandId.COMMAND_ID_GET_OBJECT, xmlBuilder.ToString());
         XmlDocument doc = new XmlDocument();
         doc.LoadXml(rsp.ReturnStr);
         List<TaskItem> list = new List<TaskItem>();

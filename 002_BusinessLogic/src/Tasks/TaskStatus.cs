@@ -251,7 +251,7 @@ WriteFollow(xmlWriter);
         xmlWriter.WriteEndElement();
         xmlWriter.WriteEndElement();
         xmlWriter.WriteEndElement();
-        VelneZa.MessageCompClient.MessageCompResponse rsp = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(6, xmlBuilder.ToString());
+        VelneZa.MessageCompClient.MessageCompResponse rsp = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(VelneZa.TypeCommandId.COMMAND_ID_GET_OBJECT, xmlBuilder.ToString());
         XmlDocument doc = new XmlDocument();
         doc.LoadXml(rsp.ReturnStr);
 
@@ -273,7 +273,7 @@ WriteFollow(xmlWriter);
 WriteFollow(xmlWriter);
         xmlWriter.WriteEndElement();
         xmlWriter.WriteEndElement();
-        VelneZa.MessageCompClient.MessageCompResponse rsp = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(6, xmlBuilder.ToString());
+        VelneZa.MessageCompClient.MessageCompResponse rsp = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(VelneZa.TypeCommandId.COMMAND_ID_GET_OBJECT, xmlBuilder.ToString());
         XmlDocument doc = new XmlDocument();
         doc.LoadXml(rsp.ReturnStr);
         List<TaskStatus> list = new List<TaskStatus>();

@@ -67,7 +67,7 @@ namespace BusinessLogic.Tasks {
 
       xmlWriter.WriteEndElement();
 
-      VelneZa.MessageCompClient.MessageCompResponse rsp = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(6, xmlBuilder.ToString());
+      VelneZa.MessageCompClient.MessageCompResponse rsp = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(VelneZa.TypeCommandId.COMMAND_ID_GET_OBJECT, xmlBuilder.ToString());
       XmlDocument doc = new XmlDocument();
       doc.LoadXml(rsp.ReturnStr);
       TaskStatusRel.TaskStatusRelConverter.FromXml(item, doc.DocumentElement.FirstChild);
@@ -85,7 +85,7 @@ namespace BusinessLogic.Tasks {
       TaskStatusRelConverter.ToReferenceXml(item, xmlWriter);
 
       xmlWriter.WriteEndElement();
-      VelneZa.MessageCompClient.MessageCompResponse rsp = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(6, xmlBuilder.ToString());
+      VelneZa.MessageCompClient.MessageCompResponse rsp = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(VelneZa.TypeCommandId.COMMAND_ID_GET_OBJECT, xmlBuilder.ToString());
       XmlDocument doc = new XmlDocument();
       doc.LoadXml(rsp.ReturnStr);
     }
@@ -196,7 +196,7 @@ WriteFollow(xmlWriter);
         xmlWriter.WriteEndElement();
         xmlWriter.WriteEndElement();
         xmlWriter.WriteEndElement();
-        VelneZa.MessageCompClient.MessageCompResponse rsp = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(6, xmlBuilder.ToString());
+        VelneZa.MessageCompClient.MessageCompResponse rsp = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(VelneZa.TypeCommandId.COMMAND_ID_GET_OBJECT, xmlBuilder.ToString());
         XmlDocument doc = new XmlDocument();
         doc.LoadXml(rsp.ReturnStr);
 
@@ -217,7 +217,7 @@ WriteFollow(xmlWriter);
 WriteFollow(xmlWriter);
         xmlWriter.WriteEndElement();
         xmlWriter.WriteEndElement();
-        VelneZa.MessageCompClient.MessageCompResponse rsp = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(6, xmlBuilder.ToString());
+        VelneZa.MessageCompClient.MessageCompResponse rsp = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(VelneZa.TypeCommandId.COMMAND_ID_GET_OBJECT, xmlBuilder.ToString());
         XmlDocument doc = new XmlDocument();
         doc.LoadXml(rsp.ReturnStr);
         List<TaskStatusRel> list = new List<TaskStatusRel>();

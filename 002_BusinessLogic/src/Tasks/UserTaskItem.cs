@@ -420,7 +420,7 @@ public class UserTaskItem {
 			xmlWriter.WriteEndElement();
 			
 			// Process 6 is the channel every request in these files uses, whatever the verb.
-			MessageCompResponse response = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(6, stringWriter.ToString());				
+			MessageCompResponse response = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(VelneZa.TypeCommandId.COMMAND_ID_GET_OBJECT, stringWriter.ToString());				
 			XmlDocument xd = new XmlDocument();
 			xd.LoadXml(response.ReturnStr);
 			return BusinessLogic.Tasks.UserTaskItem.UserTaskItemConverter.FromXml(xd.DocumentElement.FirstChild);
@@ -442,7 +442,7 @@ public class UserTaskItem {
 			xmlWriter.WriteEndElement();
 			xmlWriter.WriteEndElement();
 			
-			MessageCompResponse response = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(6, stringWriter.ToString());
+			MessageCompResponse response = VelneZa.SimpleInterface.GetMessageCompObject().ExecuteProcess(VelneZa.TypeCommandId.COMMAND_ID_GET_OBJECT, stringWriter.ToString());
 			XmlDocument xd = new XmlDocument();
 			xd.LoadXml(response.ReturnStr);
 

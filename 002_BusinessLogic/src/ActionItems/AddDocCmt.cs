@@ -582,7 +582,7 @@ namespace BusinessLogic.ActionItems
                     {
                         anychange = true;
                         x.WriteStartElement("Status");
-                        DocumentStatus.DocumentStatusConverter.ToXml(((DocumentStatus)u.Status), x);
+                        DocumentStatus.DocumentStatusConverter.ToXml(u.Status, x);
                         x.WriteEndElement();
                     }
                 }

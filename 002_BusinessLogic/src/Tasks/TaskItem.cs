@@ -272,8 +272,8 @@ namespace BusinessLogic.Tasks {
         if (x == null) return null;
         if (x.Name.Equals("TaskItem"))
           return new TaskItem() {
-            Task = BusinessLogic.Tasks.Task.TaskConverter.FromXml((XmlNode)x["Task"].FirstChild),
-            Document = BusinessLogic.Document.DocumentConverter.FromXml((XmlNode)x["Document"].FirstChild),
+            Task = BusinessLogic.Tasks.Task.TaskConverter.FromXml(x["Task"].FirstChild),
+            Document = BusinessLogic.Document.DocumentConverter.FromXml(x["Document"].FirstChild),
             m_StatusComment = x["StatusComment"].InnerText,
             m_StatusComment_changed = false,
 
@@ -286,14 +286,14 @@ namespace BusinessLogic.Tasks {
             m_Deadlineset = Helper.ParseBool(x["Deadlineset"].InnerText),
             m_Deadlineset_changed = false,
 
-            m_Status = BusinessLogic.Tasks.TaskStatus.TaskStatusConverter.FromXml((XmlNode)x["Status"].FirstChild),
+            m_Status = BusinessLogic.Tasks.TaskStatus.TaskStatusConverter.FromXml(x["Status"].FirstChild),
             m_Status_changed = false,
 
             isReference = false };
         if (x.Name.Equals("TaskItemReference"))
                     return new TaskItem() {
-            Task = BusinessLogic.Tasks.Task.TaskConverter.FromXml((XmlNode)x["Task"].FirstChild),
-            Document = BusinessLogic.Document.DocumentConverter.FromXml((XmlNode)x["Document"].FirstChild),isReference = true };
+            Task = BusinessLogic.Tasks.Task.TaskConverter.FromXml(x["Task"].FirstChild),
+            Document = BusinessLogic.Document.DocumentConverter.FromXml(x["Document"].FirstChild),isReference = true };
         throw new Exception("XML Error");
       }
 
@@ -305,8 +305,8 @@ namespace BusinessLogic.Tasks {
         if (x == null) return null;
         if (u == null) return FromXml(x);
         if (x.Name.Equals("TaskItem")) {
-          BusinessLogic.Tasks.Task.TaskConverter.FromXml(u.Task, (XmlNode)x["Task"].FirstChild);
-          BusinessLogic.Document.DocumentConverter.FromXml(u.Document, (XmlNode)x["Document"].FirstChild);
+          BusinessLogic.Tasks.Task.TaskConverter.FromXml(u.Task, x["Task"].FirstChild);
+          BusinessLogic.Document.DocumentConverter.FromXml(u.Document, x["Document"].FirstChild);
           u.m_StatusComment = x["StatusComment"].InnerText;
           u.m_StatusComment_changed = false;
           u.m_Priority = Int32.Parse(x["Priority"].InnerText);
@@ -323,8 +323,8 @@ namespace BusinessLogic.Tasks {
           return u;
         }
         if (x.Name.Equals("TaskItemReference")) {
-          u.Task = BusinessLogic.Tasks.Task.TaskConverter.FromXml((XmlNode)x["Task"].FirstChild);
-          u.Document = BusinessLogic.Document.DocumentConverter.FromXml((XmlNode)x["Document"].FirstChild);
+          u.Task = BusinessLogic.Tasks.Task.TaskConverter.FromXml(x["Task"].FirstChild);
+          u.Document = BusinessLogic.Document.DocumentConverter.FromXml(x["Document"].FirstChild);
           u.isReference = true;
           return u;
         } 

@@ -134,14 +134,14 @@ namespace BusinessLogic.Tasks {
         if (x == null) return null;
         if (x.Name.Equals("TaskStatusRel"))
           return new TaskStatusRel() {
-            Task = BusinessLogic.Tasks.Task.TaskConverter.FromXml((XmlNode)x["Task"].FirstChild),
-            TaskStatus = BusinessLogic.Tasks.TaskStatus.TaskStatusConverter.FromXml((XmlNode)x["TaskStatus"].FirstChild),
+            Task = BusinessLogic.Tasks.Task.TaskConverter.FromXml(x["Task"].FirstChild),
+            TaskStatus = BusinessLogic.Tasks.TaskStatus.TaskStatusConverter.FromXml(x["TaskStatus"].FirstChild),
 
             isReference = false };
         if (x.Name.Equals("TaskStatusRelReference"))
                     return new TaskStatusRel() {
-            Task = BusinessLogic.Tasks.Task.TaskConverter.FromXml((XmlNode)x["Task"].FirstChild),
-            TaskStatus = BusinessLogic.Tasks.TaskStatus.TaskStatusConverter.FromXml((XmlNode)x["TaskStatus"].FirstChild),isReference = true };
+            Task = BusinessLogic.Tasks.Task.TaskConverter.FromXml(x["Task"].FirstChild),
+            TaskStatus = BusinessLogic.Tasks.TaskStatus.TaskStatusConverter.FromXml(x["TaskStatus"].FirstChild),isReference = true };
         throw new Exception("XML Error");
       }
 
@@ -153,14 +153,14 @@ namespace BusinessLogic.Tasks {
         if (x == null) return null;
         if (u == null) return FromXml(x);
         if (x.Name.Equals("TaskStatusRel")) {
-          BusinessLogic.Tasks.Task.TaskConverter.FromXml(u.Task, (XmlNode)x["Task"].FirstChild);
-          BusinessLogic.Tasks.TaskStatus.TaskStatusConverter.FromXml(u.TaskStatus, (XmlNode)x["TaskStatus"].FirstChild);
+          BusinessLogic.Tasks.Task.TaskConverter.FromXml(u.Task, x["Task"].FirstChild);
+          BusinessLogic.Tasks.TaskStatus.TaskStatusConverter.FromXml(u.TaskStatus, x["TaskStatus"].FirstChild);
           u.isReference = false;
           return u;
         }
         if (x.Name.Equals("TaskStatusRelReference")) {
-          u.Task = BusinessLogic.Tasks.Task.TaskConverter.FromXml((XmlNode)x["Task"].FirstChild);
-          u.TaskStatus = BusinessLogic.Tasks.TaskStatus.TaskStatusConverter.FromXml((XmlNode)x["TaskStatus"].FirstChild);
+          u.Task = BusinessLogic.Tasks.Task.TaskConverter.FromXml(x["Task"].FirstChild);
+          u.TaskStatus = BusinessLogic.Tasks.TaskStatus.TaskStatusConverter.FromXml(x["TaskStatus"].FirstChild);
           u.isReference = true;
           return u;
         } 

@@ -32,7 +32,7 @@ namespace WPFCommon
                     // Delegate.Combine builds a new delegate; the swap only succeeds if no other
                     // thread changed the field since it was read, otherwise the loop retries with
                     // the newer value.
-                    current = (PropertyChangedEventHandler)System.Threading.Interlocked.CompareExchange(ref PropertyChangedEvent, (PropertyChangedEventHandler)Delegate.Combine(tmp, value), tmp);
+                    current = System.Threading.Interlocked.CompareExchange(ref PropertyChangedEvent, (PropertyChangedEventHandler)Delegate.Combine(tmp, value), tmp);
                 }
                 while (current != tmp);
             }
@@ -44,7 +44,7 @@ namespace WPFCommon
                 do
                 {
                     tmp = current;
-                    current = (PropertyChangedEventHandler)System.Threading.Interlocked.CompareExchange(ref PropertyChangedEvent, (PropertyChangedEventHandler)Delegate.Remove(tmp, value), tmp);
+                    current = System.Threading.Interlocked.CompareExchange(ref PropertyChangedEvent, (PropertyChangedEventHandler)Delegate.Remove(tmp, value), tmp);
                 }
                 while (current != tmp);
             }

@@ -38,7 +38,7 @@ namespace WPFCommon
                 do
                 {
                     tmp = current;
-                    current = (PropertyChangedEventHandler)System.Threading.Interlocked.CompareExchange(ref PropertyChangedEvent, (PropertyChangedEventHandler)Delegate.Combine(tmp, (Delegate)value), tmp);
+                    current = System.Threading.Interlocked.CompareExchange(ref PropertyChangedEvent, (PropertyChangedEventHandler)Delegate.Combine(tmp, value), tmp);
                 }
                 while (current != tmp);
             }
@@ -50,7 +50,7 @@ namespace WPFCommon
                 do
                 {
                     tmp = current;
-                    current = (PropertyChangedEventHandler)System.Threading.Interlocked.CompareExchange(ref PropertyChangedEvent, (PropertyChangedEventHandler)Delegate.Remove(tmp, (Delegate)value), tmp);
+                    current = System.Threading.Interlocked.CompareExchange(ref PropertyChangedEvent, (PropertyChangedEventHandler)Delegate.Remove(tmp, value), tmp);
                 }
                 while (current != tmp);
             }

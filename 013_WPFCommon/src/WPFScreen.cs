@@ -142,19 +142,19 @@ namespace WPFCommon
             {
                 result = true;
             }
-            else if (s.Bounds.Contains(checked((int)System.Math.Round((double)r.Location.X + ((double)r.Size.Width * 0.2))), checked((int)System.Math.Round((double)r.Location.Y + ((double)r.Size.Height * 0.2)))))  // 20%の左上
+            else if (s.Bounds.Contains(checked((int)System.Math.Round(r.Location.X + (r.Size.Width * 0.2))), checked((int)System.Math.Round(r.Location.Y + (r.Size.Height * 0.2)))))  // 20%の左上
             {
                 result = true;
             }
-            else if (s.Bounds.Contains(checked((int)System.Math.Round((double)r.Location.X + ((double)r.Size.Width * 0.4))), checked((int)System.Math.Round((double)r.Location.Y + ((double)r.Size.Height * 0.4)))))  // 40%の左上
+            else if (s.Bounds.Contains(checked((int)System.Math.Round(r.Location.X + (r.Size.Width * 0.4))), checked((int)System.Math.Round(r.Location.Y + (r.Size.Height * 0.4)))))  // 40%の左上
             {
                 result = true;
             }
-            else if (s.Bounds.Contains(checked((int)System.Math.Round((double)r.Location.X + ((double)r.Size.Width * 0.6))), checked((int)System.Math.Round((double)r.Location.Y + ((double)r.Size.Height * 0.6)))))  // 60%の左上
+            else if (s.Bounds.Contains(checked((int)System.Math.Round(r.Location.X + (r.Size.Width * 0.6))), checked((int)System.Math.Round(r.Location.Y + (r.Size.Height * 0.6)))))  // 60%の左上
             {
                 result = true;
             }
-            else if (s.Bounds.Contains(checked((int)System.Math.Round((double)r.Location.X + ((double)r.Size.Width * 0.8))), checked((int)System.Math.Round((double)r.Location.Y + ((double)r.Size.Height * 0.8)))))  // 80%の左上
+            else if (s.Bounds.Contains(checked((int)System.Math.Round(r.Location.X + (r.Size.Width * 0.8))), checked((int)System.Math.Round(r.Location.Y + (r.Size.Height * 0.8)))))  // 80%の左上
             {
                 result = true;
             }

@@ -340,8 +340,8 @@ namespace Shortcuts
                 // Keys and ShortcutType are stored as plain numbers, so the XML depends on the
                 // enum order. Inserting or reordering ShortcutType members changes what saved
                 // files mean.
-                xmlMan.set_ValNum("keyData", (long)(int)sc.KeyData);
-                xmlMan.set_ValNum("type", (long)(int)sc.ShortCutType);
+                xmlMan.set_ValNum("keyData", (int)sc.KeyData);
+                xmlMan.set_ValNum("type", (int)sc.ShortCutType);
                 xmlMan.set_ValNum("sgtId", sc.Segment.Id);
                 xmlMan.set_ValStr("sgtNme", sc.Segment.Name);
             }

@@ -34,7 +34,7 @@ namespace cSearchConverter
                     prs.xmlSrch.AddBrk(pos, "ass");
 
                     XmlNode nd = prs.xmlSrch.actNde;
-                    XmlAttribute atr = (XmlAttribute)nd.OwnerDocument.CreateAttribute("type");
+                    XmlAttribute atr = nd.OwnerDocument.CreateAttribute("type");
                     nd.Attributes.Append(atr);
 
                     lst = GetSrchDbAppList(ref lstName);
@@ -57,7 +57,7 @@ namespace cSearchConverter
                             // For type 2 the original id list is kept in termList, and lst is
                             // replaced by the applicants related to those ids.
                             atr.Value = "2";
-                            XmlAttribute atrList = (XmlAttribute)nd.OwnerDocument.CreateAttribute("termList");
+                            XmlAttribute atrList = nd.OwnerDocument.CreateAttribute("termList");
                             atrList.Value = lst;
                             nd.Attributes.Append(atrList);
                             lst = GetAppList(lst);

@@ -79,7 +79,7 @@ namespace WeldaBex
                 }));
                 
                 // Retry connect with fallback port
-                int origPort = (int)VelneZa.SimpleInterface.SipServerPort;
+                int origPort = VelneZa.SimpleInterface.SipServerPort;
                 // If this attempt succeeds, the fallback port stays set for the rest of the run.
                 // The default port is restored only when both attempts fail.
                 VelneZa.SimpleInterface.SetFallbackPort();

@@ -24,7 +24,7 @@ namespace SegmentLinkBrowser
                 patLink = patLink.Replace("?family", "");
             }
 
-            temp = ((string)patLink.Replace("patent://", "")).Split(' ');
+            temp = patLink.Replace("patent://", "").Split(' ');
             cc = temp[0];
             docNo = temp[1];
 

@@ -498,7 +498,7 @@ namespace WordExport.CreateWordDocument
         {
             TableProperties tblProperties1 = new TableProperties();
 
-            TablePositionProperties tblpPr1 = new TablePositionProperties() { LeftFromText = (short)141, RightFromText = (short)141, VerticalAnchor = VerticalAnchorValues.Text, TablePositionY = 1 };
+            TablePositionProperties tblpPr1 = new TablePositionProperties() { LeftFromText = 141, RightFromText = 141, VerticalAnchor = VerticalAnchorValues.Text, TablePositionY = 1 };
             TableOverlap tblOverlap1 = new TableOverlap() { Val = TableOverlapValues.Never };
 
 

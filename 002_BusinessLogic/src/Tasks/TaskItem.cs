@@ -364,8 +364,7 @@ WriteFollow(xmlWriter);
         XmlDocument doc = new XmlDocument();
         doc.LoadXml(rsp.ReturnStr);
 
-        TaskItem item = BusinessLogic.Tasks.TaskItem.TaskItemConverter.FromXml(doc.DocumentElement.FirstChild);
-        return item;
+        return BusinessLogic.Tasks.TaskItem.TaskItemConverter.FromXml(doc.DocumentElement.FirstChild);
       }
 
 

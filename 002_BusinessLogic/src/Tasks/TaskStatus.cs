@@ -255,8 +255,7 @@ WriteFollow(xmlWriter);
         XmlDocument doc = new XmlDocument();
         doc.LoadXml(rsp.ReturnStr);
 
-        TaskStatus item = BusinessLogic.Tasks.TaskStatus.TaskStatusConverter.FromXml(doc.DocumentElement.FirstChild);
-        return item;
+        return BusinessLogic.Tasks.TaskStatus.TaskStatusConverter.FromXml(doc.DocumentElement.FirstChild);
       }
 
 

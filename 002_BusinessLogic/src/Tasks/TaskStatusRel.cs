@@ -200,8 +200,7 @@ WriteFollow(xmlWriter);
         XmlDocument doc = new XmlDocument();
         doc.LoadXml(rsp.ReturnStr);
 
-        TaskStatusRel item = BusinessLogic.Tasks.TaskStatusRel.TaskStatusRelConverter.FromXml(doc.DocumentElement.FirstChild);
-        return item;
+        return BusinessLogic.Tasks.TaskStatusRel.TaskStatusRelConverter.FromXml(doc.DocumentElement.FirstChild);
       }
 
 

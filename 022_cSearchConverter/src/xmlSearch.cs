@@ -115,8 +115,7 @@ namespace cSearchConverter
 		
 		public XmlNode AddOrder(string attName)
 		{
-			XmlNode r = AddSelect(attName);
-			return r;
+			return AddSelect(attName);
 		}
 		
 		/// <summary>
@@ -230,26 +229,22 @@ namespace cSearchConverter
 		
 		public string GetTyp()
 		{
-			string result = actNde.Name;
-			return result;
+			return actNde.Name;
 		}
 		
 		public string GetPos()
 		{			
-			string result = actNde.Attributes.GetNamedItem("pos").InnerText;
-			return result;
+			return actNde.Attributes.GetNamedItem("pos").InnerText;
 		}
 		
 		public string GetVal()
 		{
-			string result = actNde.Attributes.GetNamedItem("val").InnerText;
-			return result;
+			return actNde.Attributes.GetNamedItem("val").InnerText;
 		}
 		
 		public compareType GetCmp()
 		{
-			compareType result = (compareType) (Conversions.ToInteger(actNde.Attributes.GetNamedItem("cmp").InnerText));
-			return result;
+			return (compareType) (Conversions.ToInteger(actNde.Attributes.GetNamedItem("cmp").InnerText));
 		}
 		
 		/// <summary>
@@ -257,8 +252,7 @@ namespace cSearchConverter
 		/// </summary>
 		public string GetId()
 		{
-			string result = actNde.Attributes.GetNamedItem("id").InnerText;
-			return result;
+			return actNde.Attributes.GetNamedItem("id").InnerText;
 		}
 		
 		public bool IsVal(XmlNode nde)
@@ -293,8 +287,7 @@ namespace cSearchConverter
 		
 		public string GetSource()
 		{			
-			string a = xDoc.InnerXml;
-			return a;
+			return xDoc.InnerXml;
 		}
 
         /// <summary>

@@ -387,8 +387,7 @@ namespace cSearchConverter.Common
 			txt = RemoveSpecChar(txt);
 			txt = Strings.Replace(txt, "?", "_", 1, -1, Microsoft.VisualBasic.CompareMethod.Binary);
 
-			string str = txt;
-			return str;
+			return txt;
 		}
 
 		// Checks that the qoute signs come in pairs.
@@ -422,8 +421,7 @@ namespace cSearchConverter.Common
         private string GetText(long inLgId)
         {
             // The numbers are text ids for user messages in the current language.
-            string retStr = LocalisationDb.GetLng(inLgId);
-            return retStr;
+            return LocalisationDb.GetLng(inLgId);
         }
 		// #################### foundation ####################
 		public string Source

@@ -16,8 +16,7 @@ namespace SegmentLinkBrowser
         /// </summary>
         public static int GetSgtPms(int sgtId)
         {
-            int ret = SegmentLinkEditor.Default.GetSgtPms(sgtId);
-            return ret;
+            return SegmentLinkEditor.Default.GetSgtPms(sgtId);
         }
         /// <summary>
         /// Gets all links for a segment.

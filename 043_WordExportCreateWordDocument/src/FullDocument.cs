@@ -485,9 +485,7 @@ namespace WordExport.CreateWordDocument
         /***********************************************************************************************/
         private Paragraph BreakPage()
         {
-            Paragraph paragraph = new Paragraph(new Run(new Break() { Type = BreakValues.Page }));
-
-            return paragraph;
+            return new Paragraph(new Run(new Break() { Type = BreakValues.Page }));
         }
 
         /***********************************************************************************************/

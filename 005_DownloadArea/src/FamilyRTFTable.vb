@@ -340,7 +340,7 @@ Public Class FamilyRTFTable
 
         hCellData.Add(GetHeaderText("Document:"))
 
-        If sortId = 10 Then
+        If sortId = Column.Doc Then
             hCellData.Add(New Common.Data.RTF.Image(actIco))
         Else
             hCellData.Add(New Common.Data.RTF.Image(disIco))
@@ -351,7 +351,7 @@ Public Class FamilyRTFTable
         'Legal State
         If ColumnVisible(Column.LS) Then
             hCellData3.Add(GetHeaderText("LS:"))
-            If sortId = 20 Then
+            If sortId = Column.LS Then
                 hCellData3.Add(New Common.Data.RTF.Image(actIco))
             Else
                 hCellData3.Add(New Common.Data.RTF.Image(disIco))
@@ -379,7 +379,7 @@ Public Class FamilyRTFTable
 
         'App No
         If ColumnVisible(Column.AppNo) Then
-            If sortId = 35 Then
+            If sortId = Column.AppNo Then
                 hRow.Cells.Add(New Common.Data.RTF.Table.Cell(New Common.Data.RTF.Element() {New Common.Data.RTF.Text("App No:"), New Common.Data.RTF.Image(actIco)}))
             Else
                 hRow.Cells.Add(New Common.Data.RTF.Table.Cell(New Common.Data.RTF.Element() {New Common.Data.RTF.Text("App No:"), New Common.Data.RTF.Image(disIco)}))
@@ -388,7 +388,7 @@ Public Class FamilyRTFTable
 
         'Published
         If ColumnVisible(Column.Pub) Then
-            If sortId = 40 Then
+            If sortId = Column.Pub Then
                 hRow.Cells.Add(New Common.Data.RTF.Table.Cell(New Common.Data.RTF.Element() {GetHeaderText("Published:"), New Common.Data.RTF.Image(actIco)}))
             Else
                 hRow.Cells.Add(New Common.Data.RTF.Table.Cell(New Common.Data.RTF.Element() {GetHeaderText("Published:"), New Common.Data.RTF.Image(disIco)}))
@@ -397,7 +397,7 @@ Public Class FamilyRTFTable
 
         'Prio / Filed
         If ColumnVisible(Column.Filed) Then
-            If sortId = 50 Then
+            If sortId = Column.Filed Then
                 hRow.Cells.Add(New Common.Data.RTF.Table.Cell(New Common.Data.RTF.Element() {GetHeaderText("Filed:"), New Common.Data.RTF.Image(actIco)}))
             Else
                 hRow.Cells.Add(New Common.Data.RTF.Table.Cell(New Common.Data.RTF.Element() {GetHeaderText("Filed:"), New Common.Data.RTF.Image(disIco)}))

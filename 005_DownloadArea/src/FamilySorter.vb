@@ -67,15 +67,15 @@ Public Class PatentComparer
         End If
 
 
-        If mSortId = 10 Then
+        If mSortId = Column.Doc Then
             ret = xp.FullName.CompareTo(yp.FullName)
-        ElseIf mSortId = 35 Then
+        ElseIf mSortId = Column.AppNo Then
             ret = xp.AppNo.CompareTo(yp.AppNo)
-        ElseIf mSortId = 20 Then
+        ElseIf mSortId = Column.LS Then
             ret = xp.LegalStatus.CompareTo(yp.LegalStatus)
-        ElseIf mSortId = 40 Then
+        ElseIf mSortId = Column.Pub Then
             ret = xp.Published.CompareTo(yp.Published)
-        ElseIf mSortId = 50 Then
+        ElseIf mSortId = Column.Filed Then
             ret = xp.Filed.CompareTo(yp.Filed)
         Else
             ' Any other sort id is taken as an additional field id. Values compare as text, so

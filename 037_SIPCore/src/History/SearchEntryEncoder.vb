@@ -20,13 +20,10 @@ Namespace History
 
                 If etyType = VelneZa.History.Entry.EntryType.PatNumSearch Then
                     Return GetPatNoString(cond)
-
                 ElseIf etyType = VelneZa.History.Entry.EntryType.CitationSearch Then
                     Return GetCitationString(cond)
-
                 ElseIf etyType = VelneZa.History.Entry.EntryType.Search Then
                     Return GetSearchString(cond)
-
                 ElseIf etyType = VelneZa.History.Entry.EntryType.ResultCompare Then
                     Return GetResultCompare((cond), allEty)
                 ElseIf etyType = VelneZa.History.Entry.EntryType.CleverSearch Then
@@ -55,13 +52,10 @@ Namespace History
 
                 If ety.Type() = VelneZa.History.Entry.EntryType.PatNumSearch Then
                     Return GetPatNoString(ety.Cond)
-
                 ElseIf ety.Type() = VelneZa.History.Entry.EntryType.CitationSearch Then
                     Return GetCitationString(ety.Cond)
-
                 ElseIf ety.Type() = VelneZa.History.Entry.EntryType.Search Then
                     Return GetSearchString(ety.Cond)
-
                 ElseIf ety.Type() = VelneZa.History.Entry.EntryType.ResultCompare Then
                     Return GetResultCompare(ety.Cond(), allEty)
                 ElseIf ety.Type() = VelneZa.History.Entry.EntryType.CleverSearch Then

@@ -77,7 +77,9 @@ Public Class ServerOptions
             Dim srvUser As VelneZa.ServerUserOptions = VelneZa.ServerUserOptions.UserOptions
             Dim bOk As Boolean = False
             ' Network settings take precedence over user settings. When neither enables the image
-            ' server, both fields keep whatever values they already hold.
+            ' server, it stays off with no address.
+            sh_UseNewImageServer = False
+            sh_PatDownloadURL = ""
             If srvNetwork.ValBool("UseNewImageServer") Then
                 Common.Diagnostics.Log.Write("ImageServer: Use network settings = TRUE")
                 sh_UseNewImageServer = True

@@ -75,6 +75,24 @@ Public Class ImageDownloadTests
         Assert.Equal(6, info.Figure)
     End Sub
 
+    ''' <summary>
+    ''' A user whose settings do not turn the image server on gets it off, after one whose did.
+    ''' </summary>
+    <Fact>
+    Public Sub NextUserWithoutTheImageServerDoesNotKeepThePreviousOne()
+        SipImageDownload.ServerOptions.SetUserId(User.Login.ActiveUser.Id)
+        Assert.True(SipImageDownload.ServerOptions.UseNewImageServer)
+        ServerNetworkOptions.NetworkOptions.ValBool("UseNewImageServer") = False
+        Try
+            SipImageDownload.ServerOptions.SetUserId(User.Login.ActiveUser.Id + 1)
+            Assert.False(SipImageDownload.ServerOptions.UseNewImageServer)
+            Assert.Equal("", SipImageDownload.ServerOptions.PatDownloadURL)
+        Finally
+            ServerNetworkOptions.NetworkOptions.ValBool("UseNewImageServer") = True
+            SipImageDownload.ServerOptions.SetUserId(User.Login.ActiveUser.Id)
+        End Try
+    End Sub
+
     <Fact>
     Public Sub UnknownDocumentIsNotAvailable()
         Start("XX", "1", "A").StartDownloadFigures()

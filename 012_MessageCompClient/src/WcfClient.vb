@@ -33,7 +33,7 @@ Public Class WcfProxyCreator
         Dim wsBind As New WSHttpBinding
         wsBind.TransactionFlow = False
         wsBind.Security.Transport.ClientCredentialType = HttpClientCredentialType.Windows
-        wsBind.Security.Mode = SecurityMode.None
+        wsBind.Security.Mode = SecurityMode.Transport
         wsBind.ReaderQuotas.MaxStringContentLength = Int32.MaxValue
         wsBind.MaxReceivedMessageSize = Int32.MaxValue
         wsBind.OpenTimeout = TimeSpan.MaxValue

@@ -113,10 +113,11 @@ Public Class DBSearchNEW_Unused
 
         If inDb.TableExists("SearchIndex") Then
             bSrchTabExists = True
-            ' This runs on every call while the table exists, and its result is not checked.
+            ' These run on every call while the table exists, and their results are not checked.
             inDb.Execute("alter table SearchIndex add column wholeFam bit")
+            inDb.Execute("alter table SearchIndex add column actionId number")
         Else
-            bSrchTabExists = inDb.Execute("create table SearchIndex (id number, Name text, crTme date, lModTme date, type number, OwnerName text, OwnerId number, lModUserName text, lModUserId number, appResId number, sveResId number, sveResName text, dateBehind bit, isVisible bit, cond memo, wholeFam bit)")
+            bSrchTabExists = inDb.Execute("create table SearchIndex (id number, Name text, crTme date, lModTme date, type number, OwnerName text, OwnerId number, lModUserName text, lModUserId number, appResId number, sveResId number, sveResName text, dateBehind bit, isVisible bit, cond memo, wholeFam bit, actionId number)")
             inDb.Execute("alter table SearchIndex add constraint pk_DownAreaSelection primary key (id)")
         End If
 

@@ -51,13 +51,13 @@ Public Class AssNodeSorter
             Else
                 Return -String.Compare(tx.Text, ty.Text)
             End If
-        ElseIf m_eSortMode = ESortMode.eSortTerms_ByName_Desc Then
+        ElseIf m_eSortMode = ESortMode.eSortTerms_ByName_Asc Then
             If tx.Parent Is Nothing And ty.Parent Is Nothing Then
                 Return String.Compare(term_tx.Name, term_ty.Name)
             Else
                 Return String.Compare(tx.Text, ty.Text)
             End If
-        ElseIf m_eSortMode = ESortMode.eSortTerms_ByName_Asc Then
+        ElseIf m_eSortMode = ESortMode.eSortTerms_ByName_Desc Then
             If tx.Parent Is Nothing And ty.Parent Is Nothing Then
                 Return -String.Compare(term_tx.Name, term_ty.Name)
             Else

@@ -111,6 +111,21 @@ Public Class ApplicantGroupTests
     End Sub
 
     <Fact>
+    Public Sub TermsSortedByNameFollowTheChosenDirection()
+        Using dlg As AssignApplicantToGroupDialog = AssignApplicantToGroupDialog.OpenDialog(VelneZa.User.Login.ActiveUser.Id, 1)
+            dlg.Show()
+            Dim terms As TreeView = All(Of TreeView)(All(Of SplitContainer)(dlg).Single().Panel1).Single()
+            Dim sorter As AssNodeSorter = DirectCast(terms.TreeViewNodeSorter, AssNodeSorter)
+            sorter.m_eSortMode = AssNodeSorter.ESortMode.eSortTerms_ByName_Desc
+            terms.Sort()
+            Assert.Equal({"SUNFIX (1/1)", "RACK SYSTEMS (1/1)", "MONTAGE (2/2)"}, Texts(terms.Nodes))
+            sorter.m_eSortMode = AssNodeSorter.ESortMode.eSortTerms_ByName_Asc
+            terms.Sort()
+            Assert.Equal({"MONTAGE (2/2)", "RACK SYSTEMS (1/1)", "SUNFIX (1/1)"}, Texts(terms.Nodes))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub NormalisedApplicantsRoundTripThroughTheirTermsAndOriginalNames()
         Using dlg As New SelectSipStdDialog
             dlg.SetListAuid(New List(Of KeyNameType) From {New KeyNameType(101, "SUNFIX")})

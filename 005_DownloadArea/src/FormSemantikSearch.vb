@@ -172,12 +172,14 @@ Public Class FormSemantikSearch
                 Me.ctrlPhrase.Selection.Length = position2 - position1
                 Me.ctrlPhrase.Focus()
                 MsgBox(LngSelect.My.Resources.strings.missingOperator & " ("" ... " & operatorStr & " ... """ & ")")
+                Exit Sub
             End If
         Else
             ' Marks one character at the offset where parsing failed.
             Me.ctrlPhrase.Selection.Start = errorOffset
             Me.ctrlPhrase.Selection.Length = 1
             MsgBox(errorString)
+            Exit Sub
         End If
 
         queryString = Me.ctrlPhrase.Text

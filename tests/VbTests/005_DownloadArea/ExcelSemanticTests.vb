@@ -61,6 +61,32 @@ Public Class ExcelSemanticTests
     End Sub
 
     ''' <summary>
+    ''' A phrase that the parser refuses gives the parser's message only; the search button sends
+    ''' nothing then. Mono's message box keeps its message in msgbox_text.
+    ''' </summary>
+    <Fact>
+    Public Sub CleverSearchOfAPhraseThatDoesNotParseShowsOnlyTheParserMessage()
+        Dim message As FieldInfo = GetType(MessageBox).GetNestedType("MessageBoxForm", BindingFlags.NonPublic).GetField("msgbox_text", BindingFlags.Instance Or BindingFlags.NonPublic)
+        Dim errPos As Integer, errText As String = Nothing
+        Assert.False(New SipTextSearch.QueryParsing().Parse("rail and (", errPos, errText))
+        Dim shown As New List(Of String)
+        Using dlg As New FormSemantikSearch, close As New Timer With {.Interval = 200}
+            Run(dlg, GetType(Form), "OnLoad", EventArgs.Empty)
+            dlg.BuildLst(New KeyWords.Word() {}, {11})
+            dlg.Controls.Find("pnl", True).Single().Controls(0).Text = "rail and ("
+            AddHandler close.Tick, Sub()
+                                       For Each box As Form In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.GetType() Is message.DeclaringType).ToList()
+                                           shown.Add(CStr(message.GetValue(box)))
+                                           box.Close()
+                                       Next
+                                   End Sub
+            close.Start()
+            Run(dlg.Controls.Find("cmdStrtSearch", True).Single(), GetType(Control), "OnClick", EventArgs.Empty)
+        End Using
+        Assert.Equal({errText}, shown)
+    End Sub
+
+    ''' <summary>
     ''' The export dialog lists the server's additional fields on Load; a ticked one comes back from
     ''' the dialog's own GetSelAddFlds out of the list its ResultListData downloaded, and is a column
     ''' of the workbook of the documents. btnOk_Click runs these steps after reading the selection

@@ -792,9 +792,9 @@ Public Class SBApplicant
                     If endPos = -1 Then Exit While
 
                     ' An empty name is stored as "12###", so the "##" search matches at the same
-                    ' '#' that ends the id.
+                    ' '#' that ends the id; the end marker starts one further on.
                     If startPos = endPos Then
-                        endPos += 2
+                        endPos += 1
                         tempAppName = ""
                     Else
                         startPos += 1

@@ -159,6 +159,14 @@ Public Class SearchColumnTests
         Assert.True(Named(Of CheckBox)(Reopened(Of SBDocComment)(), "chkUser").Checked)
     End Sub
 
+    ''' <summary>An applicant without a name before another in the list: both come back.</summary>
+    <Fact>
+    Public Sub ApplicantListWithAnEmptyNameOpensAgain()
+        dlg.SearchManager.AddAppInvBlock(New Dictionary(Of Integer, String) From {{101, ""}, {102, "MONTAGE"}}, True, SBApplicant.AppSearchType.norm)
+        Dim rows = Field(Of DataGridView)(Reopened(Of SBApplicant)(), "appList").Rows.Cast(Of Common.Controls.SipViewRow)()
+        Assert.Equal({101L, 102L}, rows.Select(Function(r) CLng(r.Key)))
+    End Sub
+
     <Fact>
     Public Sub PatentUnitValuesAreReadAsTypedAndOpenAgain()
         ' The units' names follow the language, which the program's login loads.

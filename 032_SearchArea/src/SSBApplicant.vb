@@ -536,7 +536,7 @@ Partial Public Class SSBApplicant
                             Exit While
                         End If
                         If nextCommaPos = lastHashPos Then
-                            lastHashPos += 2
+                            lastHashPos += 1
                             value = ""
                         Else
                             nextCommaPos += 1

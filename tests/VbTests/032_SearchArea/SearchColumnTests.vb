@@ -167,6 +167,18 @@ Public Class SearchColumnTests
         Assert.Equal({101L, 102L}, rows.Select(Function(r) CLng(r.Key)))
     End Sub
 
+    ''' <summary>The simple search's applicant block opens a list in which an applicant has no name.</summary>
+    <Fact>
+    Public Sub SimpleApplicantListWithAnEmptyNameOpens()
+        Dim cond As String = SSBApplicant.CreateXml(SSBApplicant.AppSearchType.norm, "101,102", "101###102#MONTAGE##", "", 0, 0)
+        Using block As New SSBApplicant
+            block.InitBlock()
+            block.Open(Xml.Linq.XElement.Parse(cond).DescendantsAndSelf("brk").First().ToString(), False)
+            Dim rows = Field(Of DataGridView)(block, "appList").Rows.Cast(Of Common.Controls.SipViewRow)()
+            Assert.Equal({101L, 102L}, rows.Select(Function(r) CLng(r.Key)).OrderBy(Function(k) k))
+        End Using
+    End Sub
+
     <Fact>
     Public Sub PatentUnitValuesAreReadAsTypedAndOpenAgain()
         ' The units' names follow the language, which the program's login loads.

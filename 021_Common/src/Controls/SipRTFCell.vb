@@ -78,7 +78,7 @@ Public Class SipRTFCell
         End If
 
         SetRTF(CType(inVal, String))
-        MyBase.SetValue(rowIndex, GetTextFromRtf(CType(inVal, String)))
+        Return MyBase.SetValue(rowIndex, GetTextFromRtf(CType(inVal, String)))
     End Function
 
     Private Sub SetRTF(ByVal inVal As String)

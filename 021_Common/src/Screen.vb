@@ -113,8 +113,8 @@ Public Class Screen
           GlobMain.Glob2.PIXEL_PER_INCH_H = WindowsAPI.Gdi32.GetDeviceCaps(dc, LOGPIXELSX)
           GlobMain.Glob2.PIXEL_PER_INCH_V = WindowsAPI.Gdi32.GetDeviceCaps(dc, LOGPIXELSY)
 
-          GlobMain.Glob2.TWIPS_PER_PIXEL_H = GlobMain.Glob2.PIXEL_PER_INCH_H / Screen.TWIPS_PER_INCH
-          GlobMain.Glob2.TWIPS_PER_PIXEL_V = GlobMain.Glob2.PIXEL_PER_INCH_V / Screen.TWIPS_PER_INCH
+          GlobMain.Glob2.TWIPS_PER_PIXEL_H = Screen.TWIPS_PER_INCH / GlobMain.Glob2.PIXEL_PER_INCH_H
+          GlobMain.Glob2.TWIPS_PER_PIXEL_V = Screen.TWIPS_PER_INCH / GlobMain.Glob2.PIXEL_PER_INCH_V
 
           GlobMain.Glob2.SCREEN_MM_H = WindowsAPI.Gdi32.GetDeviceCaps(dc, HORZSIZE)
           GlobMain.Glob2.SCREEN_MM_V = WindowsAPI.Gdi32.GetDeviceCaps(dc, VERTSIZE)

@@ -35,6 +35,7 @@ Public Class ClassificationAnalyse
     Private _endYear As Short ' holds the endyear of the period
     Private _svrTabId As Long
     Private _isYearAnalise As Boolean
+    Private _fillRun As Integer ' counts the runs PrepareForm set up; a fill of an older run stops
 
     ''' <summary>
     ''' WithEvents is what binds the Handles clauses below; assigning a new form to this field moves
@@ -180,6 +181,7 @@ Public Class ClassificationAnalyse
         _topClassFrm.lblLoading.BackColor = System.Drawing.Color.FromKnownColor(Drawing.KnownColor.Control)
         _topClassFrm.lblLoading.LngId = 1126
 
+        _fillRun += 1
         _topClassFrm.lstClass.Rows.Clear()
         _topClassFrm.lstClass.Columns.Clear()
 
@@ -375,6 +377,7 @@ Public Class ClassificationAnalyse
     End Sub
 
     Private Sub CreateIpcLst()
+        Dim _run As Integer = _fillRun
         Dim _i As Integer = 0
         Dim _text As String = ""
         Dim _progress As Double = 0
@@ -448,8 +451,10 @@ Public Class ClassificationAnalyse
                 _progress += 100 / _classPerYearLst.Count
                 _topClassFrm.progressbar.GrayPercent = _progress
                 ' The UI thread is busy inside Invoke, so DoEvents is what lets the bar repaint.
-                ' It also lets user input such as clicks be handled before the grid is complete.
+                ' It also lets user input such as clicks be handled before the grid is complete;
+                ' after a level change's new run this fill stops.
                 Application.DoEvents()
+                If _run <> _fillRun Then Exit Sub
 
             Next
 
@@ -509,6 +514,7 @@ Public Class ClassificationAnalyse
                 _progress += 100 / _classLst.Count
                 _topClassFrm.progressbar.GrayPercent = _progress
                 Application.DoEvents()
+                If _run <> _fillRun Then Exit Sub
             Next
         End If
 
@@ -526,6 +532,7 @@ Public Class ClassificationAnalyse
     ''' </summary>
     ''' <remarks></remarks>
     Private Sub CreateCpcLst()
+        Dim _run As Integer = _fillRun
         Dim _i As Integer = 0
         Dim _text As String = ""
         Dim _progress As Double = 0
@@ -606,6 +613,7 @@ Public Class ClassificationAnalyse
                 _progress += 100 / _classPerYearLst.Count
                 _topClassFrm.progressbar.GrayPercent = _progress
                 Application.DoEvents()
+                If _run <> _fillRun Then Exit Sub
 
             Next
 
@@ -687,6 +695,7 @@ Public Class ClassificationAnalyse
                 _progress += 100 / _classLst.Count
                 _topClassFrm.progressbar.GrayPercent = _progress
                 Application.DoEvents()
+                If _run <> _fillRun Then Exit Sub
 
             Next
         End If

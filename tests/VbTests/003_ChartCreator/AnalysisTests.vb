@@ -74,6 +74,48 @@ Public Class AnalysisTests
     End Sub
 
     ''' <summary>
+    ''' Chooses level 3 and clicks Change while the list still fills: the click is handled in the
+    ''' fill's DoEvents, and the reload's steps with it before the fill goes on. The rows' keys then.
+    ''' </summary>
+    Private Shared Function KeysAfterLevelChangedWhileFilling(ByVal frm As Form) As Long()
+        Dim ctl As Func(Of String, Control) = Function(name) DirectCast(frm.GetType().GetProperty(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(frm), Control)
+        DirectCast(ctl("chkUseLvl"), CheckBox).Checked = True
+        DirectCast(ctl("cmbIpcLvl"), ComboBox).SelectedIndex = 2
+        Dim loading As SipProgressBar = Find(Of SipProgressBar)(frm)
+        Dim done As Func(Of Boolean) = Function() Not loading.Visible AndAlso Grid(frm).Visible
+        Dim until As Date = Now.AddSeconds(20)
+        Dim changed As Boolean = False
+        AddHandler Grid(frm).RowsAdded,
+            Sub()
+                If changed Then Return
+                changed = True
+                frm.BeginInvoke(New MethodInvoker(
+                    Sub()
+                        SearchAreaTests.ClickOn(ctl("cmdChange"))
+                        While Not done() AndAlso Now < until
+                            Application.DoEvents()
+                        End While
+                    End Sub))
+            End Sub
+        While Not (changed AndAlso done())
+            Application.DoEvents()
+            Assert.True(Now < until)
+        End While
+        Return Grid(frm).Rows.Cast(Of SipViewRow)().Select(Function(r) CLng(r.Key)).OrderBy(Function(k) k).ToArray()
+    End Function
+
+    ''' <summary>The list holds the classes of level 3 alone.</summary>
+    <Fact>
+    Public Sub TopClassListChangedWhileFillingShowsTheNewLevelAlone()
+        Dim classes As New List(Of ClassEty)
+        Assert.True(New ServerTopClassification().GetClasses(tab, True, False, 3, classes, 100))
+        Call New ChartCreator_Itf().CreateTopIpc(False, True, tab, Nothing)
+        Dim frm As FormTopClass = Application.OpenForms.OfType(Of FormTopClass)().Single()
+        Assert.Equal(classes.Select(Function(c) CLng(c.IpcId)).OrderBy(Function(k) k), KeysAfterLevelChangedWhileFilling(frm))
+        frm.Dispose()
+    End Sub
+
+    ''' <summary>
     ''' With smart select, unchecking a child of the checked root unchecks the root as well, so OK
     ''' then sends only that child, checked again, not the root that holds it.
     ''' </summary>

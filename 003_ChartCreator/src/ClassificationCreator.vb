@@ -10,6 +10,7 @@ Imports IPCSelect
 Public MustInherit Class ClassificationCreator
 #Region "Properties"
     Protected Type As ClassType = ClassType.NotSet
+    Protected FillRun As Integer ' counts the runs PrepareForm set up; a fill of an older run stops
     Private _svrTopClassification As ServerTopClassification
     Public ReadOnly Property SvrTopClassification() As ServerTopClassification
         Get
@@ -77,6 +78,7 @@ Public MustInherit Class ClassificationCreator
         inFrm.lstTopIpc.Visible = False
         inFrm.lblLoading.BackColor = Color.FromKnownColor(KnownColor.Control)
         inFrm.lblLoading.LngId = 1126
+        FillRun += 1
         inFrm.lstTopIpc.Rows.Clear()
         inFrm.lstTopIpc.Columns.Clear()
         ' On a refresh the window state is left as it is. Otherwise the form is shown, or restored

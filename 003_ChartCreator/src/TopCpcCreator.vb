@@ -95,6 +95,7 @@ Public Class TopCpcCreator
     End Sub
 
     Private Sub BuildTopIpc(ByVal ipcLst As List(Of VelneZa.Analyse.ClassEty))
+        Dim run As Integer = FillRun
         Dim text, counterString, percentString As String
         ' The first half of the progress bar is counted as done. Each row adds 50 / Count, so the
         ' last row reaches 100. For example, with 4 rows the bar goes 62.5, 75, 87.5, 100. An
@@ -202,8 +203,10 @@ Public Class TopCpcCreator
 
             controlLoadingPercentage = controlLoadingPercentage + (50 / ipcLst.Count)
             _topCpcFrm.progressbar.GrayPercent = CInt(controlLoadingPercentage)
-            ' This runs on the UI thread, so DoEvents lets the progress bar repaint between rows.
+            ' This runs on the UI thread, so DoEvents lets the progress bar repaint between rows;
+            ' after a level change's new run this fill stops.
             Application.DoEvents()
+            If run <> FillRun Then Exit Sub
         Next
         _topCpcFrm.lstTopIpc.Visible = True
         _topCpcFrm.lstTopIpc.Sort(_topCpcFrm.lstTopIpc.Columns("clmCount"), System.ComponentModel.ListSortDirection.Descending)

@@ -89,6 +89,7 @@ Public Class TopIpcCreator : Inherits ClassificationCreator
     End Sub
 
     Private Sub BuildTopIpc(ByVal ipcLst As List(Of VelneZa.Analyse.ClassEty))
+        Dim run As Integer = FillRun
         Dim text, counterString, percentString As String
         ' The first half of the progress bar is counted as done. Each row adds 50 / Count, so the
         ' last row reaches 100. An empty list skips the loop.
@@ -170,8 +171,9 @@ Public Class TopIpcCreator : Inherits ClassificationCreator
             controlLoadingPercentage = controlLoadingPercentage + (50 / ipcLst.Count)
             _topIpcFrm.progressbar.GrayPercent = CInt(controlLoadingPercentage)
             ' DoEvents lets the progress bar repaint between rows while this runs on the UI
-            ' thread.
+            ' thread; after a level change's new run this fill stops.
             Application.DoEvents()
+            If run <> FillRun Then Exit Sub
         Next
         _topIpcFrm.lstTopIpc.Visible = True
         _topIpcFrm.lstTopIpc.Sort(_topIpcFrm.lstTopIpc.Columns("clmCount"), System.ComponentModel.ListSortDirection.Descending)

@@ -115,6 +115,16 @@ Public Class AnalysisTests
         frm.Dispose()
     End Sub
 
+    ''' <summary>The Top IPC list likewise holds the classes of level 3 alone.</summary>
+    <Fact>
+    Public Sub TopIpcListChangedWhileFillingShowsTheNewLevelAlone()
+        Dim classes As New List(Of ClassEty)
+        Assert.True(New ServerTopClassification().GetClasses(tab, True, True, 3, classes, 100))
+        Dim frm As FormTopIpc = New ChartCreator_Itf().CreateIpcLst(tab, 100)
+        Assert.Equal(classes.Select(Function(c) CLng(c.IpcId)).OrderBy(Function(k) k), KeysAfterLevelChangedWhileFilling(frm))
+        frm.Dispose()
+    End Sub
+
     ''' <summary>
     ''' With smart select, unchecking a child of the checked root unchecks the root as well, so OK
     ''' then sends only that child, checked again, not the root that holds it.

@@ -33,6 +33,9 @@ Public Class FormCorpAbstrCmtHistory
 
     Public Overloads Sub Show(ByVal memId As Long, ByVal famId As Long, ByVal inUser As Model, ByVal parForm As System.Windows.Forms.Form)
         meUser = inUser
+        ' The handle is made before the worker starts, so that a list the server sends before the
+        ' dialog shows still reaches the grid.
+        If Not IsHandleCreated Then CreateHandle()
         ' Load history of comments for choosen member of this family
         InitList(memId, famId)
         Me.ShowDialog(parForm)
@@ -74,9 +77,9 @@ Public Class FormCorpAbstrCmtHistory
     End Sub
 
     Private Sub ShowList()
-        If Visible AndAlso IsHandleCreated Then
-            ' Invoke moves the grid update onto the UI thread. It is skipped while the form is
-            ' hidden or has no handle, because Invoke needs a window handle.
+        If IsHandleCreated Then
+            ' Invoke moves the grid update onto the UI thread. It is skipped while the form has no
+            ' handle, because Invoke needs a window handle.
             lstCmt.Invoke(New MethodInvoker(Sub()
                                                 INVOKE_ShowList()
                                             End Sub))

@@ -41,4 +41,37 @@ Public Class CommentHistoryTests
         Assert.True(VelneZa.ServerDocComment.RemoveComment(id))
         Assert.False(VelneZa.ServerDocComment.GetCommentList(101, 11).ContainsKey(id))
     End Sub
+
+    ''' <summary>
+    ''' The family comment's history window (the history button of FormAllCommentHistory) lists
+    ''' each version of the comment of the member's family, also when the server answers before
+    ''' the dialog shows: here its owner is slow to be disabled for it. Member 11 is of family 1.
+    ''' </summary>
+    <Fact>
+    Public Sub TheFamilyCommentHistoryWindowListsEachVersionOfTheComment()
+        Dim cmts As New VelneZa.ServerFamCmtList
+        cmts.SetFamMemId(11, 1)
+        For Each text As String In {"rail for pitched roofs", "rail for flat roofs"}
+            cmts.Add(11, text)
+            cmts.Upload()
+        Next
+        Dim listed As String() = Nothing
+        Using owner As New System.Windows.Forms.Form, frm As New DownloadArea.FormCorpAbstrCmtHistory, close As New System.Windows.Forms.Timer With {.Interval = 500}
+            AddHandler close.Tick, Sub()
+                                       close.Stop()
+                                       listed = CType(frm.Controls.Find("lstCmt", True).Single(), System.Windows.Forms.DataGridView).Rows.Cast(Of System.Windows.Forms.DataGridViewRow)().Select(Function(r) CStr(r.Cells(2).Value)).ToArray()
+                                       frm.Close()
+                                   End Sub
+            AddHandler owner.EnabledChanged, Sub()
+                                                 If Not owner.Enabled Then
+                                                     System.Threading.Thread.Sleep(1000)
+                                                     close.Start()
+                                                 End If
+                                             End Sub
+            owner.Show()
+            frm.Show(11, 1, VelneZa.User.Login.ActiveUser, owner)
+        End Using
+        Assert.Contains("rail for pitched roofs", listed)
+        Assert.Contains("rail for flat roofs", listed)
+    End Sub
 End Class

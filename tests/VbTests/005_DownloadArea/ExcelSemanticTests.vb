@@ -62,11 +62,10 @@ Public Class ExcelSemanticTests
 
     ''' <summary>
     ''' A phrase that the parser refuses gives the parser's message only; the search button sends
-    ''' nothing then. Mono's message box keeps its message in msgbox_text.
+    ''' nothing then.
     ''' </summary>
     <Fact>
     Public Sub CleverSearchOfAPhraseThatDoesNotParseShowsOnlyTheParserMessage()
-        Dim message As FieldInfo = GetType(MessageBox).GetNestedType("MessageBoxForm", BindingFlags.NonPublic).GetField("msgbox_text", BindingFlags.Instance Or BindingFlags.NonPublic)
         Dim errPos As Integer, errText As String = Nothing
         Assert.False(New SipTextSearch.QueryParsing().Parse("rail and (", errPos, errText))
         Dim shown As New List(Of String)
@@ -74,12 +73,7 @@ Public Class ExcelSemanticTests
             Run(dlg, GetType(Form), "OnLoad", EventArgs.Empty)
             dlg.BuildLst(New KeyWords.Word() {}, {11})
             dlg.Controls.Find("pnl", True).Single().Controls(0).Text = "rail and ("
-            AddHandler close.Tick, Sub()
-                                       For Each box As Form In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.GetType() Is message.DeclaringType).ToList()
-                                           shown.Add(CStr(message.GetValue(box)))
-                                           box.Close()
-                                       Next
-                                   End Sub
+            WordExportTests.CloseMessageBoxes(close, shown)
             close.Start()
             Run(dlg.Controls.Find("cmdStrtSearch", True).Single(), GetType(Control), "OnClick", EventArgs.Empty)
         End Using

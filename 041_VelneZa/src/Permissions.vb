@@ -679,10 +679,9 @@ Public Class Permissions
         End Sub
 
         Public Function GetNetworkPermission(agid As Int64) As Int64
-            If m_netwPms.Count >= 1 Then
-                ' Returns the PMS of the first entry in enumeration order, or 0 when no network
-                ' permission exists.
-                Return m_netwPms.Values.ToArray()(0).PMS
+            If m_netwPms.ContainsKey(agid) Then
+                ' Returns the PMS of the given network, or 0 when it has no permission.
+                Return m_netwPms(agid).PMS
             Else
                 Return 0
             End If

@@ -184,9 +184,9 @@ Namespace Process
                 ' name.
                 inputMessage = inputMessage.Replace("%TASKNAME%", t.Name)
                 If MessageBox.Show(inputMessage, "", MessageBoxButton.YesNo) = MessageBoxResult.Yes Then
-                    ' The task is deleted first, and only then removed from the visible list and
-                    ' from the model's dictionary.
-                    t.Delete()
+                    ' The task is deleted first, and only once the server has deleted it is it
+                    ' removed from the visible list and from the model's dictionary.
+                    If Not t.Delete() Then Return
                     'if task was selected in gui then delete from gui
                     If Tasks.Contains(t) Then
                         Tasks.Remove(t)

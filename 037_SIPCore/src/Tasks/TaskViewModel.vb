@@ -111,10 +111,10 @@ Public Class TaskViewModel
     ''' </summary>
     Public Property EditCommand() As RelayCommand = New RelayCommand(Sub() Edit())
 
-    Public Sub Delete()
+    Public Function Delete() As Boolean
         ' Deleting raises no property change here; the entry's own bindings are not notified.
-        TaskManager.DeleteTask(CLng(_model.Id))
-    End Sub
+        Return TaskManager.DeleteTask(CLng(_model.Id))
+    End Function
 
     Private Sub Edit()
         Dim dialog As New WindowTaskDetails(Me)

@@ -203,9 +203,9 @@ Public Class Task : Inherits BaseTask : Implements IComparable(Of Task)
         'make request
         Dim errMsg As String = ""
         Dim errCode As Integer = 0
-        ' The local copy below is updated whatever errMsg and errCode hold. The function returns
-        ' True whenever it does not throw.
-        SimpleInterface.ExecuteProcess(ServerObject.Type.InpTask, editXml, errMsg, errCode, False, False)
+        ' The local copy below is updated only when the call succeeds and errCode is 0; otherwise
+        ' the result is False.
+        If Not SimpleInterface.ExecuteProcess(ServerObject.Type.InpTask, editXml, errMsg, errCode, False, False) OrElse errCode <> 0 Then Return False
 
         'apply changes
         _name = inName

@@ -55,14 +55,16 @@ Namespace Tasks
         End Function
 
         ''' <summary>
-        ''' The cached entry is removed after the request, whatever errMsg and errCode hold.
+        ''' The cached entry is removed only when the call succeeds and errCode is 0; otherwise the
+        ''' result is False.
         ''' </summary>
-        Public Shared Sub DeleteTask(taskId As Long)
+        Public Shared Function DeleteTask(taskId As Long) As Boolean
             Dim errMsg As String = ""
             Dim errCode As Integer = 0
-            SimpleInterface.ExecuteProcess(ServerObject.Type.InpTask, XML.Creator.DeleteTask(taskId), errMsg, errCode, False, False)
+            If Not SimpleInterface.ExecuteProcess(ServerObject.Type.InpTask, XML.Creator.DeleteTask(taskId), errMsg, errCode, False, False) OrElse errCode <> 0 Then Return False
             _tasks.Remove(taskId)
-        End Sub
+            Return True
+        End Function
     End Class
 
 End Namespace

@@ -101,6 +101,22 @@ Public Class CoreProcessTests
         Assert.Equal("Screening", listed.Tasks(task.Id).Name)
     End Sub
 
+    ''' <summary>
+    ''' A task edit or delete that the server refuses (here a connection without a login) changes
+    ''' nothing on the client.
+    ''' </summary>
+    <Fact>
+    Public Sub RefusedTaskEditAndDeleteLeaveTheTaskAsItWas()
+        Dim task = NewTask()
+        Assert.True(SimpleInterface.InitServer(""))
+        Assert.False(task.Edit("Renamed", TaskActionType.Read, "", False, 0, New Dictionary(Of Long, List(Of Long)), New Dictionary(Of Long, List(Of Long)),
+                               TaskStatusOption.AnyUser, False, 0, New Dictionary(Of Long, Boolean), New List(Of Long), 0, New List(Of Long)))
+        Assert.Equal("Screening", task.Name)
+        TaskManager.DeleteTask(task.Id)
+        Assert.Same(task, TaskManager.GetTask(task.Id))
+        LogIn()
+    End Sub
+
     <Fact>
     Public Sub TaskItemStatusIsSetForTwoDocumentsAndTheUserItemsOfAProjectCounted()
         Dim task = NewTask()

@@ -571,17 +571,23 @@ Namespace Tasks
             Dim evaluations As List(Of VelneZa.AdvancedEvaluation.Models.Evaluation)
 
             ' Tests the type stored on the task, not the current AdvanceEvaluate checkbox.
-            If (_task.Type And TaskActionType.AdvanceEvaluate) = TaskActionType.AdvanceEvaluate Then
-                evaluations = VelneZa.AdvancedEvaluation.Server.GetOverview()
-                For Each e As VelneZa.AdvancedEvaluation.Models.Evaluation In evaluations
-                    ' The first matching id wins. With no match, SelectedAdvancedEvaluation is
-                    ' left unchanged.
-                    If e.Id = _task.AdvancedEvaluationId Then
-                        SelectedAdvancedEvaluation = New EvaluationViewModel(e, BaseFieldViewModel.Mode.Creation)
-                        Exit For
-                    End If
-                Next
-            End If
+            ' A failed server call is shown and leaves SelectedAdvancedEvaluation unchanged;
+            ' uncaught on this thread it would end the program.
+            Try
+                If (_task.Type And TaskActionType.AdvanceEvaluate) = TaskActionType.AdvanceEvaluate Then
+                    evaluations = VelneZa.AdvancedEvaluation.Server.GetOverview()
+                    For Each e As VelneZa.AdvancedEvaluation.Models.Evaluation In evaluations
+                        ' The first matching id wins. With no match, SelectedAdvancedEvaluation is
+                        ' left unchanged.
+                        If e.Id = _task.AdvancedEvaluationId Then
+                            SelectedAdvancedEvaluation = New EvaluationViewModel(e, BaseFieldViewModel.Mode.Creation)
+                            Exit For
+                        End If
+                    Next
+                End If
+            Catch ex As Exception
+                MsgBox(ex.Message)
+            End Try
 
         End Sub
 #End Region

@@ -402,6 +402,9 @@ Namespace Evaluation
                     LoadingVisibility = Visibility.Collapsed
                 End SyncLock
             Catch ex As Exception
+                ' A failed load is shown, and the evaluation area comes back with what was loaded.
+                LoadingVisibility = Visibility.Collapsed
+                MsgBox(ex.Message)
             End Try
         End Sub
 

@@ -404,10 +404,10 @@ Public Class SegmentTreeBuilder
         MyTop = GetTopMyFolder()
 
         ' Kept entries whose parent was filtered out are moved under the top network folder,
-        ' except the top folders. The top network folder must exist here, because its Id is read
-        ' without a Nothing check.
+        ' except the top folders. Without a top network folder (see CreateNtwViewModelTree)
+        ' they keep their parent.
         For Each Sgt In RetDic.Values
-            If Not RetDic.ContainsKey(Sgt.ParId) AndAlso (Not Sgt.IsTopNtwFolder And Not Sgt.IsTopMyFolder And Not Sgt.IsTopProjectFolder) Then
+            If NtwTop IsNot Nothing AndAlso Not RetDic.ContainsKey(Sgt.ParId) AndAlso (Not Sgt.IsTopNtwFolder And Not Sgt.IsTopMyFolder And Not Sgt.IsTopProjectFolder) Then
                 Sgt.SetNewParId(NtwTop.Id)
             End If
         Next

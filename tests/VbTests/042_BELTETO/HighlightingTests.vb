@@ -94,6 +94,25 @@ Public Class HighlightingTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub SynonymWithItsOwnStyleKeepsItWhenSavedAndLoaded()
+        Dim file As String = Path.Combine(Path.GetTempPath(), "schema_" & Guid.NewGuid().ToString("N") & ".inavhl")
+        Try
+            Dim sch As New Schema
+            Dim own As New SynonymOwnStyle(NewGroup(sch, "vehicles", Color.Orange, "car"), "boat", False)
+            own.Style.Bold = True
+            sch.Save(file, False)
+
+            Dim back As Synonym = Schema.Load(file)(0)(1)
+
+            Assert.IsType(Of SynonymOwnStyle)(back)
+            Assert.True(back.Style.Bold)
+            Assert.False(Schema.Load(file)(0).Style.Bold)
+        Finally
+            IO.File.Delete(file)
+        End Try
+    End Sub
+
     Private Shared Function Describe(ByVal sch As Schema) As String
         Return sch.Name & ";" & String.Join(";", sch.GetAllItems().Select(Function(g) _
             String.Join(",", g.Name, g.Visible, g.IsFromSearch, g.Style.ForeColor.ColorCode, g.Style.BackColor.ColorCode, g.Style.Bold, g.Style.Italic, g.Style.Underlined, g.Style.StrikeOut) & "[" &

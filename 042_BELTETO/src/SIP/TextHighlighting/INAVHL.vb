@@ -166,7 +166,7 @@ Namespace SIP.TextHighlighting
 
             '----------------------------------------------------------------------------------------
             Public Sub Import(ByVal sch As BELTETO.TextHighlighting.Schema)
-                ' Maps each group's style name to that group's own FormatStyle, which later Style
+                ' Maps each group's or own-style synonym's style name to its FormatStyle, which later Style
                 ' elements fill in place. A Style element therefore only takes effect after the
                 ' group that names it, and unknown names are skipped. A repeated or missing group
                 ' style name makes Add throw.
@@ -203,7 +203,11 @@ Namespace SIP.TextHighlighting
                         ' group are skipped.
                         If importReader.Name = "Synonym" AndAlso importReader.HasAttributes And synGrp IsNot Nothing Then
                             Dim syn As Synonym
-                            If GetBoolval(importReader.GetAttribute("fromSearch")) Then
+                            Dim synStyle As String = importReader.GetAttribute("style")
+                            If synStyle IsNot Nothing Then
+                                syn = New SynonymOwnStyle(synGrp, importReader.GetAttribute("expression"), GetBoolval(importReader.GetAttribute("isRegex")))
+                                m_styles.Add(synStyle, syn.Style)
+                            ElseIf GetBoolval(importReader.GetAttribute("fromSearch")) Then
                                 syn = New SynonymS(synGrp, importReader.GetAttribute("expression"), GetBoolval(importReader.GetAttribute("isRegex")))
                             Else
                                 syn = New Synonym(synGrp, importReader.GetAttribute("expression"), GetBoolval(importReader.GetAttribute("isRegex")))

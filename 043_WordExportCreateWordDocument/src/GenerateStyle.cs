@@ -84,10 +84,10 @@ namespace WordExport.CreateWordDocument
             iODocHeader.Append(new FontSize { Val = "32" });
             iODocHeader.Append(new FontSizeComplexScript { Val = "32" });
 
-            style.Append(iODocHeader);
             // The element order inside a style (name, basedOn, next, pPr, rPr) is fixed by the
             // schema; changing the append order can make Word refuse to open the file.
             style.Append(paragraphProperties);
+            style.Append(iODocHeader);
             return style;
         }
 
@@ -200,10 +200,10 @@ namespace WordExport.CreateWordDocument
         {
             Style style = new Style { Type = StyleValues.Paragraph, StyleId = "Untertitel" };
             style.Append(new StyleName { Val = "Subtitle" });
-            style.Append(new PrimaryStyle());
             // NextParagraphStyle is matched against a StyleId; "Standert" refers to a style whose
             // StyleId is "Standert".
             style.Append(new NextParagraphStyle { Val = "Standert" });
+            style.Append(new PrimaryStyle());
             StyleParagraphProperties paragraphProperties = new StyleParagraphProperties();
             NumberingProperties numberingProperties = new NumberingProperties();
             // A level reference with no numbering ID uses level 1 (the second level, counting from

@@ -214,14 +214,14 @@ namespace WordExport.CreateWordDocument
             runProperties3.Append(color1);
             runProperties3.Append(fontsize);
 
-            // LastRenderedPageBreak comes before RunProperties here. When no template is set,
-            // RunProperties therefore is not the first child of the run.
+            // RunProperties, when no template is set, must be the first child of the run, so
+            // LastRenderedPageBreak comes after them.
             Wt.LastRenderedPageBreak lastRenderedPageBreak1 = new Wt.LastRenderedPageBreak();
-            run4.Append(lastRenderedPageBreak1);
             if (Options.Word.TemplatePath == "")
             {
                 run4.Append(runProperties3);
             }
+            run4.Append(lastRenderedPageBreak1);
             
             run4.Append(GetText(docNo));
             return run4;

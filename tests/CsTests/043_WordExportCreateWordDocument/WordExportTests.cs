@@ -87,6 +87,23 @@ namespace CsTests.WordExportTests
         }
 
         /// <summary>
+        /// Without a template the styles (heading 1 among them) and the patents' heading runs keep
+        /// the schema's order of their parts, so Word takes the file as it is.
+        /// </summary>
+        [Fact]
+        public void ExportWithoutATemplateHasValidStylesAndHeadings()
+        {
+            Options.Word.TemplatePath = "";
+            Options.Word.ExportDirectory = false;
+            string file = Export(101);
+
+            using (WordprocessingDocument doc = WordprocessingDocument.Open(file, false))
+                Assert.Empty(new OpenXmlValidator().Validate(doc).Where(e => e.Node is Style || e.Node is Run && e.Part is MainDocumentPart)
+                    .Select(e => e.Path.XPath + ": " + e.Description));
+            File.Delete(file);
+        }
+
+        /// <summary>
         /// A template of three sections, each with its header and footer, filled with a table of
         /// contents and the export's own header and footer: the template's headers and footers go,
         /// and no section is left referring to one of them.

@@ -194,6 +194,8 @@ Public Class FormSemantikSearch
     End Sub
 
     Private Sub lstWords_CellMouseDoubleClick(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellMouseEventArgs) Handles lstWords.CellMouseDoubleClick
+        ' A double click on the column header (row -1) adds no word.
+        If e.RowIndex < 0 Then Exit Sub
 
         ' The first word is added alone and later words are joined with " or ", so "a" then "b"
         ' gives "a or b".

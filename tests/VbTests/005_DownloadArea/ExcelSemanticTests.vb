@@ -61,6 +61,19 @@ Public Class ExcelSemanticTests
     End Sub
 
     ''' <summary>
+    ''' A double click on the word list's column header (row -1) adds no word and throws nothing.
+    ''' </summary>
+    <Fact>
+    Public Sub CleverSearchDoubleClickOnTheListHeaderAddsNoWord()
+        Using dlg As New FormSemantikSearch
+            Run(dlg, GetType(Form), "OnLoad", EventArgs.Empty)
+            dlg.BuildLst(New KeyWords.Word() {}, {11})
+            Run(dlg, GetType(FormSemantikSearch), "lstWords_CellMouseDoubleClick", dlg.Controls.Find("lstWords", True).Single(), New DataGridViewCellMouseEventArgs(0, -1, 0, 0, New MouseEventArgs(MouseButtons.Left, 2, 0, 0, 0)))
+            Assert.Equal("", dlg.Controls.Find("pnl", True).Single().Controls(0).Text)
+        End Using
+    End Sub
+
+    ''' <summary>
     ''' A phrase that the parser refuses gives the parser's message only; the search button sends
     ''' nothing then.
     ''' </summary>

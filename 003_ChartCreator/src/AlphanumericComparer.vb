@@ -15,7 +15,7 @@ Public Class AlphanumericComparer
         Dim yLen As Integer = y.ToString.Length
 
         ' Keep track of the next free position
-        ' in each digit buffer.
+        ' in each run buffer.
         Dim xIndex As Integer = 0
         Dim yIndex As Integer = 0
 
@@ -32,56 +32,53 @@ Public Class AlphanumericComparer
         If xLen > 0 Then xChar = x.ToString()(xIndex)
         If yLen > 0 Then yChar = y.ToString()(yIndex)
 
-        ' We'll collect the digits in each string
+        ' We'll collect each run of the strings
         ' in these arrays.
         Dim xStr As Char() = New Char(xLen) {}
         Dim yStr As Char() = New Char(yLen) {}
 
-        ' Only digits are kept, so when both hold digits the letters are ignored: "B2" sorts
-        ' before "A10" because 2 < 10, and "A12" equals "B12".
-        While xPos < xLen
-            If Char.IsDigit(x.ToString()(xPos)) Then
+        Dim count As Int16
+        ' The strings are compared a run at a time, a run being all digits or all other
+        ' characters: "A9" sorts before "A10", and "A12" before "B12".
+        While xPos < xLen And yPos < yLen
+            xIndex = 0
+            yIndex = 0
+            Do
                 xStr(xIndex) = x.ToString()(xPos)
                 xIndex += 1
-            End If
-            xPos += 1
-        End While
+                xPos += 1
+            Loop While xPos < xLen AndAlso Char.IsDigit(x.ToString()(xPos)) = Char.IsDigit(xStr(0))
 
-        While yPos < yLen
-            If Char.IsDigit(y.ToString()(yPos)) Then
+            Do
                 yStr(yIndex) = y.ToString()(yPos)
                 yIndex += 1
+                yPos += 1
+            Loop While yPos < yLen AndAlso Char.IsDigit(y.ToString()(yPos)) = Char.IsDigit(yStr(0))
+
+            ' If both runs are digits, compare them
+            ' as numbers, not as strings.
+            Dim strXTemp As String = New String(xStr, 0, xIndex)
+            Dim strYTemp As String = New String(yStr, 0, yIndex)
+
+            If Char.IsDigit(xStr(0)) And Char.IsDigit(yStr(0)) Then
+                Dim xInt, yInt As Int32
+
+                ' Digit runs of any length are compared by length, then digit by digit.
+                Dim xDigits As String = New String(xStr, 0, xIndex).TrimStart("0"c)
+                Dim yDigits As String = New String(yStr, 0, yIndex).TrimStart("0"c)
+                count = xDigits.Length.CompareTo(yDigits.Length)
+                If count = 0 Then count = String.CompareOrdinal(xDigits, yDigits)
+            Else
+                count = strXTemp.CompareTo(strYTemp)
             End If
-            yPos += 1
+
+            If count <> 0 Then ' Not equal
+                Return count
+            End If
         End While
 
-        ' If both strings hold digits, compare the
-        ' collected digits as numbers, not as strings.
-        Dim strXTemp As String = New String(xStr)
-        Dim strYTemp As String = New String(yStr)
-
-        Dim count As Int16
-        ' A buffer's first slot holds a digit only when its string had one; otherwise both buffers
-        ' are compared as text.
-        If Char.IsDigit(xStr(0)) And Char.IsDigit(yStr(0)) Then
-            Dim xInt, yInt As Int32
-
-            ' Digit runs of any length are compared by length, then digit by digit.
-            Dim xDigits As String = New String(xStr, 0, xIndex).TrimStart("0"c)
-            Dim yDigits As String = New String(yStr, 0, yIndex).TrimStart("0"c)
-            count = xDigits.Length.CompareTo(yDigits.Length)
-            If count = 0 Then count = String.CompareOrdinal(xDigits, yDigits)
-        ElseIf xIndex = 0 And yIndex = 0 Then
-            count = x.ToString().CompareTo(y.ToString())
-        Else
-            count = strXTemp.CompareTo(strYTemp)
-        End If
-
-        If count <> 0 Then ' Not equal
-            Return count
-        End If
-
-        Return 0
+        ' All runs so far are equal: the shorter string, an empty one too, comes first.
+        Return xLen.CompareTo(yLen)
     End Function
 
 #End Region

@@ -126,6 +126,16 @@ Public Class AnalysisTests
     End Sub
 
     ''' <summary>
+    ''' Class codes sort by their letters as well as their numbers, a run of digits at a time.
+    ''' </summary>
+    <Fact>
+    Public Sub ClassNodesSortByLettersAndNumbers()
+        Dim nodes As TreeNode() = {"H01M 31/02", "H01L 31/10", "H01L 9/10", "H01L 31/02"}.Select(Function(t) New TreeNode(t)).ToArray()
+        Array.Sort(nodes, New ChartCreator.NodeSorter)
+        Assert.Equal({"H01L 9/10", "H01L 31/02", "H01L 31/10", "H01M 31/02"}, nodes.Select(Function(n) n.Text))
+    End Sub
+
+    ''' <summary>
     ''' With smart select, unchecking a child of the checked root unchecks the root as well, so OK
     ''' then sends only that child, checked again, not the root that holds it.
     ''' </summary>

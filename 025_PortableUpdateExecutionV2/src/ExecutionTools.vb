@@ -78,6 +78,7 @@ Public Class ExecutionTools
         Try
             curFileCount = 0
             curFile = ""
+            errMsg = ""
 
             If System.IO.File.Exists(sourceFile) = False Then
                 errMsg = "ExtractingFiles failed: '" & sourceFile & "' does not exist!"
@@ -166,6 +167,7 @@ Public Class ExecutionTools
                     Catch ex As Exception
                         If outStream IsNot Nothing Then outStream.Close()
                         MsgBox(ex.Message)
+                        errMsg = "ExtractingFiles failed: " & ex.Message
                     End Try
                 End If
 
@@ -177,8 +179,8 @@ Public Class ExecutionTools
 
 
             zipInStream.Close()
-            ' Reached even when single entries failed; only an error outside the per-entry catch
-            ' keeps the archive.
+            ' An entry that failed keeps the archive, so the update can run again.
+            If errMsg <> "" Then Return False
             System.IO.File.Delete(sourceFile)
             Return True
 

@@ -18,6 +18,33 @@ Public Class PortableUpdateTests
         Unpack({"Standalone/lib/b.txt"}, Sub(dir) Assert.Equal("new", File.ReadAllText(Path.Combine(dir, "lib", "b.txt"))))
     End Sub
 
+    <Fact>
+    Public Sub EntryThatCannotBeWrittenKeepsThePackageAndFails()
+        ' The file entry "data" stands where the next entry needs the folder "data".
+        Dim dir As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
+        Directory.CreateDirectory(dir)
+        Dim zipPath As String = Path.Combine(dir, "WeldaBexStandalone.zip")
+        Using zip As New ZipOutputStream(File.Create(zipPath))
+            For Each name In {"Standalone/data", "Standalone/data/a.txt"}
+                zip.PutNextEntry(New ZipEntry(name))
+                zip.Write({110, 101, 119}, 0, 3)
+            Next
+        End Using
+        Dim shown As New List(Of String), err As String = ""
+        Try
+            Using close As New Windows.Forms.Timer With {.Interval = 200}
+                WordExportTests.CloseMessageBoxes(close, shown)
+                close.Start()
+                Assert.False(New PortableUpdateExecutionV2.ExecutionTools().ExtractingFiles(zipPath, dir & "\", err))
+            End Using
+            Assert.True(File.Exists(zipPath))
+            Assert.StartsWith("ExtractingFiles failed: ", err)
+            Assert.Single(shown)
+        Finally
+            Directory.Delete(dir, True)
+        End Try
+    End Sub
+
     ''' <summary>
     ''' Puts the program, a file old.txt and a package of the entries into a temp folder, runs the
     ''' program until the package is gone and hands the folder to check.

@@ -36,10 +36,10 @@ Public Class FormCountryCode
         ' Both targets may be set; each one that is not Nothing receives the code from column 0.
         If e.RowIndex < 0 Then Exit Sub
         If ccCls IsNot Nothing Then
-            ccCls.AddCountry(lstCC.Rows(e.RowIndex).Cells(0).Value)
+            ccCls.AddCountry(lstCC.Rows.ItemByIndex(e.RowIndex).Cells(0).Value)
         End If
         If ccClsS IsNot Nothing Then
-            ccClsS.AddCountry(lstCC.Rows(e.RowIndex).Cells(0).Value)
+            ccClsS.AddCountry(lstCC.Rows.ItemByIndex(e.RowIndex).Cells(0).Value)
         End If
     End Sub
 End Class

@@ -79,6 +79,18 @@ Public Class SearchColumnTests
         Assert.Equal({10, 21, 32}, Find())
     End Sub
 
+    ''' <summary>A double click on the first row of the block's country list adds that row's code.</summary>
+    <Fact>
+    Public Sub CountryDoubleClickedInTheListIsAdded()
+        Dim block = AddBlock(Of SBCountry)(GlobalDeclarations.SearchBlockType.CountryCode)
+        Using frm As New FormCountryCode With {.ccCls = block}
+            frm.Show()
+            Dim list As DataGridView = Named(Of DataGridView)(frm, "lstCC")
+            GetType(DataGridView).GetMethod("OnCellDoubleClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(list, {New DataGridViewCellEventArgs(0, 0)})
+            Assert.Equal(CStr(list.Rows(0).Cells(0).Value), Named(Of Control)(block, "ctrlCC").Text)
+        End Using
+    End Sub
+
     <Fact>
     Public Sub KindBlockFindsThatKindsPatents()
         Dim block = AddBlock(Of SBKindOfDoc)(GlobalDeclarations.SearchBlockType.KindOfDoc)

@@ -136,9 +136,9 @@ Public Class FullTextOperatorChecker
         'Ersätt alla möjliga fulltexter med <quote3##############>
         'allt inom "" ska bytas ut
         potLength = 0
-        ' Quotes do not nest: the next quote closes the open one. Length is kept for spans of
-        ' eight chars or more while the count has one digit, e.g. the 9-char quoted abc def
-        ' becomes <quote1#>.
+        ' Quotes do not nest: the next quote closes the open one. The placeholder is cut to the
+        ' span's length, e.g. the 9-char quoted abc def becomes <quote1#> and the 4-char quoted
+        ' ab becomes <quo.
         While inText.Contains(Convert.ToChar(34))
             potLength = potLength + 1
             potEnd = inText.Length - 1
@@ -146,7 +146,7 @@ Public Class FullTextOperatorChecker
 
             potEnd = potEnd + 1
             potLengthInt = potEnd - 1 - potStart
-            replaceMentText = "<quote" & potLength.ToString & StrDup(Math.Max(potLengthInt - 7, 0), "#") & ">"
+            replaceMentText = ("<quote" & potLength.ToString & StrDup(Math.Max(potLengthInt - 7, 0), "#") & ">").Substring(0, potEnd - potStart)
 
             inText = inText.Substring(0, potStart) & replaceMentText & inText.Substring(potEnd)
         End While

@@ -217,6 +217,14 @@ Public Class SearchAreaTests
         Assert.Null(Find())
     End Sub
 
+    ''' <summary>A missing operator after a short quoted phrase is refused, and the gap is marked.</summary>
+    <Fact>
+    Public Sub AMissingOperatorAfterAShortPhraseIsRefused()
+        Dim block As SBPhrase = AddPhrase("rail and ""ab"" clamp")
+        Assert.Null(Find())
+        Assert.Equal(13, DirectCast(GetType(SBPhrase).GetField("_ctrlPhrase", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(block), TextBoxBase).SelectionStart)
+    End Sub
+
     ' ---- The search window's other windows, opened through its buttons as a user does ----
 
     ''' <summary>The windows a test opened; they hide when done and are disposed after it.</summary>

@@ -812,6 +812,8 @@ Public Class SBApplicant
 
                 Catch ex As Exception
                     Common.Diagnostics.ErrorReporting.ReportError(ex)
+                    ' The read position has not moved past the entry: reading stops here.
+                    Exit While
                 End Try
             End While
         Else

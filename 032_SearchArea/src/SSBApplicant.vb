@@ -553,6 +553,9 @@ Partial Public Class SSBApplicant
                         If makeShort Then Exit While
                     Catch ex As Exception
                         Common.Diagnostics.ErrorReporting.ReportError(ex)
+                        ' A key that cannot be read leaves the read position at its entry:
+                        ' reading stops there (a repeated key has moved past it).
+                        If lastHashPos <= nextCommaPos Then Exit While
                     End Try
                 End While
             End If

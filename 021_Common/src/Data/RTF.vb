@@ -1254,7 +1254,9 @@ Public Class RTF
         Private Shared Sub AddToOpList(ByVal opList As Dictionary(Of Integer, OpObject), ByVal op As String)
             Try
                 Dim opObj As RTF.Parser.OpObject = RTF.Parser.GetOpObject(op)
-                opObj.Id = opList.Count + 1
+                ' One past the highest key: once a "par" has left the middle of the list, Count + 1
+                ' can be a key still in use.
+                opObj.Id = If(opList.Count = 0, 1, opList.Keys.Max + 1)
 
                 If opObj.Name.Trim.ToLower = "par" Then
                 Else

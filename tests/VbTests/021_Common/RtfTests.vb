@@ -22,4 +22,12 @@ Public Class RtfTests
         Assert.Equal("world", texts(1).Text)
         Assert.False(texts(1).Bold)
     End Sub
+
+    <Fact>
+    Public Sub ParagraphMarkAfterBoldOnAndOffStartsTheNextRun()
+        Dim doc As New RTF.Document()
+        doc.RTF = "{\rtf1\ansi a\par\b x\b0 y\par z}"
+        Dim texts = doc.Elements.Values.OfType(Of RTF.Text)().Select(Function(t) t.Text).ToArray()
+        Assert.Equal({"a", Environment.NewLine & "x", "y", Environment.NewLine & "z"}, texts)
+    End Sub
 End Class

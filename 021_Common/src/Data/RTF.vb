@@ -987,6 +987,8 @@ Public Class RTF
             ' -99 marks that no text run is open; every flush resets it to this.
             Dim txtStart As Integer = -99
             Dim opList As New Dictionary(Of Integer, RTF.Parser.OpObject)
+            ' The formatting in force at each open brace, without its paragraph marks.
+            Dim groupOps As New Stack(Of List(Of RTF.Parser.OpObject))
             Dim potentialOp As Boolean = False
 
             Try
@@ -1035,9 +1037,9 @@ Public Class RTF
                         End If
                         inOp_ = False
                     ElseIf testChar.ToString = "{" Then
-                        ' Braces close any open run or control word but do not save or restore
-                        ' opList, so formatting set inside a group carries on after its closing
-                        ' brace.
+                        ' Braces close any open run or control word. An open brace keeps the
+                        ' formatting in force, and its closing brace restores it, so formatting set
+                        ' inside a group ends with the group.
                         If inText_ Then
                             rtfText = New String(chars, txtStart, i - txtStart)
                             AddTextObjToList(objList, rtfText, opList, txtStart, i)
@@ -1051,6 +1053,8 @@ Public Class RTF
                         inText_ = False
                         txtStart = -99
                         inOp_ = False
+                        ' An escaped brace (\{) opens no group.
+                        If i = 0 OrElse chars(i - 1) <> "\"c Then groupOps.Push(opList.Values.Where(Function(o) o.Name.Trim.ToLower <> "par").ToList)
                     ElseIf testChar.ToString = "}" Then
                         If inText_ Then
                             rtfText = New String(chars, txtStart, i - txtStart)
@@ -1065,6 +1069,15 @@ Public Class RTF
                         inText_ = False
                         txtStart = -99
                         inOp_ = False
+                        ' Paragraph marks still waiting for a run stay for the run after the group.
+                        If groupOps.Count > 0 AndAlso (i = 0 OrElse chars(i - 1) <> "\"c) Then
+                            For Each o In opList.Values.Where(Function(op) op.Name.Trim.ToLower <> "par").ToList
+                                opList.Remove(o.Id)
+                            Next
+                            For Each o In groupOps.Pop
+                                opList.Add(o.Id, o)
+                            Next
+                        End If
                     Else
                         If Not inOp_ Then
                             inText_ = True
@@ -1246,7 +1259,7 @@ Public Class RTF
             opObj.Name = "par"
             ' Only "par" is dropped once a run is emitted. A paragraph mark applies to the next
             ' run alone, while every other option stays in force until a later control word of the
-            ' same name replaces it.
+            ' same name replaces it or its group closes.
             Parser.RemoveExistingOp(opList, opObj)
 
             Parser.AddToDictionary(inDict, txtObj)

@@ -30,4 +30,14 @@ Public Class RtfTests
         Dim texts = doc.Elements.Values.OfType(Of RTF.Text)().Select(Function(t) t.Text).ToArray()
         Assert.Equal({"a", Environment.NewLine & "x", "y", Environment.NewLine & "z"}, texts)
     End Sub
+
+    <Fact>
+    Public Sub FormattingOfAGroupEndsAtItsClosingBrace()
+        Dim doc As New RTF.Document()
+        doc.RTF = "{\rtf1\ansi {\b bold} plain}"
+        Dim texts = doc.Elements.Values.OfType(Of RTF.Text)().ToList()
+        Assert.Equal({"bold", " plain"}, texts.Select(Function(t) t.Text).ToArray())
+        Assert.True(texts(0).Bold)
+        Assert.False(texts(1).Bold)
+    End Sub
 End Class

@@ -33,11 +33,13 @@ Public Class IPCList
         Array.Sort(ipcIds)
         ipcEnum = ipcIds.GetEnumerator
         Dim ipcItm As New IPCItem()
+        Dim itmRead As Boolean = False
         While ipcEnum.MoveNext
             Dim nextId As Integer = ipcEnum.Current
             ' Relies on records arriving in ascending Id order. A record past nextId ends the
-            ' search for that id, and that id is left out.
-            While ipcRdr.ReadValuesStream(ipcItm)
+            ' search for that id, and that id is left out; the record is held for the next id.
+            While itmRead OrElse ipcRdr.ReadValuesStream(ipcItm)
+                itmRead = False
                 If ipcItm.Id = nextId Then
                     ipcList.Add(nextId, ipcItm)
                     ' A new object is made only after a match, so the next read does not
@@ -45,6 +47,7 @@ Public Class IPCList
                     ipcItm = New IPCItem()
                     Exit While
                 ElseIf ipcItm.Id > nextId Then
+                    itmRead = True
                     Exit While
                 End If
             End While

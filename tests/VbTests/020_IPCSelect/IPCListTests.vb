@@ -16,6 +16,12 @@ Public Class IPCListTests
         Assert.Null(ipc.GetItemByKey("A01B 34/00"))
     End Sub
 
+    ''' <summary>99999 is not in the catalogue, whose first record is 100000.</summary>
+    <Fact>
+    Public Sub IdRightAfterAnAbsentOneIsStillFound()
+        Assert.Equal({100000, 100001}, IPCList.GetItemsById({99999, 100000, 100001}).Keys.ToArray())
+    End Sub
+
     ''' <summary>The DEPATISnet link of a subclass or a class holds only the parts it has.</summary>
     <Fact>
     Public Sub LinkOfASubclassOrClassHoldsOnlyItsParts()

@@ -12,6 +12,8 @@ Public Class NumberOrProgressNodeSorter
     Public Overrides Function Compare(ByVal x As ModelInterfaces.Node, ByVal y As ModelInterfaces.Node) As Integer
         Dim xVal As Object = x.GetValue(m_valueIndex)
         Dim yVal As Object = y.GetValue(m_valueIndex)
+        ' A row without a value ranks as the base sorter ranks it, below every value.
+        If xVal Is Nothing OrElse yVal Is Nothing Then Return MyBase.Compare(x, y)
         ' The branch is chosen from x's value type only, so y's value must have the same type or
         ' the casts fail.
         If xVal.GetType Is GetType(NumberOrProgressCellDesign.ProgressBarValue) Then

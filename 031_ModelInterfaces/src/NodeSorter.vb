@@ -21,6 +21,10 @@ Public Class NodeSorter
         v1 = x.GetValue(m_valueIndex)
         v2 = y.GetValue(m_valueIndex)
 
+        ' A node without a value ranks below every value, as Nothing does in String.Compare.
+        If v1 Is Nothing OrElse v2 Is Nothing Then
+            Return If(v1 Is Nothing, If(v2 Is Nothing, 0, m_so), m_so * -1)
+        End If
         ' Only v1's type picks the branch; v2 is then converted with CType and must be convertible
         ' to Integer. Other types compare as text with String.Compare, which uses the current
         ' culture, ordered as the numbers are (so -1 is ascending).

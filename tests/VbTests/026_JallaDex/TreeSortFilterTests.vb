@@ -5,7 +5,7 @@ Public Class TreeSortFilterTests
     Private Class RowNode
         Inherits Node
         Private ReadOnly m_values As Object()
-        Public Sub New(ByVal name As String, ByVal count As Integer)
+        Public Sub New(ByVal name As String, ByVal count As Object)
             m_values = {name, count}
         End Sub
         Public Overrides Function GetValue(ByVal colIdx As Integer) As Object
@@ -36,6 +36,21 @@ Public Class TreeSortFilterTests
             Assert.Equal("mango,orange,banana", Rows(tree))
             tree.Filter(0, "", 0)
             Assert.Equal("mango,pear,orange,banana", Rows(tree))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub RowsWithoutAValueSortBeforeTheOthers()
+        Dim view As New NodeTreeView()
+        view.AddNodes({New RowNode("pear", 7), New RowNode("fig", Nothing), New RowNode(Nothing, 2)})
+        Using tree As New Tree(view)
+            tree.Columns.AddColumn("Name", 0, 100, False)
+            tree.Columns.AddColumn(New NumberOrProgressColumn(1, tree.Font, tree.ForeColor), 60)
+
+            tree.Sort(1, SortingDirection.ascending)
+            Assert.Equal("fig,,pear", Rows(tree))
+            tree.Sort(0, SortingDirection.ascending)
+            Assert.Equal(",fig,pear", Rows(tree))
         End Using
     End Sub
 

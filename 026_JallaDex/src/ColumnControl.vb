@@ -75,8 +75,8 @@ Public MustInherit Class ColumnControl
         End If
     End Function
     ''' <summary>
-    ''' pos is in content coordinates. Above the top padding the row is -1 and clickedColIdx is not
-    ''' assigned, so callers see whatever the variable held. Otherwise the remainder is the y offset
+    ''' pos is in content coordinates. Above the top padding the row and column are -1, which the
+    ''' callers take as no cell. Otherwise the remainder is the y offset
     ''' inside the row, which lets GetColumnIdx tell apart columns with different Y1. Example: y 90,
     ''' padding 7, row height 35 gives row 2, offset 13.
     ''' </summary>
@@ -85,6 +85,7 @@ Public MustInherit Class ColumnControl
 
         If pos.Y < Padding.Top Then
             clickedRowIdx = -1
+            clickedColIdx = -1
         Else
             clickedRowIdx = Math.DivRem(pos.Y - Padding.Top, m_rowHeight, clickedY2)
             clickedColIdx = m_container.Columns.GetColumnIdx(pos.X, clickedY2)

@@ -1,3 +1,5 @@
+Imports System.Drawing
+Imports System.Windows.Forms
 Imports ModelInterfaces
 Imports JallaDex
 
@@ -51,6 +53,22 @@ Public Class TreeSortFilterTests
             Assert.Equal("fig,,pear", Rows(tree))
             tree.Sort(0, SortingDirection.ascending)
             Assert.Equal(",fig,pear", Rows(tree))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ClickInTheTopPaddingLeavesTheSelection()
+        Dim view As New NodeTreeView()
+        Dim pear As New RowNode("pear", 7)
+        view.AddNodes({pear, New RowNode("banana", 2)})
+        Using tree As New Tree(view)
+            tree.Size = New Size(300, 200)
+            tree.Columns.AddColumn("Name", 0, 100, False)
+            tree.SetSelected({pear})
+            ' The rows start 7 pixels below the top of their control.
+            Dim rows As Control = tree.Controls.OfType(Of HTableNode)().Single()
+            GetType(Control).GetMethod("OnMouseDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(rows, {New MouseEventArgs(MouseButtons.Left, 1, 50, 3, 0)})
+            Assert.Equal({CType(pear, Node)}, tree.GetSelected())
         End Using
     End Sub
 

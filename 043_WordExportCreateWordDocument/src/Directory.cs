@@ -55,8 +55,8 @@ namespace WordExport.CreateWordDocument
             RunStyle runStyle = new RunStyle() { Val = "berschrift1Zchn" };
             RunFonts runFonts = new RunFonts() { Ascii = "Verdana", HighAnsi = "Verdana" } ;
 
-            rprop.Append(runFonts);
             rprop.Append(runStyle);
+            rprop.Append(runFonts);
             Text text = new Text();
 
             text.Text = LocalisationDb.GetLng(7114);

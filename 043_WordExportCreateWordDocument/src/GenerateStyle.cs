@@ -125,8 +125,8 @@ namespace WordExport.CreateWordDocument
             // KeepLines keeps a paragraph from being split across pages, and KeepNext keeps it on
             // the same page as the following paragraph, so a run of these paragraphs moves as one
             // block.
-            paragraphProperties.Append(new KeepLines());
             paragraphProperties.Append(new KeepNext());
+            paragraphProperties.Append(new KeepLines());
             style.Append(paragraphProperties);
 
             return style;

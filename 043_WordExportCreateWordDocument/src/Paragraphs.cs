@@ -60,6 +60,20 @@ namespace WordExport.CreateWordDocument
             
             RunPr1.Append(RunF1);
 
+            if (bolded)
+            {
+                Wt.Bold bold = new Wt.Bold();
+                RunPr1.Append(bold);
+            }
+
+            if (header)
+            {
+                // The hex value is the fallback colour. Text1 with tint A6 lightens the theme text
+                // colour and takes precedence when the theme is applied.
+                Wt.Color color = new Wt.Color() { Val = "595959", ThemeColor =  Wt.ThemeColorValues.Text1, ThemeTint = "A6" };
+                RunPr1.Append(color);
+            }
+
             string[] lines;
             // For empty text the size goes on the paragraph mark instead of the run, because the
             // run holds only an empty Text and the mark alone sets the blank line's height.
@@ -77,20 +91,6 @@ namespace WordExport.CreateWordDocument
             {
                 Wt.FontSize fontsize = new Wt.FontSize() { Val = "18" };
                 RunPr1.Append(fontsize);
-            }
-
-            if (bolded)
-            {
-                Wt.Bold bold = new Wt.Bold();
-                RunPr1.Append(bold);
-            }
-
-            if (header)
-            {
-                // The hex value is the fallback colour. Text1 with tint A6 lightens the theme text
-                // colour and takes precedence when the theme is applied.
-                Wt.Color color = new Wt.Color() { Val = "595959", ThemeColor =  Wt.ThemeColorValues.Text1, ThemeTint = "A6" };
-                RunPr1.Append(color);
             }
 
             // With a template configured, the run gets no RunProperties, so the template's styles
@@ -264,8 +264,8 @@ namespace WordExport.CreateWordDocument
             Wt.FontSize fontsize = new Wt.FontSize() { Val = "18" };
             Wt.RunFonts run_Fonts = new Wt.RunFonts() { Ascii = "Verdana", HighAnsi = "Verdana" };
 
-            runProperties2.Append(fontsize);
             runProperties2.Append(run_Fonts);
+            runProperties2.Append(fontsize);
 
             if (Options.Word.TemplatePath == "")
             {
@@ -285,10 +285,10 @@ namespace WordExport.CreateWordDocument
             Wt.FontSize fontsize = new Wt.FontSize() { Val = "20" };
             Wt.RunFonts run_Fonts = new Wt.RunFonts() { Ascii = "Verdana", HighAnsi = "Verdana" };
 
+            runProperties2.Append(run_Fonts);
             runProperties2.Append(bold1);
             runProperties2.Append(color1);
             runProperties2.Append(fontsize);
-            runProperties2.Append(run_Fonts);
 
             if (Options.Word.TemplatePath == "")
             {

@@ -472,9 +472,9 @@ namespace WordExport.CreateWordDocument
             TableCellWidth TblWidth1 = new TableCellWidth() { Width = width.ToString(), Type = TableWidthUnitValues.Dxa };
             var newLine1 = new NoWrap();
             TableCellVerticalAlignment TblAlign = new TableCellVerticalAlignment() { Val = TableVerticalAlignmentValues.Center };
-            CellProps1.Append(TblAlign);
             CellProps1.Append(TblWidth1);
             CellProps1.Append(newLine1);
+            CellProps1.Append(TblAlign);
             return CellProps1;
         }
 
@@ -502,8 +502,8 @@ namespace WordExport.CreateWordDocument
             TableOverlap tblOverlap1 = new TableOverlap() { Val = TableOverlapValues.Never };
 
 
-            tblProperties1.Append(tblOverlap1);
             tblProperties1.Append(tblpPr1);
+            tblProperties1.Append(tblOverlap1);
 
             return tblProperties1;
         }

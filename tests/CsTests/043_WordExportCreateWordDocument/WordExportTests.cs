@@ -87,8 +87,11 @@ namespace CsTests.WordExportTests
         }
 
         /// <summary>
-        /// Without a template the styles (heading 1 among them) and the patents' heading runs keep
-        /// the schema's order of their parts, so Word takes the file as it is.
+        /// Without a template the styles (heading 1 among them), the patents' heading runs, the
+        /// text runs and the tables' properties keep the schema's order of their parts, so Word
+        /// takes the file as it is. Not yet checked: paragraph properties put straight into the
+        /// body and into table cells, tables without their grid, and the page count field inside
+        /// a header run.
         /// </summary>
         [Fact]
         public void ExportWithoutATemplateHasValidStylesAndHeadings()
@@ -97,9 +100,13 @@ namespace CsTests.WordExportTests
             Options.Word.ExportDirectory = false;
             string file = Export(101);
 
+            string errors;
             using (WordprocessingDocument doc = WordprocessingDocument.Open(file, false))
-                Assert.Empty(new OpenXmlValidator().Validate(doc).Where(e => e.Node is Style || e.Node is Run && e.Part is MainDocumentPart)
-                    .Select(e => e.Path.XPath + ": " + e.Description));
+                errors = string.Join("\n", new OpenXmlValidator().Validate(doc)
+                    .Where(e => !((e.Node is Body || e.Node is TableCell) && e.Description.Contains(":pPr'") || e.Node is Table && e.Description.Contains(":tr'")
+                        || e.Node is Run && e.Part is HeaderPart && e.Description.Contains(":fldSimple'")))
+                    .Select(e => e.Part.Uri + " " + e.Path.XPath + ": " + e.Description));
+            Assert.True(errors == "", errors);
             File.Delete(file);
         }
 

@@ -64,8 +64,8 @@ Public Class AlphanumericComparer
                 Dim xInt, yInt As Int32
 
                 ' Digit runs of any length are compared by length, then digit by digit.
-                Dim xDigits As String = New String(xStr, 0, xIndex).TrimStart("0"c)
-                Dim yDigits As String = New String(yStr, 0, yIndex).TrimStart("0"c)
+                Dim xDigits As String = strXTemp.TrimStart("0"c)
+                Dim yDigits As String = strYTemp.TrimStart("0"c)
                 count = xDigits.Length.CompareTo(yDigits.Length)
                 If count = 0 Then count = String.CompareOrdinal(xDigits, yDigits)
             Else

@@ -551,10 +551,12 @@ Namespace Evaluation
         Private Sub AddComment()
             If SelectedStatus IsNot Nothing Then
                 ' In task mode, the task's DocCmtStatus maps a status id to whether a text is
-                ' required. Statuses offered in this mode come from its keys, so the lookup finds
-                ' them. Both operands of And are always evaluated.
+                ' required. Statuses offered in this mode come from its keys, but a selected
+                ' existing comment keeps its own status, which may not be among them; such a
+                ' status requires no text. Both operands of And are always evaluated.
                 If User.Login.StartMode = User.InavStartType.TaskProject AndAlso
                     VelneZa.Tasks.TaskManager.ActiveTask.Type = VelneZa.Tasks.BaseTask.TaskType.task AndAlso
+                    DirectCast(VelneZa.Tasks.TaskManager.ActiveTask, VelneZa.Tasks.Task).DocCmtStatus.ContainsKey(SelectedStatus.Id) AndAlso
                     DirectCast(VelneZa.Tasks.TaskManager.ActiveTask, VelneZa.Tasks.Task).DocCmtStatus(SelectedStatus.Id) And String.IsNullOrEmpty(CommentText) Then
                     MsgBox("A comment is required!")
                     Return

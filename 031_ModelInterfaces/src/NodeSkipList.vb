@@ -16,8 +16,7 @@ Public Class NodeSkipList
     Protected m_firstVisibleRow As Integer
     Protected m_lastVisibleRow As Integer
     ''' <summary>
-    ''' Keyed by the RowId an item had when it was selected; the key is not changed when rows shift
-    ''' later.
+    ''' Keyed by the items' RowIds; RekeySelection keys it again after an edit shifted rows.
     ''' </summary>
     Protected m_selectedItems As Dictionary(Of Integer, NodeSkipListItem)
 
@@ -425,6 +424,23 @@ Public Class NodeSkipList
         Next
         Return -1
     End Function
+
+    ''' <summary>
+    ''' Keys the selection again by the RowIds of the items now in the list, after an edit shifted
+    ''' or removed rows. Items no longer in the list leave the selection, as in Rebuild.
+    ''' </summary>
+    Protected Sub RekeySelection()
+        Dim nextItem As NodeSkipListItem = m_rootNode
+
+        If m_selectedItems.Count = 0 Then Return
+        m_selectedItems.Clear()
+        While nextItem IsNot Nothing
+            If nextItem.IsSelected Then
+                m_selectedItems.Add(nextItem.RowId, nextItem)
+            End If
+            nextItem = nextItem.NextItem
+        End While
+    End Sub
 #End Region
 
 #Region "Tree modification - insert, remove"
@@ -546,7 +562,7 @@ Public Class NodeSkipList
 
         If isSelected Then
             ' An entry already held under this RowId is replaced rather than added, so
-            ' Dictionary.Add does not throw.
+            ' Dictionary.Add does not throw; RekeySelection below keys that row again.
             If m_selectedItems.ContainsKey(range.FirstNode.RowId) Then
                 m_selectedItems(range.FirstNode.RowId) = range.FirstNode
                 range.FirstNode.IsSelected = True
@@ -576,6 +592,7 @@ Public Class NodeSkipList
         End If
         'update rowcnt
         m_rowCnt += rowsAdded
+        RekeySelection()
 
         Return range.FirstNode.RowId
     End Function
@@ -617,6 +634,7 @@ Public Class NodeSkipList
             skNext.AddRowOffset(rowoffset)
             m_rowCnt += rowoffset
         End If
+        RekeySelection()
     End Sub
 
 #End Region
@@ -785,6 +803,7 @@ Public Class NodeSkipList
             Else
                 m_rowCnt = range.LastNode.RowId + 1
             End If
+            RekeySelection()
         End If
     End Sub
 
@@ -806,6 +825,7 @@ Public Class NodeSkipList
             Else
                 m_rowCnt = skItem.RowId + 1
             End If
+            RekeySelection()
         End If
     End Sub
 

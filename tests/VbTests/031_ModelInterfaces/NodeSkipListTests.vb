@@ -41,4 +41,58 @@ Public Class NodeSkipListTests
         Assert.Equal(2, list.GetRowIdx(b1))
         Assert.Equal(3, list.GetRowIdx(bz))
     End Sub
+
+    Private Shared Function Load(ByVal view As NodeTreeView, ByVal tree As String) As Dictionary(Of String, Node)
+        ' "p:c1,c2;q" gives top-level nodes p and q, and p the children c1 and c2.
+        Dim nodes As New Dictionary(Of String, Node)
+        For Each top As String In tree.Split(";"c)
+            Dim parts As String() = top.Split(":"c)
+            nodes(parts(0)) = New TextNode(parts(0))
+            view.AddNode(nodes(parts(0)))
+            If parts.Length > 1 Then
+                For Each c As String In parts(1).Split(","c)
+                    nodes(c) = New TextNode(c)
+                    view.AddNode(nodes(c), nodes(parts(0)))
+                Next
+            End If
+        Next
+        Return nodes
+    End Function
+
+    <Fact>
+    Public Sub RemovingANodeDropsItsSelectedChildRowsFromTheSelection()
+        Dim view As New NodeTreeView()
+        Dim nodes = Load(view, "p:c1;q")
+        Dim list As New NodeSkipList(view)
+        list.LoadSkipList()
+        list.ExpandOrCollapseRow(0)
+        list(1) = True
+        list.RemoveNode(nodes("p"))
+        view.RemoveNodes({nodes("p")})
+        Assert.Empty(list.GetSelectedNodes())
+    End Sub
+
+    <Fact>
+    Public Sub ASelectedRowStaysSelectedWhenRowsAboveItExpand()
+        Dim view As New NodeTreeView()
+        Load(view, "p:c1,c2;q")
+        Dim list As New NodeSkipList(view)
+        list.LoadSkipList()
+        list(1) = True
+        list.ExpandOrCollapseRow(0)
+        Assert.False(list(1))
+        Assert.True(list(3))
+    End Sub
+
+    <Fact>
+    Public Sub SearchSelectsARowThatMovedOntoAnOlderSelectedRowNumber()
+        Dim view As New NodeTreeView()
+        Load(view, "p:c1;q")
+        Dim list As New NodeSkipList(view)
+        list.LoadSkipList()
+        list(1) = True
+        list.ExpandOrCollapseRow(0)
+        list.SearchAndSelectNodes("c1", 0)
+        Assert.Equal({"c1", "q"}, list.GetSelectedNodes().Select(Function(n) CStr(n.GetValue(0))).OrderBy(Function(s) s))
+    End Sub
 End Class

@@ -623,8 +623,21 @@ Public Class NodeSkipList
         skNext = skit.GetNextSibling
         'connect pre / next  
         NodeSkipListItem.Link(skPrevious, skNext)
-        If skNext Is Nothing Then
+        ' A removed first child is followed by skit's next sibling, a removed last child by its
+        ' previous sibling, the ancestor of skPrevious at skit's level; when that climb ends at the
+        ' parent, skit was the only child.
+        If skit.Parent.FirstChild Is skit Then skit.Parent.FirstChild = skNext
+        If skit.Parent.LastChild Is skit Then
             skit.Parent.LastChild = skPrevious
+            Do While skit.Parent.LastChild.Nde.Level > skit.Nde.Level
+                skit.Parent.LastChild = skit.Parent.LastChild.Parent
+            Loop
+            If skit.Parent.LastChild Is skit.Parent Then
+                skit.Parent.FirstChild = Nothing
+                skit.Parent.LastChild = Nothing
+            End If
+        End If
+        If skNext Is Nothing Then
             m_rowCnt = skPrevious.RowId + 1
         Else
             Dim rowoffset As Integer

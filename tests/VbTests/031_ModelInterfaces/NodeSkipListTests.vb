@@ -60,6 +60,21 @@ Public Class NodeSkipListTests
     End Function
 
     <Fact>
+    Public Sub RemovingALastChildWithRowsAfterItLetsAChildBeInsertedAgain()
+        Dim view As New NodeTreeView()
+        Dim nodes = Load(view, "p:c1,c2;q")
+        Dim list As New NodeSkipList(view)
+        list.LoadSkipList()
+        list.ExpandOrCollapseRow(0)
+        list.RemoveNode(nodes("c2"))
+        view.RemoveNodes({nodes("c2")})
+        Dim c3 As New TextNode("c3")
+        view.AddNode(c3, nodes("p"))
+        Assert.Equal(2, list.InsertNode(c3, False))
+        Assert.Equal("p,c1,c3,q", Rows(list))
+    End Sub
+
+    <Fact>
     Public Sub RemovingANodeDropsItsSelectedChildRowsFromTheSelection()
         Dim view As New NodeTreeView()
         Dim nodes = Load(view, "p:c1;q")

@@ -279,7 +279,7 @@ Public Class NodeSkipList
         Dim rowIdxLastChild As Integer
 
         found = parentSkipListItem.NextItem
-        If nde.Level > found.Nde.Level AndAlso (found.LastChild Is Nothing Or found.NextItem Is Nothing) Then
+        If found Is Nothing OrElse (nde.Level > found.Nde.Level AndAlso (found.LastChild Is Nothing Or found.NextItem Is Nothing)) Then
             Return Nothing
         End If
 
@@ -481,7 +481,7 @@ Public Class NodeSkipList
                 Return found
             End If
 
-            If found.RowId + 1 <> found.NextItem.RowId Then
+            If found.NextItem IsNot Nothing AndAlso found.RowId + 1 <> found.NextItem.RowId Then
                 'gap after found
                 Dim rowid As Integer
 

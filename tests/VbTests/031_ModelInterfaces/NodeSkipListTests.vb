@@ -110,4 +110,13 @@ Public Class NodeSkipListTests
         list.SearchAndSelectNodes("c1", 0)
         Assert.Equal({"c1", "q"}, list.GetSelectedNodes().Select(Function(n) CStr(n.GetValue(0))).OrderBy(Function(s) s))
     End Sub
+
+    <Fact>
+    Public Sub ANodeUnderTheCollapsedLastRowHasNoRow()
+        Dim view As New NodeTreeView()
+        Dim nodes = Load(view, "p;q:d1")
+        Dim list As New NodeSkipList(view)
+        list.LoadSkipList()
+        Assert.Equal(-1, list.GetRowIdx(nodes("d1")))
+    End Sub
 End Class

@@ -266,8 +266,8 @@ Public Class NodeSkipList
 
     ''' <summary>
     ''' Searches the child rows of parentSkipListItem, up to the RowId of its LastChild, for the
-    ''' item holding nde. Returns Nothing if nde fails the filter or is not in that range. LastChild
-    ''' must be set.
+    ''' item holding nde. Returns Nothing if nde fails the filter or is not in that range, as when
+    ''' the parent shows no child rows.
     ''' </summary>
     Protected Function FindSkipListItem(ByVal parentSkipListItem As NodeSkipListItem, ByVal nde As Node) As NodeSkipListItem
         'the nde forced as child must match the filter 
@@ -279,7 +279,7 @@ Public Class NodeSkipList
         Dim rowIdxLastChild As Integer
 
         found = parentSkipListItem.NextItem
-        If found Is Nothing OrElse (nde.Level > found.Nde.Level AndAlso (found.LastChild Is Nothing Or found.NextItem Is Nothing)) Then
+        If found Is Nothing OrElse (nde.Level > found.Nde.Level AndAlso (parentSkipListItem.LastChild Is Nothing Or found.NextItem Is Nothing)) Then
             Return Nothing
         End If
 

@@ -112,6 +112,16 @@ Public Class NodeSkipListTests
     End Sub
 
     <Fact>
+    Public Sub ANodeUnderACollapsedRowBeforeAnExpandedOneHasNoRow()
+        Dim view As New NodeTreeView()
+        Dim nodes = Load(view, "p:c1;q:d1")
+        Dim list As New NodeSkipList(view)
+        list.LoadSkipList()
+        list.ExpandOrCollapseRow(1)
+        Assert.Equal(-1, list.GetRowIdx(nodes("c1")))
+    End Sub
+
+    <Fact>
     Public Sub ANodeUnderTheCollapsedLastRowHasNoRow()
         Dim view As New NodeTreeView()
         Dim nodes = Load(view, "p;q:d1")

@@ -828,6 +828,10 @@ Public Class NodeSkipList
             nextSameLevel = skItem.GetNextSibling()
             ' Linking past the child rows hides them; the child items themselves are not touched.
             NodeSkipListItem.Link(skItem, nextSameLevel)
+            ' skItem no longer has child rows, so GetNextSibling must not go on from its hidden last
+            ' child, whose NextItem may be a row removed since.
+            skItem.FirstChild = Nothing
+            skItem.LastChild = Nothing
             'update rowcnt
             If nextSameLevel IsNot Nothing Then
                 ' Example: skItem at 4 and the next item at 8 give -3, so the next item becomes

@@ -129,4 +129,19 @@ Public Class NodeSkipListTests
         list.LoadSkipList()
         Assert.Equal(-1, list.GetRowIdx(nodes("d1")))
     End Sub
+
+    <Fact>
+    Public Sub ARemovedRowStaysGoneWhenTheRowBeforeItIsExpandedAgain()
+        Dim view As New NodeTreeView()
+        Dim nodes = Load(view, "p:c1;q;r")
+        Dim list As New NodeSkipList(view)
+        list.LoadSkipList()
+        list.ExpandOrCollapseRow(0)
+        list.ExpandOrCollapseRow(0)
+        list.RemoveNode(nodes("q"))
+        view.RemoveNodes({nodes("q")})
+        list.ExpandOrCollapseRow(0)
+        list.SelectAll()
+        Assert.Equal({"p", "c1", "r"}, list.GetSelectedNodes().Select(Function(n) CStr(n.GetValue(0))))
+    End Sub
 End Class

@@ -808,9 +808,10 @@ Public Class NodeSkipList
             NodeSkipListItem.Link(range.LastNode, nextSameLevel)
             'Update Offset to show added rows
             If nextSameLevel IsNot Nothing Then
-                ' Number of rows added. Example: skItem at 4 with three children leaves rowId at
-                ' 8, so the offset is 3 and the next row moves from 5 to 8.
-                rowOffset = rowId - (skItem.RowId + 1)
+                ' Number of rows added, less the child rows that were there. Example: skItem at 4
+                ' with three children leaves rowId at 8, so a next row at 5 moves by 3 to 8, and
+                ' one at 8, after three earlier child rows, stays.
+                rowOffset = rowId - nextSameLevel.RowId
                 nextSameLevel.AddRowOffset(rowOffset)
                 m_rowCnt += rowOffset
             Else

@@ -144,4 +144,16 @@ Public Class NodeSkipListTests
         list.SelectAll()
         Assert.Equal({"p", "c1", "r"}, list.GetSelectedNodes().Select(Function(n) CStr(n.GetValue(0))))
     End Sub
+
+    <Fact>
+    Public Sub ReloadingTheChildRowsOfAnExpandedRowKeepsTheRowsAfterIt()
+        Dim view As New NodeTreeView()
+        Dim nodes = Load(view, "p:c1,c2;q")
+        Dim list As New NodeSkipList(view)
+        list.LoadSkipList()
+        list.ExpandOrCollapseRow(0)
+        view.AfterNodeChildsLoaded(nodes("p"))
+        Assert.Equal(3, list.GetRowIdx(nodes("q")))
+        Assert.Equal("p,c1,c2,q", Rows(list))
+    End Sub
 End Class

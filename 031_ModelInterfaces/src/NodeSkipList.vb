@@ -77,8 +77,8 @@ Public Class NodeSkipList
 
     ''' <summary>
     ''' Walks from the row at or before firstVisibleRow up to lastVisibleRow. Wherever two
-    ''' neighbouring items have RowIds that are not consecutive, it generates rows from the node
-    ''' before the gap and splices them in.
+    ''' neighbouring items have RowIds that are not consecutive, it generates the child rows of the
+    ''' node before the gap and splices them in.
     ''' </summary>
     Public Sub FillHoles(ByVal firstVisibleRow As Integer, ByVal lastVisibleRow As Integer)
         Dim holestartskitem As NodeSkipListItem
@@ -103,8 +103,10 @@ Public Class NodeSkipList
                 Dim range As NodeSkipListItemRange
                 Dim rowid As Integer = holestartskitem.RowId + 1
 
-                range = ProcessNode(holestartskitem.Nde, rowid, holestartskitem)
-                NodeSkipListItem.Link(holestartskitem, range.FirstNode)
+                ' holestartskitem is reused, as in ReloadExpandedNode, so only its child rows are
+                ' made, linked after it; a new item would repeat its node in the row after it.
+                range = ProcessNode(holestartskitem.Nde, rowid, holestartskitem.Parent, holestartskitem)
+                NodeSkipListItem.Link(holestartskitem, holestartskitem.FirstChild)
                 NodeSkipListItem.Link(range.LastNode, nextitem)
 
                 ' Re-reading NextItem continues the walk into the spliced rows instead of past

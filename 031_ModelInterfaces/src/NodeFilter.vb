@@ -65,7 +65,7 @@ Public Class StringNodeFilter
         If nde.Level > m_maxLevel Then
             Return True
         End If
-        svalues = nde.GetValue(m_colIDx).ToString()
+        svalues = Convert.ToString(nde.GetValue(m_colIDx))
         svalues = svalues.ToLower()
 
         ' Either a plain substring or a Like pattern (*, ?, #, brackets) may match. Example: "a?c"

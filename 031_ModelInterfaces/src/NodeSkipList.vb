@@ -934,7 +934,7 @@ Public Class NodeSkipList
 
         While nextItem IsNot Nothing
             Dim vstr As String
-            vstr = nextItem.Nde.GetValue(colIdx).ToString
+            vstr = Convert.ToString(nextItem.Nde.GetValue(colIdx))
             If vstr.Contains(needle) Then
                 SelectNode(nextItem)
                 Return nextItem

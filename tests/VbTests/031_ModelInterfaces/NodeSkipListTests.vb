@@ -156,4 +156,15 @@ Public Class NodeSkipListTests
         Assert.Equal(3, list.GetRowIdx(nodes("q")))
         Assert.Equal("p,c1,c2,q", Rows(list))
     End Sub
+
+    <Fact>
+    Public Sub SearchAndFilterPassOverARowWithoutAValue()
+        Dim view As New NodeTreeView()
+        view.AddNodes({New TextNode("a"), New TextNode(Nothing), New TextNode("b")})
+        Dim list As New NodeSkipList(view)
+        list.LoadSkipList()
+        Assert.Equal(2, list.SearchNext("b", 0, True).RowId)
+        list.ApplyFilter(New StringNodeFilter(0, "b", 0))
+        Assert.Equal("b", Rows(list))
+    End Sub
 End Class

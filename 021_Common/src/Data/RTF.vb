@@ -187,11 +187,12 @@ Public Class RTF
                 ' four characters remain after a match.
                 Do Until searchPos < 0
                     If (searchPos + 1) > strCopy.Length Then Exit Do
-                    searchPos = strCopy.IndexOf("\'", searchPos + 1)
+                    searchPos = strCopy.IndexOf("\'", searchPos)
                     If searchPos > -1 Then
                         If searchPos + 4 >= strCopy.Length + 1 Then Exit Do
                         hexStr = strCopy.Substring(searchPos, 4)
                         If Not hexStrings.Contains(hexStr) Then hexStrings.Add(hexStr)
+                        searchPos += 1
                     End If
                 Loop
 
@@ -995,8 +996,8 @@ Public Class RTF
                 For i As Integer = 0 To chars.Length - 1
                     testChar = chars(i)
                     ' A backslash followed by an apostrophe is a hex escape (\'xx). It stays in
-                    ' the text run instead of starting a control word; ConvertToNonRTF decodes
-                    ' such escapes.
+                    ' the text run instead of starting a control word, and opens the run at its
+                    ' backslash where none is open; ConvertToNonRTF decodes such escapes.
                     If testChar.ToString = "\" Then
                         potentialOp = True
                         If (i + 1) <= chars.Length - 1 Then
@@ -1020,6 +1021,14 @@ Public Class RTF
                             inText_ = False
                             inOp_ = True
                             opStart = i
+                        ElseIf Not inText_ Then
+                            If inOp_ Then
+                                ops = New String(chars, opStart, i - opStart)
+                                AddToOpList(opList, ops)
+                            End If
+                            inOp_ = False
+                            inText_ = True
+                            txtStart = i
                         End If
                     ElseIf testChar.ToString = " " Or _
                         Convert.ToInt32(testChar) = 13 Or _

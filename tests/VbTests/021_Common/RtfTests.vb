@@ -40,4 +40,12 @@ Public Class RtfTests
         Assert.True(texts(0).Bold)
         Assert.False(texts(1).Bold)
     End Sub
+
+    <Fact>
+    Public Sub AccentEscapeRightAfterAControlWordStaysInItsRun()
+        Dim doc As New RTF.Document()
+        doc.RTF = "{\rtf1\ansi\fs20 \'e9t\'e9\par\b\'e0 la}"
+        Dim texts = doc.Elements.Values.OfType(Of RTF.Text)().Select(Function(t) RTF.Text.ConvertToNonRTF(t.Text)).ToArray()
+        Assert.Equal({"été", Environment.NewLine & "à la"}, texts)
+    End Sub
 End Class

@@ -201,6 +201,9 @@ Public Class RTF
                     ' becomes "A".
                     strCopy = strCopy.Replace(str, RTFToChar(str))
                 Next
+                ' A \uN? escape gives the character N, which is signed: "\u8364?" gives the euro
+                ' sign and "\u-3?" gives U+FFFD.
+                strCopy = RegularExpressions.Regex.Replace(strCopy, "\\u(-?\d{1,5})\?", Function(m) ChrW(CInt(m.Groups(1).Value) And &HFFFF).ToString)
             Else
                 strCopy = ""
             End If
@@ -995,13 +998,14 @@ Public Class RTF
             Try
                 For i As Integer = 0 To chars.Length - 1
                     testChar = chars(i)
-                    ' A backslash followed by an apostrophe is a hex escape (\'xx). It stays in
-                    ' the text run instead of starting a control word, and opens the run at its
-                    ' backslash where none is open; ConvertToNonRTF decodes such escapes.
+                    ' A backslash followed by an apostrophe is a hex escape (\'xx), one followed by
+                    ' u and a number a character (\uN?). It stays in the text run instead of
+                    ' starting a control word, and opens the run at its backslash where none is
+                    ' open; ConvertToNonRTF decodes such escapes.
                     If testChar.ToString = "\" Then
                         potentialOp = True
                         If (i + 1) <= chars.Length - 1 Then
-                            If chars(i + 1).ToString = "'" Then
+                            If chars(i + 1).ToString = "'" OrElse (chars(i + 1).ToString = "u" AndAlso (i + 2) <= chars.Length - 1 AndAlso (Char.IsDigit(chars(i + 2)) OrElse chars(i + 2).ToString = "-")) Then
                                 potentialOp = False
                             End If
                         End If

@@ -48,4 +48,12 @@ Public Class RtfTests
         Dim texts = doc.Elements.Values.OfType(Of RTF.Text)().Select(Function(t) RTF.Text.ConvertToNonRTF(t.Text)).ToArray()
         Assert.Equal({"été", Environment.NewLine & "à la"}, texts)
     End Sub
+
+    <Fact>
+    Public Sub UnicodeCharacterWordStaysInItsRun()
+        Dim doc As New RTF.Document()
+        doc.RTF = "{\rtf1\ansi caf\u233?s \u8364? ok}"
+        Dim texts = doc.Elements.Values.OfType(Of RTF.Text)().Select(Function(t) RTF.Text.ConvertToNonRTF(t.Text)).ToArray()
+        Assert.Equal({"cafés € ok"}, texts)
+    End Sub
 End Class

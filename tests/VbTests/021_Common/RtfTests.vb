@@ -56,4 +56,14 @@ Public Class RtfTests
         Dim texts = doc.Elements.Values.OfType(Of RTF.Text)().Select(Function(t) RTF.Text.ConvertToNonRTF(t.Text)).ToArray()
         Assert.Equal({"cafés € ok"}, texts)
     End Sub
+
+    <Fact>
+    Public Sub EuroSignIsWrittenAsOneCharacter()
+        Dim doc As New RTF.Document()
+        doc.Elements.Add(New RTF.Text("5 € net"))
+        Dim back As New RTF.Document()
+        back.RTF = doc.RTF
+        Dim texts = back.Elements.Values.OfType(Of RTF.Text)().Select(Function(t) RTF.Text.ConvertToNonRTF(t.Text)).ToArray()
+        Assert.Equal({"5 € net"}, texts)
+    End Sub
 End Class

@@ -1358,15 +1358,16 @@ Public Class RTF
             Dim retVal As Boolean = False
 
             sPar = sPar.Trim
+            ' finish is the last position where sPar can start.
             If d = SearchDirection.forward Then
-                finish = chars.Length - 1
+                finish = chars.Length - sPar.Length
                 step_ = 1
             ElseIf d = SearchDirection.backward Then
                 finish = 0
                 step_ = -1
             End If
 
-            For i As Integer = startPos To finish - sPar.Length Step step_
+            For i As Integer = startPos To finish Step step_
                 rText = ""
                 For j As Integer = i To i + sPar.Length - 1
                     rText &= chars(j)

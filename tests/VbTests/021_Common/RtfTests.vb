@@ -66,4 +66,12 @@ Public Class RtfTests
         Dim texts = back.Elements.Values.OfType(Of RTF.Text)().Select(Function(t) RTF.Text.ConvertToNonRTF(t.Text)).ToArray()
         Assert.Equal({"5 € net"}, texts)
     End Sub
+
+    <Fact>
+    Public Sub FindParameterSearchesUpToBothEnds()
+        Dim pos As Integer = -1
+        Assert.False(RTF.Parser.FindParameter("abc", "\b", 1, RTF.Parser.SearchDirection.backward, pos))
+        Assert.True(RTF.Parser.FindParameter("x \b", "\b", 0, RTF.Parser.SearchDirection.forward, pos))
+        Assert.Equal(2, pos)
+    End Sub
 End Class

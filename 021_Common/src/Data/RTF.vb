@@ -803,7 +803,7 @@ Public Class RTF
         End Sub
 
         Public Function GetNewName() As String
-            For i As Long = Long.MinValue To Long.MaxValue
+            For i As Long = 1 To Integer.MaxValue
                 If Not Me.ContainsKey(CInt(i.ToString)) Then
                     Return i.ToString
                 End If

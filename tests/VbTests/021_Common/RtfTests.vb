@@ -74,4 +74,11 @@ Public Class RtfTests
         Assert.True(RTF.Parser.FindParameter("x \b", "\b", 0, RTF.Parser.SearchDirection.forward, pos))
         Assert.Equal(2, pos)
     End Sub
+
+    <Fact>
+    Public Sub NewNameIsTheFirstFreeKey()
+        Dim elements As New RTF.ElementCollection()
+        elements.Add(New RTF.Text("a"))
+        Assert.Equal("2", elements.GetNewName())
+    End Sub
 End Class

@@ -616,8 +616,7 @@ Public Class RTF
 
         Private Sub AddImageHex(ByVal inImage As System.Drawing.Image, ByVal inText As System.Text.StringBuilder)
             Try
-                ' Failures, such as Graphics.FromImage on an indexed-pixel image, are reported and
-                ' leave the picture group with no data.
+                ' Failures are reported and leave the picture group with no data.
                 Dim byteArr() As Byte = GetMetaBytes(inImage)
                 For i As Integer = 0 To byteArr.Length - 1
                     inText.Append(String.Format("{0:X2}", byteArr(i)))
@@ -627,11 +626,12 @@ Public Class RTF
             End Try
         End Sub
         Private Function GetMetaBytes(ByVal inImage As System.Drawing.Image) As Byte()
-            Dim screenG As Graphics = Graphics.FromImage(inImage)
+            Dim screenG As Graphics = Graphics.FromHwnd(IntPtr.Zero)
             Dim hdc As IntPtr = screenG.GetHdc
             Dim mStream As New IO.MemoryStream
-            ' The image's own device context serves as the reference device for recording. GetHdc
-            ' must be paired with ReleaseHdc before the Graphics is disposed.
+            ' The screen's device context serves as the reference device for recording; an
+            ' indexed-pixel image, such as a GIF, has none of its own. GetHdc must be paired with
+            ' ReleaseHdc before the Graphics is disposed.
             Dim metaF As New System.Drawing.Imaging.Metafile(mStream, hdc)
             screenG.ReleaseHdc()
             screenG.Dispose()

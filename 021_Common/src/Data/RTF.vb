@@ -977,9 +977,10 @@ Public Class RTF
         End Class
 
         Public Shared Function Parse(ByVal inText As String) As Dictionary(Of Integer, TextObject)
-            ' The font table, colour table and first table-row group are cut from this local copy
-            ' first, so their control words and ";" separators do not become text runs. inText is
-            ' ByVal, so the caller's string is untouched.
+            ' The font table, colour table, first table-row group, style sheet, document info and
+            ' groups marked \* are cut from this local copy first, so their control words, names
+            ' and ";" separators do not become text runs. inText is ByVal, so the caller's string is
+            ' untouched.
             RTF.Parser.RemoveBlocks(inText)
 
             Dim objList As New Dictionary(Of Integer, TextObject)
@@ -1192,9 +1193,18 @@ Public Class RTF
         End Function
 
         Private Shared Sub RemoveBlocks(ByRef inText As String)
+            Dim p1 As Integer = 0
+            Dim p2 As Integer = 0
+
             RemoveBlock(inText, "fonttbl")
             RemoveBlock(inText, "colortbl")
             RemoveBlock(inText, "trowd")
+            RemoveBlock(inText, "stylesheet")
+            RemoveBlock(inText, "info")
+            ' Every group marked \* (a destination to skip, such as {\*\generator ...}) goes too.
+            Do While FindBlock(inText, "*", p1, p2) AndAlso inText.Substring(p1, 3) = "{\*"
+                inText = inText.Substring(0, p1) & inText.Substring(p2)
+            Loop
         End Sub
         Public Shared Sub RemoveBlock(ByRef inText As String, ByVal inName As String)
             Dim p1 As Integer = 0

@@ -81,4 +81,14 @@ Public Class RtfTests
         elements.Add(New RTF.Text("a"))
         Assert.Equal("2", elements.GetNewName())
     End Sub
+
+    <Fact>
+    Public Sub StyleSheetAndGeneratorGroupsShowNoText()
+        Dim doc As New RTF.Document()
+        doc.RTF = "{\rtf1\ansi\deff0{\fonttbl{\f0\fnil\fcharset0 Verdana;}}" & vbCrLf &
+            "{\stylesheet{\s0 Normal;}{\*\cs10 \additive Default Paragraph Font;}}" & vbCrLf &
+            "{\*\generator Riched20 10.0.19041}\viewkind4\uc1 " & vbCrLf & "\pard\f0\fs17 Hello\par" & vbCrLf & "}"
+        Dim texts = doc.Elements.Values.OfType(Of RTF.Text)().Select(Function(t) t.Text)
+        Assert.Equal("Hello", String.Concat(texts).Trim())
+    End Sub
 End Class

@@ -142,9 +142,9 @@ Public Class SSBIPC
         If data Is Nothing Then
             data = New DataObject()
         End If
-        Dim arr As New Generic.List(Of Integer)
+        Dim arr As New Generic.List(Of IPCItem)
         For Each row As SipViewRow In ipcList.SelectedRows
-            arr.Add(row.Key)
+            arr.Add(row.Tag)
         Next
         ' Drop targets recognise the payload by the "ipclist" and "sbipc" formats.
         data.SetData("ipclist", arr.ToArray)
@@ -161,15 +161,17 @@ Public Class SSBIPC
         If e.Data.GetDataPresent("ipclist") Then
             Dim ipcItems() As IPCSelect.IPCItem = e.Data.GetData("ipclist")
             For Each item As IPCSelect.IPCItem In ipcItems
-                ' Dictionary.Add throws if an Id is already selected.
-                selectedItems.Add(item.Id, item)
+                ' An Id that is already selected keeps its place, as on a drop onto this list itself.
+                selectedItems(item.Id) = item
             Next
             ReloadList()
             SetIPCTextFromList()
         End If
-        If e.Data.GetDataPresent("sbipc") Then
+        ' A class block of the advanced search gives the classes up; a drop of this list onto
+        ' itself leaves it as it was.
+        If TypeOf e.Data.GetData("sbipc") Is SBIPC Then
             Dim srcBlock As SBIPC = e.Data.GetData("sbipc")
-            srcBlock.RemIpcItems(e.Data.GetData("ipclist"))
+            srcBlock.RemIpcItems(Array.ConvertAll(Of IPCItem, Integer)(e.Data.GetData("ipclist"), Function(x) x.Id))
         End If
     End Sub
 

@@ -221,6 +221,18 @@ Public Class SearchColumnTests
         Assert.Equal({0, 1}, {Named(Of DataGridView)(source, "lstRes").Rows.Count, Named(Of DataGridView)(target, "lstRes").Rows.Count})
     End Sub
 
+    <Fact>
+    Public Sub ClassDraggedOntoTheSimpleBlocksOwnListStaysListed()
+        Dim block = AddBlock(Of SSBIPC)(GlobalDeclarations.SearchBlockType.SimpleIPC)
+        block.InitIPCList(IPCSelect.IPCList.GetItemsById({100022}).Values.ToList())
+        Dim list = Named(Of DataGridView)(block, "lstRes")
+        list.Rows(0).Selected = True
+        Dim data As Object = Nothing
+        block.List_PreDragDrop(data, DragDropEffects.All, False, False, False)
+        GetType(Control).GetMethod("OnDragDrop", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(list, {New DragEventArgs(data, 0, 0, 0, DragDropEffects.All, DragDropEffects.Move)})
+        Assert.Equal(1, list.Rows.Count)
+    End Sub
+
     ''' <summary>A new global search of one phrase, saved as the open/save window saves it, as the server lists it.</summary>
     Private Function SavedGlobalSearch(ByVal phrase As String, ByVal name As String) As [Object]
         dlg.SearchManager.AddSearchBlock(GlobalDeclarations.SearchBlockType.Phrase)

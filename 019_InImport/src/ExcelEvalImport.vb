@@ -30,77 +30,81 @@ Public Class ExcelEvalImport
 
         Dim excel As Object = CreateObject("Excel.Application")
         Dim workBooks As Object = excel.Workbooks
-
-        ' The third argument opens the workbook read-only.
-        workBooks.Open(path, Type.Missing, True)
-
-        Dim evalCnt As Long = GetTotalEvalCnt(excel)
-        Dim curCmt As New EvaluationComment
-        Dim i As Long
         Dim bRck As Boolean
-        Dim bAllDocValid As Boolean
+        Try
 
-        If evalCnt > 0 Then
-            formLoading.lblPath.Text = path
-            formLoading.Show()
+            ' The third argument opens the workbook read-only.
+            workBooks.Open(path, Type.Missing, True)
+
+            Dim evalCnt As Long = GetTotalEvalCnt(excel)
+            Dim curCmt As New EvaluationComment
+            Dim i As Long
+            Dim bAllDocValid As Boolean
+
+            If evalCnt > 0 Then
+                formLoading.lblPath.Text = path
+                formLoading.Show()
 
 
-            ' Row 1 is the header and is only used to locate the columns. Data rows run from 2 to
-            ' evalCnt + 1 and are stored under key i - 1, so the first data row is key 1.
-            For i = 1 To evalCnt + 1
-                ' Below 20 rows every row updates the bar; otherwise only rows 1, 11, 21 and so on
-                ' do.
-                If evalCnt < 20 Then
-                    formLoading.SetProgBarVal(i - 1, evalCnt)
-                Else
-                    If (i Mod 10) = 1 Then formLoading.SetProgBarVal(i - 1, evalCnt)
-                End If
-
-                If i = 1 Then 'check col names
-                    If clmn.SetColIdx(excel) = False Then
-                        box.ShowDialog("no evaluations in excel file found! " & vbNewLine & path, "Excel Import failed", New Control() {box.Buttons.OK}, box.Images.Critical)
-                        workBooks.Close()
-                        formLoading.Hide()
-                        Exit Function
+                ' Row 1 is the header and is only used to locate the columns. Data rows run from 2 to
+                ' evalCnt + 1 and are stored under key i - 1, so the first data row is key 1.
+                For i = 1 To evalCnt + 1
+                    ' Below 20 rows every row updates the bar; otherwise only rows 1, 11, 21 and so on
+                    ' do.
+                    If evalCnt < 20 Then
+                        formLoading.SetProgBarVal(i - 1, evalCnt)
                     Else
-                        Continue For
+                        If (i Mod 10) = 1 Then formLoading.SetProgBarVal(i - 1, evalCnt)
                     End If
 
+                    If i = 1 Then 'check col names
+                        If clmn.SetColIdx(excel) = False Then
+                            box.ShowDialog("no evaluations in excel file found! " & vbNewLine & path, "Excel Import failed", New Control() {box.Buttons.OK}, box.Images.Critical)
+                            workBooks.Close()
+                            formLoading.Hide()
+                            Exit Function
+                        Else
+                            Continue For
+                        End If
+
+                    End If
+
+                    ' A fresh object is needed for each row because the reader only assigns the cells
+                    ' that are not empty. It is also stored by reference in lstEval.
+                    curCmt = New EvaluationComment
+                    If GetEvalDataFromExcl(excel, i, curCmt.cmtTxt, curCmt.statId, curCmt.memId, curCmt.docId, curCmt.docNo, curCmt.statTxt) Then
+                        lstEval.Add(i - 1, curCmt)
+                    End If
+                Next
+
+                formLoading.SetProgBarVal(0, evalCnt)
+                bAllDocValid = GetMemIdDocIds(lstEval)
+                If bAllDocValid Then
+                    bRck = True
+                    AddData2ImpLst(lstEval, frmImport, formLoading)
+                Else
+                    bRck = False
                 End If
 
-                ' A fresh object is needed for each row because the reader only assigns the cells
-                ' that are not empty. It is also stored by reference in lstEval.
-                curCmt = New EvaluationComment
-                If GetEvalDataFromExcl(excel, i, curCmt.cmtTxt, curCmt.statId, curCmt.memId, curCmt.docId, curCmt.docNo, curCmt.statTxt) Then
-                    lstEval.Add(i - 1, curCmt)
-                End If
-            Next
+                ' Only rows matched to both a document and a member are added to the caller's list.
+                ' Each number goes on its own new line.
+                For Each eval As EvaluationComment In lstEval.Values
+                    If eval.docId <> 0 And eval.memId <> 0 Then
+                        patNos &= vbNewLine & eval.docNo
+                    End If
+                Next
 
-            formLoading.SetProgBarVal(0, evalCnt)
-            bAllDocValid = GetMemIdDocIds(lstEval)
-            If bAllDocValid Then
-                bRck = True
-                AddData2ImpLst(lstEval, frmImport, formLoading)
-            Else
-                bRck = False
+                formLoading.Hide()
             End If
 
-            ' Only rows matched to both a document and a member are added to the caller's list.
-            ' Each number goes on its own new line.
-            For Each eval As EvaluationComment In lstEval.Values
-                If eval.docId <> 0 And eval.memId <> 0 Then
-                    patNos &= vbNewLine & eval.docNo
-                End If
-            Next
-
-            formLoading.Hide()
-        End If
-
-        ' Releasing both COM references lets the Excel process end after Quit.
-        workBooks.Close()
-        NAR(workBooks)
-        excel.Quit()
-        NAR(excel)
+        Finally
+            ' Releasing both COM references lets the Excel process end after Quit, also after an
+            ' early exit or an error.
+            workBooks.Close()
+            NAR(workBooks)
+            excel.Quit()
+            NAR(excel)
+        End Try
 
         If bRck Then
             frmImport.ShowDialog()

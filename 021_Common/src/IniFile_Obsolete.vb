@@ -287,9 +287,9 @@ Public Class IniFile_Obsolete : Implements IIniFile_Obsolete
     ''' <exception type="System.IO.ErrorWriteAcces"></exception>
     Public Function Save() As Boolean Implements IIniFile_Obsolete.Save
 
-        ' The backup name is relative, so the copy lands in the current directory. If that copy
-        ' fails, nothing is written and False is returned.
-        Dim tmpFn As String = Path.GetRandomFileName
+        ' The backup lands next to the ini file. If that copy fails, nothing is written and False
+        ' is returned.
+        Dim tmpFn As String = m_fileName & "." & Path.GetRandomFileName
         If File.Exists(m_fileName) Then
             Try
                 File.Copy(m_fileName, tmpFn)
@@ -584,7 +584,7 @@ Public Class IniFile_Obsolete : Implements IIniFile_Obsolete
         ' An empty tmpFn means no backup was taken because the file did not exist.
         Dim tmpFn As String = ""
         If (File.Exists(m_fileName)) Then
-            tmpFn = Path.GetRandomFileName
+            tmpFn = m_fileName & "." & Path.GetRandomFileName
             Try
                 File.Copy(m_fileName, tmpFn)
             Catch ex As Exception

@@ -241,14 +241,13 @@ Public Class IniFile
         ' We need some protection for when the program crashes or power is suddenly lost during the writing of the INI file.
         ' First: copy the current INI file to a temporary file. If writing fails, then we can copy this temporary file
         ' back again to "fileName".
-        Dim tempFilename As String = Path.GetRandomFileName ( )
+        Dim tempFilename As String = m_fileName & "." & Path.GetRandomFileName ( )
 
         ' Without an existing file no copy is made. If that first write then fails, the restore
         ' copy fails quietly and no file remains.
         If File.Exists ( m_fileName ) Then
             Try
-                ' GetRandomFileName returns a bare name, so the copy lands in the process's
-                ' current directory, not next to the INI file.
+                ' The copy lands next to the INI file, not in the process's current directory.
                 File.Copy ( m_fileName, tempFilename )
             Catch ex As Exception
                 ' If the backup cannot be made, the file is left untouched.
@@ -555,7 +554,7 @@ Public Class IniFile
         Dim tempFilename As String = ""
 
         If File.Exists ( m_fileName ) Then
-            tempFilename = Path.GetRandomFileName ( )
+            tempFilename = m_fileName & "." & Path.GetRandomFileName ( )
             Try
                 File.Copy ( m_fileName, tempFilename )
             Catch ex As Exception

@@ -38,4 +38,22 @@ Public Class IniFileTests
             IO.File.Delete(path)
         End Try
     End Sub
+
+    <Fact>
+    Public Sub SavingWhileTheWorkingFolderIsNotWritableWritesTheFile()
+        Dim path As String = IO.Path.Combine(IO.Path.GetTempPath(), "ini_" & Guid.NewGuid().ToString("N") & ".ini")
+        Dim cwd As String = Environment.CurrentDirectory
+        Try
+            IO.File.WriteAllText(path, "[Client]" & vbLf & "id = 1" & vbLf)
+            Dim ini As IniFile = IniFile.Open(path)
+            ini.ValStr("Client", "id") = "2"
+            ' A folder that no one, root included, can make a file in.
+            Environment.CurrentDirectory = "/proc"
+            Assert.True(ini.Save())
+            Assert.Contains("id = 2", IO.File.ReadAllText(path))
+        Finally
+            Environment.CurrentDirectory = cwd
+            IO.File.Delete(path)
+        End Try
+    End Sub
 End Class

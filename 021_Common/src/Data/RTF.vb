@@ -229,7 +229,8 @@ Public Class RTF
         Public Shared Function CharToRTF(ByVal inChar As Char) As String
             ' Uppercase, two hex digits: 233 gives "E9". Above 255 the signed code goes in a \u
             ' word with "?" for readers without Unicode: the euro sign gives "\u8364?".
-            If Convert.ToInt32(inChar) > 255 Then Return "\u" & CShort(Convert.ToInt32(inChar) - If(Convert.ToInt32(inChar) > 32767, 65536, 0)).ToString & "?"
+            Dim code As Integer = Convert.ToInt32(inChar)
+            If code > 255 Then Return "\u" & (code - If(code > 32767, 65536, 0)).ToString & "?"
             Return "\'" & String.Format("{0:X2}", Convert.ToInt32(inChar))
         End Function
 

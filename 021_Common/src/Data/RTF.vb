@@ -231,7 +231,7 @@ Public Class RTF
             ' word with "?" for readers without Unicode: the euro sign gives "\u8364?".
             Dim code As Integer = Convert.ToInt32(inChar)
             If code > 255 Then Return "\u" & (code - If(code > 32767, 65536, 0)).ToString & "?"
-            Return "\'" & String.Format("{0:X2}", Convert.ToInt32(inChar))
+            Return "\'" & String.Format("{0:X2}", code)
         End Function
 
         Private Shared Function IsRtf(ByVal txt As String) As Boolean
